@@ -1,0 +1,223 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class FrmImpRW5
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmImpRW5))
+        Me.lbl_istruz = New System.Windows.Forms.Label()
+        Me.Box0 = New System.Windows.Forms.GroupBox()
+        Me.btnUSB = New System.Windows.Forms.Button()
+        Me.CheckBoxControllaCRD = New System.Windows.Forms.CheckBox()
+        Me.RadioButtonDatumProiezione = New System.Windows.Forms.RadioButton()
+        Me.RadioButtonCoordinateDefiniteInCampo = New System.Windows.Forms.RadioButton()
+        Me.RadioButtonSistemaLocale = New System.Windows.Forms.RadioButton()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.btnSelFile = New System.Windows.Forms.Button()
+        Me.txt_file = New System.Windows.Forms.TextBox()
+        Me.btnAnnulla = New System.Windows.Forms.Button()
+        Me.btnAvanti = New System.Windows.Forms.Button()
+        Me.RadioButtonSistRefLavoro = New System.Windows.Forms.RadioButton()
+        Me.Box0.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'lbl_istruz
+        '
+        Me.lbl_istruz.AutoSize = True
+        Me.lbl_istruz.BackColor = System.Drawing.Color.Transparent
+        Me.lbl_istruz.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_istruz.ForeColor = System.Drawing.SystemColors.GrayText
+        Me.lbl_istruz.Location = New System.Drawing.Point(65, 17)
+        Me.lbl_istruz.Name = "lbl_istruz"
+        Me.lbl_istruz.Size = New System.Drawing.Size(227, 15)
+        Me.lbl_istruz.TabIndex = 23
+        Me.lbl_istruz.Text = "Seleziona il file RW5 da importare"
+        '
+        'Box0
+        '
+        Me.Box0.Controls.Add(Me.RadioButtonSistRefLavoro)
+        Me.Box0.Controls.Add(Me.btnUSB)
+        Me.Box0.Controls.Add(Me.CheckBoxControllaCRD)
+        Me.Box0.Controls.Add(Me.RadioButtonDatumProiezione)
+        Me.Box0.Controls.Add(Me.RadioButtonCoordinateDefiniteInCampo)
+        Me.Box0.Controls.Add(Me.RadioButtonSistemaLocale)
+        Me.Box0.Controls.Add(Me.Label4)
+        Me.Box0.Controls.Add(Me.btnSelFile)
+        Me.Box0.Controls.Add(Me.txt_file)
+        Me.Box0.Location = New System.Drawing.Point(14, 67)
+        Me.Box0.Name = "Box0"
+        Me.Box0.Size = New System.Drawing.Size(680, 360)
+        Me.Box0.TabIndex = 22
+        Me.Box0.TabStop = False
+        '
+        'btnUSB
+        '
+        Me.btnUSB.Image = CType(resources.GetObject("btnUSB.Image"), System.Drawing.Image)
+        Me.btnUSB.ImageAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnUSB.Location = New System.Drawing.Point(6, 74)
+        Me.btnUSB.Name = "btnUSB"
+        Me.btnUSB.Size = New System.Drawing.Size(150, 40)
+        Me.btnUSB.TabIndex = 27
+        Me.btnUSB.Text = "&Connetti USB"
+        Me.btnUSB.UseVisualStyleBackColor = True
+        '
+        'CheckBoxControllaCRD
+        '
+        Me.CheckBoxControllaCRD.AutoSize = True
+        Me.CheckBoxControllaCRD.Location = New System.Drawing.Point(385, 299)
+        Me.CheckBoxControllaCRD.Name = "CheckBoxControllaCRD"
+        Me.CheckBoxControllaCRD.Size = New System.Drawing.Size(189, 17)
+        Me.CheckBoxControllaCRD.TabIndex = 10
+        Me.CheckBoxControllaCRD.Text = "Controlla punti rilevati con file CRD"
+        Me.CheckBoxControllaCRD.UseVisualStyleBackColor = True
+        '
+        'RadioButtonDatumProiezione
+        '
+        Me.RadioButtonDatumProiezione.AutoSize = True
+        Me.RadioButtonDatumProiezione.Location = New System.Drawing.Point(385, 258)
+        Me.RadioButtonDatumProiezione.Name = "RadioButtonDatumProiezione"
+        Me.RadioButtonDatumProiezione.Size = New System.Drawing.Size(196, 17)
+        Me.RadioButtonDatumProiezione.TabIndex = 8
+        Me.RadioButtonDatumProiezione.TabStop = True
+        Me.RadioButtonDatumProiezione.Text = "Definire Datum - Proiezione - Geoide"
+        Me.RadioButtonDatumProiezione.UseVisualStyleBackColor = True
+        '
+        'RadioButtonCoordinateDefiniteInCampo
+        '
+        Me.RadioButtonCoordinateDefiniteInCampo.AutoSize = True
+        Me.RadioButtonCoordinateDefiniteInCampo.Location = New System.Drawing.Point(385, 217)
+        Me.RadioButtonCoordinateDefiniteInCampo.Name = "RadioButtonCoordinateDefiniteInCampo"
+        Me.RadioButtonCoordinateDefiniteInCampo.Size = New System.Drawing.Size(159, 17)
+        Me.RadioButtonCoordinateDefiniteInCampo.TabIndex = 7
+        Me.RadioButtonCoordinateDefiniteInCampo.TabStop = True
+        Me.RadioButtonCoordinateDefiniteInCampo.Text = "Coordinate definite in campo"
+        Me.RadioButtonCoordinateDefiniteInCampo.UseVisualStyleBackColor = True
+        '
+        'RadioButtonSistemaLocale
+        '
+        Me.RadioButtonSistemaLocale.AutoSize = True
+        Me.RadioButtonSistemaLocale.Location = New System.Drawing.Point(385, 176)
+        Me.RadioButtonSistemaLocale.Name = "RadioButtonSistemaLocale"
+        Me.RadioButtonSistemaLocale.Size = New System.Drawing.Size(93, 17)
+        Me.RadioButtonSistemaLocale.TabIndex = 6
+        Me.RadioButtonSistemaLocale.TabStop = True
+        Me.RadioButtonSistemaLocale.Text = "Sistema locale"
+        Me.RadioButtonSistemaLocale.UseVisualStyleBackColor = True
+        '
+        'Label4
+        '
+        Me.Label4.AutoSize = True
+        Me.Label4.Location = New System.Drawing.Point(6, 32)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Size = New System.Drawing.Size(216, 13)
+        Me.Label4.TabIndex = 4
+        Me.Label4.Text = "Nome e percorso del file RW5 da importare :"
+        '
+        'btnSelFile
+        '
+        Me.btnSelFile.Location = New System.Drawing.Point(629, 45)
+        Me.btnSelFile.Name = "btnSelFile"
+        Me.btnSelFile.Size = New System.Drawing.Size(45, 25)
+        Me.btnSelFile.TabIndex = 1
+        Me.btnSelFile.Text = ". . ."
+        Me.btnSelFile.UseVisualStyleBackColor = True
+        '
+        'txt_file
+        '
+        Me.txt_file.Location = New System.Drawing.Point(6, 48)
+        Me.txt_file.Name = "txt_file"
+        Me.txt_file.ReadOnly = True
+        Me.txt_file.Size = New System.Drawing.Size(617, 20)
+        Me.txt_file.TabIndex = 0
+        '
+        'btnAnnulla
+        '
+        Me.btnAnnulla.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnAnnulla.Image = CType(resources.GetObject("btnAnnulla.Image"), System.Drawing.Image)
+        Me.btnAnnulla.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnAnnulla.Location = New System.Drawing.Point(544, 433)
+        Me.btnAnnulla.Name = "btnAnnulla"
+        Me.btnAnnulla.Size = New System.Drawing.Size(150, 40)
+        Me.btnAnnulla.TabIndex = 24
+        Me.btnAnnulla.Text = "A&nnulla"
+        Me.btnAnnulla.UseVisualStyleBackColor = True
+        '
+        'btnAvanti
+        '
+        Me.btnAvanti.Image = CType(resources.GetObject("btnAvanti.Image"), System.Drawing.Image)
+        Me.btnAvanti.ImageAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnAvanti.Location = New System.Drawing.Point(388, 433)
+        Me.btnAvanti.Name = "btnAvanti"
+        Me.btnAvanti.Size = New System.Drawing.Size(150, 40)
+        Me.btnAvanti.TabIndex = 20
+        Me.btnAvanti.Text = "&Procede"
+        Me.btnAvanti.UseVisualStyleBackColor = True
+        '
+        'RadioButtonSistRefLavoro
+        '
+        Me.RadioButtonSistRefLavoro.AutoSize = True
+        Me.RadioButtonSistRefLavoro.Location = New System.Drawing.Point(385, 138)
+        Me.RadioButtonSistRefLavoro.Name = "RadioButtonSistRefLavoro"
+        Me.RadioButtonSistRefLavoro.Size = New System.Drawing.Size(173, 17)
+        Me.RadioButtonSistRefLavoro.TabIndex = 5
+        Me.RadioButtonSistRefLavoro.TabStop = True
+        Me.RadioButtonSistRefLavoro.Text = "Sistema di riferimento del lavoro"
+        Me.RadioButtonSistRefLavoro.UseVisualStyleBackColor = True
+        '
+        'FrmImpRW5
+        '
+        Me.AcceptButton = Me.btnAvanti
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.CancelButton = Me.btnAnnulla
+        Me.ClientSize = New System.Drawing.Size(708, 491)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.btnAnnulla)
+        Me.Controls.Add(Me.lbl_istruz)
+        Me.Controls.Add(Me.btnAvanti)
+        Me.Controls.Add(Me.Box0)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "FrmImpRW5"
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Importa file RW5"
+        Me.Box0.ResumeLayout(False)
+        Me.Box0.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents btnAnnulla As System.Windows.Forms.Button
+    Friend WithEvents lbl_istruz As System.Windows.Forms.Label
+    Friend WithEvents btnAvanti As System.Windows.Forms.Button
+    Friend WithEvents Box0 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents btnSelFile As System.Windows.Forms.Button
+    Friend WithEvents txt_file As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBoxControllaCRD As System.Windows.Forms.CheckBox
+    Friend WithEvents RadioButtonDatumProiezione As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButtonCoordinateDefiniteInCampo As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButtonSistemaLocale As System.Windows.Forms.RadioButton
+    Friend WithEvents btnUSB As System.Windows.Forms.Button
+    Friend WithEvents RadioButtonSistRefLavoro As System.Windows.Forms.RadioButton
+End Class

@@ -1,0 +1,51 @@
+Partial Class rito
+    Inherits System.Windows.Forms.RibbonForm
+
+    Friend WithEvents tbZoomGestProgetto As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tbRegenAutoProject As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbRegenTreeProject As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TabStrumenti As System.Windows.Forms.TabPage
+    Friend WithEvents BtnStrumAnnulla As System.Windows.Forms.Button
+    Friend WithEvents BtnStrumReset As System.Windows.Forms.Button
+    Friend WithEvents LblStrumPrinc As System.Windows.Forms.Label
+    Friend WithEvents LblStrumSnap As System.Windows.Forms.Label
+    Friend WithEvents LblStrumZoom As System.Windows.Forms.Label
+    Friend WithEvents OpOsnap8 As System.Windows.Forms.CheckBox
+    Friend WithEvents OpOsnap7 As System.Windows.Forms.CheckBox
+    Friend WithEvents OpOsnap6 As System.Windows.Forms.CheckBox
+    Friend WithEvents OpOsnap5 As System.Windows.Forms.CheckBox
+    Friend WithEvents OpOsnap4 As System.Windows.Forms.CheckBox
+    Friend WithEvents OpOsnap3 As System.Windows.Forms.CheckBox
+    Friend WithEvents OpOsnap2 As System.Windows.Forms.CheckBox
+    Friend WithEvents OpOsnap1 As System.Windows.Forms.CheckBox
+    Friend WithEvents BtnStrumPanDin As System.Windows.Forms.Button
+    Friend WithEvents BtnStrumZoomFin As System.Windows.Forms.Button
+    Friend WithEvents BtnStrumZoomLim As System.Windows.Forms.Button
+    Friend WithEvents miniToolStrip As System.Windows.Forms.ToolStrip
+    Friend WithEvents btnFinVert As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnFinOriz As System.Windows.Forms.ToolStripButton
+    Friend WithEvents RibbonButtonContOut As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonPanelCurveLiv As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonButtonPoliCurve As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonCurvePoli As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonQtCurve As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonToAutoCAD As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonOrbMenuItemImpostaStili As System.Windows.Forms.RibbonOrbMenuItem
+    Friend WithEvents RibbonSeparator4 As System.Windows.Forms.RibbonSeparator
+    Friend WithEvents RibbonButtonEditTipoLinea As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonEditCampit As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonEditSimbPto As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonCurveSpline As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonSeparator6 As System.Windows.Forms.RibbonSeparator
+    Friend WithEvents RibbonButtonStileStampa As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonStileQuote As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonImportaCubeA As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonImportaRW5 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonImportaGeoGis As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonExpCube As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonExpRW5 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonExpGeoGis As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonCubeA As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButtonRW5 As System.Windows.Forms.RibbonButton
+End Class

@@ -1,0 +1,78 @@
+Option Strict On
+
+
+Public Class PseudoRandomKey
+    ' Linear Congruential Method
+    ' X = (A * X + C) MOD M
+    ' A = 22695477 
+    ' C = 1
+    ' M = 2^64
+
+    Public Const RNGGENMAX64 As ULong = 9223372036854775807UL
+    Public Const RNGGENMAX32 As UInteger = 2147483647UI
+    Public Const RNGGENMAX16 As UShort = 32767US
+    Public Const MULTIPLIER As ULong = CULng(22695477)
+    Public Const INCREMENT As ULong = 1UL
+
+
+    Private mSeed As ULong
+
+    Public Sub New()
+        ' Seeded from whole seconds since 1970 in local time, so instances created in the same
+        ' second produce the same sequence.
+        SetSeed(CType((DateTime.Now - New DateTime(1970, 1, 1)).TotalSeconds, ULong))
+    End Sub
+
+    Public Sub New(ByVal seed As ULong)
+        SetSeed(seed)
+    End Sub
+
+
+    Public Function GetSeed() As ULong
+        Return mSeed
+    End Function
+
+    ''' <summary>
+    ''' The top bit of the seed is cleared, and the state advances once before any value is
+    ''' returned.
+    ''' </summary>
+    Public Sub SetSeed(ByVal seed As ULong)
+        mSeed = CULng((seed And RNGGENMAX64))
+        Random64()
+    End Sub
+    Public Function Random16() As UShort
+        mSeed = CULng(MULTIPLIER * mSeed + 1UL)
+        ' Bits 16 to 30 of the state, range 0 to 32767.
+        Return CUShort((((mSeed >> 16) And CULng(RNGGENMAX16))))
+
+    End Function
+
+
+    Public Function Random32() As UInteger
+        mSeed = CULng(MULTIPLIER * mSeed + 1UL)
+        ' Low 31 bits, range 0 to 2147483647.
+        Return CUInt((mSeed And CULng(RNGGENMAX32)))
+    End Function
+
+    Public Function Random64() As ULong
+
+        mSeed = CULng(MULTIPLIER * mSeed + 1UL)
+        Return CULng((mSeed And CULng(RNGGENMAX64)))
+    End Function
+
+    ''' <summary>
+    ''' keyLen of 0 or less returns "". An empty alphabet makes the Mod divide by zero and throw.
+    ''' </summary>
+    Public Function GenKey(ByVal alphabet As String, ByVal keyLen As Integer) As String
+        Dim ret As String = ""
+        Dim alphabetsize As ULong = CULng(alphabet.Length)
+        For i As Integer = 1 To keyLen
+
+
+            Dim chIdx As Integer = CInt((Random64() Mod alphabetsize))
+            ret &= alphabet.Chars(chIdx)
+        Next
+        Return ret
+
+    End Function
+End Class
