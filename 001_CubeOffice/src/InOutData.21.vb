@@ -101,11 +101,6 @@ Partial Public Class InOutData
         Public AttNum As Short
     End Structure
 
-    Private Structure LTConv
-        Public NameCad As String
-        Public TypeVB As Short
-    End Structure
-
     Public Enum RisultatoCancellaLavoro As Integer
         annullato = 0
         eseguito = 1

@@ -6,11 +6,6 @@ Imports AppShared
 Partial Public Class frm_stampa
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' PaperSize reports width and height in hundredths of an inch, and 0.254 turns one hundredth
-    ''' into millimetres, so 827 x 0.254 = 210.1 mm.
-    ''' </summary>
-    Const inchTOmm = 0.254F
 
 
     Private Sub BtnPagina_Click(sender As System.Object, e As System.EventArgs) Handles BtnPagina.Click

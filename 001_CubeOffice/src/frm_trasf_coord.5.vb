@@ -14,7 +14,6 @@ Partial Public Class frm_trasf_coord
     '-------------------------------------------------------------------------
 
 #Region "-----(Definizione Proprietà e Metodi PRIVATE della classe)-----"
-    Public Property idImg As Short
 #End Region
 
 #Region "-----(Procedure e funzioni PRIVATE)-----"

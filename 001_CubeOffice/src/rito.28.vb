@@ -38,7 +38,6 @@ Imports CubeOffice.NMyColor
 Imports CubeOffice.CGizmoExp
 Imports ICSharpCode.SharpZipLib.Core
 Imports CubeOffice.Imports_cntrl_coord
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated>
 Partial Public Class rito
     Inherits RibbonForm
 

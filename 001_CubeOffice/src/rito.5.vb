@@ -25,7 +25,7 @@ Partial Public Class rito
         Select Case CubeDoc.ModuleAppID.appID
             Case CubeDoc.ModuleAppID.appIDEnum.cubelink
                 FileSign = "cubelinktmp"
-            Case CubeDoc.ModuleAppID.appIDEnum.cubemgr
+            Case CubeDoc.ModuleAppID.appIDEnum.Cubemanager
                 FileSign = "cubemgrtmp"
             Case Else
                 Application.Exit()
@@ -108,7 +108,7 @@ Partial Public Class rito
                 fileExtens = GetMsg(1357)
                 templateExtens = GetMsg(1358)
                 backupExtens = GetMsg(1359)
-            Case CubeDoc.ModuleAppID.appIDEnum.cubemgr
+            Case CubeDoc.ModuleAppID.appIDEnum.Cubemanager
 
                 NomeProdotto = GetMsg(656)
                 ChiaveRegistro = GetMsg(658)

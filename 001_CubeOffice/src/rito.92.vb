@@ -328,7 +328,7 @@ Partial Public Class rito
 
         End If
     End Sub
-    Private Sub ToolStripContainer1_ContentPanel_Load(sender As Object, e As EventArgs) Handles ToolStripContainer1.Load
+    Private Sub ToolStripContainer1_ContentPanel_Load(sender As Object, e As EventArgs)
 
     End Sub
 
