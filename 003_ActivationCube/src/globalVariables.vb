@@ -62,8 +62,9 @@ Public Module globalVariables_ActivationCube
                 End If
             Next
 
-            nomeVolume = Nothing
-            sysNameBuff = Nothing
+            ' stringhe vuote e non Nothing: sotto Mono una stringa ByVal di Declare a Nothing da' errore
+            nomeVolume = ""
+            sysNameBuff = ""
             X = 0
             dimNome = Nothing
             GetVolumeInformation(nomeDisco, nomeVolume, dimNome, serNumber, maxCPLen, VolFlags, sysNameBuff, X)
