@@ -16,6 +16,7 @@ Public Class frm_colori
 
     Public Sub New()
         InitializeComponent()
+        ApplicaMessaggi()
         checkEvents = True
     End Sub
 
@@ -533,7 +534,10 @@ Public Class frm_colori
 
     Private Sub PicColor_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PicColor.Paint
 
-        MakeColorTable()
+        ' MakeColorTable assegna PicColor.Image, che ridisegna PicColor: la tavolozza si fa una
+        ' volta sola, altrimenti i ridisegni non finiscono e sotto Mono gli altri controlli non
+        ' vengono piu' aggiornati.
+        If PicColor.Image Is Nothing Then MakeColorTable()
 
     End Sub
 
@@ -798,7 +802,7 @@ Public Class frm_colori
     ''' by layer or for text that cannot be parsed. The form is disposed before returning, so each
     ''' instance can be used for only one call.
     ''' </summary>
-    Public Function IndexColorSel(ByVal Tipo As Short) As Short
+    Public Function IndexColorSel(Optional ByVal Tipo As Short = 0) As Short
 
         ' Tipo chooses the layout. The background buttons (256..261) and lbl_sfondo sit at the
         ' same places as the preset buttons and LblPregeo, so each mode hides one of the two sets.
