@@ -172,10 +172,10 @@ Public Class CubeAffineRemappingSolver
                     mSolution = New CubeAffineRemapping.AffineParameters()
                     mSolution.a = theCos * scale
                     mSolution.b = -theSin * scale
-                    mSolution.c = -theCos * srcP.srcCoords.x + theSin * srcP.srcCoords.y + srcP.dstCoords.x
+                    mSolution.c = -theCos * scale * srcP.srcCoords.x + theSin * scale * srcP.srcCoords.y + srcP.dstCoords.x
                     mSolution.d = theSin * scale
                     mSolution.e = theCos * scale
-                    mSolution.f = -theSin * srcP.srcCoords.x - theCos * srcP.srcCoords.y + srcP.dstCoords.y
+                    mSolution.f = -theSin * scale * srcP.srcCoords.x - theCos * scale * srcP.srcCoords.y + srcP.dstCoords.y
                     Return SolveResult.Success
                 Case Else
                     Return SolveResult.TooFewPoints

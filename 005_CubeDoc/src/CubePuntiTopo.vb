@@ -749,9 +749,9 @@ Public Class CubePuntiTopo
             Return Nothing
         End If
 
-        Dim ownerSurvey As CubeBaseDocument = survey.GetOwner()
+        Dim ownerSurvey As CubeFieldbook = survey.GetOwner()
         Dim clonedPt As CubePuntoTopo = srcPt.Owner.AddNewPoint(newName)
-        clonedPt.copyProperties(srcPt, useSourceName:=False)
+        clonedPt.copyProperties(srcPt, includeName:=False)
 
         For i As Integer = 0 To srcPt.GetCoordSourcesCount - 1
             If Object.ReferenceEquals(srcPt.GetSrcSurvey(i), survey) Then
@@ -788,7 +788,7 @@ Public Class CubePuntiTopo
         End If
 
         Dim clonedPt As CubePuntoTopo = srcPt.Owner.AddNewPoint(newName)
-        clonedPt.copyProperties(srcPt, useSourceName:=False)
+        clonedPt.copyProperties(srcPt, includeName:=False)
 
         clonedPt.CopyCoordSourceByUIDFromOtherPt(srcPt, srcType, originUID)
         Return clonedPt
@@ -796,7 +796,7 @@ Public Class CubePuntiTopo
 
     Public Function ClonePoint(srcPt As CubePuntoTopo, newName As String) As CubePuntoTopo
         Dim clonedPt As CubePuntoTopo = srcPt.Owner.AddNewPoint(newName)
-        clonedPt.copyProperties(srcPt, useSourceName:=False)
+        clonedPt.copyProperties(srcPt, includeName:=False)
         Return clonedPt
     End Function
 

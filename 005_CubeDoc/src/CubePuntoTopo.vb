@@ -33,6 +33,9 @@ Public Class CubePuntoTopo : Implements IDisposable
     Public sqmE As Single
     Public sqmN As Single
     Public sqmZ As Single
+    Public idLibretto As Short 'libretto, stazione e punto da cui il punto è stato letto (0 = nessuno)
+    Public idStaz As Short
+    Public idPoint As Short
     Private SelNode As LinkedListNode(Of CubePuntoTopo)
     Public Etichetta As String
     ''' <summary>
@@ -1127,6 +1130,12 @@ Public Class CubePuntoTopo : Implements IDisposable
         Else
             Return False
         End If
+    End Function
+    ''' <summary>
+    ''' True se il punto viene da un libretto delle misure (idLibretto, idStaz e idPoint lo indicano).
+    ''' </summary>
+    Public Function checkFieldbookLinks() As Boolean
+        Return idLibretto > 0
     End Function
     Public Function IsPtNamed(name As String) As Boolean
         ' The match ignores case.

@@ -46,7 +46,7 @@ Public Class CubeRefSys
             gps_predef.ProiezioneCatastoItaliano = ""
             gps_predef.GrigliatoPaese = ""
             gps_predef.MisuraDati = 0
-            gps_predef.Origine_Destinazione = RefSystemDatum.Geodesia.GridTrasformation.Destinazione_Vel
+            gps_predef.Origine_Destinazione = RefSystemDatum.Geodesia.GridTrasformation.FromETRF2000toETRF89
 
             gps_predef.ProiezioneR.NomeTrasformazione = "TransversalMercator"
             gps_predef.ProiezioneR.Meridiano = "Greenwich"
@@ -398,17 +398,17 @@ Public Class CubeRefSys
                     y1 = llhCoords.Lon
                     z1 = llhCoords.Alt
 
-                    If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.Destinazione_Vel Then
+                    If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.FromETRF2000toETRF89 Then
                         grigliato.TrasformaETRF2000_ETRF89(llhCoords.Lat, llhCoords.Lon, llhCoords.Alt, mGridInd, False)
                         z1 = llhCoords.Alt
                     End If
-                    If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.Origine_Destinazione_Vel_ETRF2000 Then
+                    If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.FromETRF2000toETRF2000 Then
                         grigliato.TrasformaETRF2000_ETRF89(llhCoords.Lat, llhCoords.Lon, llhCoords.Alt, mGridInd, False)
                         z1 = llhCoords.Alt
                         llhCoords.Lat = x1
                         llhCoords.Lon = y1
                     End If
-                    If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.Origine_Destinazione_Vel Then
+                    If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.FromETRF89toETRF2000 Then
                         ' For this setting the shift runs only when the shared flag
                         ' Types.ConversionediCosa is set.
                         If Types.ConversionediCosa Then
@@ -780,11 +780,11 @@ Public Class CubeRefSys
                         ' Inverse order of the forward path: grid transform first, then the
                         ' ETRF shift. The result in tx/ty is already in degrees.
                         grigliato.TrasformaWGS84_Roma40(x1, y1, NEst, lat, lon, NEst, Me.mGridInd, Me.mParams.gps_predef.Datum, sWgs84, tx, ty, NEst, True)
-                        If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.Destinazione_Vel Then
+                        If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.FromETRF2000toETRF89 Then
                             grigliato.TrasformaETRF2000_ETRF89(tx, ty, NEst, Me.mGridInd, True)
                             z1 = NEst
                         End If
-                        If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.Origine_Destinazione_Vel Then
+                        If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.FromETRF89toETRF2000 Then
                             grigliato.TrasformaETRF2000_ETRF89(tx, ty, NEst, Me.mGridInd, False)
                             z1 = NEst
                         End If
@@ -999,24 +999,24 @@ Public Class CubeRefSys
 
                                 Dim k As Short = Short.Parse(splitter.fields(9))
                                 ' Preset, so a value outside -1 to 3 leaves the error state.
-                                refSeys.gps_predef.Origine_Destinazione = GridTrasformation.Origine_Destinazione_Error
+                                refSeys.gps_predef.Origine_Destinazione = GridTrasformation.Invalid
                                 Select Case k
                                     Case -1
-                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.Origine_Destinazione_Error
+                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.Invalid
 
                                     Case 0
-                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.Origine_Destinazione_Vel
+                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.FromETRF89toETRF2000
                                     Case 1
-                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.Destinazione_Vel
+                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.FromETRF2000toETRF89
                                     Case 2
-                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.Origine_Destinazione_Vel
+                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.FromETRF89toETRF2000
                                     Case 3
-                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.Origine_Destinazione_ETRF2000_Vel
+                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.FromETRF89toETRF89
 
 
                                 End Select
                             Catch ex As Exception
-                                refSeys.gps_predef.Origine_Destinazione = GridTrasformation.Origine_Destinazione_Error
+                                refSeys.gps_predef.Origine_Destinazione = GridTrasformation.Invalid
                             End Try
 
                             SetRefSysParams(refSeys)
@@ -1105,11 +1105,11 @@ Public Class CubeRefSys
                 Case RefSysTypeEnum.rstPredefined
                     Dim param As ReferenceSystem = GetRefSysParams(False).gps_predef
                     Dim iOriginDest As Short = -1
-                    If param.Origine_Destinazione = GridTrasformation.Origine_Destinazione_Vel Then iOriginDest = 0
-                    If param.Origine_Destinazione = GridTrasformation.Destinazione_Vel Then iOriginDest = 1
+                    If param.Origine_Destinazione = GridTrasformation.FromETRF89toETRF2000 Then iOriginDest = 0
+                    If param.Origine_Destinazione = GridTrasformation.FromETRF2000toETRF89 Then iOriginDest = 1
                     ' Codes written here are what ReadFromFile maps back through field 9.
-                    If param.Origine_Destinazione = GridTrasformation.Origine_Destinazione_Vel_ETRF2000 Then iOriginDest = 2
-                    If param.Origine_Destinazione = GridTrasformation.Origine_Destinazione_ETRF2000_Vel Then iOriginDest = 3
+                    If param.Origine_Destinazione = GridTrasformation.FromETRF2000toETRF2000 Then iOriginDest = 2
+                    If param.Origine_Destinazione = GridTrasformation.FromETRF89toETRF89 Then iOriginDest = 3
 
                     t.WriteLine("co" & sep &
                                 param.NomePaese & sep &

@@ -4,7 +4,7 @@ Imports System.Math
 Imports MathNet.Numerics
 Imports AppShared
 Imports AppShared.CoordGPS
-Module Types
+Public Module Types
 
 #Region "Costanti e variabili globali"
     Public ConversionediCosa As Boolean
@@ -681,6 +681,7 @@ Module Types
     ''' Deleted is 0, the value an unset type field holds; 2 is not used.
     ''' </summary>
     Public Enum EntityTypeEnum
+        NullEntType = -1
         Deleted = 0
         Line = 1
         Circle = 3

@@ -232,6 +232,12 @@ Public Class Geodesia
         FromETRF2000toETRF89 = 1
         FromETRF2000toETRF2000 = 2
         FromETRF89toETRF89 = 3
+        ' nomi usati da CubeDoc per gli stessi codici (CubeRefSys li scrive e rilegge da -1 a 3)
+        Origine_Destinazione_Error = -1
+        Origine_Destinazione_Vel = 0
+        Destinazione_Vel = 1
+        Origine_Destinazione_Vel_ETRF2000 = 2
+        Origine_Destinazione_ETRF2000_Vel = 3
     End Enum
 
     Public Structure VariabiliSistemaLocaleGPS

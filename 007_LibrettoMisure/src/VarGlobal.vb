@@ -1,22 +1,8 @@
 Option Strict Off
 Option Explicit On
 Imports System.Math
-Module VarGlobal
+Public Module VarGlobal
 #Region "Struct"
-    Public Structure co3d
-        Dim x As Double
-        Dim y As Double
-        Dim z As Double
-    End Structure
-    Public Structure co3g
-        Dim Lat As Double
-        Dim Lon As Double
-        Dim Alt As Double
-    End Structure
-    Public Structure co2d
-        Dim x As Double
-        Dim y As Double
-    End Structure
     ''' <summary>
     ''' Holds one station and its points. The point data are parallel arrays where index i in every
     ''' array is the same point.
@@ -248,6 +234,177 @@ Module VarGlobal
         offDy = FieldBook(Conta - 1).OffsetStazione.y
         SimboloStazione = FieldBook(Conta - 1).SimboloStazione
     End Sub
+    ''' <summary>
+    ''' Stores point Conta (1-based) of station Contas, field by field as SetMemoStazione does for
+    ''' the station. With memoIncre the per-point arrays of the station are first set to Conta
+    ''' entries; without it the slot must already exist. The symbol fields come from the globals.
+    ''' </summary>
+    Public Sub SetMemoPunto(ByVal memoIncre As Boolean, ByVal Contas As Integer, ByVal Conta As Integer, ByVal NomePunto As String, ByVal HpPunto As Double, _
+                            ByVal InfoPunto As String, ByVal CodicePunto As String, _
+                            ByVal LOdiritta As Double, ByVal LOrovescia As Double, ByVal LOmedia As Double, ByVal LOcorretta As Double, ByVal LOcalcolo As Double, _
+                            ByVal LVdiritta As Double, ByVal LVrovescia As Double, ByVal LVmedia As Double, ByVal LVcorretta As Double, ByVal LVcalcolo As Double, _
+                            ByVal DTdiritta As Double, ByVal DTrovescia As Double, ByVal DTmedia As Double, ByVal DTcorretta As Double, ByVal DTcalcolo As Double, _
+                            ByVal DTorizzontale As Double, ByVal Dislivello As Double, ByVal Temperatura As Single, ByVal Pressione As Single, _
+                            ByVal ECCtrasversale As Single, ByVal ECCorizzontale As Single, ByVal CostantePrisma As Single, ByVal TipoPunto As Short, _
+                            ByVal Est As Double, ByVal Nord As Double, ByVal Quota As Double, _
+                            ByVal Latitudine As Double, ByVal Longitudine As Double, ByVal Altitudine As Double, _
+                            ByVal SchedaPunto As Short, ByVal PhotoPunto As Short, ByVal StratoPunto As Short, ByVal AttivoPunto As Short, _
+                            ByVal TempoMisura As String, ByVal ex As Double, ByVal ey As Double, ByVal ez As Double)
+        If memoIncre Then
+            Ridimensiona(Contas, Conta)
+        End If
+        FieldBook(Contas - 1).NomePunto(Conta - 1) = NomePunto
+        FieldBook(Contas - 1).HpPunto(Conta - 1) = HpPunto
+        FieldBook(Contas - 1).InfoPunto(Conta - 1) = InfoPunto
+        FieldBook(Contas - 1).CodicePunto(Conta - 1) = CodicePunto
+        FieldBook(Contas - 1).LOdiritta(Conta - 1) = LOdiritta
+        FieldBook(Contas - 1).LOrovescia(Conta - 1) = LOrovescia
+        FieldBook(Contas - 1).LOmedia(Conta - 1) = LOmedia
+        FieldBook(Contas - 1).LOcorretta(Conta - 1) = LOcorretta
+        FieldBook(Contas - 1).LOcalcolo(Conta - 1) = LOcalcolo
+        FieldBook(Contas - 1).LVdiritta(Conta - 1) = LVdiritta
+        FieldBook(Contas - 1).LVrovescia(Conta - 1) = LVrovescia
+        FieldBook(Contas - 1).LVmedia(Conta - 1) = LVmedia
+        FieldBook(Contas - 1).LVcorretta(Conta - 1) = LVcorretta
+        FieldBook(Contas - 1).LVcalcolo(Conta - 1) = LVcalcolo
+        FieldBook(Contas - 1).DTdiritta(Conta - 1) = DTdiritta
+        FieldBook(Contas - 1).DTrovescia(Conta - 1) = DTrovescia
+        FieldBook(Contas - 1).DTmedia(Conta - 1) = DTmedia
+        FieldBook(Contas - 1).DTcorretta(Conta - 1) = DTcorretta
+        FieldBook(Contas - 1).DTcalcolo(Conta - 1) = DTcalcolo
+        FieldBook(Contas - 1).DTorizzontale(Conta - 1) = DTorizzontale
+        FieldBook(Contas - 1).Dislivello(Conta - 1) = Dislivello
+        FieldBook(Contas - 1).Temperatura(Conta - 1) = Temperatura
+        FieldBook(Contas - 1).Pressione(Conta - 1) = Pressione
+        FieldBook(Contas - 1).ECCtrasversale(Conta - 1) = ECCtrasversale
+        FieldBook(Contas - 1).ECCorizzontale(Conta - 1) = ECCorizzontale
+        FieldBook(Contas - 1).CostantePrisma(Conta - 1) = CostantePrisma
+        FieldBook(Contas - 1).TipoPunto(Conta - 1) = TipoPunto
+        FieldBook(Contas - 1).CoordinatePunto(Conta - 1).x = Est
+        FieldBook(Contas - 1).CoordinatePunto(Conta - 1).y = Nord
+        FieldBook(Contas - 1).CoordinatePunto(Conta - 1).z = Quota
+        FieldBook(Contas - 1).GeografichePunto(Conta - 1).Lat = Latitudine
+        FieldBook(Contas - 1).GeografichePunto(Conta - 1).Lon = Longitudine
+        FieldBook(Contas - 1).GeografichePunto(Conta - 1).Alt = Altitudine
+        FieldBook(Contas - 1).SchedaPunto(Conta - 1) = SchedaPunto
+        FieldBook(Contas - 1).PhotoPunto(Conta - 1) = PhotoPunto
+        FieldBook(Contas - 1).StratoPunto(Conta - 1) = StratoPunto
+        FieldBook(Contas - 1).AttivoPunto(Conta - 1) = AttivoPunto
+        FieldBook(Contas - 1).TempoMisura(Conta - 1) = TempoMisura
+        'micro per simboli
+        FieldBook(Contas - 1).LayerPunto(Conta - 1) = LayerPunto
+        FieldBook(Contas - 1).ColoreSimbPunto(Conta - 1) = ColoreSimbPunto
+        FieldBook(Contas - 1).ColoreTxtPunto(Conta - 1) = ColoreTxtPunto
+        FieldBook(Contas - 1).DimSimbPunto(Conta - 1) = DimSimboliTopo
+        FieldBook(Contas - 1).RotSimbPunto(Conta - 1) = RotSimbPunto
+        FieldBook(Contas - 1).HFontPunto(Conta - 1) = DimTestiFonte
+        FieldBook(Contas - 1).NomeFontPunto(Conta - 1) = NomeFontPunto
+        FieldBook(Contas - 1).OffsetPunto(Conta - 1).x = offDxp
+        FieldBook(Contas - 1).OffsetPunto(Conta - 1).y = offDyp
+        FieldBook(Contas - 1).SimboloPunto(Conta - 1) = SimboloPunto
+    End Sub
+    ''' <summary>
+    ''' Fills station Conta (1-based) from a saved station record, reading c from index o on in the
+    ''' order that MemorizzaLibretto and ScriveUndo write the fields. Numbers are written with a dot,
+    ''' which is what Val reads.
+    ''' </summary>
+    Public Sub ImpostaStazioneDaCampi(ByVal Conta As Integer, ByVal c() As String, ByVal o As Integer)
+        FieldBook(Conta - 1).NomeStazione = c(o)
+        FieldBook(Conta - 1).HsStazione = Val(c(o + 1))
+        FieldBook(Conta - 1).InfoStazione = c(o + 2)
+        FieldBook(Conta - 1).CodiceStazione = c(o + 3)
+        FieldBook(Conta - 1).TipoStazione = Val(c(o + 4))
+        FieldBook(Conta - 1).CoordinateStazione.x = Val(c(o + 5))
+        FieldBook(Conta - 1).CoordinateStazione.y = Val(c(o + 6))
+        FieldBook(Conta - 1).CoordinateStazione.z = Val(c(o + 7))
+        FieldBook(Conta - 1).GeograficheStazione.Lat = Val(c(o + 8))
+        FieldBook(Conta - 1).GeograficheStazione.Lon = Val(c(o + 9))
+        FieldBook(Conta - 1).GeograficheStazione.Alt = Val(c(o + 10))
+        FieldBook(Conta - 1).AttivoStazione = Val(c(o + 11))
+        'micro per simboli
+        FieldBook(Conta - 1).LayerStazione = Val(c(o + 12))
+        FieldBook(Conta - 1).ColoreSimbStazione = Val(c(o + 13))
+        FieldBook(Conta - 1).ColoreTxtStazione = Val(c(o + 14))
+        FieldBook(Conta - 1).DimSimbStazione = Val(c(o + 15))
+        FieldBook(Conta - 1).RotSimbStazione = Val(c(o + 16))
+        FieldBook(Conta - 1).HFontStazione = Val(c(o + 17))
+        FieldBook(Conta - 1).NomeFontStazione = c(o + 18)
+        FieldBook(Conta - 1).OffsetStazione.x = Val(c(o + 19))
+        FieldBook(Conta - 1).OffsetStazione.y = Val(c(o + 20))
+        FieldBook(Conta - 1).SimboloStazione = Val(c(o + 21))
+    End Sub
+    ''' <summary>
+    ''' Fills point Conta of station Contas (both 1-based) from a saved point record, c read from
+    ''' index o on. The slot must already exist (Ridimensiona).
+    ''' </summary>
+    Public Sub ImpostaPuntoDaCampi(ByVal Contas As Integer, ByVal Conta As Integer, ByVal c() As String, ByVal o As Integer)
+        SetMemoPunto(False, Contas, Conta, c(o), Val(c(o + 1)), c(o + 2), c(o + 3), _
+                     Val(c(o + 4)), Val(c(o + 5)), Val(c(o + 6)), Val(c(o + 7)), Val(c(o + 8)), _
+                     Val(c(o + 9)), Val(c(o + 10)), Val(c(o + 11)), Val(c(o + 12)), Val(c(o + 13)), _
+                     Val(c(o + 14)), Val(c(o + 15)), Val(c(o + 16)), Val(c(o + 17)), Val(c(o + 18)), _
+                     Val(c(o + 19)), Val(c(o + 20)), Val(c(o + 21)), Val(c(o + 22)), _
+                     Val(c(o + 23)), Val(c(o + 24)), Val(c(o + 25)), Val(c(o + 26)), _
+                     Val(c(o + 27)), Val(c(o + 28)), Val(c(o + 29)), Val(c(o + 30)), Val(c(o + 31)), Val(c(o + 32)), _
+                     Val(c(o + 33)), Val(c(o + 34)), Val(c(o + 35)), Val(c(o + 36)), c(o + 47), 0, 0, 0)
+        'micro per simboli: quelli memorizzati, non quelli correnti
+        FieldBook(Contas - 1).LayerPunto(Conta - 1) = Val(c(o + 37))
+        FieldBook(Contas - 1).ColoreSimbPunto(Conta - 1) = Val(c(o + 38))
+        FieldBook(Contas - 1).ColoreTxtPunto(Conta - 1) = Val(c(o + 39))
+        FieldBook(Contas - 1).DimSimbPunto(Conta - 1) = Val(c(o + 40))
+        FieldBook(Contas - 1).RotSimbPunto(Conta - 1) = Val(c(o + 41))
+        FieldBook(Contas - 1).HFontPunto(Conta - 1) = Val(c(o + 42))
+        FieldBook(Contas - 1).NomeFontPunto(Conta - 1) = c(o + 43)
+        FieldBook(Contas - 1).OffsetPunto(Conta - 1).x = Val(c(o + 44))
+        FieldBook(Contas - 1).OffsetPunto(Conta - 1).y = Val(c(o + 45))
+        FieldBook(Contas - 1).SimboloPunto(Conta - 1) = Val(c(o + 46))
+    End Sub
+    ''' <summary>
+    ''' Puts the points of station Contas (1-based) in a new order: new position k takes the point
+    ''' that was at 0-based position Ordine(k), so the arrays end with Ordine.Length entries. Every
+    ''' per-point array of PuntoLib_L is moved, so no field can be left out.
+    ''' </summary>
+    Public Sub RiordinaPunti(ByVal Contas As Integer, ByVal Ordine() As Integer)
+        ' A ValueType variable keeps one boxed copy, so SetValue changes the copy written back below.
+        Dim Stazione As ValueType = FieldBook(Contas - 1)
+        For Each Campo As Reflection.FieldInfo In GetType(PuntoLib_L).GetFields()
+            Dim Vecchio As Array = TryCast(Campo.GetValue(Stazione), Array)
+            If Vecchio Is Nothing Then Continue For
+            Dim Nuovo As Array = Array.CreateInstance(Vecchio.GetType.GetElementType, Ordine.Length)
+            For k As Integer = 0 To Ordine.Length - 1
+                Nuovo.SetValue(Vecchio.GetValue(Ordine(k)), k)
+            Next
+            Campo.SetValue(Stazione, Nuovo)
+        Next
+        FieldBook(Contas - 1) = CType(Stazione, PuntoLib_L)
+    End Sub
+    ''' <summary>
+    ''' Reads back an undo snapshot written by ScriveUndo (of the book form or of the calculations
+    ''' form): operation, message, EsistonoMedie, header, then the stations, each followed by its
+    ''' point count and points. FieldBook is replaced. Returns False when the file is missing.
+    ''' </summary>
+    Public Function LeggeFileUndo(ByVal NomeFile As String, ByRef Operazione As String, ByRef Messaggio As String, _
+                                  ByRef Medie As Boolean, ByRef Intestazione As String) As Boolean
+        If Not IO.File.Exists(NomeFile) Then Return False
+        Using Lettore As New IO.StreamReader(NomeFile, System.Text.Encoding.Default)
+            Operazione = Lettore.ReadLine
+            Messaggio = Lettore.ReadLine
+            Medie = (String.Compare(Lettore.ReadLine, "True", True) = 0)
+            Intestazione = Lettore.ReadLine
+            Dim NumStaz As Integer = CInt(Val(Lettore.ReadLine))
+            ReDim FieldBook(NumStaz - 1)
+            For i As Integer = 1 To NumStaz
+                estrai(Chr(1), Lettore.ReadLine)
+                ImpostaStazioneDaCampi(i, StrEstr, 0)
+                Dim NumPunt As Integer = CInt(Val(Lettore.ReadLine))
+                Ridimensiona(i, NumPunt)
+                For ii As Integer = 1 To NumPunt
+                    estrai(Chr(1), Lettore.ReadLine)
+                    ImpostaPuntoDaCampi(i, ii, StrEstr, 0)
+                Next
+            Next
+        End Using
+        Return True
+    End Function
     ''' <summary>
     ''' Every per-point array of station contas is set to exactly conta entries, with existing
     ''' values kept. All arrays must stay the same length, since one index addresses the same point
@@ -791,7 +948,7 @@ Module VarGlobal
     ''' Inverse flattening, so 297 means f = 1/297.
     ''' </summary>
     Public Flat As Double = 297  'Valore dello schiacciamento dell'Ellissoide globale in grano decimale
-    Public AsseMaggiore As Double = 63783388.0 'Valore del semiAsseMaggiore dell'Ellissoide globale
+    Public AsseMaggiore As Double = 6378388.0 'Valore del semiAsseMaggiore dell'Ellissoide globale
     Public boxPoint As New ArrayList
     ''' <summary>
     ''' Marker for a missing value. CalcolaDistanzaOrizzontale checks it to avoid mixing it into

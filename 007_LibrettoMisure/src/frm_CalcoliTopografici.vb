@@ -1031,7 +1031,7 @@ Public Class frm_CalcoliTopografici
             ' Mediare rf e dz
             If rf = 0.0# Then
                 rf = ListaStazioniPoliginale(jj).DTIndietro
-                dz = ListaStazioniPoliginale(jj).DislivelloIndietro
+                dz = -ListaStazioniPoliginale(jj).DislivelloIndietro
             End If
 
             ' When both directions were measured, the leg uses their mean. For example, 100.02 and
@@ -1042,7 +1042,7 @@ Public Class frm_CalcoliTopografici
                 ri = TolleranzaDT
 
                 ' Height difference is averaged the same way when both distances exist.
-                dz = (ListaStazioniPoliginale(jj - 1).DislivelloAvanti + ListaStazioniPoliginale(jj).DislivelloIndietro) / 2.0#
+                dz = (ListaStazioniPoliginale(jj - 1).DislivelloAvanti - ListaStazioniPoliginale(jj).DislivelloIndietro) / 2.0#
                 dd = Math.Abs(dz - ListaStazioniPoliginale(jj - 1).DislivelloAvanti)
                 dd = TolleranzaQt
 

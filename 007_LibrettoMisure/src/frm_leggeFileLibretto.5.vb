@@ -163,7 +163,7 @@ Partial Public Class frm_leggeFileLibretto
                 ' elevation. Once Valida is True the remaining fields are still parsed, but
                 ' nothing later in the row is stored.
                 For i = 1 To NumCol
-                    StrEstr(i - 1) = Replace(StrEstr(i - 1), """", "", 1)
+                    StrEstr(i - 1) = StrEstr(i - 1).Replace("""", "")
                     Select Case i
                         Case 1
                             PuntoLibretto = StrEstr(i - 1).Trim

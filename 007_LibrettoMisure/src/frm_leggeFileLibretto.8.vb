@@ -497,6 +497,7 @@ Partial Public Class frm_leggeFileLibretto
             End If
 
             msgansw.ShowDialog()
+            msgansw.Dispose()
         End If
 
         ' The report is offered only in field book mode and only when averages were computed.

@@ -5,6 +5,7 @@ Namespace Obsolete_FolderSetter_LibrettoMisure
     Public Delegate Function ExternalGetFolderDelegate() As String
 End Namespace
 
-Namespace Obsolete_MsgLoader_LibrettoMisure
-    Public Delegate Function ExternalGtMessage(ByVal Id As Integer) As String
-End Namespace
+' Il delegato ExternalGtMessage è già dichiarato in Obsolete_MsgLoader_LibrettoMisure.vb: una sola copia
+'Namespace Obsolete_MsgLoader_LibrettoMisure
+'    Public Delegate Function ExternalGtMessage(ByVal Id As Integer) As String
+'End Namespace

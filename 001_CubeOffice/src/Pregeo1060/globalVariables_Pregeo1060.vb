@@ -1,0 +1,39 @@
+Namespace Global.Pregeo1060
+
+    Public Module globalVariables_Pregeo1060
+
+        Public Class globalVariables
+
+            Public Shared NomeProdotto As String
+            Public Shared fileExtens As String
+            Public Shared templateExtens As String
+            Public Shared backupExtens As String
+            Public Shared ChiaveRegistro As String
+
+            ' setExternalStrValue
+            ' Scopo: Assegnare un valore a delle variabili stringa
+            '        globali dove non è possibile definirle direttamente
+            ' Valore di ritorno: True se il valore è stato assegnato
+            Public Shared Function setExternalStrValue(ByVal ValueId As Integer, ByVal Value As String) As Boolean
+                Select Case ValueId
+                    Case 0
+                        NomeProdotto = Value
+                    Case 1
+                        fileExtens = Value
+                    Case 2
+                        templateExtens = Value
+                    Case 3
+                        backupExtens = Value
+                    Case 4
+                        ChiaveRegistro = Value
+                    Case Else
+                        Return False
+                End Select
+                Return True
+            End Function
+
+        End Class
+
+    End Module
+
+End Namespace

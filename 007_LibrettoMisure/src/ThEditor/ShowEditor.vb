@@ -1,0 +1,140 @@
+Imports System.IO
+
+Namespace Global.ThEditor
+
+    ''' <summary>
+    ''' Mostra un report del programma (file .prt: comandi PAGESIZE, PAGEMARGIN, ADDTABLE, ROWMERGE,
+    ''' ROWFORMAT e CELLTEXT, ognuno seguito dai suoi valori uno per riga) come tabella, o un altro
+    ''' file come testo, e permette di salvarlo. Nomereport è il file salvato, vuoto se non si salva.
+    ''' </summary>
+    Public Class ShowEditor
+        Inherits System.Windows.Forms.Form
+
+        Public Nomereport As String = ""
+        Public ThpResDir As String = ""
+
+        Private FileAperto As String = ""
+        Private WithEvents Griglia As New DataGridView
+        Private WithEvents Testo As New TextBox
+        Private WithEvents btnSalva As New Button
+        Private WithEvents btnChiudi As New Button
+
+        Public Sub New()
+            Dim Piede As New Panel
+            Piede.Dock = DockStyle.Bottom
+            Piede.Height = 44
+            btnSalva.Text = "Salva"
+            btnSalva.Location = New Point(8, 8)
+            btnSalva.Size = New Size(120, 28)
+            btnChiudi.Text = "Chiudi"
+            btnChiudi.Location = New Point(136, 8)
+            btnChiudi.Size = New Size(120, 28)
+            Piede.Controls.Add(btnSalva)
+            Piede.Controls.Add(btnChiudi)
+            Griglia.Dock = DockStyle.Fill
+            Griglia.ReadOnly = True
+            Griglia.AllowUserToAddRows = False
+            Griglia.RowHeadersVisible = False
+            Griglia.ColumnHeadersVisible = False
+            Griglia.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
+            Testo.Dock = DockStyle.Fill
+            Testo.Multiline = True
+            Testo.ReadOnly = True
+            Testo.ScrollBars = ScrollBars.Both
+            Testo.WordWrap = False
+            Testo.Font = New Font("Courier New", 9.0!)
+            Controls.Add(Griglia)
+            Controls.Add(Testo)
+            Controls.Add(Piede)
+            Text = "Report"
+            ClientSize = New Size(820, 600)
+            StartPosition = FormStartPosition.CenterScreen
+        End Sub
+
+        ''' <summary>
+        ''' Apre NomeFile in una finestra modale, rilasciata alla chiusura. Modo dice da dove viene il
+        ''' file (2 report temporaneo, 6 report già salvato); Posizione e DimX, DimY, se dati,
+        ''' collocano la finestra.
+        ''' </summary>
+        Public Sub VisualizzaEditor(ByVal NomeFile As String, ByVal Modo As Short, ByVal Posizione As Point, ByVal DimX As Integer, ByVal DimY As Integer)
+            Nomereport = ""
+            FileAperto = NomeFile
+            If Not File.Exists(NomeFile) Then Exit Sub
+            Text = NomeFile
+            If LCase(Path.GetExtension(NomeFile)) = ".prt" Then
+                CaricaTabella(NomeFile)
+                Testo.Visible = False
+            Else
+                Testo.Text = File.ReadAllText(NomeFile, System.Text.Encoding.Default)
+                Griglia.Visible = False
+            End If
+            If DimX > 0 And DimY > 0 Then Size = New Size(DimX, DimY)
+            If Not Posizione.IsEmpty Then
+                StartPosition = FormStartPosition.Manual
+                Location = Posizione
+            End If
+            ShowDialog()
+            'la finestra si rilascia qui: i chiamanti leggono poi solo Nomereport
+            Dispose()
+        End Sub
+
+        ''' <summary>
+        ''' Mette in griglia il testo delle celle; righe e colonne si allargano a quanto serve.
+        ''' </summary>
+        Private Sub CaricaTabella(ByVal NomeFile As String)
+            Dim Righe() As String = File.ReadAllLines(NomeFile, System.Text.Encoding.Default)
+            Dim i As Integer = 0
+            Do While i < Righe.Length
+                Select Case Righe(i)
+                    Case "PAGESIZE" : i += 3
+                    Case "PAGEMARGIN" : i += 5
+                    Case "ADDTABLE"
+                        If i + 2 < Righe.Length Then DimensionaGriglia(CInt(Val(Righe(i + 1))), CInt(Val(Righe(i + 2))))
+                        i += 4
+                    Case "ROWMERGE" : i += 2
+                    Case "ROWFORMAT"
+                        If i + 5 < Righe.Length AndAlso Righe(i + 5) = "1" Then
+                            Dim r As Integer = CInt(Val(Righe(i + 1)))
+                            DimensionaGriglia(r, 1)
+                            Griglia.Rows(r - 1).DefaultCellStyle.Font = New Font(Griglia.Font, FontStyle.Bold)
+                        End If
+                        i += 9
+                    Case "CELLTEXT"
+                        If i + 3 < Righe.Length Then
+                            Dim r As Integer = CInt(Val(Righe(i + 1)))
+                            Dim c As Integer = CInt(Val(Righe(i + 2)))
+                            If r > 0 And c > 0 Then
+                                DimensionaGriglia(r, c)
+                                Griglia.Rows(r - 1).Cells(c - 1).Value = Righe(i + 3)
+                            End If
+                        End If
+                        i += 4
+                    Case Else : i += 1
+                End Select
+            Loop
+        End Sub
+
+        Private Sub DimensionaGriglia(ByVal NumRighe As Integer, ByVal NumColonne As Integer)
+            If Griglia.ColumnCount < NumColonne Then Griglia.ColumnCount = NumColonne
+            If Griglia.RowCount < NumRighe Then Griglia.RowCount = NumRighe
+        End Sub
+
+        Private Sub btnSalva_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSalva.Click
+            Dim s As New SaveFileDialog()
+            Dim Estensione As String = Path.GetExtension(FileAperto)
+            s.Filter = "(*" & Estensione & ")|*" & Estensione
+            s.FileName = Path.GetFileName(FileAperto)
+            If s.ShowDialog() = DialogResult.OK Then
+                If String.Compare(Path.GetFullPath(s.FileName), Path.GetFullPath(FileAperto), True) <> 0 Then File.Copy(FileAperto, s.FileName, True)
+                Nomereport = s.FileName
+            End If
+            s.Dispose()
+        End Sub
+
+        Private Sub btnChiudi_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnChiudi.Click
+            Close()
+        End Sub
+
+    End Class
+
+End Namespace
