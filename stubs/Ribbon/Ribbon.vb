@@ -17,6 +17,8 @@ Namespace System.Windows.Forms
         Private WithEvents orb As New ToolStripButton()
         Private aggiornamentoInAttesa As Boolean
         Private Shared ReadOnly FontTitolo As New Font(SystemFonts.MenuFont, FontStyle.Bold)
+        ''' <summary>The drop-down of a ribbon button now open: under Mono a click elsewhere does not always close it.</summary>
+        Private Shared tendinaAperta As ToolStripDropDownItem
         Private _orbText As String = ""
         Private _orbImage As Image
 
@@ -216,16 +218,20 @@ Namespace System.Windows.Forms
                 Dim tendina As ToolStripDropDownItem
                 If b.Style = RibbonButtonStyle.SplitDropDown Then
                     tendina = New ToolStripSplitButton()
-                    AddHandler DirectCast(tendina, ToolStripSplitButton).ButtonClick, Sub() b.EseguiClick()
+                    AddHandler DirectCast(tendina, ToolStripSplitButton).ButtonClick, Sub() Premi(b)
                 Else
                     tendina = New ToolStripDropDownButton()
                     AddHandler tendina.Click, Sub() b.EseguiClick()
                 End If
+                AddHandler tendina.DropDownOpening, Sub()
+                                                        If tendinaAperta IsNot tendina Then ChiudiTendina()
+                                                        tendinaAperta = tendina
+                                                    End Sub
                 AggiungiSottovoci(tendina, b)
                 voce = tendina
             Else
                 voce = New ToolStripButton()
-                AddHandler voce.Click, Sub() b.EseguiClick()
+                AddHandler voce.Click, Sub() Premi(b)
             End If
             voce.Text = If(modo = RibbonElementSizeMode.Large, ADueRighe(b.Text), b.Text)
             voce.ImageScaling = ToolStripItemImageScaling.None
@@ -286,7 +292,22 @@ Namespace System.Windows.Forms
             Return If(spazio < 0, testo, testo.Substring(0, spazio) & vbLf & testo.Substring(spazio + 1))
         End Function
 
+        Private Shared Sub Premi(b As RibbonButton)
+            ChiudiTendina()
+            b.EseguiClick()
+        End Sub
+
+        Private Shared Sub ChiudiTendina()
+            If tendinaAperta IsNot Nothing AndAlso tendinaAperta.DropDown.Visible Then tendinaAperta.HideDropDown()
+            tendinaAperta = Nothing
+        End Sub
+
         Private Sub orb_Click(sender As Object, e As EventArgs) Handles orb.Click
+            ChiudiTendina()
+            If OrbDropDown.Visible Then
+                OrbDropDown.Close()
+                Return
+            End If
             ' OrbClicked first, so that its handler can fill the menu (e.g. the recent jobs) before it is made
             RaiseEvent OrbClicked(Me, EventArgs.Empty)
             OrbDropDown.Costruisci()
