@@ -19,7 +19,7 @@ End Structure
 
 ''' <summary>
 ''' Una lettura fuori tolleranza: stazione (con il suo numero d'ordine se ripetuta), punto, indici
-''' 1-based nel libretto e tipo di misura (0 = coppia diritta/rovescia, 1 = media delle ripetizioni).
+''' 1-based nel libretto e tipo di misura, che sceglie la descrizione nell'elenco.
 ''' </summary>
 Public Structure FuoriTolleranza
     Public Stazione As String

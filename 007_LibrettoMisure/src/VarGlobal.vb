@@ -392,13 +392,18 @@ Public Module VarGlobal
             Intestazione = Lettore.ReadLine
             Dim NumStaz As Integer = CInt(Val(Lettore.ReadLine))
             ReDim FieldBook(NumStaz - 1)
+            ' A snapshot cut short (ScriveUndo stops at a station without points) ends the reading.
             For i As Integer = 1 To NumStaz
-                estrai(Chr(1), Lettore.ReadLine)
+                Dim Riga As String = Lettore.ReadLine
+                If Riga Is Nothing Then Exit For
+                estrai(Chr(1), Riga)
                 ImpostaStazioneDaCampi(i, StrEstr, 0)
                 Dim NumPunt As Integer = CInt(Val(Lettore.ReadLine))
                 Ridimensiona(i, NumPunt)
                 For ii As Integer = 1 To NumPunt
-                    estrai(Chr(1), Lettore.ReadLine)
+                    Riga = Lettore.ReadLine
+                    If Riga Is Nothing Then Exit For
+                    estrai(Chr(1), Riga)
                     ImpostaPuntoDaCampi(i, ii, StrEstr, 0)
                 Next
             Next

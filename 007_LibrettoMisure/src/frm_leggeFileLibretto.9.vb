@@ -153,7 +153,7 @@ Partial Public Class frm_leggeFileLibretto
                                 ComponeMediaMisure(ContaStazioni, ContaPunti)
                                 ScriveTabellaStazione(True, Bianco, ContaStazioni, ContaPunti, Righe)
                                 ' Scrolls the grid so the rows just added are visible.
-                                DataGridViewMisure.FirstDisplayedScrollingRowIndex = DataGridViewMisure.RowCount - 1
+                                If DataGridViewMisure.RowCount > 0 Then DataGridViewMisure.FirstDisplayedScrollingRowIndex = DataGridViewMisure.RowCount - 1
                                 If ScriveReport = True Then
                                     AggiungeTabellaPunti(ContaStazioni, ContaPunti)
                                 End If

@@ -1894,7 +1894,7 @@ Partial Class frm_leggeFileLibretto
     Friend WithEvents ListBoxElencoFuoritolleranza As System.Windows.Forms.ListBox
     Friend WithEvents btnConfermaRicerca As System.Windows.Forms.Button
     Friend WithEvents btnEsceFT As System.Windows.Forms.Button
-    Friend WithEvents ListBoxLayer As System.Windows.Forms.ListBox
+    Public WithEvents ListBoxLayer As System.Windows.Forms.ListBox
     Friend WithEvents ListBoxRiserva As System.Windows.Forms.ListBox
     Friend WithEvents ListBoxCopia As System.Windows.Forms.ListBox
     Friend WithEvents PictureBoxUndo As System.Windows.Forms.PictureBox
