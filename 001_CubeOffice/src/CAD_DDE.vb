@@ -35,14 +35,14 @@ Public Class CAD_DDE
         For nv = 1 To Nvert
             Dim curr As Disegno
             curr = iden.EntDisPiantaByIndex(nv)
-            If curr.Tipo <> CubeDoc.Types.TipoEntDisPianta.Nulla And curr.Sel = True Then
+            If curr.Tipo <> CubeDoc.Types.EntityTypeEnum.Deleted And curr.Sel = True Then
                 NEntCurr += 1
                 ' Integer division is avoided because / yields a Double, which is then rounded
                 ' into the bar value. For example, 3 of 8 gives 37.5, which becomes 38.
                 rito.ProgBar.Value = (NEntCurr / NEnt) * 100
                 Select Case curr.Tipo
                     'LINEA
-                    Case TipoEntDisPianta.Linea, TipoEntDisPianta.LineaTratteg
+                    Case CubeDoc.Types.EntityTypeEnum.Line, CubeDoc.Types.EntityTypeEnum.Line
                         'invio il comando per creare la linea
                         mystr = "_.line " + curr.Vertex(1).x.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(1).y.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(1).z.ToString.Trim.Replace(",", ".") + " " + curr.Vertex(2).x.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(2).y.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(2).z.ToString.Trim.Replace(",", ".") + vbCr + Chr(27)
                         If InviaComando(mystr) = False Then
@@ -52,7 +52,7 @@ Public Class CAD_DDE
                             Exit Sub
                         End If
                         'POLILINEA e AREE
-                    Case TipoEntDisPianta.AreaTratteg, TipoEntDisPianta.Area, TipoEntDisPianta.PolyLinTratteg, TipoEntDisPianta.PolyLin
+                    Case CubeDoc.Types.EntityTypeEnum.Hatch, CubeDoc.Types.EntityTypeEnum.Hatch, CubeDoc.Types.EntityTypeEnum.Polyline, CubeDoc.Types.EntityTypeEnum.Polyline
                         'invio il comando per creare la polilinea
                         mystr = "_.3dpoly "
                         If InviaComando(mystr) = False Then
@@ -79,7 +79,7 @@ Public Class CAD_DDE
                                 Exit Sub
                             End If
                         End If
-                    Case TipoEntDisPianta.Quota3P
+                    Case CubeDoc.Types.EntityTypeEnum.Face3D
                         'invio il comando per creare le linee delle quote 3P
                         mystr = "_.3dface " + curr.Vertex(1).x.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(1).y.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(1).z.ToString.Trim.Replace(",", ".") + " " + curr.Vertex(2).x.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(2).y.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(2).z.ToString.Trim.Replace(",", ".") + " " + curr.Vertex(3).x.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(3).y.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(3).z.ToString.Trim.Replace(",", ".") + " " + vbCr + Chr(27)
                         If InviaComando(mystr) = False Then
@@ -88,7 +88,7 @@ Public Class CAD_DDE
                             rito.ProgBar.Visible = False
                             Exit Sub
                         End If
-                    Case TipoEntDisPianta.Cerchio
+                    Case CubeDoc.Types.EntityTypeEnum.Circle
                         'invio il comando per creare la linea
                         mystr = "_.circle " + curr.Vertex(1).x.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(1).y.ToString.Trim.Replace(",", ".") + "," + curr.Vertex(1).z.ToString.Trim.Replace(",", ".") + " " + curr.Vertex(2).x.ToString.Trim.Replace(",", ".") + vbCr
                         If InviaComando(mystr) = False Then
@@ -97,7 +97,7 @@ Public Class CAD_DDE
                             rito.ProgBar.Visible = False
                             Exit Sub
                         End If
-                    Case TipoEntDisPianta.Arco
+                    Case CubeDoc.Types.EntityTypeEnum.Arc
                         ' Vertex(1) is the centre, Vertex(2).x the radius, .y the start angle and
                         ' .z the sweep, in radians. Sin(a + π/2) = cos a and Cos(a + π/2) = -sin
                         ' a, so this point is centre + r·(cos a, -sin a), which means the stored
@@ -117,7 +117,7 @@ Public Class CAD_DDE
                             rito.ProgBar.Visible = False
                             Exit Sub
                         End If
-                    Case TipoEntDisPianta.Punto
+                    Case CubeDoc.Types.EntityTypeEnum.Point
                         'invio il comando per creare un punto
                         mystr = "_.point " + ValToTxt(curr.Vertex(1).x) + "," + ValToTxt(curr.Vertex(1).y) + "," + ValToTxt(curr.Vertex(1).z) + vbCr + Chr(27)
                         If InviaComando(mystr) = False Then
@@ -126,7 +126,7 @@ Public Class CAD_DDE
                             rito.ProgBar.Visible = False
                             Exit Sub
                         End If
-                    Case TipoEntDisPianta.Testo
+                    Case CubeDoc.Types.EntityTypeEnum.Text
                         If My.Settings.AcadVer > 13 Then
                             ' Angles are converted from clockwise radians to counterclockwise
                             ' degrees, so a stored π/2 becomes 270. Settings above 13 select the
@@ -150,7 +150,7 @@ Public Class CAD_DDE
         ' scrive i punti topografici
         Dim Npt As Integer = pts.GetCount
         For nv = 1 To Npt
-            Dim curr As PuntoTopo
+            Dim curr As CubeDoc.CubePuntoTopo
             curr = pts.PointByIndex(nv)
             ' Selected points with an empty name are skipped and produce nothing.
             If curr.Nome <> "" And curr.Sel Then

@@ -80,7 +80,7 @@ Public Class CalcDTM
                             CalcGPS.GeograficheToUTM(vetX(i, k), vetY(i, k), XD, YD, 3, FusoD)
                             QuotaD = vetZ(i, k)
                         End If
-                        With CubeEnt.AddNewEntityOfType(Types.TypeOfEntity.EntDisRegione)
+                        With CubeEnt.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Face3D)
                             .Num = 3
                             .Layer = LayerActive
                             .Colore = ImpostDis(1)
@@ -110,7 +110,7 @@ Public Class CalcDTM
                             CalcGPS.GeograficheToUTM(vetX(i, k), vetY(i, k), XD, YD, 3, FusoD)
                             QuotaD = vetZ(i, k)
                         End If
-                        With CubeEnt.AddNewEntityOfType(Types.TypeOfEntity.EntDisRegione)
+                        With CubeEnt.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Face3D)
                             .Num = 3
                             .Layer = LayerActive
                             .Colore = ImpostDis(1)
@@ -276,7 +276,7 @@ Public Class CalcDTM
                 For i = 1 To NumRighe - 1
                     For k = 1 To NumColonne - 1
                         Cont = Cont + 1
-                        With CubeEnt.AddNewEntityOfType(Types.TypeOfEntity.EntDisRegione)
+                        With CubeEnt.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Face3D)
                             .Num = 3
                             .Layer = LayerActive
                             .Colore = ImpostDis(1)
@@ -294,7 +294,7 @@ Public Class CalcDTM
                             .Vertex(3).z = vetQuota(i + 1, k + 1)
                         End With
                         Cont = Cont + 1
-                        With CubeEnt.AddNewEntityOfType(Types.TypeOfEntity.EntDisRegione)
+                        With CubeEnt.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Face3D)
                             .Num = 3
                             .Layer = LayerActive
                             .Colore = ImpostDis(1)

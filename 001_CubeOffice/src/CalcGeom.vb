@@ -278,7 +278,7 @@ Public Class CalcGeom
         ' The returned id assumes the new polyline is appended at index count + 1.
         n1 = n1 + 1
 
-        SL = EntList.AddNewEntityOfType(CubeDoc.CubeEntDisPianta.tEntDisTipo.tPolyLine)
+        SL = EntList.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
 
         ' The polyline joins the cut points in Vet_Area in edge order, not the kept side stored in
         ' ParS.
@@ -373,10 +373,10 @@ Public Class CalcGeom
         Dim gesTr As New ThpCAD
         trov_estr = False
 
-        Dim Xmin As CubeDoc.Types.PuntoTopo = Nothing
-        Dim Xmax As CubeDoc.Types.PuntoTopo = Nothing
-        Dim At_j_P As CubeDoc.Types.PuntoTopo
-        Dim old_At_P As CubeDoc.Types.PuntoTopo
+        Dim Xmin As CubeDoc.CubePuntoTopo = Nothing
+        Dim Xmax As CubeDoc.CubePuntoTopo = Nothing
+        Dim At_j_P As CubeDoc.CubePuntoTopo
+        Dim old_At_P As CubeDoc.CubePuntoTopo
         Dim SL As CubeDoc.Types.Disegno
 
         num_pt = PL.GetCount
@@ -487,7 +487,7 @@ Public Class CalcGeom
             MemUndo.Close()
             num_ent = num_ent + 1
 
-            SL = DP.AddNewEntityOfType(CubeDoc.CubeEntDisPianta.tEntDisTipo.tPolyLine)
+            SL = DP.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
 
             SL.Colore = var_global.ImpostDis(1)
             SL.TipoLin = var_global.ImpostDis(2)

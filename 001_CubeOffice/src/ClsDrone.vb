@@ -142,13 +142,13 @@ Public Class ClsDrone
         Dim StrField As String
         Dim VertFoto As co3d
         Dim VertStrisciata As co2d
-        Dim PP As PuntoTopo
+        Dim PP As CubeDoc.CubePuntoTopo
         Dim idxF As Short
         Dim FotoInPoli As Integer
         Dim FotoInStr As Integer
         Dim diffX, diffY, AzStr As Double
         Dim JJ, i0 As Short
-        Dim Pt1, Pt0, DisPto As PuntoTopo
+        Dim Pt1, Pt0, DisPto As CubeDoc.CubePuntoTopo
         Dim DisPoli, DisFoto As Disegno
         Dialogo.ShowNewFolderButton = True
         Dialogo.Description = MsgLoader.GetMsg(2109)
@@ -201,7 +201,7 @@ Public Class ClsDrone
                             PP.Pos = VertFoto
                             ' The photo point takes the flight height from Vertex 0 of the
                             ' polyline, not the GPS altitude.
-                            PP.Pos.z = DisPoli.Vertex(0).z
+                            PP.Pos = New CubeDoc.Types.co3d(PP.Pos.x, PP.Pos.y, DisPoli.Vertex(0).z)
                             PP.Descrizione = MsgLoader.GetMsg(2114)
                             PP.Code = "PDR"
                             PP.Tipo = 2
@@ -341,7 +341,7 @@ Public Class ClsDrone
 
     End Sub
 
-    Private Sub ValoriDefaultPuntiTopo(ByRef Punto As CubeDoc.Types.PuntoTopo)
+    Private Sub ValoriDefaultPuntiTopo(ByRef Punto As CubeDoc.CubePuntoTopo)
 
         With Punto
             .ColoreSimb = 1
@@ -599,7 +599,7 @@ Jump1:
         Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
         Dim Lay As CubeDoc.CubeLayers = Doc.GetLayers
         Dim PT As CubeDoc.CubePuntiTopo = Doc.GetPuntiTopo
-        Dim Pa As CubeDoc.Types.PuntoTopo
+        Dim Pa As CubeDoc.CubePuntoTopo
         Dim idxP As Integer
         For idxP = 1 To PT.GetCount
             Pa = PT.PointByIndex(idxP)

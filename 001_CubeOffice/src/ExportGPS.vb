@@ -323,7 +323,7 @@ Public Class ExportGPS
                         ' Topographic points go into the CRD after the field-book points, before
                         ' sorting.
                         For util As Integer = 1 To punto_P1.GetCount
-                            Dim punto As CubeDoc.Types.PuntoTopo
+                            Dim punto As CubeDoc.CubePuntoTopo
 
                             punto = punto_P1.PointByIndex(util)
                             If punto.isDeleted() Then
@@ -589,7 +589,7 @@ Public Class ExportGPS
                 ' NumGPSId counts these rows, so the explicit IDs given to GPS Point rows
                 ' afterwards continue from that count.
                 For util As Integer = 1 To punto_P1.GetCount
-                    Dim punto As CubeDoc.Types.PuntoTopo
+                    Dim punto As CubeDoc.CubePuntoTopo
 
                     punto = punto_P1.PointByIndex(util)
 

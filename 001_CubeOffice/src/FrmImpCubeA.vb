@@ -962,7 +962,7 @@ Public Class FrmImpCubeA
                                     RiseravaGeografiche(ContaRiserva).Seconds(2) = 0
 
                                 Case 2 ' polyline
-                                    Ent = EntContainer.AddNewEntityOfType(CubeDoc.Types.EntType.ep)
+                                    Ent = EntContainer.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
                                     Select Case EntMode
                                         ' EntMode 1 is always treated as closed. Closing appends a
                                         ' copy of the first vertex, so 4 source vertices become 5
@@ -1357,10 +1357,10 @@ Public Class FrmImpCubeA
                                                 ' p1 (2·p1 − p). Math.Sin(Math.PI) is about 1.2e−16,
                                                 ' not exactly 0, so results may differ from the
                                                 ' exact reflection in the last digits.
-                                                p2R.x = CubeDoc.AngleUtils.XRotD(p2.x, p2.y, p1.x, p1.y, Math.Cos(Math.PI), Math.Sin(Math.PI))
-                                                p2R.y = CubeDoc.AngleUtils.YRotD(p2.x, p2.y, p1.x, p1.y, Math.Cos(Math.PI), Math.Sin(Math.PI))
-                                                p3R.x = CubeDoc.AngleUtils.XRotD(p3.x, p3.y, p1.x, p1.y, Math.Cos(Math.PI), Math.Sin(Math.PI))
-                                                p3R.y = CubeDoc.AngleUtils.YRotD(p3.x, p3.y, p1.x, p1.y, Math.Cos(Math.PI), Math.Sin(Math.PI))
+                                                p2R.x = it.brivelix.math.AngleUtils.XRotD(p2.x, p2.y, p1.x, p1.y, Math.Cos(Math.PI), Math.Sin(Math.PI))
+                                                p2R.y = it.brivelix.math.AngleUtils.YRotD(p2.x, p2.y, p1.x, p1.y, Math.Cos(Math.PI), Math.Sin(Math.PI))
+                                                p3R.x = it.brivelix.math.AngleUtils.XRotD(p3.x, p3.y, p1.x, p1.y, Math.Cos(Math.PI), Math.Sin(Math.PI))
+                                                p3R.y = it.brivelix.math.AngleUtils.YRotD(p3.x, p3.y, p1.x, p1.y, Math.Cos(Math.PI), Math.Sin(Math.PI))
 
                                                 Dim l1 As CubeDoc.Line2D = New CubeDoc.Line2D(perpLine)
                                                 l1.ShiftToPt(p2)
@@ -1442,7 +1442,7 @@ Public Class FrmImpCubeA
                                 ' give radius 5. Mode 1 fits a circle through three vertices. Only
                                 ' the centre gets a geographic coordinate.
                                 Case 3 ' linea
-                                    Ent = EntContainer.AddNewEntityOfType(CubeDoc.Types.EntType.el)
+                                    Ent = EntContainer.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                                     Ent.Vertex = New CubeDoc.Types.co3d(2) {}
                                     Ent.Num = 2
                                     ContaRiserva += 1
@@ -1510,7 +1510,7 @@ Public Class FrmImpCubeA
                                 ' coordinate stored is the centre's.
                                 Case 4 ' arco
 
-                                    Ent = EntContainer.AddNewEntityOfType(CubeDoc.Types.EntType.ea)
+                                    Ent = EntContainer.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Arc)
 
                                     Ent.Vertex = New CubeDoc.Types.co3d(2) {}
                                     Ent.Num = 2

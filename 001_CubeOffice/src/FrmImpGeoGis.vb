@@ -552,8 +552,8 @@ Public Class FrmImpGeoGis
         Dim RefSys As CubeRefSys = ActiveDoc.GetRefSys
         With RefSys
             Dim RefSysP As CubeRefSys.RefSysParams = .GetRefSysParams(True)
-            If RefSysP.refSysType = CubeRefSys.RefSysTypeEnum.RST_LOCAL Then
-                RefSysP.refSysType = CubeRefSys.RefSysTypeEnum.RST_GEO_CART
+            If RefSysP.refSysType = CubeRefSys.RefSysTypeEnum.rstLocal Then
+                RefSysP.refSysType = CubeRefSys.RefSysTypeEnum.rstPredefined
                 RefSysP.InitPredefinedParams()
             End If
             Me.Cursor = Cursors.WaitCursor

@@ -2074,7 +2074,7 @@ Public Class FrmImpRW5
         ElseIf RadioButtonDatumProiezione.Checked Then '<---- Datum proiezione
             Dim refposinput As CubeDoc.CubeRefSys.RefSysParams
             refposinput = cr.GetRefSysParams(True)
-            refposinput.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.ePredefined
+            refposinput.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstPredefined
             refposinput.InitPredefinedParams()
             'Impostazione parametri riferimento per il documento attivo
             Geodesia.VerificaSistemaRiferimento(refposinput.gps_predef, Latitudine, Longitudine)

@@ -229,7 +229,7 @@ Friend Class Frm_EsportaCoordinateLibretto
 
         Dim temp As String
         Dim strJob As Integer
-        Dim pt As CubeDoc.Types.PuntoTopo
+        Dim pt As CubeDoc.CubePuntoTopo
         Dim punto_in_sequenza As Boolean
         Dim cont As Integer
         Dim k As Integer
@@ -791,8 +791,8 @@ Friend Class Frm_EsportaCoordinateLibretto
         ''' </summary>
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
 
-            Dim pt1 As PointStdName = New PointStdName(x)
-            Dim pt2 As PointStdName = New PointStdName(y)
+            Dim pt1 As PointStdName = New PointStdName(CStr(x))
+            Dim pt2 As PointStdName = New PointStdName(CStr(y))
 
             Return pt1.Compare(pt2)
 

@@ -75,7 +75,7 @@ Partial Public Class Graf3D
         Dim myLayers = MyDoc.GetLayers
         Dim PuntiTopo = MyDoc.GetPuntiTopo
         Dim Pto_i As Integer
-        Dim PuntoTopo As Types.PuntoTopo
+        Dim PuntoTopo As CubeDoc.CubePuntoTopo
         ' The tolerance comes from settings, and CShort raises an exception if the stored value is
         ' outside Short range.
         Dim D_sa = CShort(My.Settings.dim_sa)
@@ -472,7 +472,7 @@ Partial Public Class Graf3D
         Dim BrushWhite As SolidBrush
         Dim XP1Screen, YP1Screen As Single
         Dim D_sa = CShort(My.Settings.dim_sa)
-        Dim Pto As Types.PuntoTopo
+        Dim Pto As CubeDoc.CubePuntoTopo
 
         ' The fill colour is opaque red, whatever the variable name says.
         BrushWhite = New SolidBrush(Color.FromArgb(255, 250, 0, 0))

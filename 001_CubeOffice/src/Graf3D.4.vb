@@ -16,7 +16,7 @@ Partial Public Class Graf3D
         Dim Par As CubeDoc.CubeDocument
         Dim maxvert As Integer
         Dim k As Integer
-        Dim PtTopoTemp As CubeDoc.Types.PuntoTopo
+        Dim PtTopoTemp As CubeDoc.CubePuntoTopo
         Dim PtTopo As CubeDoc.CubePuntiTopo
         ' Symbol data always comes from the active document, so idxp must be an index into that
         ' document's points.

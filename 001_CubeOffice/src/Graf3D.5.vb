@@ -182,7 +182,7 @@ Partial Public Class Graf3D
         GP.Dispose()
 
         For y = 1 To pt.GetCount
-            Dim pto As PuntoTopo = pt.PointByIndex(y)
+            Dim pto As CubeDoc.CubePuntoTopo = pt.PointByIndex(y)
             If (ly.LayerByIndex(pto.Layer).visibile = True) And (pto.Sel = True) Then
                 ' Points get the same offset and are passed in document coordinates, without
                 ' OrigVista3D subtracted.
@@ -446,7 +446,7 @@ Partial Public Class Graf3D
         MyBrush.Dispose()
         ' Topo points turn about P1 with the same gap. z is kept.
         For n = 1 To pt.GetCount
-            Dim pto As PuntoTopo = pt.PointByIndex(n)
+            Dim pto As CubeDoc.CubePuntoTopo = pt.PointByIndex(n)
             If (ly.LayerByIndex(pto.Layer).visibile = True) And (pto.Sel = True) Then
                 DistX = pto.Pos.x - P1ClickX
                 distY = pto.Pos.y - P1ClickY

@@ -66,7 +66,7 @@ Partial Public Class Graf3D
         ReDim ppt(0)
 
         If Not PtModoRil Then
-            Dim pt As CubeDoc.Types.PuntoTopo = Pts.PointByIndex(idxP) ' ritrovamento dell'informazione topologica
+            Dim pt As CubeDoc.CubePuntoTopo = Pts.PointByIndex(idxP) ' ritrovamento dell'informazione topologica
 
             Dim lr As CubeDoc.Types.Layer = Lay.LayerByIndex(CInt(pt.Layer)) ' ritrovamento del layer nel quale il punto vive
             ' A colour index of -1 means inherit the colour of the point's layer.
@@ -124,7 +124,7 @@ Partial Public Class Graf3D
 
             'Modalità ricostruzione punti----------------------------------------------------------------------------------'
 
-            Dim pt As CubeDoc.Types.PuntoTopo = Pts.PointByIndex(idxP) ' ritrovamento dell'informazione topologica
+            Dim pt As CubeDoc.CubePuntoTopo = Pts.PointByIndex(idxP) ' ritrovamento dell'informazione topologica
 
             Dim lr As CubeDoc.Types.Layer = Lay.LayerByIndex(CInt(pt.Layer)) ' ritrovamento del layer nel quale il punto vive
 
@@ -169,7 +169,7 @@ Partial Public Class Graf3D
 
         p.Width = 1 'larghezza della penna usata per disegnare i simboli
 
-        Dim k As CubeDoc.Types.Contorno = cont.ContornoByIndex(idxC)
+        Dim k As CubeDoc.Contorno = cont.ContornoByIndex(idxC)
         ' Vertices are 1-based. NumV-1 segments are drawn, each styled by ColTl of its starting
         ' vertex.
         For i1 As Short = 1 To CShort(k.NumV - 1)

@@ -22,7 +22,7 @@ Partial Public Class GrafPianta
         Dim CushionF As Font
         CushionF = New Font("Arial", ZoomFont, FontStyle.Regular)
 
-        Dim Cont As CubeDoc.Types.Contorno
+        Dim Cont As CubeDoc.Contorno
         Dim x1, y1, x2, y2 As Single
         Dim cc As Short
         For cc = 1 To thisContorni.GetCount

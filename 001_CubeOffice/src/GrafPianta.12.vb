@@ -27,7 +27,7 @@ Partial Public Class GrafPianta
         Dim TxtNome As String
         Dim RC As Int16
         Dim StrDim As SizeF
-        Dim pt As PuntoTopo
+        Dim pt As CubeDoc.CubePuntoTopo
         Dim lay As Layer
         PunnaAttributiPt = New Pen(GlobalColorTable.ColorTable(6))
         BrushTesti = New SolidBrush(GlobalColorTable.ColorTable(6))

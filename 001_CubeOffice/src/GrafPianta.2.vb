@@ -15,7 +15,7 @@ Partial Public Class GrafPianta
         Dim L As CubeLayers = doc.GetLayers
         Dim PuntiTopo As CubePuntiTopo = doc.GetPuntiTopo
         Dim i As Integer
-        Dim pt As PuntoTopo
+        Dim pt As CubeDoc.CubePuntoTopo
         Dim lay As Layer
         Dim dim_sa As Short = CShort(My.Settings.dim_sa)
 

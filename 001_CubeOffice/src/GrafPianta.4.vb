@@ -23,7 +23,7 @@ Partial Public Class GrafPianta
         ' The same dim_s value goes to every SiPuntoSel test, so all three candidates share one
         ' tolerance.
         Dim dim_s As Short = My.Settings.dim_sa
-        Dim myPt As PuntoTopo
+        Dim myPt As CubeDoc.CubePuntoTopo
         Dim PtSimb As Boolean
 
         ' The point's own position is tested first, so when it coincides with the label or the

@@ -10,7 +10,7 @@ Partial Public Class GrafPianta
         Dim doc = getActiveDocument()
         Dim layers = doc.GetLayers()
         Dim pts = doc.GetPuntiTopo()
-        Dim pt As PuntoTopo = pts.PointByIndex(idxP)
+        Dim pt As CubeDoc.CubePuntoTopo = pts.PointByIndex(idxP)
         Dim lay As Layer = layers.LayerByIndex(pt.Layer)
 
         Dim ShowPointSize As Single

@@ -404,7 +404,7 @@ Partial Public Class GrafPianta
             'i punti ci sono!!!
             'disegano nell'ordine:
             'graffa e punto, numero, quota, codice
-            Dim poin As PuntoTopo
+            Dim poin As CubeDoc.CubePuntoTopo
             poin = PuntiTopo.PointByIndex(miny)
             If Lyr.LayerByIndex(poin.Layer).visibile And poin.Sel Then
                 ' Points get the same offset in drawing units as the entities before they are

@@ -385,7 +385,7 @@ Partial Public Class GrafPianta
 
         'Disegno punti topografici in modalità dinamica------------------
         Dim nt As Integer = PuntiTopo.GetCount()
-        Dim ppp As CubeDoc.Types.PuntoTopo
+        Dim ppp As CubeDoc.CubePuntoTopo
         ' Points are also 1-based and filtered the same way as entities: selected and on a visible
         ' layer.
         For m = 1 To nt

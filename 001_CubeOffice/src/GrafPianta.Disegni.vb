@@ -17,8 +17,8 @@ Partial Public Class GrafPianta
     Public Sub DisegnaSimboloPuntoTopo(ByVal idxP As Integer, ByVal Penna As Pen, ByVal PosX As Double, ByVal PosY As Double, ByVal BufferGraphic As Graphics)
         ' idxP is looked up in the active document's point list.
         Dim Doc As CubeDocument = getActiveDocument()
-        Dim tLayers As Layers = Doc.GetLayers()
-        Dim Pt As PuntoTopo = Doc.GetPuntiTopo().PointByIndex(idxP)
+        Dim tLayers As CubeLayers = Doc.GetLayers()
+        Dim Pt As CubeDoc.CubePuntoTopo = Doc.GetPuntiTopo().PointByIndex(idxP)
         ' Offsets use Sin for X and Cos for Y, so RotSimb is in radians and is measured from
         ' plan +Y toward +X. At RotSimb 0 the first arm of a cross lies along Y.
         Select Case Pt.Simbolo

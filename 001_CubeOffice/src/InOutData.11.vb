@@ -110,14 +110,14 @@ Partial Public Class InOutData
             ControllaNomePunto(NomeP)
             If PuntoEsistente(NomeP) = False Then
                 NewProg = NewProg + 1
-                Dim puntoT As CubeDoc.Types.PuntoTopo = myPtoTopo.AddNewPoint()
+                Dim puntoT As CubeDoc.CubePuntoTopo = myPtoTopo.AddNewPoint()
 
                 ValoriDefaultPuntiTopo(puntoT)
                 With puntoT
                     .Nome = NomeP
-                    .Pos.x = Cx(j)
-                    .Pos.y = Cy(j)
-                    .Pos.z = Cz(j)
+                    .Pos = New CubeDoc.Types.co3d(Cx(j), .Pos.y, .Pos.z)
+                    .Pos = New CubeDoc.Types.co3d(.Pos.x, Cy(j), .Pos.z)
+                    .Pos = New CubeDoc.Types.co3d(.Pos.x, .Pos.y, Cz(j))
                     .Descrizione = Descr(j)
                     .Code = CodeP(j)
                     .Tipo = 0
@@ -152,7 +152,7 @@ Partial Public Class InOutData
         Dim myPtoTopo As CubeDoc.CubePuntiTopo = mydoc.GetPuntiTopo(), i As Integer
 
         For i = 1 To myPtoTopo.GetCount()
-            Dim myp As CubeDoc.Types.PuntoTopo = myPtoTopo.PointByIndex(i)
+            Dim myp As CubeDoc.CubePuntoTopo = myPtoTopo.PointByIndex(i)
             If IsNothing(myp.Nome) = False Then
                 If String.Compare(myp.Nome, NomePunto, True) = 0 And myp.idLibretto = 0 Then
                     If IdPto <> 0 Then

@@ -358,13 +358,13 @@ Partial Public Class InOutData
                                             ' skipped.
                                             If idPtoByNomeByLib(StrEstr(1), 0) = -1 Then
                                                 count = count + 1
-                                                Dim Pto2 As CubeDoc.Types.PuntoTopo = PtiTopo.AddNewPoint()
+                                                Dim Pto2 As CubeDoc.CubePuntoTopo = PtiTopo.AddNewPoint()
 
                                                 Pto2.Nome = StrEstr(1)
                                                 Pto2.Tipo = 1
-                                                Pto2.Pos.x = Val(StrEstr(3)) + P2ClickX - P1ClickX
-                                                Pto2.Pos.y = Val(StrEstr(4)) + P2ClickY - P1ClickY
-                                                Pto2.Pos.z = Val(StrEstr(5)) + P2ClickZ - P1ClickZ
+                                                Pto2.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)) + P2ClickX - P1ClickX, Pto2.Pos.y, Pto2.Pos.z)
+                                                Pto2.Pos = New CubeDoc.Types.co3d(Pto2.Pos.x, Val(StrEstr(4)) + P2ClickY - P1ClickY, Pto2.Pos.z)
+                                                Pto2.Pos = New CubeDoc.Types.co3d(Pto2.Pos.x, Pto2.Pos.y, Val(StrEstr(5)) + P2ClickZ - P1ClickZ)
                                                 Pto2.OffsetX = Val(StrEstr(6))
                                                 Pto2.OffsetY = Val(StrEstr(7))
                                                 ' Convert.ToInt16 throws on empty or non-numeric

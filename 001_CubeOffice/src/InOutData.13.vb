@@ -481,12 +481,12 @@ Partial Public Class InOutData
                                     Try
                                         If ctrButtons = 1 Then
                                             nAccCar = nAccCar + 1
-                                            Dim puntoTopo As CubeDoc.Types.PuntoTopo = PuntiTopo.AddNewPoint
+                                            Dim puntoTopo As CubeDoc.CubePuntoTopo = PuntiTopo.AddNewPoint
                                             puntoTopo.Nome = StrEstr(1)
                                             puntoTopo.Tipo = Convert.ToInt16(StrEstr(2))
-                                            puntoTopo.Pos.x = Val(StrEstr(3))
-                                            puntoTopo.Pos.y = Val(StrEstr(4))
-                                            puntoTopo.Pos.z = Val(StrEstr(5))
+                                            puntoTopo.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)), puntoTopo.Pos.y, puntoTopo.Pos.z)
+                                            puntoTopo.Pos = New CubeDoc.Types.co3d(puntoTopo.Pos.x, Val(StrEstr(4)), puntoTopo.Pos.z)
+                                            puntoTopo.Pos = New CubeDoc.Types.co3d(puntoTopo.Pos.x, puntoTopo.Pos.y, Val(StrEstr(5)))
                                             lay = LayerByName(StrEstr(23), False)
                                             If lay = -1 Then lay = 1
                                             puntoTopo.Layer = lay
@@ -567,7 +567,7 @@ Partial Public Class InOutData
                                         Try
                                             If StrEstr(0) = "co" Then
                                                 nAccCar = nAccCar + 1
-                                                Dim contorno As Types.Contorno = Contorni.AddNewContorno
+                                                Dim contorno As CubeDoc.Contorno = Contorni.AddNewContorno
 
                                                 contorno.Nome = StrEstr(1)
                                                 contorno.Tipo = Convert.ToInt16(StrEstr(2))
@@ -1390,6 +1390,7 @@ Partial Public Class InOutData
                                     Stoper = 0
                                 ElseIf ctrButtons = 1 Then
                                     nAccCar = nAccCar + 1
+                                    PianiProgetto(nAccCar) = New CubeDoc.CubePianoCalcolo(Nothing)
 
                                     PianiProgetto(nAccCar).Nome = StrEstr(1)
                                     PianiProgetto(nAccCar).c1 = Val(StrEstr(2))
@@ -1414,18 +1415,19 @@ Partial Public Class InOutData
                                         Try
                                             If StrEstr(0) = "df" Then
                                                 nAccCar = nAccCar + 1
+                                                MappaDTM(nAccCar) = New CubeDoc.CubeMappaTerreno(Nothing)
                                                 MappaDTM(nAccCar).NumV = Val(StrEstr(1))
                                                 MappaDTM(nAccCar).Colore = Color.FromArgb(Convert.ToInt32(StrEstr(2)))
                                                 MappaDTM(nAccCar).Sotto = Convert.ToBoolean(StrEstr(3))
                                                 nVertex = Val(StrEstr(4))
-                                                ReDim MappaDTM(nAccCar).Vertex(nVertex)
+                                                Dim x, y As Double
                                                 For i = 0 To nVertex
                                                     Riga = strFdS.ReadLine
-                                                    MappaDTM(nAccCar).Vertex(i).x = Val(Riga)
+                                                    x = Val(Riga)
                                                     Riga = strFdS.ReadLine
-                                                    MappaDTM(nAccCar).Vertex(i).y = Val(Riga)
+                                                    y = Val(Riga)
                                                     Riga = strFdS.ReadLine
-                                                    MappaDTM(nAccCar).Vertex(i).z = Val(Riga)
+                                                    MappaDTM(nAccCar).Vertex.Add(New Types.co3d(x, y, Val(Riga)))
                                                 Next
                                             End If
                                         Catch ex As Exception
@@ -1491,6 +1493,7 @@ Partial Public Class InOutData
                                             If StrEstr(0) = "ep" Then
                                                 If IndiceSezById(Convert.ToInt16(StrEstr(9))) <> -1 Then
                                                     nAccCar = nAccCar + 1
+                                                    EntProgSez(nAccCar) = New CubeDoc.CubePoliProgSez(Nothing)
                                                     EntProgSez(nAccCar).TipoProg = Convert.ToInt16(StrEstr(1))
                                                     EntProgSez(nAccCar).Colore = Convert.ToInt16(StrEstr(2))
                                                     EntProgSez(nAccCar).Layer = Convert.ToInt16(StrEstr(3))
@@ -1612,7 +1615,7 @@ Partial Public Class InOutData
                                         Try
                                             If StrEstr(1) <> "Locale" Then
                                                 Dim refsysparams As CubeRefSys.RefSysParams = refSys.GetRefSysParams(True)
-                                                refsysparams.refSysType = CubeRefSys.RefSysTypeEnum.Predefinito
+                                                refsysparams.refSysType = CubeRefSys.RefSysTypeEnum.rstPredefined
                                                 refsysparams.InitPredefinedParams()
 
                                                 refsysparams.gps_predef.NomePaese = StrEstr(1)
@@ -1627,7 +1630,7 @@ Partial Public Class InOutData
                                                 refSys.SetRefSysParams(refsysparams)
                                             Else
                                                 Dim refsysparams As CubeRefSys.RefSysParams = refSys.GetRefSysParams(True)
-                                                refsysparams.refSysType = CubeRefSys.RefSysTypeEnum.Locale
+                                                refsysparams.refSysType = CubeRefSys.RefSysTypeEnum.rstLocal
                                                 refsysparams.InitLocalParams()
 
                                                 Dim appk As Integer = 2

@@ -245,7 +245,7 @@ Partial Public Class InOutData
         sw.WriteLine("[puntitopo]")    '0-10
         sw.WriteLine("dm" & ControlChars.SOH & DPTopo.GetCount().ToString().Trim())    '0-10
         For i = 1 To DPTopo.GetCount()
-            Dim point As CubeDoc.Types.PuntoTopo = DPTopo.PointByIndex(i)
+            Dim point As CubeDoc.CubePuntoTopo = DPTopo.PointByIndex(i)
             Dim lay As CubeDoc.Types.Layer = DLayers.LayerByIndex(point.Layer)
             ' Points with an empty name are skipped but still counted in "dm".
             If point.Nome <> "" Then
@@ -315,7 +315,7 @@ Partial Public Class InOutData
         sw.WriteLine("[contorni]")    '0-10
         sw.WriteLine("dm" & ControlChars.SOH & DContorni.GetCount().ToString().Trim())    '0-10
         For i = 1 To DContorni.GetCount()
-            Dim ele As CubeDoc.Types.Contorno = DContorni.ContornoByIndex(i)
+            Dim ele As CubeDoc.Contorno = DContorni.ContornoByIndex(i)
             ' Tipo of 0 or less marks an unused slot.
             If ele.Tipo > 0 Then
                 If IsNothing(ele.StriPunti) Then
@@ -985,7 +985,7 @@ Partial Public Class InOutData
         For j = 1 To MappaDTM.GetUpperBound(0)
             ' Every map entry is written with no filter. Its n + 1 vertices follow as three lines
             ' each, like the drawing entities.
-            n = MappaDTM(j).Vertex.GetUpperBound(0)
+            n = MappaDTM(j).Vertex.Count - 1
             ' Colore is stored as a signed ARGB integer, so an opaque colour is negative. For
             ' example, opaque red is -65536.
             sw.WriteLine("df" & ControlChars.SOH & MappaDTM(j).NumV.ToString().Trim().Replace(",", ".") & ControlChars.SOH &

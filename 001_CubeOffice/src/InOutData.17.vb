@@ -69,7 +69,7 @@ Partial Public Class InOutData
             MemUndo.Close()
         End If
 
-        Dim pt As PuntoTopo
+        Dim pt As CubeDoc.CubePuntoTopo
         Dim ip As Integer
         ' Detaching runs before the shift so that only points of the deleted job end up with
         ' idLibretto 0. After the shift, points of job Numero + 1 would carry Numero and be

@@ -11,7 +11,7 @@ Partial Public Class InOutData
     ''' Risorsa changes only when the stored file is missing and the rebuilt path exists; an empty
     ''' Risorsa is never touched.
     ''' </summary>
-    Private Sub VerificaFileRisorsa(ByRef Pto As PuntoTopo, ByVal FileTHP As String)
+    Private Sub VerificaFileRisorsa(ByRef Pto As CubeDoc.CubePuntoTopo, ByVal FileTHP As String)
         If Pto.Risorsa <> "" Then
             If Not System.IO.File.Exists(Pto.Risorsa) Then
                 ' Fallback path is the drawing file path without its extension and with spaces as
@@ -429,12 +429,12 @@ ProxScp:
                         Case 5
                             LineLetti += 1
                             PtiLetti += 1
-                            Dim NewPto As PuntoTopo = CubePuntiTopo.AddNewPoint
+                            Dim NewPto As CubeDoc.CubePuntoTopo = CubePuntiTopo.AddNewPoint
                             ' Point names run 1, 2, 3… within this import only.
                             NewPto.Nome = PtiLetti.ToString()
-                            NewPto.Pos.x = X(LineLetti)
-                            NewPto.Pos.y = Y(LineLetti)
-                            NewPto.Pos.z = Z(LineLetti)
+                            NewPto.Pos = New CubeDoc.Types.co3d(X(LineLetti), NewPto.Pos.y, NewPto.Pos.z)
+                            NewPto.Pos = New CubeDoc.Types.co3d(NewPto.Pos.x, Y(LineLetti), NewPto.Pos.z)
+                            NewPto.Pos = New CubeDoc.Types.co3d(NewPto.Pos.x, NewPto.Pos.y, Z(LineLetti))
 
                             If X(LineLetti) < var_global.MinX Then var_global.MinX = X(LineLetti)
                             If Y(LineLetti) < var_global.MinY Then var_global.MinY = Y(LineLetti)

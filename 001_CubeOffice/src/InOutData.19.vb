@@ -97,7 +97,7 @@ Partial Public Class InOutData
                             End If
 
                             Select Case cDis.Tipo
-                                Case CubeDoc.Types.Entita.TRIANGOLO
+                                Case CubeDoc.Types.EntityTypeEnum.Face3D
                                     Writer.WriteLine("<Placemark>")
                                     Writer.WriteLine("<name>Triangolo " & i.ToString.Trim & "</name>")
                                     Writer.WriteLine("<styleUrl>" & Ci & "</styleUrl>")
@@ -149,8 +149,8 @@ Partial Public Class InOutData
                                     Writer.WriteLine(" </Polygon>")
                                     Writer.WriteLine("</Placemark>")
 
-                                Case CubeDoc.Types.Entita.SEGMENTO, CubeDoc.Types.Entita.LINEA, CubeDoc.Types.Entita.SPOLILINEA, _
-                                 CubeDoc.Types.Entita.TRACCIA, CubeDoc.Types.Entita.CURVA, CubeDoc.Types.Entita.POLILINEA
+                                Case CubeDoc.Types.EntityTypeEnum.Line, CubeDoc.Types.EntityTypeEnum.Line, CubeDoc.Types.EntityTypeEnum.Polyline, _
+                                 CubeDoc.Types.EntityTypeEnum.Polyline, CubeDoc.Types.EntityTypeEnum.IsoLine, CubeDoc.Types.EntityTypeEnum.Polyline
                                     Writer.WriteLine("    <Placemark>")
                                     Writer.WriteLine("      <name>linea</name>")
                                     Writer.WriteLine("      <styleUrl>" & Ci & "</styleUrl>")
@@ -318,7 +318,7 @@ Partial Public Class InOutData
         Dim n1 As Integer, n2 As Integer
 
         Dim i As Integer
-        Dim infp As InfoPunto
+        Dim infp As DB
 
         Dim risp As String
         Dim Titolo As String
@@ -361,7 +361,7 @@ Partial Public Class InOutData
         Dim nPGPS As Integer = 0
         Dim nFoto As Integer = 0
 
-        Dim Ptrans As PuntoTopo
+        Dim Ptrans As CubeDoc.CubePuntoTopo
 
         Dim numAlfa As String
         Dim stringaPG As String

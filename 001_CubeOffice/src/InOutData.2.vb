@@ -210,12 +210,12 @@ Partial Public Class InOutData
                     Else
                         np += 1
                         Dim nnp As Integer
-                        Dim idr As PuntoTopo = loc_punti.AddNewPointEx(nnp)
+                        Dim idr As CubeDoc.CubePuntoTopo = loc_punti.AddNewPointEx(nnp)
 
                         idr.Nome = NomePuntoLibero(PtoStart)
-                        idr.Pos.x = ori_x + memBLK(idx).Vert(0).x * Math.Cos(AngRot) * BlkScale.x + memBLK(idx).Vert(0).y * Math.Sin(AngRot) * BlkScale.x
-                        idr.Pos.y = ori_y - memBLK(idx).Vert(0).x * Math.Sin(AngRot) * BlkScale.y + memBLK(idx).Vert(0).y * Math.Cos(AngRot) * BlkScale.y
-                        idr.Pos.z = memBLK(idx).Vert(0).z * BlkScale.z + ori_z
+                        idr.Pos = New CubeDoc.Types.co3d(ori_x + memBLK(idx).Vert(0).x * Math.Cos(AngRot) * BlkScale.x + memBLK(idx).Vert(0).y * Math.Sin(AngRot) * BlkScale.x, idr.Pos.y, idr.Pos.z)
+                        idr.Pos = New CubeDoc.Types.co3d(idr.Pos.x, ori_y - memBLK(idx).Vert(0).x * Math.Sin(AngRot) * BlkScale.y + memBLK(idx).Vert(0).y * Math.Cos(AngRot) * BlkScale.y, idr.Pos.z)
+                        idr.Pos = New CubeDoc.Types.co3d(idr.Pos.x, idr.Pos.y, memBLK(idx).Vert(0).z * BlkScale.z + ori_z)
                         idr.Tipo = 1
                         idr.Etichetta = "[nome]"
                         idr.DimSimb = 2

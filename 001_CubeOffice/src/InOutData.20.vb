@@ -15,7 +15,7 @@ Partial Public Class InOutData
             Dim RR As CubeDoc.Types.RasterImage = CType(cER.EntRasterByIndex(iI), CubeDoc.Types.RasterImage)
             ' Rasters with no layer or on a hidden layer are left out of the KML.
             If RR.Layer > 0 Then
-                If CType(cL.LayerByIndex(CInt(RR.Layer)), CubeDoc.CubeLayer).visibile Then
+                If CType(cL.LayerByIndex(CInt(RR.Layer)), CubeDoc.Types.Layer).visibile Then
                     Dim Nl As Double
                     Dim Nw As Double
                     Dim Nh As Double
@@ -116,7 +116,7 @@ Partial Public Class InOutData
         Try
             Dim nTrovati As Integer = 0
             For ii = 1 To cPT.GetCount()
-                Dim pp As CubeDoc.Types.PuntoTopo = CType(cPT.PointByIndex(ii), CubeDoc.Types.PuntoTopo)
+                Dim pp As CubeDoc.CubePuntoTopo = CType(cPT.PointByIndex(ii), CubeDoc.CubePuntoTopo)
                 ' Points with an empty name are never compared.
                 If pp.Nome = "" Then
                 Else

@@ -4,7 +4,7 @@ Imports CubeDoc
 
 Partial Public Class InOutData
 
-    Private Sub VerificaAttributiThopos(ByRef Punto As CubeDoc.Types.PuntoTopo, ByVal AttNum As Short, ByVal AttName() As String, ByVal AttValue() As String, ByVal AttribNome As String, ByVal AttribDescr As String, ByVal AttribCode As String)
+    Private Sub VerificaAttributiThopos(ByRef Punto As CubeDoc.CubePuntoTopo, ByVal AttNum As Short, ByVal AttName() As String, ByVal AttValue() As String, ByVal AttribNome As String, ByVal AttribDescr As String, ByVal AttribCode As String)
         'Verifica se nome, descrizione e code del punto topo sono definiti dagli attributi esportati
         Dim a As Short
         Dim b As String
@@ -238,7 +238,7 @@ fine:
         'verifica se il layer IdLayer è usato
         Dim a As Integer
         Dim tDis As Types.Disegno
-        Dim tPt As Types.PuntoTopo
+        Dim tPt As CubeDoc.CubePuntoTopo
 
         For a = 1 To ListaDisegni.GetCount()
             tDis = ListaDisegni.EntDisPiantaByIndex(a)
@@ -409,7 +409,7 @@ fine:
             Vert(ivert) = bulge
         End If
     End Sub
-    Private Sub ValoriDefaultPuntiTopo(ByRef Punto As Types.PuntoTopo)
+    Private Sub ValoriDefaultPuntiTopo(ByRef Punto As CubeDoc.CubePuntoTopo)
         'Imposta le risorse definite in Opzioni correnti di cube.
         Punto.ColoreSimb = 1
         Punto.ColoreTxt = ImpostDis(1)
@@ -439,7 +439,7 @@ fine:
 
 ContinuaControllo:
         For n As Integer = 1 To ListaPuntiTopo.GetCount()
-            Dim Punto As Types.PuntoTopo = ListaPuntiTopo.PointByIndex(n)
+            Dim Punto As CubeDoc.CubePuntoTopo = ListaPuntiTopo.PointByIndex(n)
             ' Case-insensitive. After every increment the scan starts over, so the result is the
             ' first number from PtoStart up that no point uses, and PtoStart keeps it. With 5 and
             ' 6 taken, a start of 5 returns "7".
@@ -461,7 +461,7 @@ ContinuaControllo:
         If NomePto.Length > 25 Then Return False
 
         For n As Integer = 1 To ListaPuntiTopo.GetCount()
-            Dim Punto As Types.PuntoTopo = ListaPuntiTopo.PointByIndex(n)
+            Dim Punto As CubeDoc.CubePuntoTopo = ListaPuntiTopo.PointByIndex(n)
             If String.Compare(NomePto, Punto.Nome, True) = 0 Then
                 Return False
             End If
@@ -470,7 +470,7 @@ ContinuaControllo:
     End Function
     Public Function ImportaContorniTHR(ByVal FileTHR As String) As Boolean
         Dim ListaContorni As CubeContorni = getActiveDocument().GetContorni()
-        Dim Contorni As Types.Contorno
+        Dim Contorni As CubeDoc.Contorno
         Dim Sc As String
         Dim c As Short
         Dim Estratto As Short

@@ -202,7 +202,7 @@ SelectSezione:
                                     If Math.Abs(PuntoInse.x - PuntoFin.x) > Teta Or Math.Abs(PuntoInse.y - PuntoFin.y) > Teta Then
                                         Dim NewEnt As Integer = Disegno.GetCount + 1
                                         Dim DxfEntity As CubeDoc.Types.Disegno
-                                        DxfEntity = Disegno.AddNewEntityOfType(categoria.Linee)
+                                        DxfEntity = Disegno.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                                         ' Vertex is used 1-based, so index 0 stays unused and Num
                                         ' holds the real count.
                                         ReDim DxfEntity.Vertex(2)
@@ -461,7 +461,7 @@ SelectSezione:
                                 ' n is overwritten here and no longer used as the scale.
                                 n = Disegno.GetCount + 1
                                 Dim DxfEntity As CubeDoc.Types.Disegno
-                                DxfEntity = Disegno.AddNewEntityOfType(categoria.Linee)
+                                DxfEntity = Disegno.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                                 ReDim DxfEntity.Vertex(2)
                                 DxfEntity.Num = 2
                                 DxfEntity.StriNomi = ""
@@ -477,7 +477,7 @@ SelectSezione:
                                 'creo il parametro verticale
                                 n = Disegno.GetCount + 1
                                 Dim DxfEntity1 As CubeDoc.Types.Disegno
-                                DxfEntity1 = Disegno.AddNewEntityOfType(categoria.Linee)
+                                DxfEntity1 = Disegno.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                                 ReDim DxfEntity1.Vertex(2)
                                 DxfEntity1.Num = 2
                                 DxfEntity1.StriNomi = ""
@@ -520,7 +520,7 @@ SelectSezione:
                                 End If
                                 n = Disegno.GetCount + 1
                                 Dim DxfEntity As CubeDoc.Types.Disegno
-                                DxfEntity = Disegno.AddNewEntityOfType(categoria.Graffe)
+                                DxfEntity = Disegno.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
                                 ReDim DxfEntity.Vertex(6)
                                 DxfEntity.Num = 6
                                 DxfEntity.StriNomi = ""
@@ -578,7 +578,7 @@ SelectSezione:
                                 End If
                                 n = Disegno.GetCount + 1
                                 Dim DxfEntity As CubeDoc.Types.Disegno
-                                DxfEntity = Disegno.AddNewEntityOfType(categoria.Graffe)
+                                DxfEntity = Disegno.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
                                 ReDim DxfEntity.Vertex(6)
                                 DxfEntity.Num = 6
                                 DxfEntity.StriNomi = ""
@@ -632,7 +632,7 @@ SelectSezione:
                                 End If
                                 n = Disegno.GetCount + 1
                                 Dim DxfEntity As CubeDoc.Types.Disegno
-                                DxfEntity = Disegno.AddNewEntityOfType(categoria.Linee)
+                                DxfEntity = Disegno.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                                 ReDim DxfEntity.Vertex(2)
                                 DxfEntity.Num = 2
                                 DxfEntity.StriNomi = ""
@@ -689,7 +689,7 @@ SelectSezione:
                             Dim DxfEntity As CubeDoc.Types.Disegno
                             ' The fiducial is stored both as a Testi entity at the point and as a
                             ' separate text added on FIDUCIALI.
-                            DxfEntity = Disegno.AddNewEntityOfType(categoria.Testi)
+                            DxfEntity = Disegno.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Text)
                             ReDim DxfEntity.Vertex(2)
                             DxfEntity.Num = 2
                             DxfEntity.StriNomi = ""

@@ -119,12 +119,12 @@ Partial Public Class InOutData
                             ID += 1
                             ' ID cycles through 1 to 1000.
                             If ID = 1001 Then ID = 1
-                            Dim PT As Types.PuntoTopo = Puntitopo.AddNewPoint
+                            Dim PT As CubeDoc.CubePuntoTopo = Puntitopo.AddNewPoint
                             PT.Nome = Pref & StrEstr(1)
                             ' Coordinate fields come north first: field 3 is x and field 2 is y.
-                            PT.Pos.x = Val(StrEstr(3))
-                            PT.Pos.y = Val(StrEstr(2))
-                            PT.Pos.z = 0
+                            PT.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)), PT.Pos.y, PT.Pos.z)
+                            PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, Val(StrEstr(2)), PT.Pos.z)
+                            PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, PT.Pos.y, 0)
                             PT.Descrizione = "Punto Edm"
                             PT.Simbolo = 4
                             PT.Layer = IDLayerQuote
@@ -154,11 +154,11 @@ Partial Public Class InOutData
                                 ID += 1
                                 If ID = 1001 Then ID = 1
 
-                                Dim PT As Types.PuntoTopo = Puntitopo.AddNewPoint
+                                Dim PT As CubeDoc.CubePuntoTopo = Puntitopo.AddNewPoint
                                 PT.Nome = Pref & StrEstr(1)
-                                PT.Pos.x = Val(StrEstr(3))
-                                PT.Pos.y = Val(StrEstr(2))
-                                PT.Pos.z = 0
+                                PT.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)), PT.Pos.y, PT.Pos.z)
+                                PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, Val(StrEstr(2)), PT.Pos.z)
+                                PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, PT.Pos.y, 0)
                                 PT.Descrizione = StrEstr(5)
                                 PT.Simbolo = 3
                                 PT.Layer = idLayerPuntiQuota
@@ -195,11 +195,11 @@ Partial Public Class InOutData
                                 ContPto = ContPto + 1
                                 ID = ID + 1
                                 If ID = 1001 Then ID = 1
-                                Dim PT As Types.PuntoTopo = Puntitopo.AddNewPoint
+                                Dim PT As CubeDoc.CubePuntoTopo = Puntitopo.AddNewPoint
                                 PT.Nome = Pref & StrEstr(1)
-                                PT.Pos.x = Val(StrEstr(3))
-                                PT.Pos.y = Val(StrEstr(2))
-                                PT.Pos.z = 0
+                                PT.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)), PT.Pos.y, PT.Pos.z)
+                                PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, Val(StrEstr(2)), PT.Pos.z)
+                                PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, PT.Pos.y, 0)
                                 PT.Descrizione = "Punto linea Edm"
                                 PT.Simbolo = 2
                                 PT.Layer = idLayerPuntiLinee
@@ -267,7 +267,7 @@ Partial Public Class InOutData
                             End If
                             NumCat = Contorni.GetCount
                             For j = 1 To NumCat
-                                Dim ct As Types.Contorno = Contorni.ContornoByIndex(j)
+                                Dim ct As CubeDoc.Contorno = Contorni.ContornoByIndex(j)
                                 ' Only the first contour of types 2, 4, 5 or 6 with this name is
                                 ' updated. This includes contours from earlier imports, and type 3
                                 ' contours are never matched.
@@ -299,7 +299,7 @@ Partial Public Class InOutData
                         IDContorno += 1
                         ' IDContorno cycles through 1 to 500.
                         If IDContorno = 501 Then IDContorno = 1
-                        Dim CT As Types.Contorno = Contorni.AddNewContorno
+                        Dim CT As CubeDoc.Contorno = Contorni.AddNewContorno
                         CT.NumV = NumVarray
                         ' A colour code in the field before the end marks a line of type 7, whose
                         ' points run from field 2 to LenLinea - 2. Otherwise the name is at
@@ -381,7 +381,7 @@ Partial Public Class InOutData
                         ' indexes, and keeps filling ColTl from where NumColTl stopped. It always
                         ' reads the line layout, taking the code from LenLinea - 1 and points up
                         ' to LenLinea - 2, even when that contour is an area.
-                        Dim CT As Types.Contorno = Contorni.ContornoByIndex(ContCont)
+                        Dim CT As CubeDoc.Contorno = Contorni.ContornoByIndex(ContCont)
                         For j = 2 To LenLinea - 2
                             NumColTl += 1
                             CT.StriPunti = CT.StriPunti & Pref & StrEstr(j) & "|"

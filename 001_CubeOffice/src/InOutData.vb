@@ -70,7 +70,7 @@ Partial Public Class InOutData
     Private Function idPtoByNomeByLib(ByVal NomePunto As String, ByVal idLibretto As Short) As Integer
         With GetActiveDocument.GetPuntiTopo
             For i = 1 To .GetCount
-                Dim ptoAppo As PuntoTopo = .PointByIndex(i)
+                Dim ptoAppo As CubeDoc.CubePuntoTopo = .PointByIndex(i)
                 If Not IsNothing(ptoAppo.Nome) Then
                     ' Point names match case-insensitively, and the point must also belong to
                     ' the same idLibretto. The first match returns its 1-based index, and -1
@@ -238,7 +238,7 @@ Partial Public Class InOutData
                     End If
                 Else
                     TotPt += 1
-                    Dim ptoT As PuntoTopo
+                    Dim ptoT As CubeDoc.CubePuntoTopo
                     ptoT = cPuntiTopo.AddNewPointEx(NewPtIdx)
                     ' PtoStart is passed ByRef, so any change made while naming reaches the
                     ' caller and the block import below.

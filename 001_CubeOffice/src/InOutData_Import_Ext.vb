@@ -116,13 +116,13 @@ Partial Public Class InOutData
                                     'componento lo scorrimento per la creazione del punto
                                     NumP = NumP + 1
                                     ContPunti = ContPunti + 1
-                                    Dim xxp As PuntoTopo = AllPuntiTopo.AddNewPoint
+                                    Dim xxp As CubeDoc.CubePuntoTopo = AllPuntiTopo.AddNewPoint
                                     xxp.Nome = StrEstr(1)
                                     ' Field 3 becomes x and field 2 becomes y; the two fields
                                     ' are swapped relative to their order in the line.
-                                    xxp.Pos.x = Val(StrEstr(3))
-                                    xxp.Pos.y = Val(StrEstr(2))
-                                    xxp.Pos.z = 0
+                                    xxp.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)), xxp.Pos.y, xxp.Pos.z)
+                                    xxp.Pos = New CubeDoc.Types.co3d(xxp.Pos.x, Val(StrEstr(2)), xxp.Pos.z)
+                                    xxp.Pos = New CubeDoc.Types.co3d(xxp.Pos.x, xxp.Pos.y, 0)
 
                                     xxp.Descrizione = "Punto Proposta Agg"
                                     xxp.Simbolo = 4
@@ -162,7 +162,7 @@ Partial Public Class InOutData
 
                                 If ContCont = 501 Then ContCont = 1
 
-                                Dim xxc As Contorno = AllContorni.AddNewContorno
+                                Dim xxc As CubeDoc.Contorno = AllContorni.AddNewContorno
                                 xxc.NumV = NumVert
                                 ' Header line layout: field 1 vertex count, fields 2 to I2-5
                                 ' vertices, I2-4 tag type, I2-3 name, I2-2 mother parcel, I2-1
@@ -244,7 +244,7 @@ Partial Public Class InOutData
                                 'calcolo delle tl
                                 'creazioneoggetto contorno
                                 'trovo l'ultimo contorno inserito
-                                Dim xxc As Contorno = AllContorni.ContornoByIndex(NumCont)
+                                Dim xxc As CubeDoc.Contorno = AllContorni.ContornoByIndex(NumCont)
 
                                 ' Continuation line layout: fields 2 to I2-2 vertices, I2-1
                                 ' tag type, one tag for every vertex of the line.
@@ -452,7 +452,7 @@ Partial Public Class InOutData
         Dim AllPuntiTopo = IndDocAtt.GetPuntiTopo()
         Dim NumP As Integer = AllPuntiTopo.GetCount
         For I1 = 1 To NumP
-            Dim xxp As CubeDoc.Types.PuntoTopo = AllPuntiTopo.PointByIndex(I1)
+            Dim xxp As CubeDoc.CubePuntoTopo = AllPuntiTopo.PointByIndex(I1)
 
             If Not IsNothing(xxp.Nome) Then
                 ' Names are compared case-insensitively and only within the same libretto. A
@@ -478,7 +478,7 @@ Partial Public Class InOutData
         Dim AllPuntiTopo = IndDocAtt.GetPuntiTopo()
         Dim NumP As Integer = AllPuntiTopo.GetCount
         For I1 = 1 To NumP
-            Dim xxp As CubeDoc.Types.PuntoTopo = AllPuntiTopo.PointByIndex(I1)
+            Dim xxp As CubeDoc.CubePuntoTopo = AllPuntiTopo.PointByIndex(I1)
             Dim xxl As CubeDoc.Types.Layer = AllLayers.LayerByIndex(xxp.Layer)
             ' A proposal counts as present when a point whose name ends with "*" sits on the
             ' "Punti PropAgg" layer, compared case-insensitively.
@@ -547,11 +547,11 @@ Partial Public Class InOutData
                     ' nPT starts at the current point count and grows by one per point, so
                     ' GpsValido stores the running count that includes this point.
                     LibrettiMisure(AttualeTotLib).PuntiGPS(I1).GpsValido(I2) = nPT
-                    Dim xxp As PuntoTopo = AllPuntiTopo.AddNewPoint
+                    Dim xxp As CubeDoc.CubePuntoTopo = AllPuntiTopo.AddNewPoint
                     xxp.Nome = LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsNomiP(I2)
-                    xxp.Pos.x = LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsCoord(I2).x
-                    xxp.Pos.y = LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsCoord(I2).y
-                    xxp.Pos.z = LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsCoord(I2).z
+                    xxp.Pos = New CubeDoc.Types.co3d(LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsCoord(I2).x, xxp.Pos.y, xxp.Pos.z)
+                    xxp.Pos = New CubeDoc.Types.co3d(xxp.Pos.x, LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsCoord(I2).y, xxp.Pos.z)
+                    xxp.Pos = New CubeDoc.Types.co3d(xxp.Pos.x, xxp.Pos.y, LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsCoord(I2).z)
 
                     xxp.Code = ""
                     xxp.Descrizione = LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsCodeP(I2)

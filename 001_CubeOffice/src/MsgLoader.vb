@@ -9,7 +9,7 @@ Module MsgLoader
         s = msgLoaderInstance.GetMsg(id)
         s = s.Replace("\n", vbCrLf)
         If s.IndexOf("%") >= 0 Then
-            s = s.Replace("%appname%", g_globalGPS.NomeProdotto)
+            s = s.Replace("%appname%", var_globalGPS.NomeProdotto)
         End If
         Return s
     End Function
@@ -21,6 +21,7 @@ Module MsgLoader
 
         'registra la funzione di lettura dei messaggi nella libreria condivisa
         AppShared.MsgLoader.setExternalGetMsg(New AppShared.ExternalGtMessage(AddressOf GetMsg))
+        ActivationCube.Obsolete_MsgLoader_ActivationCube.MsgLoader.setExternalGetMsg(New ActivationCube.Obsolete_MsgLoader_ActivationCube.ExternalGtMessage(AddressOf GetMsg))
 
         ' ricostruisce il percorso al file di testo con le traduzioni usato come sorgente
         d = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Obsato\Cube-link\Language"

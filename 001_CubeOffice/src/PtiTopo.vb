@@ -152,7 +152,7 @@ Public Class PtiTopo
                             ' Connected points are left unchanged but still deselected. The
                             ' undo snapshot is taken before any field changes, and only for
                             ' points that can change.
-                            If Not PuntoCollegato(CType(pti.PointByIndex(CCorr), Types.PuntoTopo)) Then
+                            If Not PuntoCollegato(CType(pti.PointByIndex(CCorr), CubeDoc.CubePuntoTopo)) Then
                                 MemorizzaDatiUndoPuntiTopo(Punti, pti.PointByIndex(CCorr), CCorr)
                                 Select Case Opzioni
                                     Case 1
@@ -170,7 +170,7 @@ Public Class PtiTopo
                                         ' Val stops at the first character that is not part of
                                         ' a number and always uses a period as the decimal
                                         ' separator: "12.5m" gives 12.5 and "abc" gives 0.
-                                        .Pos.z = Val(EntSel(1).Stri)
+                                        .Pos = New CubeDoc.Types.co3d(.Pos.x, .Pos.y, Val(EntSel(1).Stri))
                                     Case 3
                                         .Descrizione = EntSel(1).Stri
                                     Case 4
@@ -894,7 +894,7 @@ Public Class PtiTopo
 
 #Region " Memorizza Dati Undo Punti Topo "
     Private Sub MemorizzaDatiUndoPuntiTopo(ByRef kk As Integer,
-                                          ByVal Punto As Types.PuntoTopo,
+                                          ByVal Punto As CubeDoc.CubePuntoTopo,
                                           ByVal ii As Integer)
 
 
@@ -959,7 +959,7 @@ Public Class PtiTopo
     ''' <summary>
     ''' Points with Tipo 2, 102 or 202 count as connected.
     ''' </summary>
-    Private Function PuntoCollegato(Pto As Types.PuntoTopo) As Boolean
+    Private Function PuntoCollegato(Pto As CubeDoc.CubePuntoTopo) As Boolean
         If Pto.Tipo = 2 Or Pto.Tipo = 102 Or Pto.Tipo = 202 Then
             Return True
         Else

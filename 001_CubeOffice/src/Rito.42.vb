@@ -43,7 +43,7 @@ Partial Public Class rito
             Next i
             Dim numPt As Integer = ptopo.GetCount
             For i = 1 To numPt
-                Dim ptAct As CubeDoc.Types.PuntoTopo = ptopo.PointByIndex(i)
+                Dim ptAct As CubeDoc.CubePuntoTopo = ptopo.PointByIndex(i)
                 If ptAct.Sel Then
                     cLayer.LayerByIndex(ptAct.Layer).visibile = True
                     ptAct.Sel = False
@@ -110,7 +110,7 @@ Partial Public Class rito
                     Num = 0
                     Dim numPt As Integer = ptopo.GetCount
                     For i = 1 To numPt
-                        Dim ptAct As CubeDoc.Types.PuntoTopo = ptopo.PointByIndex(i)
+                        Dim ptAct As CubeDoc.CubePuntoTopo = ptopo.PointByIndex(i)
                         If ptAct.Sel Then
                             MemorizzaDatiUndoPuntiTopo(Num, ptAct, i)
                             ptAct.Layer = LayerActive
@@ -433,7 +433,7 @@ Partial Public Class rito
             'Cambia la selezione per i contorni
             Dim numCont As Integer = cCont.GetCount
             For i = 1 To numCont
-                Dim cont As CubeDoc.Types.Contorno = cCont.ContornoByIndex(i)
+                Dim cont As CubeDoc.Contorno = cCont.ContornoByIndex(i)
                 If cont.Sel Then
                     ' A contour with NumV vertices gives NumV - 1 lines, with colour, line type
                     ' and thickness set to -1. The contour itself stays in place and is only

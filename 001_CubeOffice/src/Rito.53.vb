@@ -127,7 +127,7 @@ Partial Public Class rito
             doc.GetEntRaster()
 
             ' Creo vettore libretti
-            LibrettiMisure = New CubeDoc.Types.LibrettoMisureTot(0) {}
+            LibrettiMisure = New LibrettoMisureTot(0) {}
             LibrettiMisure(0).LibStaz = New CubeDoc.Types.LibrettoTPS(0) {}
             LibrettiMisure(0).LibSelvabex = New CubeDoc.Types.LibrettoSelvabex(0) {}
             LibrettiMisure(0).LibXYZ = New CubeDoc.Types.LibrettoXYZ(0) {}
@@ -136,7 +136,7 @@ Partial Public Class rito
             LibrettiMisure(0).LibLatLong = New CubeDoc.Types.LibrettoLatLong(0) {}
             LibrettiMisure(0).Inquadramenti = New CubeDoc.Types.LibrettoInquadramenti(0) {}
             LibrettiMisure(0).Poligonali = New String(0) {}
-            LibrettiMisure(0).PuntiGPS = New CubeDoc.Types.PuntoGPS(0) {}
+            LibrettiMisure(0).PuntiGPS = New PuntoGPS(0) {}
 
             ' Creo vettore estremi sezioni
             ReDim DistProgSez(0)

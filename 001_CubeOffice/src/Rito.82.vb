@@ -135,7 +135,7 @@ Partial Public Class rito
         Dim QLayer As CubeDoc.CubeLayers = objDoc.GetLayers
         Dim QPts As CubeDoc.CubePuntiTopo = objDoc.GetPuntiTopo
         Dim QCont As CubeDoc.CubeContorni = objDoc.GetContorni
-        Dim Pt As PuntoTopo
+        Dim Pt As CubeDoc.CubePuntoTopo
         Dim PosP As CubeDoc.Types.co3d
         Dim Cont As Contorno
         Dim TipoLay As Int16
@@ -229,7 +229,7 @@ Partial Public Class rito
         Dim QLayer As CubeDoc.CubeLayers = objDoc.GetLayers
         Dim QPts As CubeDoc.CubePuntiTopo = objDoc.GetPuntiTopo
         Dim QCont As CubeDoc.CubeContorni = objDoc.GetContorni
-        Dim Pt As PuntoTopo
+        Dim Pt As CubeDoc.CubePuntoTopo
         Dim PosP As CubeDoc.Types.co3d
         Dim Cont As Contorno
         Dim TipoLay As Int16
@@ -311,7 +311,7 @@ Partial Public Class rito
         Dim QLayer As CubeDoc.CubeLayers = objDoc.GetLayers
         Dim QPts As CubeDoc.CubePuntiTopo = objDoc.GetPuntiTopo
         Dim QCont As CubeDoc.CubeContorni = objDoc.GetContorni
-        Dim Pt As PuntoTopo
+        Dim Pt As CubeDoc.CubePuntoTopo
 
 
 

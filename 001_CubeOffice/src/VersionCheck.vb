@@ -1,6 +1,6 @@
 Module VersionCheck
     Public Function getVersion() As String
-        Dim iniFile As String = g_globalGPS.GetDataFolder() & "version.ini"
+        Dim iniFile As String = var_globalGPS.GetDataFolder() & "version.ini"
         Dim entryKey As String
 
         If System.Environment.Is64BitProcess Then

@@ -23,7 +23,7 @@ Public Class cls_pregeo
             Dim StriPto As String = ""
             TotStriCont = ""
 
-            Dim c As CubeDoc.Types.Contorno
+            Dim c As CubeDoc.Contorno
             Dim NumV As Integer
             NumVertTot = Contorni.GetCount
 
@@ -86,7 +86,7 @@ Public Class cls_pregeo
 
             Next
 
-            Dim p As CubeDoc.Types.PuntoTopo
+            Dim p As CubeDoc.CubePuntoTopo
             NumVertTot = PuntiTopo.GetCount
             For idp = 1 To NumVertTot
 

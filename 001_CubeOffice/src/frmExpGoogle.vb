@@ -36,11 +36,11 @@ Public Class frmExpGoogle
 
         If CheckBoxCAD.Checked Then
 
-            If rsParams.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.ecrtUserDefined Then
+            If rsParams.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstCustom Then
 
                 If System.Windows.Forms.MessageBox.Show(MsgLoader.GetMsg(15110), MsgLoader.GetMsg(14311), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                     Try
-                        rsParams.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.ecrtPredefined
+                        rsParams.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstPredefined
 
                         rsParams.InitPredefinedParams()
                         ' Takes the first GPS point of the first survey book. If there is none,
@@ -108,7 +108,7 @@ Public Class frmExpGoogle
 
             ' This re-reads the document's own setting. Any path that left it user-defined,
             ' including "No", gets this warning and CAD is unchecked.
-            If cRefsys.GetRefSysType() = CubeDoc.CubeRefSys.RefSysTypeEnum.ecrtUserDefined Then
+            If cRefsys.GetRefSysType() = CubeDoc.CubeRefSys.RefSysTypeEnum.rstCustom Then
                 MessageBox.Show(MsgLoader.GetMsg(15111), MsgLoader.GetMsg(14311), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 CheckBoxCAD.Checked = False
             End If

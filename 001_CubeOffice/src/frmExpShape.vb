@@ -114,7 +114,7 @@ Public Class frmExpShape
         Dim XPoliMaxP As Double
         Dim YPoliMaxP As Double
         Dim ZPoliMaxP As Double
-        Dim GC1 As Types.Contorno
+        Dim GC1 As CubeDoc.Contorno
 
         Dim NumTitoli As Integer
 
@@ -2090,7 +2090,7 @@ Public Class frmExpShape
 
     Sub ComponeLineaSHPPoli(ByRef ContaDBFL As Integer, ByVal TipoFileSHP As Integer, ByVal XPoliMin As Double, ByVal YPoliMin As Double, ByVal XPoliMax As Double, ByVal YPoliMax As Double, ByVal QPoliMin As Double, ByVal QPoliMax As Double, ByVal Tnumc As Integer, ByVal ii As Integer)
 
-        Dim GC1 As Types.Contorno
+        Dim GC1 As CubeDoc.Contorno
 
         ' Vertices come from the contour with index ii. The caller's box must have been computed
         ' from the same contour.

@@ -133,7 +133,7 @@ Partial Public Class frm_Elaborazioni
         Dim NumCodici As Short
         Dim i, j As Short
 
-        Dim Ptp As Types.PuntoTopo
+        Dim Ptp As CubeDoc.CubePuntoTopo
 
         NumCodici = 0
         ' Collects the distinct first fields of the codes of named points, in first-seen order.
@@ -274,7 +274,7 @@ ProssimoPunto:
                 For id = 1 To LenPT
 
                     ' Determino i punti topo che hanno nome e Code appropriate
-                    Dim PtoTopo As Types.PuntoTopo = PuntiTopo.PointByIndex(id)
+                    Dim PtoTopo As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(id)
 
                     Dim ly As Types.Layer = CL.LayerByIndex(PtoTopo.Layer)
                     If PtoTopo.Nome = "" Then Continue For
@@ -336,7 +336,7 @@ ProssimoPunto:
     ''' </summary>
     ''' <param name="Punto">punto topo da modificare</param>
     ''' <remarks></remarks>
-    Private Sub AggiornaLibrettoMisure(ByVal Punto As PuntoTopo)
+    Private Sub AggiornaLibrettoMisure(ByVal Punto As CubeDoc.CubePuntoTopo)
     End Sub
 
 
@@ -347,7 +347,7 @@ ProssimoPunto:
     ''' <summary>
     ''' Appends one point record and counts it in kk. The order of the writes is the record layout.
     ''' </summary>
-    Private Sub MemorizzaDatiUndoPuntiTopo(ByRef kk As Integer, ByVal Punto As Types.PuntoTopo, ByVal ii As Integer)
+    Private Sub MemorizzaDatiUndoPuntiTopo(ByRef kk As Integer, ByVal Punto As CubeDoc.CubePuntoTopo, ByVal ii As Integer)
 
         kk = kk + 1
         MemUndo.Write(ii)
@@ -511,7 +511,7 @@ ProssimoPunto:
     ''' <param name="CodeSel">codice di controllo iniziale</param>
     ''' <param name="idPuntiFatti">elenco degli indici dei punti già connessi con linee e polilinee</param>
     ''' <remarks></remarks>
-    Private Sub DisegnaLineaByCode(ByVal PtoStart As PuntoTopo, ByRef idc As Short, ByRef idLayer As Short, ByRef CodeSel As String, ByRef idPuntiFatti() As Integer)
+    Private Sub DisegnaLineaByCode(ByVal PtoStart As CubeDoc.CubePuntoTopo, ByRef idc As Short, ByRef idLayer As Short, ByRef CodeSel As String, ByRef idPuntiFatti() As Integer)
 
         Dim i, j As Integer
         Dim id1 As Integer
@@ -564,7 +564,7 @@ ProssimoPunto:
                     disx.Spessore = -1
                     ReDim disx.Vertex(2)
                     disx.Vertex(1) = PtoStart.Pos
-                    Dim pto As PuntoTopo = CPT.PointByIndex(j)
+                    Dim pto As CubeDoc.CubePuntoTopo = CPT.PointByIndex(j)
                     disx.Vertex(2) = pto.Pos
                     AggiungiPuntoFinaleFatto(idPuntiFatti, j)
                     Exit Sub
@@ -601,7 +601,7 @@ ProssimoPunto:
                     disx.Spessore = -1
                     ReDim disx.Vertex(2)
                     disx.Vertex(1) = PtoStart.Pos
-                    Dim pto As PuntoTopo = CPT.PointByIndex(j)
+                    Dim pto As CubeDoc.CubePuntoTopo = CPT.PointByIndex(j)
                     disx.Vertex(2) = pto.Pos
                     AggiungiPuntoFinaleFatto(idPuntiFatti, j)
                     ' The chain continues from the point just reached, so its end becomes the next
@@ -640,7 +640,7 @@ ProssimoPunto:
                     disx.Spessore = -1
                     ReDim disx.Vertex(2)
                     disx.Vertex(1) = PtoStart.Pos
-                    Dim pto As PuntoTopo = CPT.PointByIndex(j)
+                    Dim pto As CubeDoc.CubePuntoTopo = CPT.PointByIndex(j)
                     disx.Vertex(2) = pto.Pos
                     AggiungiPuntoFinaleFatto(idPuntiFatti, j)
                     ' The new code is looked up so that its colour, line type and layer apply to
@@ -679,7 +679,7 @@ ProssimoPunto:
     ''' <param name="CodeSel">codice di controllo iniziale</param>
     ''' <param name="idPuntiFatti">elenco degli indici dei punti già connessi con linee e polilinee</param>
     ''' <remarks></remarks>
-    Private Sub DisegnaPolilineaByCode(ByVal PtoStart As PuntoTopo, ByRef idc As Short, ByRef idLayer As Short, ByRef CodeSel As String, ByRef idPuntiFatti() As Integer)
+    Private Sub DisegnaPolilineaByCode(ByVal PtoStart As CubeDoc.CubePuntoTopo, ByRef idc As Short, ByRef idLayer As Short, ByRef CodeSel As String, ByRef idPuntiFatti() As Integer)
 
         Dim i As Short
         Dim j As Integer
@@ -741,7 +741,7 @@ ProssimoPunto:
                                         If NumVP > VP.GetUpperBound(0) Then
                                             ReDim Preserve VP(VP.GetUpperBound(0) + 500)
                                         End If
-                                        Dim ptop As PuntoTopo = CPT.PointByIndex(j)
+                                        Dim ptop As CubeDoc.CubePuntoTopo = CPT.PointByIndex(j)
                                         VP(NumVP) = ptop.Pos
                                         If NumVP >= 2 Then
                                             id1 = CEDP.GetCount + 1
@@ -772,7 +772,7 @@ ProssimoPunto:
                                     If NumVP > VP.GetUpperBound(0) Then
                                         ReDim Preserve VP(VP.GetUpperBound(0) + 500)
                                     End If
-                                    Dim ptop As PuntoTopo = CPT.PointByIndex(j)
+                                    Dim ptop As CubeDoc.CubePuntoTopo = CPT.PointByIndex(j)
                                     VP(NumVP) = ptop.Pos
                                     If NumVP >= 2 Then
                                         id1 = CEDP.GetCount + 1
@@ -810,7 +810,7 @@ ProssimoPunto:
                                 If NumVP > VP.GetUpperBound(0) Then
                                     ReDim Preserve VP(VP.GetUpperBound(0) + 500)
                                 End If
-                                Dim ptop As PuntoTopo = CPT.PointByIndex(j)
+                                Dim ptop As CubeDoc.CubePuntoTopo = CPT.PointByIndex(j)
                                 VP(NumVP) = ptop.Pos
                                 If NumVP >= 2 Then
                                     id1 = CEDP.GetCount + 1
@@ -837,7 +837,7 @@ ProssimoPunto:
                             If NumVP > VP.GetUpperBound(0) Then
                                 ReDim Preserve VP(VP.GetUpperBound(0) + 500)
                             End If
-                            Dim ptop As PuntoTopo = CPT.PointByIndex(j)
+                            Dim ptop As CubeDoc.CubePuntoTopo = CPT.PointByIndex(j)
                             VP(NumVP) = ptop.Pos
                             If NumVP >= 2 Then
                                 id1 = CEDP.GetCount + 1
@@ -867,7 +867,7 @@ ProssimoPunto:
                 If NumVP > VP.GetUpperBound(0) Then
                     ReDim Preserve VP(VP.GetUpperBound(0) + 500)
                 End If
-                Dim ptop As PuntoTopo = CPT.PointByIndex(j)
+                Dim ptop As CubeDoc.CubePuntoTopo = CPT.PointByIndex(j)
                 VP(NumVP) = ptop.Pos
                 kk = 0
                 NomeP0 = NomePuntoSuccessivo(NomeP0)
@@ -902,7 +902,7 @@ ProssimoPunto:
         ' the point count. Names and codes are compared ignoring case, the whole code must match,
         ' and the first match wins.
         For i = 1 To CPT.GetCount()
-            Dim Punto As Types.PuntoTopo = CPT.PointByIndex(i)
+            Dim Punto As CubeDoc.CubePuntoTopo = CPT.PointByIndex(i)
             Dim layer As Types.Layer = CL.LayerByIndex(Punto.Layer)
             If Not IsNothing(Punto.Nome) And Punto.Nome <> "" _
                 And (layer.visibile And Op_code_visibili.Checked Or Not Op_code_visibili.Checked) _
@@ -934,7 +934,7 @@ ProssimoPunto:
         Dim CPT As CubeDoc.CubePuntiTopo = CD.GetPuntiTopo()
 
         For i = 1 To CPT.GetCount()
-            Dim Punto As Types.PuntoTopo = CPT.PointByIndex(i)
+            Dim Punto As CubeDoc.CubePuntoTopo = CPT.PointByIndex(i)
             Dim layer As Types.Layer = CL.LayerByIndex(Punto.Layer)
             If Not IsNothing(Punto.Nome) And Punto.Nome <> "" _
                 And (layer.visibile And Op_code_visibili.Checked Or Not Op_code_visibili.Checked) _
@@ -972,7 +972,7 @@ ProssimoPunto:
         Dim CPT As CubeDoc.CubePuntiTopo = CD.GetPuntiTopo()
 
         For i = 1 To CPT.GetCount()
-            Dim Punto As Types.PuntoTopo = CPT.PointByIndex(i)
+            Dim Punto As CubeDoc.CubePuntoTopo = CPT.PointByIndex(i)
             Dim layer As Types.Layer = CL.LayerByIndex(Punto.Layer)
             If Not IsNothing(Punto.Nome) And Punto.Nome <> "" _
                 And (layer.visibile And Op_code_visibili.Checked Or Not Op_code_visibili.Checked) _
@@ -985,7 +985,7 @@ ProssimoPunto:
                 ' Only the first point matching the name and prefix is examined. If the name it
                 ' refers to is not found, -1 is returned without trying other points.
                 For j = 1 To CPT.GetCount()
-                    Dim Punto2 As Types.PuntoTopo = CPT.PointByIndex(j)
+                    Dim Punto2 As CubeDoc.CubePuntoTopo = CPT.PointByIndex(j)
                     Dim layer2 As Types.Layer = CL.LayerByIndex(Punto2.Layer)
                     If Not IsNothing(Punto2.Nome) And Punto2.Nome <> "" _
                         And (layer2.visibile And Op_code_visibili.Checked Or Not Op_code_visibili.Checked) _

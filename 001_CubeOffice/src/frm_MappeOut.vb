@@ -108,9 +108,9 @@ Public Class frm_MappeOut
         TimerLoad.Enabled = False
 
         Dim n, np, nc, i As Integer
-        Dim pt As CubeDoc.Types.PuntoTopo
+        Dim pt As CubeDoc.CubePuntoTopo
         Dim l1 As CubeDoc.Types.Layer
-        Dim c1 As CubeDoc.Types.Contorno
+        Dim c1 As CubeDoc.Contorno
         Dim e1 As CubeDoc.Types.Disegno
         Dim col As Short
 
@@ -332,9 +332,9 @@ Public Class frm_MappeOut
 
         Dim n, np, nc As Integer
         Dim i As Short
-        Dim pt As CubeDoc.Types.PuntoTopo
+        Dim pt As CubeDoc.CubePuntoTopo
         Dim l1 As CubeDoc.Types.Layer
-        Dim c1 As CubeDoc.Types.Contorno
+        Dim c1 As CubeDoc.Contorno
         Dim e1 As CubeDoc.Types.Disegno
         Dim col As Short
 

@@ -345,7 +345,7 @@ Public Class frm_TabellaPuntiComuni
 
         For i = 1 To PuntiTopo.GetCount()
 
-            Dim PuntoSrc As Types.PuntoTopo = PuntiTopo.PointByIndex(i)
+            Dim PuntoSrc As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(i)
             Dim LayerToDeactivate As CubeDoc.Types.Layer
             ' The original layer is taken before Layer is reassigned below. That original layer is
             ' the one hidden, not the new common point layer.
@@ -355,9 +355,9 @@ Public Class frm_TabellaPuntiComuni
                 If PuntiComuni(n - 1).IdTopo = i Then
 
                     PuntoSrc.Nome = PuntiComuni(n - 1).NuovoNome
-                    PuntoSrc.Pos.x = PuntiComuni(n - 1).coord.x
-                    PuntoSrc.Pos.y = PuntiComuni(n - 1).coord.y
-                    PuntoSrc.Pos.z = PuntiComuni(n - 1).coord.z
+                    PuntoSrc.Pos = New CubeDoc.Types.co3d(PuntiComuni(n - 1).coord.x, PuntoSrc.Pos.y, PuntoSrc.Pos.z)
+                    PuntoSrc.Pos = New CubeDoc.Types.co3d(PuntoSrc.Pos.x, PuntiComuni(n - 1).coord.y, PuntoSrc.Pos.z)
+                    PuntoSrc.Pos = New CubeDoc.Types.co3d(PuntoSrc.Pos.x, PuntoSrc.Pos.y, PuntiComuni(n - 1).coord.z)
 
                     IndLibretto = PuntoSrc.idLibretto
                     IndStaz = PuntoSrc.idStaz
@@ -439,7 +439,7 @@ Public Class frm_TabellaPuntiComuni
                 ' is renamed, which relies on that book's points being at the end of PuntiTopo.
                 For i = PuntiTopo.GetCount To 1 Step -1
 
-                    Dim PuntoSrc As Types.PuntoTopo = PuntiTopo.PointByIndex(i)
+                    Dim PuntoSrc As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(i)
 
                     If PuntoSrc.idLibretto <> AttualeTotLib Then
                         Exit For
@@ -695,7 +695,7 @@ EstratteCoord:
                                     ' IdTopo 0 means no drawing point was found, and the book and
                                     ' station cells stay empty.
                                     If IndPunto <> 0 Then
-                                        Dim PtSrc As Types.PuntoTopo = PuntiTopo.PointByIndex(IndPunto)
+                                        Dim PtSrc As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(IndPunto)
                                         LibrettoSrc = PtSrc.idLibretto
                                         Staz = PtSrc.idStaz
                                         .Rows(ContaPunti - 1).Cells(0).Value() = LibrettiMisure(LibrettoSrc).Titolo
@@ -843,7 +843,7 @@ EstratteCoord:
                     ContaPunti = ContaPunti + 1
                     AttuPunto = PuntiComuni(i - 1).IdTopo
                     ' Requires IdTopo to be a valid drawing index for every active entry.
-                    Dim PtSrc As Types.PuntoTopo = PuntiTopo.PointByIndex(AttuPunto)
+                    Dim PtSrc As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(AttuPunto)
                     LibrettoSrc = PtSrc.idLibretto
                     Staz = PtSrc.idStaz
                     .Rows(ContaPunti - 1).Cells(0).Value() = LibrettiMisure(LibrettoSrc).Titolo
@@ -949,7 +949,7 @@ EstratteCoord:
                         .Rows.Add()
                         ContaPunti = ContaPunti + 1
                         AttuPunto = PuntiComuni(i - 1).IdTopo
-                        Dim PtSrc As Types.PuntoTopo = PuntiTopo.PointByIndex(AttuPunto)
+                        Dim PtSrc As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(AttuPunto)
                         LibrettoSrc = PtSrc.idLibretto
                         Staz = PtSrc.idStaz
                         .Rows(ContaPunti - 1).Cells(0).Value() = LibrettiMisure(LibrettoSrc).Titolo
@@ -1115,7 +1115,7 @@ UltimoPunto:
                     ContaPunti = ContaPunti + 1
                     AttuPunto = PuntiComuni(i - 1).IdTopo
 
-                    Dim PtSrc As Types.PuntoTopo = PuntiTopo.PointByIndex(AttuPunto)
+                    Dim PtSrc As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(AttuPunto)
                     LibrettoSrc = PtSrc.idLibretto
                     Staz = PtSrc.idStaz
                     .Rows(ContaPunti - 1).Cells(0).Value() = LibrettiMisure(LibrettoSrc).Titolo

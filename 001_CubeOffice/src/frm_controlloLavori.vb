@@ -99,7 +99,7 @@ Public Class frm_controlloLavori
         ' Totelem is only set at the end of Load. If this runs before Load, no point is touched.
         For i = 1 To Totelem
 
-            Dim Topo As CubeDoc.Types.PuntoTopo = LayerPuntiTopo.PointByIndex(i)
+            Dim Topo As CubeDoc.CubePuntoTopo = LayerPuntiTopo.PointByIndex(i)
 
             ' A station index of 0 means the whole book, whatever the point's station.
             If indStaz = 0 Then

@@ -24,7 +24,7 @@ Partial Public Class frm_dxf
     ''' Writes two concentric CIRCLE entities centred on the point, with outer radius DimSimb/2 and
     ''' inner radius DimSimb/4. Both go on the SYMB_ layer derived from the point's layer.
     ''' </summary>
-    Private Sub SimboloCerchioDoppio(ByVal MyFile As StreamWriter, ByVal Punto As PuntoTopo)
+    Private Sub SimboloCerchioDoppio(ByVal MyFile As StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         'disegna cerchio doppio
 
         'CERCHIO ---------------------------------------------------
@@ -122,7 +122,7 @@ Partial Public Class frm_dxf
     ''' Draws two concentric squares centred on the point as eight separate LINE entities. The outer
     ''' square has side DimSimb, the inner one DimSimb/2, and both are turned by RotSimb.
     ''' </summary>
-    Private Sub SimboloQuadratoDoppio(ByVal MyFile As StreamWriter, ByVal Punto As PuntoTopo)
+    Private Sub SimboloQuadratoDoppio(ByVal MyFile As StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         'disegna quadrato doppio
 
         'QUADRATO ---------------------------------------------------

@@ -13,7 +13,7 @@ Partial Public Class frm_dxf
     ''' Writes the default symbol as six LINE entities: three for an outer triangle, then three for
     ''' an inner one. All are centred on the point, and each edge is its own entity.
     ''' </summary>
-    Private Sub SimboloTriangoloDoppio(ByVal MyFile As StreamWriter, ByVal Punto As PuntoTopo)
+    Private Sub SimboloTriangoloDoppio(ByVal MyFile As StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
 
         Dim lay As Layer
         ' The layer is looked up once and used for every edge of this point's symbol.
@@ -282,7 +282,7 @@ Partial Public Class frm_dxf
     ''' Writes a user-defined shape from Punto.VertSimb as separate LINE entities, placed, rotated,
     ''' scaled and coloured like the triangle symbol.
     ''' </summary>
-    Private Sub SimboloPersonalizzato(ByVal MyFile As StreamWriter, ByVal Punto As PuntoTopo)
+    Private Sub SimboloPersonalizzato(ByVal MyFile As StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
 
         Dim i As Short
         Dim lay As Layer

@@ -27,7 +27,7 @@ Partial Public Class frm_dxf
         Dim NumDisegni As Integer
         Dim MyEntDisegno As Disegno
         Dim NumContorni As Integer
-        Dim MyEntContorno As Contorno
+        Dim MyEntContorno As CubeDoc.Contorno
 
         OutDoc = getActiveDocument()
         MyLayers = OutDoc.GetLayers()

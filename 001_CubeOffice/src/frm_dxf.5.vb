@@ -133,7 +133,7 @@ Partial Public Class frm_dxf
         Dim ca As CubeLayers = d.GetLayers()
         Dim cpt As CubePuntiTopo = d.GetPuntiTopo()
         Dim i As Integer, j As Short
-        Dim lp As PuntoTopo, la As Layer
+        Dim lp As CubeDoc.CubePuntoTopo, la As Layer
 
         Dim NumTestoPres As Short
         Dim offsTxtTopo_Y As Single

@@ -7,7 +7,7 @@ Partial Public Class frm_dxf
     ''' Writes the point's symbol, then a POINT entity and the optional separate labels chosen on
     ''' the form. FactTxt scales all label heights.
     ''' </summary>
-    Private Sub SimboloPuntoTopo(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As Types.PuntoTopo, ByVal FactTxt As Single)
+    Private Sub SimboloPuntoTopo(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo, ByVal FactTxt As Single)
         Dim L As CubeLayers = getActiveDocument.GetLayers
         ' Symbol codes: 0 draws no symbol, 1 to 15 pick a built-in shape and anything above 100 a
         ' custom one. Every other value (negative, or 16 to 100) falls back to the cross.
@@ -250,7 +250,7 @@ Partial Public Class frm_dxf
     ''' <summary>
     ''' Draws a cross of two LINE entities through the point, each DimSimb long.
     ''' </summary>
-    Private Sub SimboloCrocetta(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As Types.PuntoTopo)
+    Private Sub SimboloCrocetta(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         Dim L As CubeLayers = getActiveDocument.GetLayers
         With Punto
             Dim LayerSimb As Types.Layer = L.LayerByIndex(Punto.Layer)
@@ -338,7 +338,7 @@ Partial Public Class frm_dxf
     ''' DimSimb is the diameter here, so the circle spans the same width as the cross. Rotation
     ''' plays no part.
     ''' </summary>
-    Private Sub SimboloCerchietto(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As Types.PuntoTopo)
+    Private Sub SimboloCerchietto(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         Dim L As CubeLayers = getActiveDocument.GetLayers
         With Punto
             Dim LayerSimb As Types.Layer = L.LayerByIndex(Punto.Layer)
@@ -378,7 +378,7 @@ Partial Public Class frm_dxf
     ''' RotSimb, +120° and +240°, the first pointing in the RotSimb direction. With DimSimb 2 and
     ''' RotSimb 0, the vertices are (x, y+1), (x+0.866, y-0.5) and (x-0.866, y-0.5).
     ''' </summary>
-    Private Sub SimboloTriangolo(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As Types.PuntoTopo)
+    Private Sub SimboloTriangolo(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         Dim L As CubeLayers = getActiveDocument.GetLayers
         With Punto
             Dim LayerSimb As Types.Layer = L.LayerByIndex(Punto.Layer)

@@ -13,7 +13,7 @@ Partial Public Class frm_dxf
     ''' Example: DimSimb = 2 and RotSimb = 0 give corners (x-1, y-1), (x-1, y+1), (x+1, y+1) and
     ''' (x+1, y-1).
     ''' </summary>
-    Private Sub SimboloQuadrato(ByVal MyFile As StreamWriter, ByVal Punto As PuntoTopo)
+    Private Sub SimboloQuadrato(ByVal MyFile As StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         ' Looked up once and reused for every entity of the symbol, because the symbol layer name
         ' is built from this layer's Nome.
         Dim LayerModello = getActiveDocument.GetLayers.LayerByIndex(Punto.Layer)
@@ -197,7 +197,7 @@ Partial Public Class frm_dxf
     ''' DimSimb long through the centre, so the cross arms end on the circle. The circle ignores
     ''' RotSimb; only the cross turns.
     ''' </summary>
-    Private Sub SimboloCerchioCroce(ByVal MyFile As StreamWriter, ByVal Punto As PuntoTopo)
+    Private Sub SimboloCerchioCroce(ByVal MyFile As StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         Dim LayerModello = getActiveDocument.GetLayers.LayerByIndex(Punto.Layer)
         MyFile.WriteLine("0")
         MyFile.WriteLine("CIRCLE")
@@ -317,7 +317,7 @@ Partial Public Class frm_dxf
     ''' so each arm ends at the midpoint of a side. The square formulas repeat those in
     ''' SimboloQuadrato, so a change to one must be copied to the other.
     ''' </summary>
-    Private Sub SimboloQuadratoCroce(ByVal MyFile As StreamWriter, ByVal Punto As PuntoTopo)
+    Private Sub SimboloQuadratoCroce(ByVal MyFile As StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         Dim LayerModello = getActiveDocument.GetLayers.LayerByIndex(Punto.Layer)
 
         'Quadrato

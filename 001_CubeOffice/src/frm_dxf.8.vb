@@ -9,7 +9,7 @@ Partial Public Class frm_dxf
     ''' and RotSimb 0: the vertices are (100, 201), (100.866, 199.5) and (99.134, 199.5). The cross
     ''' runs from (100, 199) to (100, 201) and from (99, 200) to (101, 200).
     ''' </summary>
-    Private Sub SimboloTriangoloCroce(ByVal MyFile As System.IO.StreamWriter, Punto As CubeDoc.Types.PuntoTopo)
+    Private Sub SimboloTriangoloCroce(ByVal MyFile As System.IO.StreamWriter, Punto As CubeDoc.CubePuntoTopo)
 
         Dim lay As CubeDoc.Types.Layer
 
@@ -235,7 +235,7 @@ Partial Public Class frm_dxf
     ''' RotSimb and at +90, +45 and +135 degrees. Each line runs from Pos minus the offset to Pos
     ''' plus it, so every stroke is centred on the point.
     ''' </summary>
-    Private Sub SimboloStella(ByVal MyFile As System.IO.StreamWriter, Punto As CubeDoc.Types.PuntoTopo)
+    Private Sub SimboloStella(ByVal MyFile As System.IO.StreamWriter, Punto As CubeDoc.CubePuntoTopo)
 
         Dim lay As CubeDoc.Types.Layer
 
@@ -402,7 +402,7 @@ Partial Public Class frm_dxf
     ''' Draws the same four diameters as SimboloStella inside a circle of radius DimSimb/2, so the
     ''' star tips touch the circle. The circle ignores RotSimb; only the lines turn.
     ''' </summary>
-    Private Sub SimboloCerchioStella(ByVal MyFile As System.IO.StreamWriter, Punto As CubeDoc.Types.PuntoTopo)
+    Private Sub SimboloCerchioStella(ByVal MyFile As System.IO.StreamWriter, Punto As CubeDoc.CubePuntoTopo)
 
         Dim lay As CubeDoc.Types.Layer
 

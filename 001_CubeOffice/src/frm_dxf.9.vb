@@ -18,7 +18,7 @@ Partial Public Class frm_dxf
     ''' opposite sides, giving two triangles tip to tip. Example: DimSimb 2, RotSimb 0, point at the
     ''' origin gives corners (±0.707, ±0.707), with the closed sides at x = 0.707 and x = -0.707.
     ''' </summary>
-    Private Sub SimboloFiocco(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As PuntoTopo)
+    Private Sub SimboloFiocco(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         Dim Lay As Layer
         ' The symbol layer is looked up once through the point's layer index and reused for every
         ' entity of the mark, so all its pieces share one layer name.
@@ -196,7 +196,7 @@ Partial Public Class frm_dxf
     ''' circle of radius DimSimb/4. Example: DimSimb 2 gives arms reaching 1 from the point and a
     ''' circle of radius 0.5, so the circle spans half of each arm.
     ''' </summary>
-    Private Sub SimboloCerchioPicCrocetta(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As PuntoTopo)
+    Private Sub SimboloCerchioPicCrocetta(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         Dim Lay As Layer
         Lay = getActiveDocument.GetLayers().LayerByIndex(Punto.Layer)
         'linea verticale
@@ -318,7 +318,7 @@ Partial Public Class frm_dxf
     ''' Draws the same cross as the circle mark, with a square of side DimSimb/2 in place of the
     ''' circle. The square's edges run parallel to the cross arms.
     ''' </summary>
-    Private Sub SimboloQuadratoPicCrocetta(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As PuntoTopo)
+    Private Sub SimboloQuadratoPicCrocetta(ByVal MyFile As System.IO.StreamWriter, ByVal Punto As CubeDoc.CubePuntoTopo)
         Dim Lay As Layer
         Lay = getActiveDocument.GetLayers().LayerByIndex(Punto.Layer)
         'linea verticale

@@ -705,9 +705,9 @@ Public Class frm_layer
                     Next
                 End If
             Case 4 'colonna colore
-                Dim colorSEL As AppShared.frm_colori = Nothing
-                ' IndexColorSel is reached through a variable that is Nothing, which works only
-                ' for a Shared member. A result of -10 leaves the colour untouched.
+                Dim colorSEL As New AppShared.frm_colori
+                ' IndexColorSel is an instance method, so it runs on a new colour dialog. A result
+                ' of -10 leaves the colour untouched.
                 Dim ColSelez As Short = colorSEL.IndexColorSel(0)
                 If ColSelez = -10 Then Exit Sub
                 GridLayer("colore", e.RowIndex).Style.BackColor = ColorTable(ColSelez)

@@ -365,7 +365,7 @@ Partial Public Class frm_propPto
 
                 ' The record is taken from var_globalGPS.IdSelGlobal, not from the name in the
                 ' text box. The name only decides whether anything is opened.
-                Dim pt As Types.PuntoTopo = mypunti.PointByIndex(var_globalGPS.IdSelGlobal)
+                Dim pt As CubeDoc.CubePuntoTopo = mypunti.PointByIndex(var_globalGPS.IdSelGlobal)
 
                 Dim idstaz As Integer = pt.idStaz
                 Dim idpunto As Integer = pt.idPoint

@@ -45,7 +45,7 @@ Public Class frm_sel_pto
         Dim idx As Short = 0
         Dim nRec As Integer = m_PuntiTopo.GetCount
         For i = 1 To CShort(nRec)
-            Dim ptoSearch As Types.PuntoTopo = m_PuntiTopo.PointByIndex(i)
+            Dim ptoSearch As CubeDoc.CubePuntoTopo = m_PuntiTopo.PointByIndex(i)
             Dim lyr_search As Types.Layer = m_Layers.LayerByIndex(ptoSearch.Layer)
             ' idx punto se utile compreso nella lista
             If Not ptoSearch.Nome = "" Then

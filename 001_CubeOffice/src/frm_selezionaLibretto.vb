@@ -114,15 +114,15 @@ Public Class frm_selezionaLibretto
                 ' Arrays are read from index 1, so the upper bound is the station count. A
                 ' FieldBook dimensioned 0 To 3 gives top = 3 and writes stations 1 to 3. A Nothing
                 ' array raises here and yields 0, and then no station blocks follow.
-                top = CShort((LibrettiMisure.Item(IDone).FieldBook.GetUpperBound(0)))
+                top = CShort((LibrettiMisure(IDone).FieldBook.GetUpperBound(0)))
             Catch ex As Exception
                 top = 0
             End Try
 
-            sw.WriteLine(LibrettiMisure.Item(IDone).Titolo)
+            sw.WriteLine(LibrettiMisure(IDone).Titolo)
             sw.writeline("[filedbook]")
 
-            sw.writeline(LibrettiMisure.Item(IDone).Annotazioni)
+            sw.writeline(LibrettiMisure(IDone).Annotazioni)
 
             ' The "dm" record gives the number of blocks that follow it.
             sw.writeline("dm" & DBfield & top.ToString)
@@ -136,7 +136,7 @@ Public Class frm_selezionaLibretto
                     ' Measurements follow the same 1-based rule. A station without a NomePunto
                     ' array still gets its "dm" 0 and "ds" lines but no "mi" lines. Every other
                     ' per-measurement array must be at least as long as NomePunto.
-                    topm = CShort(LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).NomePunto.GetUpperBound(0))
+                    topm = CShort(LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).NomePunto.GetUpperBound(0))
                 Catch ex As Exception
                     topm = 0
                 End Try
@@ -147,80 +147,80 @@ Public Class frm_selezionaLibretto
                 ' as 12.5 and numbers read the same under any locale. Fields are joined by DBfield
                 ' in a fixed order, so adding or moving one changes every record.
                 sw.writeline("ds" & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).NomeStazione & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).HsStazione.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).InfoStazione & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).CodiceStazione & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).TipoStazione.ToString & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).CoordinateStazione.x.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).CoordinateStazione.y.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).CoordinateStazione.z.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Lat.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Lon.ToString.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Alt.ToString.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).AttivoStazione.ToString & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LayerStazione & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).ColoreSimbStazione.ToString & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).ColoreTxtStazione.ToString & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).DimSimbStazione.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).RotSimbStazione.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).HFontStazione.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).NomeFontStazione & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).OffsetStazione.x.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).OffsetStazione.y.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).SimboloStazione)
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).NomeStazione & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).HsStazione.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).InfoStazione & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CodiceStazione & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).TipoStazione.ToString & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CoordinateStazione.x.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CoordinateStazione.y.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CoordinateStazione.z.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Lat.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Lon.ToString.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Alt.ToString.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).AttivoStazione.ToString & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LayerStazione & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).ColoreSimbStazione.ToString & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).ColoreTxtStazione.ToString & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).DimSimbStazione.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).RotSimbStazione.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).HFontStazione.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).NomeFontStazione & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).OffsetStazione.x.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).OffsetStazione.y.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).SimboloStazione)
 
                 For NumeroMisure = 1 To CInt(topm)
 
                     sw.writeline("mi" & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).NomePunto(NumeroMisure) & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).HpPunto(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).InfoPunto(NumeroMisure) & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).CodicePunto(NumeroMisure) & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LOdiritta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LOrovescia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LOmedia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LOcorretta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LOcalcolo(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LVdiritta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LVrovescia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LVmedia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LVcorretta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LVcalcolo(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).DTdiritta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).DTrovescia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).DTmedia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).DTcorretta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).DTcalcolo(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).DTorizzontale(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).Dislivello(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).Temperatura(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).Pressione(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).ECCtrasversale(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).ECCorizzontale(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).CostantePrisma(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).TipoPunto(NumeroMisure).ToString & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).CoordinatePunto(NumeroMisure).x.ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).CoordinatePunto(NumeroMisure).y.ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).CoordinatePunto(NumeroMisure).z.ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).GeografichePunto(NumeroMisure).Lat.ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).GeografichePunto(NumeroMisure).Lon.ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).GeografichePunto(NumeroMisure).Alt.ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).SchedaPunto(NumeroMisure).ToString & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).PhotoPunto(NumeroMisure).ToString & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).StratoPunto(NumeroMisure).ToString & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).AttivoPunto(NumeroMisure).ToString & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).LayerPunto(NumeroMisure).ToString & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).ColoreSimbPunto(NumeroMisure).ToString & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).ColoreTxtPunto(NumeroMisure).ToString & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).DimSimbPunto(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).RotSimbPunto(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).HFontPunto(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).NomeFontPunto(NumeroMisure) & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).OffsetPunto(NumeroMisure).x.ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).OffsetPunto(NumeroMisure).y.ToString.Replace(",", ".") & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).SimboloPunto(NumeroMisure).ToString & DBfield & _
-                                 LibrettiMisure.Item(IDone).FieldBook(NumeroFiedlBook).TempoMisura(NumeroMisure))
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).NomePunto(NumeroMisure) & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).HpPunto(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).InfoPunto(NumeroMisure) & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CodicePunto(NumeroMisure) & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LOdiritta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LOrovescia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LOmedia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LOcorretta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LOcalcolo(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LVdiritta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LVrovescia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LVmedia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LVcorretta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LVcalcolo(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).DTdiritta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).DTrovescia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).DTmedia(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).DTcorretta(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).DTcalcolo(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).DTorizzontale(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).Dislivello(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).Temperatura(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).Pressione(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).ECCtrasversale(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).ECCorizzontale(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CostantePrisma(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).TipoPunto(NumeroMisure).ToString & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CoordinatePunto(NumeroMisure).x.ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CoordinatePunto(NumeroMisure).y.ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CoordinatePunto(NumeroMisure).z.ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeografichePunto(NumeroMisure).Lat.ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeografichePunto(NumeroMisure).Lon.ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeografichePunto(NumeroMisure).Alt.ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).SchedaPunto(NumeroMisure).ToString & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).PhotoPunto(NumeroMisure).ToString & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).StratoPunto(NumeroMisure).ToString & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).AttivoPunto(NumeroMisure).ToString & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LayerPunto(NumeroMisure).ToString & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).ColoreSimbPunto(NumeroMisure).ToString & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).ColoreTxtPunto(NumeroMisure).ToString & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).DimSimbPunto(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).RotSimbPunto(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).HFontPunto(NumeroMisure).ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).NomeFontPunto(NumeroMisure) & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).OffsetPunto(NumeroMisure).x.ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).OffsetPunto(NumeroMisure).y.ToString.Replace(",", ".") & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).SimboloPunto(NumeroMisure).ToString & DBfield & _
+                                 LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).TempoMisura(NumeroMisure))
 
                 Next
                 ' Marks the end of one station block. The same record after "[finefieldbook]"

@@ -618,7 +618,7 @@ Public Class frm_selezione
             ' This is the only point filter that matches on layer alone. Visibility, lock state
             ' and an empty name are not checked here.
             For i As Integer = 1 To puntiTopo.GetCount
-                Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                Dim puntoTopo As CubeDoc.CubePuntoTopo
                 puntoTopo = puntiTopo.PointByIndex(i)
                 If puntoTopo.Layer = indice Then
                     puntoTopo.Sel = True
@@ -642,7 +642,7 @@ Public Class frm_selezione
             index = System.Convert.ToInt16(lbl_colore_txt.Text)
             ' Text colour -1 means ByLayer, so the layer colour is used for those points.
             For i As Integer = 1 To puntiTopo.GetCount
-                Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                Dim puntoTopo As CubeDoc.CubePuntoTopo
                 puntoTopo = puntiTopo.PointByIndex(i)
                 Dim layer As CubeDoc.Types.Layer
                 layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -679,7 +679,7 @@ Public Class frm_selezione
             index = System.Convert.ToInt16(lbl_colore_simb.Text)
             ' Symbol colour -1 means ByLayer, so the layer colour is used for those points.
             For i As Integer = 1 To puntiTopo.GetCount
-                Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                Dim puntoTopo As CubeDoc.CubePuntoTopo
                 puntoTopo = puntiTopo.PointByIndex(i)
                 Dim layer As CubeDoc.Types.Layer
                 layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -719,7 +719,7 @@ Public Class frm_selezione
             ' not a DropDownList, so the placeholder check above reads its Text, not its index.
             index = ListSimboli.SelectedIndex
             For i As Integer = 1 To puntiTopo.GetCount
-                Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                Dim puntoTopo As CubeDoc.CubePuntoTopo
                 puntoTopo = puntiTopo.PointByIndex(i)
                 Dim layer As CubeDoc.Types.Layer
                 layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -776,7 +776,7 @@ Public Class frm_selezione
             ' already selected is still compared with the others.
             For i As Integer = 1 To puntiTopo.GetCount - 1
 
-                Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                Dim puntoTopo As CubeDoc.CubePuntoTopo
                 puntoTopo = puntiTopo.PointByIndex(i)
                 Dim layer As CubeDoc.Types.Layer
                 layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -785,7 +785,7 @@ Public Class frm_selezione
                     ' Layer visisbile e sbloccato e punto topografico non cancellato 
 
                     For j As Integer = i + 1 To puntiTopo.GetCount
-                        Dim puntoTopo_2 As CubeDoc.Types.PuntoTopo
+                        Dim puntoTopo_2 As CubeDoc.CubePuntoTopo
                         puntoTopo_2 = puntiTopo.PointByIndex(j)
                         Dim layer_2 As CubeDoc.Types.Layer
                         layer_2 = layers.LayerByIndex(puntoTopo_2.Layer)
@@ -825,7 +825,7 @@ Public Class frm_selezione
             ' IndexOf > 0 misses a match at position 0, so StartsWith is tested as well. Together
             ' they mean "contains". Both comparisons are case-sensitive.
             For i As Integer = 1 To puntiTopo.GetCount
-                Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                Dim puntoTopo As CubeDoc.CubePuntoTopo
                 puntoTopo = puntiTopo.PointByIndex(i)
                 Dim layer As CubeDoc.Types.Layer
                 layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -858,7 +858,7 @@ Public Class frm_selezione
             ' This is the same "contains" test as for descriptions, IndexOf > 0 or StartsWith, and
             ' it is case-sensitive. The exact-code option below ignores case.
             For i As Integer = 1 To puntiTopo.GetCount
-                Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                Dim puntoTopo As CubeDoc.CubePuntoTopo
                 puntoTopo = puntiTopo.PointByIndex(i)
                 Dim layer As CubeDoc.Types.Layer
                 layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -893,7 +893,7 @@ Public Class frm_selezione
             End If
 
             For i As Integer = 1 To puntiTopo.GetCount
-                Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                Dim puntoTopo As CubeDoc.CubePuntoTopo
                 puntoTopo = puntiTopo.PointByIndex(i)
                 Dim layer As CubeDoc.Types.Layer
                 layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -937,7 +937,7 @@ Public Class frm_selezione
                     Case 0
                         ' Che iniziano con
                         For i As Integer = 1 To puntiTopo.GetCount
-                            Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                            Dim puntoTopo As CubeDoc.CubePuntoTopo
                             puntoTopo = puntiTopo.PointByIndex(i)
                             Dim layer As CubeDoc.Types.Layer
                             layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -958,7 +958,7 @@ Public Class frm_selezione
                     Case 1
                         ' Che terminano con
                         For i As Integer = 1 To puntiTopo.GetCount
-                            Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                            Dim puntoTopo As CubeDoc.CubePuntoTopo
                             puntoTopo = puntiTopo.PointByIndex(i)
                             Dim layer As CubeDoc.Types.Layer
                             layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -981,7 +981,7 @@ Public Class frm_selezione
                     Case 2
                         ' Non contengono
                         For i As Integer = 1 To puntiTopo.GetCount
-                            Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                            Dim puntoTopo As CubeDoc.CubePuntoTopo
                             puntoTopo = puntiTopo.PointByIndex(i)
                             Dim layer As CubeDoc.Types.Layer
                             layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -1004,7 +1004,7 @@ Public Class frm_selezione
                     Case 3
                         ' Maggiori di
                         For i As Integer = 1 To puntiTopo.GetCount
-                            Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                            Dim puntoTopo As CubeDoc.CubePuntoTopo
                             puntoTopo = puntiTopo.PointByIndex(i)
                             Dim layer As CubeDoc.Types.Layer
                             layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -1027,7 +1027,7 @@ Public Class frm_selezione
                     Case 4
                         ' Minori di
                         For i As Integer = 1 To puntiTopo.GetCount
-                            Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                            Dim puntoTopo As CubeDoc.CubePuntoTopo
                             puntoTopo = puntiTopo.PointByIndex(i)
                             Dim layer As CubeDoc.Types.Layer
                             layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -1087,7 +1087,7 @@ Public Class frm_selezione
                 End If
 
                 For i As Integer = 1 To puntiTopo.GetCount
-                    Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                    Dim puntoTopo As CubeDoc.CubePuntoTopo
                     puntoTopo = puntiTopo.PointByIndex(i)
                     Dim layer As CubeDoc.Types.Layer
                     layer = layers.LayerByIndex(puntoTopo.Layer)
@@ -1108,7 +1108,7 @@ Public Class frm_selezione
             ' Seleziona o deseleziona i punti associati ad una immagine
 
             For i As Integer = 1 To puntiTopo.GetCount
-                Dim puntoTopo As CubeDoc.Types.PuntoTopo
+                Dim puntoTopo As CubeDoc.CubePuntoTopo
                 puntoTopo = puntiTopo.PointByIndex(i)
                 Dim layer As CubeDoc.Types.Layer
                 layer = layers.LayerByIndex(puntoTopo.Layer)

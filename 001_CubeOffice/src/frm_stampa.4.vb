@@ -886,7 +886,7 @@ Partial Public Class frm_stampa
         Dim DaStampare As String
 
         For i = 1 To n
-            Dim punto As PuntoTopo = puntitopo.PointByIndex(i)
+            Dim punto As CubeDoc.CubePuntoTopo = puntitopo.PointByIndex(i)
             Dim lay As Layer = layers.LayerByIndex(CType(punto.Layer, Integer))
             ' Unnamed points are not printed, and neither are their symbols.
             If lay.visibile And punto.Nome <> "" Then

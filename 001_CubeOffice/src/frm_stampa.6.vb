@@ -11,7 +11,7 @@ Partial Public Class frm_stampa
     ''' RealToPrinterX/Y, together with Orig, turn real coordinates into page coordinates. Penna and
     ''' e belong to the caller and are not disposed here.
     ''' </summary>
-    Private Sub DisegnaSimboloPuntoPrinter(ByVal Punto As PuntoTopo, _
+    Private Sub DisegnaSimboloPuntoPrinter(ByVal Punto As CubeDoc.CubePuntoTopo, _
                                           ByVal Penna As System.Drawing.Pen, _
                                           ByVal PosX As Double, _
                                           ByVal PosY As Double, _

@@ -18,7 +18,7 @@ Public Class frm_tabCoord
         Dim CdDoc As CubeDoc.CubeDocument
         Dim Lay As CubeDoc.CubeLayers
         Dim PT As CubeDoc.CubePuntiTopo
-        Dim PuntoTopo As CubeDoc.Types.PuntoTopo
+        Dim PuntoTopo As CubeDoc.CubePuntoTopo
         Dim Layer As CubeDoc.Types.Layer
         ' i and j are Short, so the loop covers at most 32767 points.
         Dim i As Short, j As Short
@@ -192,7 +192,7 @@ Public Class frm_tabCoord
 
     Private Sub btnSel_Click(sender As System.Object, e As System.EventArgs) Handles btnSel.Click
         Dim cdDoc As CubeDoc.CubeDocument
-        Dim POint As CubeDoc.Types.PuntoTopo
+        Dim POint As CubeDoc.CubePuntoTopo
         Dim idx As Integer
         Dim stIdx As String
         Dim j As Integer

@@ -20,7 +20,7 @@ Partial Public Class frm_trasf_coord
 #Region "Definizione Funzioni e Subroutine"
 
 
-    Private Function PuntoCollegato(ByVal Pto As PuntoTopo) As Boolean
+    Private Function PuntoCollegato(ByVal Pto As CubeDoc.CubePuntoTopo) As Boolean
         If Pto.Tipo = 2 Or Pto.Tipo = 102 Or Pto.Tipo = 202 Then
             Return True
         Else
@@ -402,7 +402,7 @@ Partial Public Class frm_trasf_coord
         Dim primo_caso As Boolean
 
         For i = 1 To CubePts.GetCount()
-            Dim Pto As CubeDoc.Types.PuntoTopo = CubePts.PointByIndex(i)
+            Dim Pto As CubeDoc.CubePuntoTopo = CubePts.PointByIndex(i)
             CubeLay.LayerByIndex(Pto.Layer)
             If Pto.Sel = True Then
                 ' Points for which PuntoCollegato is true (Tipo 2, 102 or 202) are not moved and

@@ -124,7 +124,7 @@ Partial Public Class frm_trasf_coord
     ''' Writes one survey point record, starting with its index ii, and counts it in kk. The field
     ''' order must match the reader.
     ''' </summary>
-    Private Sub MemorizzaDatiUndoPuntiTopo(ByRef kk As Integer, ByVal Punto As CubeDoc.Types.PuntoTopo, ByVal ii As Integer)
+    Private Sub MemorizzaDatiUndoPuntiTopo(ByRef kk As Integer, ByVal Punto As CubeDoc.CubePuntoTopo, ByVal ii As Integer)
         'salva dati in undo
         kk = kk + 1
 

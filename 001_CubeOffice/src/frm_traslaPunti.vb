@@ -195,7 +195,7 @@ Public Class frm_traslaPunti
 
                     FattoMinMax = False
 
-                    Dim point As CubeDoc.Types.PuntoTopo
+                    Dim point As CubeDoc.CubePuntoTopo
 
                     For i = 1 To Totelem
 
@@ -257,50 +257,50 @@ Public Class frm_traslaPunti
                         'ESEGUO IL CAMBIO DI ASSI CARIANDO LE RISPETTIVE COORDINATE
                         If rdb_xyq.Checked = True Then
 
-                            point.Pos.x = x1
-                            point.Pos.y = y1
-                            point.Pos.z = z1
+                            point.Pos = New CubeDoc.Types.co3d(x1, point.Pos.y, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, y1, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, point.Pos.y, z1)
 
                         End If
 
                         If rdb_qxy.Checked = True Then
 
-                            point.Pos.x = z1
-                            point.Pos.y = x1
-                            point.Pos.z = y1
+                            point.Pos = New CubeDoc.Types.co3d(z1, point.Pos.y, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, x1, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, point.Pos.y, y1)
 
                         End If
 
                         If rdb_qyx.Checked = True Then
 
-                            point.Pos.x = z1
-                            point.Pos.y = y1
-                            point.Pos.z = x1
+                            point.Pos = New CubeDoc.Types.co3d(z1, point.Pos.y, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, y1, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, point.Pos.y, x1)
 
                         End If
 
 
                         If rdb_xqy.Checked = True Then
 
-                            point.Pos.x = x1
-                            point.Pos.y = z1
-                            point.Pos.z = y1
+                            point.Pos = New CubeDoc.Types.co3d(x1, point.Pos.y, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, z1, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, point.Pos.y, y1)
 
                         End If
 
                         If rdb_yqx.Checked = True Then
 
-                            point.Pos.x = y1
-                            point.Pos.y = z1
-                            point.Pos.z = x1
+                            point.Pos = New CubeDoc.Types.co3d(y1, point.Pos.y, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, z1, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, point.Pos.y, x1)
 
                         End If
 
                         If rdb_yxq.Checked = True Then
 
-                            point.Pos.x = y1
-                            point.Pos.y = x1
-                            point.Pos.z = z1
+                            point.Pos = New CubeDoc.Types.co3d(y1, point.Pos.y, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, x1, point.Pos.z)
+                            point.Pos = New CubeDoc.Types.co3d(point.Pos.x, point.Pos.y, z1)
 
                         End If
 
@@ -358,7 +358,7 @@ Public Class frm_traslaPunti
     ''' Writes one point's undo entry in a fixed field order; kk counts entries for the header and
     ''' ii is the point's index in the document.
     ''' </summary>
-    Private Sub MemorizzaDatiUndoPuntiTopo(ByRef kk As Integer, ByVal Punto As CubeDoc.Types.PuntoTopo, ByVal ii As Integer)
+    Private Sub MemorizzaDatiUndoPuntiTopo(ByRef kk As Integer, ByVal Punto As CubeDoc.CubePuntoTopo, ByVal ii As Integer)
 
         kk = kk + 1
         MemUndo.Write(ii)

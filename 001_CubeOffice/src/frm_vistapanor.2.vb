@@ -28,7 +28,7 @@ Partial Public Class frm_vistapanor
         Dim conto As Integer
         Dim j As Integer
 
-        Dim PuntoT3 As PuntoTopo
+        Dim PuntoT3 As CubeDoc.CubePuntoTopo
         If Dove = 1 Then
             ' Start values far outside any coordinate, so the first value tested replaces them.
             ' They are compared again, exactly, after the loops to find axes that nothing touched.

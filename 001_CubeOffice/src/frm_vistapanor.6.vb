@@ -801,7 +801,7 @@ Partial Public Class frm_vistapanor
         If MyPen.Width = 0 Then MyPen.Width = 1
         MyPen.Color = Color.DarkBlue
         ReDim PuntiF(0)
-        Dim myTypDesc As Types.PuntoTopo
+        Dim myTypDesc As CubeDoc.CubePuntoTopo
         Dim TyPlayer As Types.Layer
         VecchiotipolineaAutoCAD = -2
         VecchiocoloreBordo = -2
@@ -847,7 +847,7 @@ Partial Public Class frm_vistapanor
 
         For icc = 1 To NumElem
 
-            Dim TypCont As Types.Contorno = contorni.ContornoByIndex(icc)
+            Dim TypCont As CubeDoc.Contorno = contorni.ContornoByIndex(icc)
             If layers.LayerByIndex(TypCont.layer).visibile And TypCont.Tipo > 0 And Not IsNothing(TypCont.vertex) Then
                 ' Boundary segments run from vertex ic2 to ic2 + 1, NumV - 1 of them, with no
                 ' closing segment. ColTl(ic2) sets the colour and dash of each segment. The 6 × 6

@@ -19,7 +19,7 @@ Partial Public Class rito
         Dim h As Integer
         Dim t As Integer
         Dim eCAD As Disegno
-        Dim pu As PuntoTopo
+        Dim pu As CubeDoc.CubePuntoTopo
         Dim eImage As RasterImage
 
         ' Sentinels. A limit still holding one after the scans means nothing visible contributed

@@ -164,7 +164,7 @@ Partial Public Class rito
         PenPt.Color = Color.DarkBlue
         Dim tmpPt3D1(0) As PointF
         For i As Integer = 1 To CountPtTopo
-            Dim ptTopo As PuntoTopo = PuntiTopo.PointByIndex(i)
+            Dim ptTopo As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(i)
             Dim layerPt As Layer = layers.LayerByIndex(ptTopo.Layer)
 
             ' Points are skipped when their layer is hidden, their name is empty, Tipo is

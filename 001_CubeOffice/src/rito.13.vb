@@ -14,7 +14,7 @@ Partial Public Class rito
     ''' real units and go through RealToScreenX/Y, except ellipse width and height, which are scaled
     ''' by FattScreen directly.
     ''' </summary>
-    Private Sub DisegnaSimboloPunto(ByVal Punto As PuntoTopo, ByVal Penna As Pen, ByVal PosX As Double, ByVal PosY As Double, ByVal BufferGraphic As Graphics)
+    Private Sub DisegnaSimboloPunto(ByVal Punto As CubeDoc.CubePuntoTopo, ByVal Penna As Pen, ByVal PosX As Double, ByVal PosY As Double, ByVal BufferGraphic As Graphics)
         ' The loop counter is shared by every case below.
         Dim i As Integer
         Select Case Punto.Simbolo

@@ -351,7 +351,7 @@ Partial Public Class rito
         End If
     End Function
 
-    Private Function OutOfLimit2D(ByVal P As CubeDoc.Types.PuntoTopo) As Boolean
+    Private Function OutOfLimit2D(ByVal P As CubeDoc.CubePuntoTopo) As Boolean
         Dim Virgx As Double
         Dim Virgy As Double
         Dim Point As CubeDoc.Types.co2d

@@ -44,7 +44,7 @@ Partial Public Class rito
     ''' Punto.Pos, made relative to OrigineVista3D, projected with the view sines and cosines and
     ''' DistPtoVis, and then mapped to screen units.
     ''' </summary>
-    Private Sub DisegnaSimboloPunto3D(Punto As PuntoTopo, Penna As Pen, BufferGraphic As Graphics)
+    Private Sub DisegnaSimboloPunto3D(Punto As CubeDoc.CubePuntoTopo, Penna As Pen, BufferGraphic As Graphics)
         Dim PuntiSimbolo() As Point
         Dim counter As Integer
 

@@ -19,7 +19,7 @@ Partial Public Class rito
         d = MyActiveDoc.GetLayers()
 
         '"prelevo" i punti...
-        Dim Pti As CubePuntiTopografici
+        Dim Pti As CubePuntiTopo
         Pti = MyActiveDoc.GetPuntiTopo()
 
         '"prelevo" le tipologie di linea
@@ -227,7 +227,7 @@ Partial Public Class rito
         d = MyActiveDoc.GetLayers()
 
         '"prelevo" i punti...
-        Dim Pti As CubePuntiTopografici
+        Dim Pti As CubePuntiTopo
         Pti = MyActiveDoc.GetPuntiTopo()
 
         '"prelevo" le tipologie di linea

@@ -456,7 +456,7 @@ Partial Public Class rito
 
         Dim DocAtt As CubeDoc.CubeDocument = getActiveDocument()
         Dim layers As CubeDoc.CubeLayers = DocAtt.GetLayers()
-        Dim puntoTopo As CubeDoc.Types.PuntoTopo
+        Dim puntoTopo As CubeDoc.CubePuntoTopo
 
         Dim pCubePuntiTopo As CubeDoc.CubePuntiTopo = DocAtt.GetPuntiTopo
         Dim cpt As Integer

@@ -421,9 +421,9 @@ Partial Public Class rito
                                     ' point index. This relies on each book's idLibretto being
                                     ' equal to its array index. Only the first match is updated.
                                     If vpto.Nome = fPostCalc.PostProcessPoint(j - 1).Nome And vpto.idLibretto = LibTot And vpto.idStaz = i And vpto.idPoint = K Then
-                                        vpto.Pos.x = fPostCalc.PostProcessPoint(j - 1).NewCoordinates.x
-                                        vpto.Pos.y = fPostCalc.PostProcessPoint(j - 1).NewCoordinates.y
-                                        vpto.Pos.z = fPostCalc.PostProcessPoint(j - 1).NewCoordinates.z
+                                        vpto.Pos = New CubeDoc.Types.co3d(fPostCalc.PostProcessPoint(j - 1).NewCoordinates.x, vpto.Pos.y, vpto.Pos.z)
+                                        vpto.Pos = New CubeDoc.Types.co3d(vpto.Pos.x, fPostCalc.PostProcessPoint(j - 1).NewCoordinates.y, vpto.Pos.z)
+                                        vpto.Pos = New CubeDoc.Types.co3d(vpto.Pos.x, vpto.Pos.y, fPostCalc.PostProcessPoint(j - 1).NewCoordinates.z)
                                         vpto.ColoreSimb = ColSimbo
                                         vpto.Layer = LayGPSp
                                         vpto.DimSimb = CSng(DimensioneSimb)

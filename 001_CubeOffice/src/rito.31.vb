@@ -182,7 +182,7 @@ Partial Public Class rito
             'visualizzo tabella punti e ne seleziono 1
             SelezionaPuntoConTabella(NumPt)
             If NumPt > 0 Then
-                Dim PtoTopo1 As CubeDoc.Types.PuntoTopo = dbLayers.PointByIndex(NumPt)
+                Dim PtoTopo1 As CubeDoc.CubePuntoTopo = dbLayers.PointByIndex(NumPt)
                 NomePtoTopo = PtoTopo1.Nome
                 CoordImp = PtoTopo1.Pos
                 EstraiCoordinate = True
@@ -414,7 +414,7 @@ Partial Public Class rito
                     ' ValTipoSnap = 2 means a topographic point was hit, and NumPt is its index,
                     ' which is used to return its name.
                     If ValTipoSnap = 2 Then
-                        Dim PtoTopo1 As CubeDoc.Types.PuntoTopo = dbLayers.PointByIndex(NumPt)
+                        Dim PtoTopo1 As CubeDoc.CubePuntoTopo = dbLayers.PointByIndex(NumPt)
                         NomePtoTopo = PtoTopo1.Nome
                     End If
                 ElseIf var_global.ZalvoroFinCAD = 3 And SiSimboloOsnap() Then
@@ -425,7 +425,7 @@ Partial Public Class rito
                     ' computed point.
                     CoordByOsnap3D(NumPt, H, CoordImp, ValTipoSnap, True, LeggiCordPC)
                     If ValTipoSnap = 2 Then
-                        Dim PtoTopo1 As CubeDoc.Types.PuntoTopo = dbLayers.PointByIndex(NumPt)
+                        Dim PtoTopo1 As CubeDoc.CubePuntoTopo = dbLayers.PointByIndex(NumPt)
                         NomePtoTopo = PtoTopo1.Nome
                     End If
                 End If

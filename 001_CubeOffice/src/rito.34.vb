@@ -12,7 +12,7 @@ Partial Public Class rito
 
         Dim i As Integer
         Dim tmpEntGrafiche As CubeDoc.Types.Disegno
-        Dim tmpPunto As CubeDoc.Types.PuntoTopo
+        Dim tmpPunto As CubeDoc.CubePuntoTopo
         Dim tmpLayer As CubeDoc.Types.Layer
 
         If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
@@ -65,7 +65,7 @@ Partial Public Class rito
 
         Dim i As Integer
         Dim tmpEntGrafiche As CubeDoc.Types.Disegno
-        Dim tmpPunto As CubeDoc.Types.PuntoTopo
+        Dim tmpPunto As CubeDoc.CubePuntoTopo
         Dim tmpLayer As CubeDoc.Types.Layer
 
         ' Uses the same eligibility rules as the handler above, but only sets the flags.

@@ -408,7 +408,7 @@ Partial Public Class rito
         Dim IdxE, IdxC As Integer
         Dim EntSorgente As Types.Disegno
         Dim Disegnou As Types.Disegno
-        Dim Contorno As Types.Contorno
+        Dim Contorno As CubeDoc.Contorno
         Dim contorni As CubeDoc.CubeContorni = getActiveDocument.GetContorni
         If VarCmdS = 1 Then
             'Selezione Entità

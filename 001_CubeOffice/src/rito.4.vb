@@ -32,6 +32,8 @@ Partial Public Class rito
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         'project library AppShared
         AppShared.FolderSetter.setExternalGetDataFolder(AddressOf var_globalGPS.GetDataFolder)
+        'project library ActivationCube (cartella del file di attivazione)
+        ActivationCube.Obsolete_FolderSetter_ActivationCube.FolderSetter.setExternalGetDataFolder(AddressOf var_globalGPS.GetDataFolder)
         'directory library ThEditor
         ThEditor.LocalizedFileSetter.LocalizedFileSetter.setExternalGetLocalized(AddressOf var_globalGPS.GetLocalizedFile)
         'directory library LibrettoMisure

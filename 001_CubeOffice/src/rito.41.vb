@@ -682,7 +682,7 @@ Partial Public Class rito
             'Blocco Punti Topografici
             For VarInteger = 1 To MemPtopog.GetCount
 
-                Dim PvertGeo As PuntoTopo = MemPtopog.PointByIndex(VarInteger)
+                Dim PvertGeo As CubeDoc.CubePuntoTopo = MemPtopog.PointByIndex(VarInteger)
                 If PvertGeo.Sel Then
                     Dim LayT As Layer = MemLayers.LayerByIndex(PvertGeo.Layer)
                     LayT.bloccato = True
@@ -734,7 +734,7 @@ Partial Public Class rito
             'Spegnimento Punti Topografici
             For VarInteger = 1 To MemPtopog.GetCount
 
-                Dim PvertGeo As PuntoTopo = MemPtopog.PointByIndex(VarInteger)
+                Dim PvertGeo As CubeDoc.CubePuntoTopo = MemPtopog.PointByIndex(VarInteger)
                 If PvertGeo.Sel Then
                     Dim LayT As Layer = MemLayers.LayerByIndex(PvertGeo.Layer)
                     LayT.visibile = False

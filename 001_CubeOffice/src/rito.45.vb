@@ -22,7 +22,7 @@ Partial Public Class rito
                 If Numero > 0 Then
                     With entGrafiche.EntDisPiantaByIndex(Numero)
                         ' A non-line entity leaves the step unchanged.
-                        If .Tipo <> Types.ETypeEnti.Line Then
+                        If .Tipo <> CubeDoc.Types.EntityTypeEnum.Line Then
                             MessageBox.Show(MsgLoader.GetMsg(1775), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             Exit Sub
                         End If
@@ -39,7 +39,7 @@ Partial Public Class rito
                 P2Click = P3Click
                 If Numero > 0 Then
                     With entGrafiche.EntDisPiantaByIndex(Numero)
-                        If .Tipo <> Types.ETypeEnti.Line Then
+                        If .Tipo <> CubeDoc.Types.EntityTypeEnum.Line Then
                             MessageBox.Show(MsgLoader.GetMsg(1775), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             Exit Sub
                         End If
@@ -219,7 +219,7 @@ Partial Public Class rito
             Dim nPt As Integer = entGrafiche.GetCount()
             nPt = nPt + 1
 
-            Dim Arco As Types.Disegno = entGrafiche.AddNewEntityOfType(Types.ETypeEnti.Arc)
+            Dim Arco As Types.Disegno = entGrafiche.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Arc)
             ReDim Arco.Vertex(2)
             Arco.Tipo = 4
             Arco.Vertex(1).x = Cen.x : Arco.Vertex(1).y = Cen.y

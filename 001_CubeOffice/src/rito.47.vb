@@ -80,7 +80,7 @@ Partial Public Class rito
                         TotScrittoCAD = 0
                         Dim TotPuntiTopo As Integer = puntiTopo.GetCount()
                         For i = 1 To TotPuntiTopo
-                            Dim puntoTopo As Types.PuntoTopo = puntiTopo.PointByIndex(i)
+                            Dim puntoTopo As CubeDoc.CubePuntoTopo = puntiTopo.PointByIndex(i)
                             If puntoTopo.Sel Then
                                 MemorizzaDatiUndoPuntiTopo(TotScrittoCAD, puntoTopo, i)
                                 puntoTopo.MarkAsDeleted()
@@ -347,12 +347,12 @@ Partial Public Class rito
                         TotScrittoCAD = 0
                         Dim TotEnt As Integer = puntiTopo.GetCount()
                         For j = 1 To TotEnt
-                            Dim puntoTopo As Types.PuntoTopo = puntiTopo.PointByIndex(j)
+                            Dim puntoTopo As CubeDoc.CubePuntoTopo = puntiTopo.PointByIndex(j)
                             MemorizzaDatiUndoPuntiTopo(TotScrittoCAD, puntoTopo, j)
                             p.x = SpostX + puntoTopo.Pos.x * Math.Cos(AngR) + puntoTopo.Pos.y * Math.Sin(AngR)
                             p.y = SpostY - puntoTopo.Pos.x * Math.Sin(AngR) + puntoTopo.Pos.y * Math.Cos(AngR)
-                            puntoTopo.Pos.x = p.x
-                            puntoTopo.Pos.y = p.y
+                            puntoTopo.Pos = New CubeDoc.Types.co3d(p.x, puntoTopo.Pos.y, puntoTopo.Pos.z)
+                            puntoTopo.Pos = New CubeDoc.Types.co3d(puntoTopo.Pos.x, p.y, puntoTopo.Pos.z)
                             puntoTopo.Sel = False
                         Next j
                         MemUndo.Seek(4, System.IO.SeekOrigin.Begin)

@@ -157,7 +157,7 @@ Partial Public Class rito
                 ' Selected topo points move only if the user agrees, and they go into a separate
                 ' undo record with code 32. Answering no just deselects them.
                 If MessageBox.Show(MsgLoader.GetMsg(1574), MsgLoader.GetMsg(1575), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                    Dim PuntoTopo As PuntoTopo
+                    Dim PuntoTopo As CubeDoc.CubePuntoTopo
                     ReindirFileUndo()
                     MemUndo.Write(Convert.ToInt16(32))
                     MemUndo.Write(ThpFinCAD)
@@ -174,9 +174,9 @@ Partial Public Class rito
                             ' memorizza oggetto in undo
                             MemorizzaDatiUndoPuntiTopo(Num, PuntoTopo, i)
 
-                            PuntoTopo.Pos.x = PuntoTopo.Pos.x + xSpos
-                            PuntoTopo.Pos.y = PuntoTopo.Pos.y + ySpos
-                            PuntoTopo.Pos.z = PuntoTopo.Pos.z + zSpos
+                            PuntoTopo.Pos = New CubeDoc.Types.co3d(PuntoTopo.Pos.x + xSpos, PuntoTopo.Pos.y, PuntoTopo.Pos.z)
+                            PuntoTopo.Pos = New CubeDoc.Types.co3d(PuntoTopo.Pos.x, PuntoTopo.Pos.y + ySpos, PuntoTopo.Pos.z)
+                            PuntoTopo.Pos = New CubeDoc.Types.co3d(PuntoTopo.Pos.x, PuntoTopo.Pos.y, PuntoTopo.Pos.z + zSpos)
                             PuntoTopo.Sel = False
                         End If
                     Next
@@ -280,7 +280,7 @@ Partial Public Class rito
 
             ' cicla su tutti i punti topo selezionati
             Dim i As Integer
-            Dim PuntoTopo As PuntoTopo
+            Dim PuntoTopo As CubeDoc.CubePuntoTopo
             Dim NumCont As Integer = objPuntiTopo.GetCount()
 
             For i = 1 To NumCont
@@ -288,7 +288,7 @@ Partial Public Class rito
                 If PuntoTopo.Sel Then
                     MemorizzaDatiUndoPuntiTopo(Num, PuntoTopo, i)
                     ' Only z changes; x and y stay as they are.
-                    PuntoTopo.Pos.z = PuntoTopo.Pos.z + Quota
+                    PuntoTopo.Pos = New CubeDoc.Types.co3d(PuntoTopo.Pos.x, PuntoTopo.Pos.y, PuntoTopo.Pos.z + Quota)
                     PuntoTopo.Sel = False
                 End If
             Next
@@ -770,7 +770,7 @@ Partial Public Class rito
             ' confirmation and in their own undo record.
             If SelezioneAttiva(2) Then
                 If MessageBox.Show(MsgLoader.GetMsg(1812), MsgLoader.GetMsg(1813), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                    Dim PuntoTopo As PuntoTopo
+                    Dim PuntoTopo As CubeDoc.CubePuntoTopo
                     ReindirFileUndo()
                     MemUndo.Write(Convert.ToInt16(32))
                     MemUndo.Write(ThpFinCAD)
@@ -793,8 +793,8 @@ Partial Public Class rito
                             ySpos = PuntoTopo.Pos.y - P1Click.y
                             fCAD.Azimut(xSpos, ySpos, AngB)
 
-                            PuntoTopo.Pos.x = P1Click.x + Math.Sqrt(xSpos * xSpos + ySpos * ySpos) * Math.Sin(AngB + AngRot)
-                            PuntoTopo.Pos.y = P1Click.y + Math.Sqrt(xSpos * xSpos + ySpos * ySpos) * Math.Cos(AngB + AngRot)
+                            PuntoTopo.Pos = New CubeDoc.Types.co3d(P1Click.x + Math.Sqrt(xSpos * xSpos + ySpos * ySpos) * Math.Sin(AngB + AngRot), PuntoTopo.Pos.y, PuntoTopo.Pos.z)
+                            PuntoTopo.Pos = New CubeDoc.Types.co3d(PuntoTopo.Pos.x, P1Click.y + Math.Sqrt(xSpos * xSpos + ySpos * ySpos) * Math.Cos(AngB + AngRot), PuntoTopo.Pos.z)
                             PuntoTopo.Sel = False
                         End If
                     Next

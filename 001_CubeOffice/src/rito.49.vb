@@ -13,13 +13,13 @@ Partial Public Class rito
     ''' </summary>
     Private Sub CopiaCAD(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
         Dim doc As CubeDoc.CubeDocument
-        Dim DisRiferim As CubeDoc.CubePiano
-        Dim LayPunti As CubeDoc.CubeLayer
+        Dim DisRiferim As CubeDoc.CubePianoCalcolo
+        Dim LayPunti As CubeDoc.CubeLayers
         Dim PuntiTopo As CubeDoc.CubePuntiTopo
         Dim PuntSing As CubeDoc.CubePuntoTopo
         Dim co_3d As CubeDoc.Types.co3d
-        Dim RifPiano As CubeDoc.Types.RefPiano
-        Dim RifPT As CubeDoc.Types.RefPuntoTopo
+        Dim RifPiano As CubeDoc.CubePianoCalcolo
+        Dim RifPT As CubeDoc.CubePuntoTopo
         Dim ent As CubeDoc.Types.Disegno
         Dim entCAD As CubeDoc.Types.Disegno
         Dim Flag_dir As Short
@@ -232,13 +232,13 @@ Partial Public Class rito
     ''' </summary>
     Private Sub CreaSerieRettangolareCAD(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
         Dim doc As CubeDoc.CubeDocument
-        Dim DisRiferim As CubeDoc.CubePiano
-        Dim LayPunti As CubeDoc.CubeLayer
+        Dim DisRiferim As CubeDoc.CubePianoCalcolo
+        Dim LayPunti As CubeDoc.CubeLayers
         Dim PuntiTopo As CubeDoc.CubePuntiTopo
         Dim PuntSing As CubeDoc.CubePuntoTopo
         Dim co_3d As CubeDoc.Types.co3d
-        Dim RifPiano As CubeDoc.Types.RefPiano
-        Dim RifPT As CubeDoc.Types.RefPuntoTopo
+        Dim RifPiano As CubeDoc.CubePianoCalcolo
+        Dim RifPT As CubeDoc.CubePuntoTopo
         Dim ent As CubeDoc.Types.Disegno
         Dim EntCopy As CubeDoc.Types.Disegno
 
@@ -471,7 +471,7 @@ Partial Public Class rito
     ''' is refused), step 4 picks the side and adds the offset copy.
     ''' </summary>
     Private Sub OffSetCAD(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
-        Dim P As CubeDoc.CubePiano
+        Dim P As CubeDoc.CubePianoCalcolo
         Dim co_3d As CubeDoc.Types.co3d
         Dim Flag_dir As Short
         Dim distanza As Double

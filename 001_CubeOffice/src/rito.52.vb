@@ -295,8 +295,8 @@ Loopentita:
             SelezionaSoloCAD(StriCmd, entGrafiche, 8)
         ElseIf VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
             Dim ent As CubeDoc.Types.Disegno
-            Dim ct As CubeDoc.Types.Contorno
-            Dim pt As CubeDoc.Types.PuntoTopo
+            Dim ct As CubeDoc.Contorno
+            Dim pt As CubeDoc.CubePuntoTopo
             Dim numpoli As Integer
             Dim n As Integer
 

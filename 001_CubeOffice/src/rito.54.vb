@@ -458,12 +458,12 @@ Partial Public Class rito
                                                 If IDPt = -1 Then
                                                     IndexPt = IndexPt + 1
 
-                                                    Dim MyObj As CubeDoc.Types.PuntoTopo = CubePuntiTopo.AddNewPoint
+                                                    Dim MyObj As CubeDoc.CubePuntoTopo = CubePuntiTopo.AddNewPoint
                                                     MyObj.Nome = StrEstr(1)
                                                     MyObj.Tipo = 1
-                                                    MyObj.Pos.x = Val(StrEstr(3)) + P2Click.x - P1Click.x
-                                                    MyObj.Pos.y = Val(StrEstr(4)) + P2Click.y - P1Click.y
-                                                    MyObj.Pos.z = Val(StrEstr(5)) + P2Click.z - P1Click.z
+                                                    MyObj.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)) + P2Click.x - P1Click.x, MyObj.Pos.y, MyObj.Pos.z)
+                                                    MyObj.Pos = New CubeDoc.Types.co3d(MyObj.Pos.x, Val(StrEstr(4)) + P2Click.y - P1Click.y, MyObj.Pos.z)
+                                                    MyObj.Pos = New CubeDoc.Types.co3d(MyObj.Pos.x, MyObj.Pos.y, Val(StrEstr(5)) + P2Click.z - P1Click.z)
                                                     MyObj.OffsetX = Val(StrEstr(6))
                                                     MyObj.OffsetY = Val(StrEstr(7))
                                                     MyObj.Simbolo = Convert.ToInt16(StrEstr(8))
@@ -619,11 +619,11 @@ Partial Public Class rito
                 ' The upper bound is read once when the loop starts, so reusing IndexPt as the
                 ' counter does not change the range.
                 For IndexPt = 1 To IndexPt
-                    Dim MyObj As CubeDoc.Types.PuntoTopo = CubePuntiTopo.PointByIndex(IndexPt)
+                    Dim MyObj As CubeDoc.CubePuntoTopo = CubePuntiTopo.PointByIndex(IndexPt)
                     If MyObj.Sel Then
-                        MyObj.Pos.x = MyObj.Pos.x + Xa
-                        MyObj.Pos.y = MyObj.Pos.y + Ya
-                        MyObj.Pos.z = MyObj.Pos.z + Za
+                        MyObj.Pos = New CubeDoc.Types.co3d(MyObj.Pos.x + Xa, MyObj.Pos.y, MyObj.Pos.z)
+                        MyObj.Pos = New CubeDoc.Types.co3d(MyObj.Pos.x, MyObj.Pos.y + Ya, MyObj.Pos.z)
+                        MyObj.Pos = New CubeDoc.Types.co3d(MyObj.Pos.x, MyObj.Pos.y, MyObj.Pos.z + Za)
                         MyObj.Sel = False
                     End If
                 Next

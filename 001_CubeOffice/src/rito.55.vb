@@ -222,7 +222,7 @@ Partial Public Class rito
         Dim txtSepasc As String, GenInt, PtValido As Boolean
         Dim idLib, idStaz, idPoint As Integer
         Dim latRad, lonRad As Double
-        Dim PuntoTopo As CubeDoc.Types.PuntoTopo
+        Dim PuntoTopo As CubeDoc.CubePuntoTopo
         If VarCmdS = 1 Then
             SelezionePuntiTopo(StriCmd)
         ElseIf VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then

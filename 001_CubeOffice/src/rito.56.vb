@@ -280,7 +280,7 @@ meno0:
 
         ' ****** selezione punti topografici
         For i = 1 To vertCount
-            Dim ptopo As CubeDoc.Types.PuntoTopo = pdstp.PointByIndex(i)
+            Dim ptopo As CubeDoc.CubePuntoTopo = pdstp.PointByIndex(i)
             layer = layers.LayerByIndex(ptopo.Layer)
             ' Points with an empty Nome are never selected.
             If layer.visibile And Not layer.bloccato And Not ptopo.Sel And ptopo.Nome <> "" Then
@@ -305,7 +305,7 @@ meno0:
 
             ' ****** selezione contorni
             For i = 1 To vertCount
-                Dim contorno As CubeDoc.Types.Contorno = contorni.ContornoByIndex(i)
+                Dim contorno As CubeDoc.Contorno = contorni.ContornoByIndex(i)
                 layer = layers.LayerByIndex(contorno.layer)
 
                 If layer.visibile And Not layer.bloccato And Not contorno.Sel And contorno.Tipo > 0 Then

@@ -236,7 +236,7 @@ Partial Public Class rito
 
 
         t = 1 : Dim PTPN = ctp.GetCount() : While t <= PTPN
-            Dim ptp As CubeDoc.Types.PuntoTopo = ctp.PointByIndex(t)
+            Dim ptp As CubeDoc.CubePuntoTopo = ctp.PointByIndex(t)
             Dim lyr As CubeDoc.Types.Layer = cl.LayerByIndex(ptp.Layer)
             ' Only named survey points are considered. Points with an empty Nome are never
             ' selected.
@@ -255,7 +255,7 @@ Partial Public Class rito
         ' Contours are considered only while one of these commands is active in VarCmdP.
         If VarCmdP = "contornocanc" Or VarCmdP = "contornoprop" Or VarCmdP = MsgLoader.GetMsg(1116) Then
             t = 1 : Dim CPN = cc.GetCount() : While t <= CPN
-                Dim co As CubeDoc.Types.Contorno = cc.ContornoByIndex(t)
+                Dim co As CubeDoc.Contorno = cc.ContornoByIndex(t)
                 Dim lyr As CubeDoc.Types.Layer = cl.LayerByIndex(co.layer)
                 If lyr.visibile And Not lyr.bloccato And Not co.Sel And co.Tipo > 0 Then
                     'Congiungimento punto iniziale

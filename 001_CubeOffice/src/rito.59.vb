@@ -89,10 +89,10 @@ Partial Public Class rito
 
             ' When TipoSel is Sconosciuto, every entity with a known type qualifies. A positive
             ' TipoSel admits only that type. Entities of type Sconosciuto are never picked.
-            If Not (ent.Tipo <> Types.EntityType.Sconosciuto And (TipoSel = Types.EntityType.Sconosciuto Or (TipoSel > 0 And TipoSel = ent.Tipo))) Then Continue For
+            If Not (ent.Tipo <> CubeDoc.Types.EntityTypeEnum.Deleted And (TipoSel = CubeDoc.Types.EntityTypeEnum.Deleted Or (TipoSel > 0 And TipoSel = ent.Tipo))) Then Continue For
 
             Select Case ent.Tipo
-                Case Types.EntityType.PolyLine, Types.EntityType.Polygon, Types.EntityType.Polygon3D, Types.EntityType.quotatura, Types.EntityType.quotatura3P, Types.EntityType.curva3p, Types.EntityType.arco3p, Types.EntityType.circle3p
+                Case CubeDoc.Types.EntityTypeEnum.Line, CubeDoc.Types.EntityTypeEnum.Polyline, CubeDoc.Types.EntityTypeEnum.Hatch, CubeDoc.Types.EntityTypeEnum.IsoLine, CubeDoc.Types.EntityTypeEnum.MultipleCrossSection, CubeDoc.Types.EntityTypeEnum.ZDimension, CubeDoc.Types.EntityTypeEnum.CrossSection, CubeDoc.Types.EntityTypeEnum.Profile
                     flag_trovato = False
                     ' Segment n joins vertex n to vertex n+1, so an entity with fewer than two
                     ' vertices has no outline to hit.
@@ -118,7 +118,7 @@ Partial Public Class rito
                                                     Pnt_Quadrante(1).x, Pnt_Quadrante(1).y, Pnt_Quadrante(3).x, Pnt_Quadrante(3).y, W_PlgX, W_PlgY) Then
                                     ' Closed and dimension types report the hit segment; PolyLine
                                     ' and arco3p report 0.
-                                    If ent.Tipo = Types.EntityType.Polygon Or ent.Tipo = Types.EntityType.Polygon3D Or ent.Tipo = Types.EntityType.quotatura Or ent.Tipo = Types.EntityType.quotatura3P Or ent.Tipo = Types.EntityType.curva3p Or ent.Tipo = Types.EntityType.circle3p Then
+                                    If ent.Tipo = CubeDoc.Types.EntityTypeEnum.Polyline Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.Hatch Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.IsoLine Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.MultipleCrossSection Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.ZDimension Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.Profile Then
                                         Snap_Sub_i = n
                                     Else
                                         Snap_Sub_i = 0
@@ -129,7 +129,7 @@ Partial Public Class rito
                             Else
                                 ' Same rule as above: the segment number is reported only for
                                 ' closed and dimension types.
-                                If ent.Tipo = Types.EntityType.Polygon Or ent.Tipo = Types.EntityType.Polygon3D Or ent.Tipo = Types.EntityType.quotatura Or ent.Tipo = Types.EntityType.quotatura3P Or ent.Tipo = Types.EntityType.curva3p Or ent.Tipo = Types.EntityType.circle3p Then
+                                If ent.Tipo = CubeDoc.Types.EntityTypeEnum.Polyline Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.Hatch Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.IsoLine Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.MultipleCrossSection Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.ZDimension Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.Profile Then
                                     Snap_Sub_i = n
                                 Else
                                     Snap_Sub_i = 0
@@ -147,7 +147,7 @@ Partial Public Class rito
                     ' For closed and dimension types with a visible outline, and only while
                     ' VarCmdP is empty, the projected centroid is also pickable. curva3p and
                     ' arco3p are not tested here.
-                    If flag_trovato AndAlso (ent.Tipo = Types.EntityType.Polygon Or ent.Tipo = Types.EntityType.Polygon3D Or ent.Tipo = Types.EntityType.quotatura Or ent.Tipo = Types.EntityType.quotatura3P Or ent.Tipo = Types.EntityType.circle3p) And VarCmdP = "" Then
+                    If flag_trovato AndAlso (ent.Tipo = CubeDoc.Types.EntityTypeEnum.Polyline Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.Hatch Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.IsoLine Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.MultipleCrossSection Or ent.Tipo = CubeDoc.Types.EntityTypeEnum.Profile) And VarCmdP = "" Then
                         BaricPoliline(ent, W_PlgX, W_PlgY, W_PlgZ)
                         P0.x = From3Dto2DX(DistPtoVis, cp01, sp01, cf01, sf01, W_PlgX - OrigineVista3D.x, W_PlgY - OrigineVista3D.y, W_PlgZ - OrigineVista3D.z)
                         P0.y = From3Dto2DY(DistPtoVis, cp01, sp01, cf01, sf01, W_PlgX - OrigineVista3D.x, W_PlgY - OrigineVista3D.y, W_PlgZ - OrigineVista3D.z)
@@ -158,7 +158,7 @@ Partial Public Class rito
                         End If
                     End If
 
-                Case Types.EntityType.cerchio
+                Case CubeDoc.Types.EntityTypeEnum.Circle
                     ' Vertex(1) is the centre and Vertex(2).x the radius. Circles whose screen
                     ' radius is 2 pixels or less are skipped.
                     If ent.Vertex(2).x * FattScreen3D <= 2 Then Continue For
@@ -192,7 +192,7 @@ Partial Public Class rito
                     Snap_i = i
                     Snap_Sub_i = 0
                     Exit Sub
-                Case Types.EntityType.arco
+                Case CubeDoc.Types.EntityTypeEnum.Arc
                     If ent.Vertex(2).x * FattScreen3D <= 2 Then Continue For
                     ' Vertex(2).y is the start angle and Vertex(2).z the sweep, both in radians. n
                     ' is sized from the full circumference, not from the sweep. The +PI/2 turns
@@ -224,14 +224,14 @@ Partial Public Class rito
                     Snap_i = i
                     Snap_Sub_i = 0
                     Exit Sub
-                Case Types.EntityType.quotaCerchio
+                Case CubeDoc.Types.EntityTypeEnum.Point
                     ' Only the dimension's first vertex is tested.
                     P0.x = From3Dto2DX(DistPtoVis, cp01, sp01, cf01, sf01, ent.Vertex(1).x - OrigineVista3D.x, ent.Vertex(1).y - OrigineVista3D.y, ent.Vertex(1).z - OrigineVista3D.z)
                     P0.y = From3Dto2DY(DistPtoVis, cp01, sp01, cf01, sf01, ent.Vertex(1).x - OrigineVista3D.x, ent.Vertex(1).y - OrigineVista3D.y, ent.Vertex(1).z - OrigineVista3D.z)
                     If Not SiPuntoSel3D(P0.x, P0.y, cdsx, cdsy) Then Continue For
                     Snap_i = i
                     Return
-                Case Types.EntityType.Triangle
+                Case CubeDoc.Types.EntityTypeEnum.Face3D
                     flag_trovato = False
                     For n = 1 To 3
                         Dim n1 As Short
@@ -291,10 +291,10 @@ Partial Public Class rito
                     End If
 
                 ' SolidPath has no test here, so this routine never picks it.
-                Case Types.EntityType.SolidPath
+                Case CubeDoc.Types.EntityTypeEnum.Text
 
 
-                Case Types.EntityType.Rectangle
+                Case CubeDoc.Types.EntityTypeEnum.Dimension
 
                     ' The six vertices form three separate segments: (1,2), (3,4) and (5,6).
                     ' Snap_Sub_i reports the first vertex of the pair hit, so 1, 3 or 5.

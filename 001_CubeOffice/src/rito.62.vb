@@ -369,7 +369,7 @@ Partial Public Class rito
 
             'reset selezione punti topografici
             For i = 1 To PuntiT.GetCount()
-                Dim PointAus As CubeDoc.Types.PuntoTopo
+                Dim PointAus As CubeDoc.CubePuntoTopo
                 PointAus = PuntiT.PointByIndex(i)
                 If PointAus.Sel = True Then Sel = True
                 PointAus.Sel = False
@@ -377,7 +377,7 @@ Partial Public Class rito
 
             'reset selezione contorni
             For i = 1 To Contorni.GetCount()
-                Dim ContAus As CubeDoc.Types.Contorno
+                Dim ContAus As CubeDoc.Contorno
                 ContAus = Contorni.ContornoByIndex(i)
                 If ContAus.Sel = True Then Sel = True
                 ContAus.Sel = False
@@ -493,7 +493,7 @@ Partial Public Class rito
                 'cambio grips di un'entità
                 Call ModificaByGrips(strCmd, Me.MemIdSel, True)
             ElseIf TipoGrips > 100 Then
-                Dim PointAus As CubeDoc.Types.PuntoTopo
+                Dim PointAus As CubeDoc.CubePuntoTopo
                 PointAus = PuntiT.PointByIndex(Me.MemIdSel)
                 'cambio grips di un punto topo
                 Call ModificaByGripsPuntoTopo(strCmd, PointAus, True)
@@ -510,7 +510,7 @@ Partial Public Class rito
                 ' A topo point under the cursor takes priority over any entity there.
                 If EntTrovata > 0 Then
                     'se trovato e se selezionato de-seleziono
-                    Dim PointAus As CubeDoc.Types.PuntoTopo
+                    Dim PointAus As CubeDoc.CubePuntoTopo
                     PointAus = PuntiT.PointByIndex(EntTrovata)
                     ' Shift+click always deselects. A plain click selects, or picks a grip on an
                     ' object that is already selected.
@@ -639,7 +639,7 @@ Partial Public Class rito
                 'cambio grips di un'entità
                 Call ModificaByGrips(strCmd, Me.MemIdSel, False)
             ElseIf TipoGrips > 100 Then
-                Dim PointAus As CubeDoc.Types.PuntoTopo
+                Dim PointAus As CubeDoc.CubePuntoTopo
                 PointAus = PuntiT.PointByIndex(Me.MemIdSel)
                 'cambio grips di un punto topo
                 Call ModificaByGripsPuntoTopo(strCmd, PointAus, False)
@@ -652,7 +652,7 @@ Partial Public Class rito
                 Call RicercaPuntiTopo2D(e.X, e.Y, EntTrovata)
                 If EntTrovata > 0 Then
                     'se trovato e se selezionato de-seleziono
-                    Dim PointAus As CubeDoc.Types.PuntoTopo
+                    Dim PointAus As CubeDoc.CubePuntoTopo
                     PointAus = PuntiT.PointByIndex(EntTrovata)
                     If ShiftPress = False Then
 
@@ -753,7 +753,7 @@ Partial Public Class rito
             'cambio grips di un'entità
             Call ModificaByGrips(StriCmd, MemIdSel, False)
         ElseIf TipoGrips > 100 And TipoGrips <= 200 Then
-            Dim PointAus As CubeDoc.Types.PuntoTopo
+            Dim PointAus As CubeDoc.CubePuntoTopo
             PointAus = PuntiT.PointByIndex(Me.MemIdSel)
             'cambio grips di un punto topo
             Call ModificaByGripsPuntoTopo(StriCmd, PointAus, False)

@@ -334,7 +334,7 @@ Partial Public Class rito
 
             If PuntoTrovato > 0 Then
 
-                Dim Pt As CubeDoc.Types.PuntoTopo = MyPuntiTopo.PointByIndex(PuntoTrovato)
+                Dim Pt As CubeDoc.CubePuntoTopo = MyPuntiTopo.PointByIndex(PuntoTrovato)
                 ' An unselected point is highlighted. A selected point shows its notable points
                 ' instead, but only with no command running and no grip being dragged.
                 If Pt.Sel = False Then
@@ -476,7 +476,7 @@ Partial Public Class rito
                             End If
 
                         ElseIf TipoGrips > 100 And TipoGrips <= 200 Then
-                            Dim MyPunto As CubeDoc.Types.PuntoTopo = MyPuntiTopo.PointByIndex(MemIdSel)
+                            Dim MyPunto As CubeDoc.CubePuntoTopo = MyPuntiTopo.PointByIndex(MemIdSel)
 
                             If MyPunto.ColoreSimb = -1 Then
                                 Dim MyLayer As CubeDoc.Types.Layer = MyLayers.LayerByIndex(MyPunto.Layer)

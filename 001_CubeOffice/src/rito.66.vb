@@ -251,7 +251,7 @@ Partial Public Class rito
         Dim obLayer As CubeLayers = myCube.GetLayers()
         Dim PuntiTopo As CubePuntiTopo = myCube.GetPuntiTopo()
         Dim obContorno As CubeContorni = myCube.GetContorni()
-        Dim App_Contorno As CubeDoc.Types.Contorno = obContorno.AddNewContorno()
+        Dim App_Contorno As CubeDoc.Contorno = obContorno.AddNewContorno()
         App_Contorno.Nome = "***"
         App_Contorno.Tipo = 1
         App_Contorno.Sel = True
@@ -289,7 +289,7 @@ Partial Public Class rito
                 ' Names of matching topo points are collected in vertex order, each followed by
                 ' "|".
                 If Indice > 0 Then
-                    Dim appoggioPuntoTopo As CubeDoc.Types.PuntoTopo = PuntiTopo.PointByIndex(Indice)
+                    Dim appoggioPuntoTopo As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(Indice)
                     App_Contorno.StriPunti = App_Contorno.StriPunti + appoggioPuntoTopo.Nome + "|"
                 End If
             End If

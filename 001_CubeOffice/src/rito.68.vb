@@ -265,7 +265,7 @@ Partial Public Class rito
             'Evidenziamento dei Punti Topografici 2D________________________________________
             RicercaPuntiTopo2D(e.X, e.Y, IdEntSnap)
             If IdEntSnap > 0 Then 'Trovata
-                Dim PuntoTp As CubeDoc.Types.PuntoTopo = CADPuntiTopo.PointByIndex(IdEntSnap)
+                Dim PuntoTp As CubeDoc.CubePuntoTopo = CADPuntiTopo.PointByIndex(IdEntSnap)
 
                 If Not PuntoTp.Sel Then 'Se non è selezionato
                     EvidenziaPuntoTopo2D(IdEntSnap, BufferGraphicTemp)
@@ -750,7 +750,7 @@ Partial Public Class rito
                                         ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, _
                                             PuntoLatente.x, PuntoLatente.y, PuntoLatente.z, 0)
                                     End If
-                                    Dim DimCad As New CubeDoc.Types.Disegno
+                                    Dim DimCad As CubeDoc.Types.Disegno = EntTesto.CloneExNoAddToEntityList(EntTesto.EntityType)
                                     ' DimCad gets a one-element Vertex array and empty strings
                                     ' before the copy is made.
                                     ReDim DimCad.Vertex(0)

@@ -591,7 +591,7 @@ Partial Public Class rito
                     var_global.MemUndo.Write(IdPunto)
                     var_global.MemUndo.Close()
 
-                    Dim vPtoTopo As Types.PuntoTopo
+                    Dim vPtoTopo As CubeDoc.CubePuntoTopo
 
                     ' The new point's 1-based index is the previous count plus one.
                     IdPunto = IdPunto + 1
@@ -716,7 +716,7 @@ Partial Public Class rito
                 var_global.MemUndo.Write(IdPunto)
                 var_global.MemUndo.Close()
 
-                Dim vPtoTopo As Types.PuntoTopo
+                Dim vPtoTopo As CubeDoc.CubePuntoTopo
 
                 IdPunto = IdPunto + 1
                 vPtoTopo = PuntiTopo.AddNewPoint
@@ -757,7 +757,7 @@ Partial Public Class rito
         Dim CubeDoc As CubeDocument
         Dim Layers As CubeLayers
         Dim PuntiTopo As CubePuntiTopo
-        Dim vPto As Types.PuntoTopo
+        Dim vPto As CubeDoc.CubePuntoTopo
 
         If NomePunto = "" Then
             idPuntoConNome = -1
@@ -793,7 +793,7 @@ Partial Public Class rito
         Dim CubeDoc As CubeDocument
         Dim Layers As CubeLayers
         Dim PuntiTopo As CubePuntiTopo
-        Dim vPto As Types.PuntoTopo
+        Dim vPto As CubeDoc.CubePuntoTopo
 
         CubeDoc = var_global.getActiveDocument
         Layers = CubeDoc.GetLayers
@@ -850,7 +850,7 @@ Partial Public Class rito
 
     End Function
 
-    Private Sub ValoriDefaultPuntiTopo(ByRef Punto As Types.PuntoTopo)
+    Private Sub ValoriDefaultPuntiTopo(ByRef Punto As CubeDoc.CubePuntoTopo)
 
         Punto.ColoreSimb = 1
         ' The text colour follows the current colour setting, which may be -1 ("by layer").

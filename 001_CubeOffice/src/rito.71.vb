@@ -27,7 +27,7 @@ Partial Public Class rito
         Snap_i = 0
 
         For i = 1 To ElencoPtoTopo.GetCount()
-            Dim PuntoDaCompletare As PuntoTopo = ElencoPtoTopo.PointByIndex(i)
+            Dim PuntoDaCompletare As CubeDoc.CubePuntoTopo = ElencoPtoTopo.PointByIndex(i)
             Lay_i = Lay.LayerByIndex(PuntoDaCompletare.Layer)
             ' A layer index that resolves to nothing falls back to layer 1.
             If IsNothing(Lay_i) Then
@@ -65,7 +65,7 @@ Partial Public Class rito
                     If RettangoloTestoPuntoTopo(PuntoDaCompletare, C, False) = True Then
                         ' Only a result of 4 from PtoInside counts as a hit on the label
                         ' rectangle. C holds the corners in C(1) to C(4); C(0) is unused.
-                        If CubeGeomUtils.PtoInside(C, 4, ScreenToRealX(cdsx), ScreenToRealY(cdsy), Teta) = 4 Then
+                        If CubeDoc.CubeGeomUtils.PtoInside(C, 4, ScreenToRealX(cdsx), ScreenToRealY(cdsy), Teta) = 4 Then
                             Snap_i = i
                             Exit Sub
                         End If
@@ -101,7 +101,7 @@ Partial Public Class rito
         Snap_i = 0
 
         For i = 1 To ElencoPtoTopo.GetCount()
-            Dim PuntoDaCompletare As PuntoTopo = ElencoPtoTopo.PointByIndex(i)
+            Dim PuntoDaCompletare As CubeDoc.CubePuntoTopo = ElencoPtoTopo.PointByIndex(i)
             Lay_i = Lay.LayerByIndex(PuntoDaCompletare.Layer)
             If PuntoDaCompletare.Nome <> "" And Lay_i.visibile = True And Lay_i.bloccato = False Then
                 ptoinp.x = From3Dto2DX(DistPtoVis, SenoBeta, SenoAlfa, CosenoBeta, CosenoAlfa, PuntoDaCompletare.Pos.x - OrigineVista3D.x, PuntoDaCompletare.Pos.y - OrigineVista3D.y, PuntoDaCompletare.Pos.z - OrigineVista3D.z)
@@ -122,7 +122,7 @@ Partial Public Class rito
                         ptoinp.x = ScreenToRealX3D(cdsx)    'x punto inp cord 3D
                         ptoinp.y = ScreenToRealY3D(cdsy)    'y punto inp cord 3D
 
-                        If CubeGeomUtils.PtoInside(C, 4, ptoinp.x, ptoinp.y, Teta) = 4 Then
+                        If CubeDoc.CubeGeomUtils.PtoInside(C, 4, ptoinp.x, ptoinp.y, Teta) = 4 Then
                             Snap_i = i
                             Exit Sub
                         End If
@@ -195,7 +195,7 @@ Partial Public Class rito
         Dim PenLine As Pen
         Dim ptinp(4) As Point
         Dim i As Integer
-        Dim PuntoDaCompletare As PuntoTopo
+        Dim PuntoDaCompletare As CubeDoc.CubePuntoTopo
         Dim C(4) As co2d
 
         Dim SenoBeta As Double = Sin(AngOriz * Pi / 200)
@@ -246,7 +246,7 @@ Partial Public Class rito
         Dim PenLine As Pen
         Dim ptinp(4) As Point
         Dim i As Integer
-        Dim PuntoDaCompletare As PuntoTopo
+        Dim PuntoDaCompletare As CubeDoc.CubePuntoTopo
         Dim C(4) As co2d
         Dim BrushEtic As SolidBrush
 
@@ -302,7 +302,7 @@ Partial Public Class rito
         BrushEtic.Dispose()
     End Sub
 
-    Private Sub EvidenziaPuntiNotevoliTopo(ByVal Punto As CubeDoc.Types.PuntoTopo, ByVal cdsx As Single, ByVal cdsy As Single, ByVal BufferGr As Graphics)
+    Private Sub EvidenziaPuntiNotevoliTopo(ByVal Punto As CubeDoc.CubePuntoTopo, ByVal cdsx As Single, ByVal cdsy As Single, ByVal BufferGr As Graphics)
         Dim RedSolidBrush As SolidBrush = New SolidBrush(Color.FromArgb(255, 250, 0, 0))
         Dim NewCdsX As Single
         Dim NewCdsY As Single
@@ -342,7 +342,7 @@ Partial Public Class rito
         Dim BlueSolidBrush As SolidBrush = New SolidBrush(Color.FromArgb(255, 0, 0, 128))
         Dim PenPT As Pen = New Pen(Color.Gray)
         Dim TopRect, LeftRect As Single
-        Dim PuntoDaCompletare As PuntoTopo
+        Dim PuntoDaCompletare As CubeDoc.CubePuntoTopo
 
         PenPT.DashStyle = Drawing2D.DashStyle.Solid
 
@@ -377,7 +377,7 @@ Partial Public Class rito
         Dim BlueSolidBrush As SolidBrush = New SolidBrush(Color.FromArgb(255, 0, 0, 128))
         Dim PenPT As Pen
         Dim LeftRect, TopRect As Single
-        Dim PuntoDaCompletare As PuntoTopo
+        Dim PuntoDaCompletare As CubeDoc.CubePuntoTopo
 
         Dim SenoBeta As Double = Sin(AngOriz * Pi / 200)
         Dim CosenoBeta As Double = Cos(AngOriz * Pi / 200)
@@ -401,7 +401,7 @@ Partial Public Class rito
     ''' <summary>
     ''' Applies the grip chosen by TipoGrips to Punto after saving Punto for undo, then redraws.
     ''' </summary>
-    Private Sub ModificaByGripsPuntoTopo(ByVal StriCmd As String, ByRef Punto As CubeDoc.Types.PuntoTopo, ByVal From3D As Boolean)
+    Private Sub ModificaByGripsPuntoTopo(ByVal StriCmd As String, ByRef Punto As CubeDoc.CubePuntoTopo, ByVal From3D As Boolean)
         Dim CoordImp As co3d
         Dim ValTipoSnap As Short
         Dim i As Integer
@@ -434,16 +434,16 @@ Partial Public Class rito
                 ' The old position is kept so that drawing entities lying on it can be found and,
                 ' if the user agrees, moved to the new position.
                 MemCoord = Punto.Pos
-                Punto.Pos.x = CoordImp.x
-                Punto.Pos.y = CoordImp.y
+                Punto.Pos = New CubeDoc.Types.co3d(CoordImp.x, Punto.Pos.y, Punto.Pos.z)
+                Punto.Pos = New CubeDoc.Types.co3d(Punto.Pos.x, CoordImp.y, Punto.Pos.z)
                 ' From a 2D view, z is taken only when it differs from Elevazione, so a pick at
                 ' Elevazione keeps the point's own height. From 3D, z is always taken.
                 If From3D = False Then
                     If CoordImp.z <> Elevazione Then
-                        Punto.Pos.z = CoordImp.z
+                        Punto.Pos = New CubeDoc.Types.co3d(Punto.Pos.x, Punto.Pos.y, CoordImp.z)
                     End If
                 Else
-                    Punto.Pos.z = CoordImp.z
+                    Punto.Pos = New CubeDoc.Types.co3d(Punto.Pos.x, Punto.Pos.y, CoordImp.z)
                 End If
                 If EntCadOnPuntoTopo(MemCoord) = True Then
                     If MessageBox.Show(MsgLoader.GetMsg(1362), MsgLoader.GetMsg(1363), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then Call ModificaCADonPuntiTopo(MemCoord, Punto.Pos)
@@ -496,7 +496,7 @@ Partial Public Class rito
         ' caught (101 position, 102 name anchor, 103 rotation), and P1Click records its start
         ' point for ModificaByGripsPuntoTopo.
         For i = 1 To ElencoPtoTopo.GetCount()
-            Dim PuntoDaCompletare As PuntoTopo = ElencoPtoTopo.PointByIndex(i)
+            Dim PuntoDaCompletare As CubeDoc.CubePuntoTopo = ElencoPtoTopo.PointByIndex(i)
             If PuntoDaCompletare.Sel = True And PuntoDaCompletare.Nome <> "" Then
                 'punto tabella
                 If SiPuntoSel(PuntoDaCompletare.Pos.x, PuntoDaCompletare.Pos.y, cdsx, cdsy) = True Then
@@ -532,7 +532,7 @@ Partial Public Class rito
     ''' <summary>
     ''' Behaves like the overload with From3D False: z changes only when it differs from Elevazione.
     ''' </summary>
-    Private Sub ModificaByGripsPuntoTopo(ByVal StriCmd As String, ByRef Punto As CubeDoc.Types.PuntoTopo)
+    Private Sub ModificaByGripsPuntoTopo(ByVal StriCmd As String, ByRef Punto As CubeDoc.CubePuntoTopo)
         Dim CoordImp As co3d
         Dim ValTipoSnap As Short
         Dim i As Integer
@@ -555,10 +555,10 @@ Partial Public Class rito
                 MemUndo.Write(i)
                 MemUndo.Close()
                 MemCoord = Punto.Pos
-                Punto.Pos.x = CoordImp.x
-                Punto.Pos.y = CoordImp.y
+                Punto.Pos = New CubeDoc.Types.co3d(CoordImp.x, Punto.Pos.y, Punto.Pos.z)
+                Punto.Pos = New CubeDoc.Types.co3d(Punto.Pos.x, CoordImp.y, Punto.Pos.z)
                 If CoordImp.z <> Elevazione Then
-                    Punto.Pos.z = CoordImp.z
+                    Punto.Pos = New CubeDoc.Types.co3d(Punto.Pos.x, Punto.Pos.y, CoordImp.z)
                 End If
                 If EntCadOnPuntoTopo(MemCoord) = True Then
                     If MessageBox.Show(MsgLoader.GetMsg(1362), MsgLoader.GetMsg(1363), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then Call ModificaCADonPuntiTopo(MemCoord, Punto.Pos)

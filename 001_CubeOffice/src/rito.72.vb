@@ -14,7 +14,7 @@ Partial Public Class rito
     ''' Draws the point symbol and its label at the cursor position. With SoloTesto only the label
     ''' is drawn, and OffsetX/OffsetY are not applied.
     ''' </summary>
-    Private Sub DisegnoDinamicoPuntoTopo(Punto As CubeDoc.Types.PuntoTopo, mouseX As Double, mouseY As Double, BufferGr As System.Drawing.Graphics, SoloTesto As Boolean)
+    Private Sub DisegnoDinamicoPuntoTopo(Punto As CubeDoc.CubePuntoTopo, mouseX As Double, mouseY As Double, BufferGr As System.Drawing.Graphics, SoloTesto As Boolean)
 
         Dim Layers As CubeDoc.CubeLayers
         Layers = var_global.getActiveDocument.GetLayers()

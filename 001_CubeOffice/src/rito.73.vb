@@ -52,7 +52,7 @@ Partial Public Class rito
             Dim PuntoModificato As Boolean 'se true indica che per lo meno un punto è effettivamente cambiato dopo la conferma di modifica
             Dim FlagModifica As Boolean
             If TipoEx = 1 Then 'punto (singolo o multiplo uguale)
-                Dim Pto As CubeDoc.Types.PuntoTopo = PuntiTopo.PointByIndex(PtoEx)
+                Dim Pto As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(PtoEx)
                 Dim lay As CubeDoc.Types.Layer = layers.LayerByIndex(Pto.layer)
                 frm_propPto.txt_nome_punto.Text = Pto.Nome
                 frm_propPto.lbl_font.Text = nome_fontestile
@@ -133,7 +133,7 @@ Partial Public Class rito
                 End If
             Else    'punto multiplo
 
-                Dim PtoTopo As CubeDoc.Types.PuntoTopo = PuntiTopo.PointByIndex(PtoEx)
+                Dim PtoTopo As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(PtoEx)
 
                 frm_propPto.txt_nome_punto.Text = "- - -"
                 frm_propPto.txt_nome_punto.Enabled = False
@@ -336,7 +336,7 @@ Partial Public Class rito
             'CONTROLLO SE CI SONO PTI MULTIPLI CON NOMI IDENTICI
             PuntoModificato = False
             FlagModifica = False
-            Dim punto_topo As CubeDoc.Types.PuntoTopo
+            Dim punto_topo As CubeDoc.CubePuntoTopo
 
 
             For ii As Integer = 1 To PuntiTopo.GetCount()
@@ -390,17 +390,17 @@ Partial Public Class rito
                         CoordOld = punto_topo.Pos 'memorizzo il vecchio punto
                         If frm_propPto.txt_coord_x.Enabled Then
                             If frm_propPto.txt_coord_x.Text.Trim <> "" Then
-                                punto_topo.Pos.x = Val(frm_propPto.txt_coord_x.Text)
+                                punto_topo.Pos = New CubeDoc.Types.co3d(Val(frm_propPto.txt_coord_x.Text), punto_topo.Pos.y, punto_topo.Pos.z)
                             End If
                         End If
                         If frm_propPto.txt_coord_y.Enabled Then
                             If frm_propPto.txt_coord_y.Text.Trim <> "" Then
-                                punto_topo.Pos.y = Val(frm_propPto.txt_coord_y.Text)
+                                punto_topo.Pos = New CubeDoc.Types.co3d(punto_topo.Pos.x, Val(frm_propPto.txt_coord_y.Text), punto_topo.Pos.z)
                             End If
                         End If
                         If frm_propPto.txt_coord_z.Enabled Then
                             If frm_propPto.txt_coord_z.Text.Trim <> "" Then
-                                punto_topo.Pos.z = Val(frm_propPto.txt_coord_z.Text)
+                                punto_topo.Pos = New CubeDoc.Types.co3d(punto_topo.Pos.x, punto_topo.Pos.y, Val(frm_propPto.txt_coord_z.Text))
                             End If
                         End If
                         If EntCadOnPuntoTopo(CoordOld) Then 'sposto l'entità del punto sul piano alla nuova coordinata

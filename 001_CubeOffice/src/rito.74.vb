@@ -13,7 +13,7 @@ Partial Public Class rito
         Dim cntDoc As CubeDoc.CubeContorni = getActiveDocument.GetContorni
         Dim kk As Integer
         Dim SbCtrn As New undo
-        Dim punto As CubeDoc.Types.Contorno
+        Dim punto As CubeDoc.Contorno
         For kk = 1 To cntDoc.GetCount
             punto = cntDoc.ContornoByIndex(kk)
             ' Only named outlines of the same libretto are passed on, each with its 1-based index.
@@ -26,7 +26,7 @@ Partial Public Class rito
         SbCtrn = Nothing
     End Sub
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    Private Sub RinominaPuntoSuImmagini(ByRef Pto As PuntoTopo, _
+    Private Sub RinominaPuntoSuImmagini(ByRef Pto As CubeDoc.CubePuntoTopo, _
                                         ByVal OldName As String, _
                                         ByVal NewName As String)
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -88,7 +88,7 @@ Partial Public Class rito
         Dim ctqd As CubeDoc.CubeDocument = getActiveDocument()
         Dim cls As CubeDoc.CubeLayers = ctqd.GetLayers
         Dim cpt As CubeDoc.CubePuntiTopo = ctqd.GetPuntiTopo
-        Dim Pto As CubeDoc.Types.PuntoTopo
+        Dim Pto As CubeDoc.CubePuntoTopo
         Dim kk As Integer, ii As Integer
         Dim iii As Integer
         iii = 0
@@ -163,7 +163,7 @@ Partial Public Class rito
     End Sub
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Sub MemorizzaDatiUndoPuntiTopo(ByRef kk As Integer, _
-                                           ByVal Punto As CubeDoc.Types.PuntoTopo, _
+                                           ByVal Punto As CubeDoc.CubePuntoTopo, _
                                            ByVal ii As Integer)
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         '' Ricorda lo stato iniziale dei puntitopo
@@ -243,7 +243,7 @@ Partial Public Class rito
         dx = mouseX - P1Click.x
         dy = mouseY - P1Click.y
         For kk = 1 To cpt.GetCount
-            Dim pto As CubeDoc.Types.PuntoTopo
+            Dim pto As CubeDoc.CubePuntoTopo
             pto = cpt.PointByIndex(kk)
             If cls.LayerByIndex((pto.Layer)).visibile And pto.Sel Then
                 Call DisegnoDinamicoPuntoTopo(pto, _
@@ -301,7 +301,7 @@ Partial Public Class rito
                 Dim ii As Integer, kk As Integer
                 kk = 0
                 For ii = 1 To cpt.GetCount
-                    Dim Pto As CubeDoc.Types.PuntoTopo = cpt.PointByIndex(ii)
+                    Dim Pto As CubeDoc.CubePuntoTopo = cpt.PointByIndex(ii)
                     ' Points with an empty name are skipped and stay selected.
                     If Pto.Sel = True And Pto.Nome <> "" Then
                         Call MemorizzaDatiUndoPuntiTopo(kk, Pto, ii)
@@ -336,7 +336,7 @@ Partial Public Class rito
         If VarCmdS = 1 Then
             If SelezionaSingoloPuntoTopo(StriCmd, Punto, IsLast, idPto) = True Then
                 If idPto > 0 Then
-                    Dim Pto As CubeDoc.Types.PuntoTopo = cpt.PointByIndex(idPto)
+                    Dim Pto As CubeDoc.CubePuntoTopo = cpt.PointByIndex(idPto)
                     ' Below 100 the point is plain, 101 to 200 is the vertex range and 201 to 300
                     ' the direction range. Tipo exactly 100 matches none of these branches and is
                     ' left as it is.
@@ -377,7 +377,7 @@ Partial Public Class rito
         If VarCmdS = 1 Then
             If SelezionaSingoloPuntoTopo(StriCmd, Punto, IsLast, idPto) = True Then
                 If idPto > 0 Then
-                    Dim Pto As CubeDoc.Types.PuntoTopo = cpt.PointByIndex(idPto)
+                    Dim Pto As CubeDoc.CubePuntoTopo = cpt.PointByIndex(idPto)
                     If Pto.Tipo > 200 And Pto.Tipo <= 300 Then
                         MessageBox.Show(MsgLoader.GetMsg(1905), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Exit Sub
@@ -414,7 +414,7 @@ Partial Public Class rito
         If VarCmdS = 1 Then
             If SelezionaSingoloPuntoTopo(StriCmd, Punto, IsLast, idPto) = True Then
                 If idPto > 0 Then
-                    Dim Pto As CubeDoc.Types.PuntoTopo = cpt.PointByIndex(idPto)
+                    Dim Pto As CubeDoc.CubePuntoTopo = cpt.PointByIndex(idPto)
                     If Pto.Tipo < 100 Then
                         MessageBox.Show(MsgLoader.GetMsg(1907), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Exit Sub
@@ -652,7 +652,7 @@ Partial Public Class rito
                         MessageBox.Show(MsgLoader.GetMsg(1912), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Exit Sub
                     End If
-                    Dim Pto As CubeDoc.Types.PuntoTopo = cpt.PointByIndex(idPto)
+                    Dim Pto As CubeDoc.CubePuntoTopo = cpt.PointByIndex(idPto)
                     Dim RisExist As Boolean
                     ' A missing linked file is reported, but the editor still opens, with no
                     ' image.

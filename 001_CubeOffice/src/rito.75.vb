@@ -18,7 +18,7 @@ Partial Public Class rito
 
 #Region "Metodi privati"
     Private Sub PropPuntoDaTestoVicino(ByVal StriCmd As String)
-        Dim txtVicino As ObjTesto
+        Dim txtVicino As CubeDoc.Types.TextEntity
         Dim Pto As PtiTopo
         ' Step 1 collects the selection. Step 2 runs only when the typed text equals message 601.
         If VarCmdS = 1 Then
@@ -51,7 +51,7 @@ Partial Public Class rito
         Dim ptoSel As co3d
         Dim TipoSel As Short
         Dim NomePto As String
-        Dim ptoTopo As PuntoTopo
+        Dim ptoTopo As CubeDoc.CubePuntoTopo
         Dim idLay As Integer
         Dim MStream As IO.MemoryStream
         Dim BWriter As IO.BinaryWriter

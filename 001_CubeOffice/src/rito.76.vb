@@ -293,17 +293,17 @@ Partial Public Class rito
                     For ValTotCamminato = AzInt1 To AzInt2 Step (AzInt2 - AzInt1) / (NumPiccheComp + 1)
                         If System.Math.Abs(ValTotCamminato - AzInt1) > Teta And System.Math.Abs(ValTotCamminato - AzInt2) > Teta Then
                             NumPointTot = NumPointTot + 1
-                            Dim NewPoint As Types.PuntoTopo = CubePunti.AddNewPoint
+                            Dim NewPoint As CubeDoc.CubePuntoTopo = CubePunti.AddNewPoint
                             ValoriDefaultPuntiTopo(NewPoint)
                             LocalVarString(0) = "100"
                             NewPoint.Nome = NomePuntoProposto(3, 0, 0)
                             NewPoint.Tipo = 1
-                            NewPoint.Pos.x = VettCoord(3).x + dist_pnt_int_pol * System.Math.Sin(ValTotCamminato)
-                            NewPoint.Pos.y = VettCoord(3).y + dist_pnt_int_pol * System.Math.Cos(ValTotCamminato)
+                            NewPoint.Pos = New CubeDoc.Types.co3d(VettCoord(3).x + dist_pnt_int_pol * System.Math.Sin(ValTotCamminato), NewPoint.Pos.y, NewPoint.Pos.z)
+                            NewPoint.Pos = New CubeDoc.Types.co3d(NewPoint.Pos.x, VettCoord(3).y + dist_pnt_int_pol * System.Math.Cos(ValTotCamminato), NewPoint.Pos.z)
                             ' con also counts the skipped start, so the first stake already gets
                             ' one step of the height change. Example: z1 100, z2 104 and 3 stakes
                             ' give 101, 102 and 103.
-                            NewPoint.Pos.z = VettCoord(1).z + ((VettCoord(2).z - VettCoord(1).z) / (NumPiccheComp + 1)) * con
+                            NewPoint.Pos = New CubeDoc.Types.co3d(NewPoint.Pos.x, NewPoint.Pos.y, VettCoord(1).z + ((VettCoord(2).z - VettCoord(1).z) / (NumPiccheComp + 1)) * con)
                             NewPoint.Descrizione = MsgLoader.GetMsg(1932)
                             NewPoint.code = "PC"
                             NewPoint.Layer = LayerActive
@@ -511,7 +511,7 @@ Partial Public Class rito
             MemUndo.Close()
 
             I_Insert = I_Insert + 1
-            Dim NewPoint As Types.PuntoTopo = CubePunti.AddNewPoint
+            Dim NewPoint As CubeDoc.CubePuntoTopo = CubePunti.AddNewPoint
             ValoriDefaultPuntiTopo(NewPoint)
             NewPoint.Nome = LocalVarString(0)
             NewPoint.Tipo = 1

@@ -153,7 +153,7 @@ Partial Public Class rito
                         End Select
 
                     ElseIf NumCampiImportati > 1 Then
-                        Dim pb As PuntoTopo
+                        Dim pb As CubeDoc.CubePuntoTopo
                         Dim er As RasterImage
                         Select Case tipoLib
                             Case 1
@@ -182,9 +182,9 @@ Partial Public Class rito
                                         ' Val always parses "." as the decimal separator, whatever
                                         ' the culture, so a comma decimal is replaced first:
                                         ' "12,5" becomes 12.5.
-                                        pb.Pos.x = Val(StrEstr(1).Replace(",", "."))
-                                        pb.Pos.y = Val(StrEstr(2).Replace(",", "."))
-                                        pb.Pos.z = Val(StrEstr(3).Replace(",", "."))
+                                        pb.Pos = New CubeDoc.Types.co3d(Val(StrEstr(1).Replace(",", ".")), pb.Pos.y, pb.Pos.z)
+                                        pb.Pos = New CubeDoc.Types.co3d(pb.Pos.x, Val(StrEstr(2).Replace(",", ".")), pb.Pos.z)
+                                        pb.Pos = New CubeDoc.Types.co3d(pb.Pos.x, pb.Pos.y, Val(StrEstr(3).Replace(",", ".")))
                                         pb.DimSimb = 2
                                         pb.HFont = 4
                                         pb.Etichetta = "[nome]"
@@ -393,7 +393,7 @@ Partial Public Class rito
                                         ' The first point with this name among those added by this
                                         ' import becomes the base point.
                                         For ci = ContaPuntiLib To pContaPuntiTot
-                                            Dim pibase As PuntoTopo = thePuntiTopo.PointByIndex(ci)
+                                            Dim pibase As CubeDoc.CubePuntoTopo = thePuntiTopo.PointByIndex(ci)
                                             If pibase.Nome = StrEstr(1) Then
                                                 pibase.idLibretto = UpBDaTemp
                                                 pibase.Layer = IdLayerPuntoBase
@@ -436,7 +436,7 @@ Partial Public Class rito
                                         ' entries. IdPtsct stays 0, and the first measured point
                                         ' then takes slot 1.
                                         If PuntoRec > 0 Then
-                                            Dim pibase As PuntoTopo = thePuntiTopo.PointByIndex(PuntoRec)
+                                            Dim pibase As CubeDoc.CubePuntoTopo = thePuntiTopo.PointByIndex(PuntoRec)
                                             IdPtsct += 1
                                             bl.RedimPreservePunti(UpBDaTemp, IdStazAct, IdPtsct)
 
@@ -539,7 +539,7 @@ Partial Public Class rito
                                     ' one.
                                     If IsSchedaOPE Then
                                         For ci = ContaPuntiLib To pContaPuntiTot
-                                            Dim pibase As PuntoTopo = thePuntiTopo.PointByIndex(ci)
+                                            Dim pibase As CubeDoc.CubePuntoTopo = thePuntiTopo.PointByIndex(ci)
                                             If pibase.Nome = StrEstr(1) Then
                                                 pibase.idLibretto = UpBDaTemp
                                                 PuntoRec = ci
@@ -548,7 +548,7 @@ Partial Public Class rito
                                         Next
 
                                         If PuntoRec > 0 Then
-                                            Dim pibase As PuntoTopo = thePuntiTopo.PointByIndex(PuntoRec)
+                                            Dim pibase As CubeDoc.CubePuntoTopo = thePuntiTopo.PointByIndex(PuntoRec)
                                             'PUNTI RILEVATI
 
                                             IdPtsct += 1

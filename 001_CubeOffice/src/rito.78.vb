@@ -47,7 +47,7 @@ congela:
 
         For i = 1 To PT.GetCount()
             ' Interrogo i punti presenti in archivio principale
-            Dim ptt As CubeDoc.Types.PuntoTopo
+            Dim ptt As CubeDoc.CubePuntoTopo
             ptt = PT.PointByIndex(i)
 
             If ptt.Nome.IndexOf("%") > 0 Then
@@ -213,7 +213,7 @@ congela:
 
             If SelezionaSingoloPuntoTopo(StriCmd, P0, MouseButt, Index) Then
                 If Index > 0 Then
-                    Dim pt As CubeDoc.Types.PuntoTopo
+                    Dim pt As CubeDoc.CubePuntoTopo
                     pt = PTopo.PointByIndex(Index)
 
                     ' Only names starting with "PF" open the online sheet.
@@ -267,7 +267,7 @@ congela:
 
             If SelezionaSingoloPuntoTopo(StriCmd, P0, MouseButt, Index) Then
                 If Index > 0 Then
-                    Dim ptt As CubeDoc.Types.PuntoTopo
+                    Dim ptt As CubeDoc.CubePuntoTopo
                     ptt = PT.PointByIndex(Index)
 
                     If ptt.Nome.StartsWith("PF") = False Then
@@ -291,7 +291,7 @@ congela:
 
             If SelezionaSingoloPuntoTopo(StriCmd, P0, MouseButt, Index) Then
                 If Index > 0 Then
-                    Dim ptt As CubeDoc.Types.PuntoTopo
+                    Dim ptt As CubeDoc.CubePuntoTopo
                     ptt = PT.PointByIndex(Index)
 
                     If ptt.Nome.StartsWith("PF") = False Then
@@ -344,7 +344,7 @@ congela:
                         codicePF01 = ""
                         codicePF02 = ""
 
-                        Dim pt1 As CubeDoc.Types.PuntoTopo
+                        Dim pt1 As CubeDoc.CubePuntoTopo
 
                         pt1 = PT.PointByIndex(LocalVarInteger(0))
 
@@ -354,7 +354,7 @@ congela:
 
                         codice = StrEstr(2)
 
-                        Dim pt2 As CubeDoc.Types.PuntoTopo
+                        Dim pt2 As CubeDoc.CubePuntoTopo
 
                         pt2 = PT.PointByIndex(LocalVarInteger(1))
 
@@ -581,7 +581,7 @@ congela:
 
             If SelezionaSingoloPuntoTopo(StriCmd, P0, MouseButt, Index) Then
                 If Index > 0 Then
-                    Dim ptt As CubeDoc.Types.PuntoTopo
+                    Dim ptt As CubeDoc.CubePuntoTopo
                     ptt = PT.PointByIndex(Index)
 
                     If ptt.Nome.StartsWith("PF") = False Then
@@ -604,7 +604,7 @@ congela:
             If SelezionaSingoloPuntoTopo(StriCmd, P0, MouseButt, Index) Then
                 If Index > 0 Then
 
-                    Dim ptt As CubeDoc.Types.PuntoTopo
+                    Dim ptt As CubeDoc.CubePuntoTopo
                     ptt = PT.PointByIndex(Index)
 
                     If ptt.Nome.StartsWith("PF") = False Then
@@ -636,7 +636,7 @@ congela:
                     Dim NomePF As String
                     Dim DistMis As Double, DistTale As Double
 
-                    Dim pt1 As CubeDoc.Types.PuntoTopo
+                    Dim pt1 As CubeDoc.CubePuntoTopo
 
                     pt1 = PT.PointByIndex(LocalVarInteger(0))
 

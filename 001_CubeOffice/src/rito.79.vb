@@ -115,7 +115,7 @@ Partial Public Class rito
           ReDim VettCoord(1)
           ReDim VettPuntiCont(1)
           ReDim VettColTl(1)
-          Dim pt As PuntoTopo = pt2.PointByIndex(IdPto)
+          Dim pt As CubeDoc.CubePuntoTopo = pt2.PointByIndex(IdPto)
           VettCoord(1) = pt.Pos
           VettPuntiCont(1) = pt.Nome
           VettColTl(1) = LocalVarInteger(0)
@@ -159,7 +159,7 @@ Partial Public Class rito
         ' the closing command, arrives.
         VettColTl(NumVC) = LocalVarInteger(0)
         novert += 1
-        Dim newcont As Contorno = ctn2.AddNewContorno
+        Dim newcont As CubeDoc.Contorno = ctn2.AddNewContorno
         newcont.Nome = LocalVarString(1)
         newcont.Tipo = LocalVarInteger(1)
         newcont.Qualita = ""
@@ -195,7 +195,7 @@ Partial Public Class rito
       Else 'se non è "fine" o "intpti" controlla se è un punto esistente
         If SelezionaSingoloPuntoTopo(StriCmd, PuntoImp, ValTipoSnap, IdPto) Then
           If IdPto > 0 Then
-            Dim apt As PuntoTopo = pt2.PointByIndex(IdPto)
+            Dim apt As CubeDoc.CubePuntoTopo = pt2.PointByIndex(IdPto)
             If apt.idLibretto <> LocalVarInteger(2) Then
               MessageBox.Show(MsgLoader.GetMsg(1951), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
               Exit Sub
@@ -218,7 +218,7 @@ Partial Public Class rito
     ElseIf VarCmdS = 4 Then 'vertici successivi, interpolazione automatica
       If SelezionaSingoloPuntoTopo(StriCmd, PuntoImp, ValTipoSnap, IdPto) Then
         If IdPto > 0 Then
-          Dim apt As PuntoTopo = pt2.PointByIndex(IdPto)
+          Dim apt As CubeDoc.CubePuntoTopo = pt2.PointByIndex(IdPto)
           If apt.idLibretto <> LocalVarInteger(2) Then
             MessageBox.Show(MsgLoader.GetMsg(1951), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
@@ -244,10 +244,10 @@ Partial Public Class rito
     Dim pt2 As CubeDoc.CubePuntiTopo = doc2.GetPuntiTopo()
     Dim idx As Integer = idLast
     Dim NomeNext As String = VettPuntiCont(NumVC)
-    Dim apt As PuntoTopo
-    Dim npt As PuntoTopo
-    Dim aptl As PuntoTopo
-    Dim el As PuntoTopo
+    Dim apt As CubeDoc.CubePuntoTopo
+    Dim npt As CubeDoc.CubePuntoTopo
+    Dim aptl As CubeDoc.CubePuntoTopo
+    Dim el As CubeDoc.CubePuntoTopo
     Do While True
       ' Updated on every pass, before the next name is requested.
       LocalVarString(0) = NomeNext
@@ -310,7 +310,7 @@ Partial Public Class rito
     Dim lays2 As CubeDoc.CubeLayers = doc2.GetLayers()
     Dim pt2 As CubeDoc.CubePuntiTopo = doc2.GetPuntiTopo()
     Dim ctn2 As CubeDoc.CubeContorni = doc2.GetContorni
-    Dim ctn As CubeDoc.Types.Contorno = ctn2.ContornoByIndex(idc)
+    Dim ctn As CubeDoc.Contorno = ctn2.ContornoByIndex(idc)
     Dim novert As Short
     novert = var_global.estrai("|", ctn.StriPunti)
     ' StriPunti ends with "|" after the last name, so the extracted count is reduced by one.
@@ -332,7 +332,7 @@ Partial Public Class rito
         idp = idPuntoConNome(var_global.StrEstr(std - 1), ctn.idLibretto)
         If idp <> -1 Then
           j += 1
-          Dim apt As PuntoTopo = pt2.PointByIndex(idp)
+          Dim apt As CubeDoc.CubePuntoTopo = pt2.PointByIndex(idp)
           std2 = std2 & apt.Nome & "|"
           ctn.vertex(j) = apt.Pos
           If j = 1 Then
@@ -413,7 +413,7 @@ Partial Public Class rito
     ' Scans from the last outline back to the first, so the most recently added outline wins on
     ' overlap.
     For ic = nc To 1 Step -1
-      Dim ctm As CubeDoc.Types.Contorno = ctn2.ContornoByIndex(ic)
+      Dim ctm As CubeDoc.Contorno = ctn2.ContornoByIndex(ic)
       Dim lyr As CubeDoc.Types.Layer = lays2.LayerByIndex(ctm.layer)
       ' Outlines on hidden or locked layers cannot be picked.
       If lyr.visibile And Not lyr.bloccato Then
@@ -492,7 +492,7 @@ Partial Public Class rito
     reg(3).y = ScreenToRealY3D(cdsy - w_tolleransnap)
 
     For ic = nc To 1 Step -1
-      Dim ctm As CubeDoc.Types.Contorno = ctn2.ContornoByIndex(ic)
+      Dim ctm As CubeDoc.Contorno = ctn2.ContornoByIndex(ic)
       Dim lyr As CubeDoc.Types.Layer = lays2.LayerByIndex(ctm.layer)
       If lyr.visibile And Not lyr.bloccato Then
         If Not IsNothing(ctm.vertex) And ctm.Tipo > 0 Then
@@ -551,7 +551,7 @@ Partial Public Class rito
     Dim doc2 As CubeDoc.CubeDocument = var_global.getActiveDocument()
     Dim ctn2 As CubeDoc.CubeContorni = doc2.GetContorni
 
-    Dim ctn As CubeDoc.Types.Contorno = ctn2.ContornoByIndex(Snap_i)
+    Dim ctn As CubeDoc.Contorno = ctn2.ContornoByIndex(Snap_i)
 
     Dim ic As Integer
     ' A dotted line in the background colour, drawn over the outline, makes it appear dashed.

@@ -7,7 +7,7 @@ Partial Public Class rito
         Dim p() As Point
         Dim n As Integer
         Dim a, d, g, j As Double
-        Dim cont As Contorno = getActiveDocument.GetContorni.ContornoByIndex(Snap_i)
+        Dim cont As CubeDoc.Contorno = getActiveDocument.GetContorni.ContornoByIndex(Snap_i)
 
         ' Angles are in gradians (400 per turn): AngOriz = 100 gives PI/2, so a = 1 and d = 0.
         a = Math.Sin(AngOriz * Math.PI / 200)
@@ -34,7 +34,7 @@ Partial Public Class rito
         pe.Dispose()
     End Sub
 
-    Private Sub MemorizzaDatiUndoContorno(ByRef kk As Integer, ByVal Cont As CubeDoc.Types.Contorno, ByVal ii As Integer)
+    Private Sub MemorizzaDatiUndoContorno(ByRef kk As Integer, ByVal Cont As CubeDoc.Contorno, ByVal ii As Integer)
         Dim j As Integer
 
         ' kk counts the records written so the caller can patch the total into the header.
@@ -87,7 +87,7 @@ Partial Public Class rito
         Dim aa As CubeDoc.CubeDocument = getActiveDocument()
         Dim pp As CubeDoc.Types.co3d
         Dim kk As Integer
-        Dim SnapPoi As New CubeDoc.Types.SnapPoint
+        Dim SnapPoi As New CubeDoc.Types.co3d
         Dim Snap_i As Integer
         Dim Snap_typ As Short
         Dim Layers As CubeDoc.CubeLayers = aa.GetLayers
@@ -96,7 +96,7 @@ Partial Public Class rito
         Dim EntPiatte As CubeDoc.CubeEntDisPianta = aa.GetEntDisPianta
         Dim ii As Integer
         Dim kkk As Integer
-        Dim Cont As CubeDoc.Types.Contorno
+        Dim Cont As CubeDoc.Contorno
 
         If VarCmdS = 1 Then
             If SelezionaSingoloContorno(StriCmd, Snap_typ, Snap_i, ii, pp) Then
@@ -160,7 +160,7 @@ Partial Public Class rito
 
     Private Sub ModificaTrattoContorno(ByVal StriCmd As String)
         Dim pp As CubeDoc.Types.co3d
-        Dim SnapPoi As New CubeDoc.Types.SnapPoint
+        Dim SnapPoi As New CubeDoc.Types.co3d
         Dim Snap_i As Integer
         Dim Snap_typ As Short
         Dim ii As Integer
@@ -187,7 +187,7 @@ Partial Public Class rito
 
     Private Sub EseguiModificaTrattoContorno()
         Dim Contorni As CubeDoc.CubeContorni = getActiveDocument.GetContorni
-        Dim Cont As CubeDoc.Types.Contorno
+        Dim Cont As CubeDoc.Contorno
         Dim jj As Integer
 
 

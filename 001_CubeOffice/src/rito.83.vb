@@ -37,7 +37,7 @@ Partial Public Class rito
         Dim PuntiTriang() As CubeDoc.Types.co2d, VXC() As Double, VYC() As Double, VZC() As Double
         Dim PTC() As Integer, NV As Integer, TotVertici As Integer, TotPuntiTriang As Integer
         Dim N_pt_topo As Integer
-        Dim NomePto() As String, IdxLIB() As Short, Contorno As CubeDoc.Types.Contorno
+        Dim NomePto() As String, IdxLIB() As Short, Contorno As CubeDoc.Contorno
         Dim k As Integer, kk As Integer, o As Integer, l As Integer, NumEnt As Integer
         Dim PoliRemove As Integer, PuntiRemove() As Integer, CorrectVxC() As Integer, PoliCorrect As Integer, NV_OK As Integer
         Dim j As Integer
@@ -76,7 +76,7 @@ Partial Public Class rito
                 ' grow.
                 N_pt_topo = TotPuntiTriang
                 For k = 1 To ObjPtiTopo.GetCount
-                  Dim PtoTopo As CubeDoc.Types.PuntoTopo = ObjPtiTopo.PointByIndex(k)
+                  Dim PtoTopo As CubeDoc.CubePuntoTopo = ObjPtiTopo.PointByIndex(k)
                   If ObjLayers.LayerByIndex(PtoTopo.Layer).visibile And PtoTopo.Nome <> "" Then
                     ' Only a PtoInside result of 4 admits the point. Unnamed points and points on
                     ' hidden layers are skipped.
@@ -140,7 +140,7 @@ Partial Public Class rito
                     '*** punti Topografici
                     N_pt_topo = TotPuntiTriang
                     For k = 1 To ObjPtiTopo.GetCount
-                      Dim PtoTopo As CubeDoc.Types.PuntoTopo = ObjPtiTopo.PointByIndex(k)
+                      Dim PtoTopo As CubeDoc.CubePuntoTopo = ObjPtiTopo.PointByIndex(k)
                       If ObjLayers.LayerByIndex(PtoTopo.Layer).visibile And PtoTopo.Nome <> "" Then
                         If CubeDoc.CubeGeomUtils.PtoInside(PuntiTriang, N_pt_topo, PtoTopo.Pos.x, PtoTopo.Pos.y, Teta) = 4 Then
                           TotPuntiTriang = TotPuntiTriang + 1
@@ -452,7 +452,7 @@ NestOK:
     Dim ObjPtiTopo As CubeDoc.CubePuntiTopo = ObjDoc.GetPuntiTopo
 
     For k = 1 To ObjPtiTopo.GetCount
-      Dim PtoTopo As CubeDoc.Types.PuntoTopo = ObjPtiTopo.PointByIndex(k)
+      Dim PtoTopo As CubeDoc.CubePuntoTopo = ObjPtiTopo.PointByIndex(k)
       If ObjLayers.LayerByIndex(PtoTopo.Layer).visibile And PtoTopo.Nome <> "" Then
         If Math.Abs(Pos.x - PtoTopo.Pos.x) < Teta And Math.Abs(Pos.y - PtoTopo.Pos.y) < Teta Then
           NomePto = PtoTopo.Nome : idLib = PtoTopo.idLibretto : Exit Sub

@@ -30,7 +30,7 @@ Partial Public Class rito
         Dim dx, dy, d1, d2, dz, PuO As Double
         Dim Ang As Double
         Dim i As Short
-        Dim p As CubeDoc.Types.PuntoTopo
+        Dim p As CubeDoc.CubePuntoTopo
         Dim l As CubeDoc.Types.Layer
         Dim sp As CubeDoc.Types.Disegno
         Dim l1 As CubeDoc.Types.Layer
@@ -355,7 +355,7 @@ Partial Public Class rito
                 End Select
             Case 3
                 '*** Contorno
-                Dim c As CubeDoc.Types.Contorno = xCCT.ContornoByIndex(Indice)
+                Dim c As CubeDoc.Contorno = xCCT.ContornoByIndex(Indice)
                 ' Boundaries use NumV and vertex rather than Num and Vertex, but the same area and
                 ' perimeter routine.
                 d1 = AreaPoligono(c.NumV, c.vertex, d2, 0, 0, PuO, early_2)

@@ -509,7 +509,7 @@ Partial Public Class rito
             Dim StriLibretto As String
             With Contorni
                 For k = 1 To .GetCount
-                    Dim ConCont As CubeDoc.Types.Contorno = .ContornoByIndex(k)
+                    Dim ConCont As CubeDoc.Contorno = .ContornoByIndex(k)
                     ' Contours of type 0 or less are skipped, and so are types that reach Case
                     ' Else (8, 9 and anything above 11).
                     If ConCont.Tipo > 0 Then

@@ -30,7 +30,7 @@ Partial Public Class rito
                 If n = 2 Then
                     'punto topografico
                     Dim IndPto As Integer = Convert.ToInt32(StrEstr(1))
-                    Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                    Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     ' Points on hidden layers are ignored silently, with no selection and no
                     ' message.
                     If Strati.LayerByIndex(pt.Layer).visibile = True Then
@@ -64,7 +64,7 @@ Partial Public Class rito
             If n = 2 Then
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(1))
-                Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                 If Strati.LayerByIndex(pt.Layer).visibile = True Then
                     pt.Sel = True
                     EvidenziaPuntoTopo(IndPto)
@@ -84,7 +84,7 @@ Partial Public Class rito
             If n = 2 Then
                 'contorno
                 Dim ind As Integer = Convert.ToInt32(StrEstr(1))
-                Dim pt As PuntoTopo = PtiTopo.PointByIndex(ind)
+                Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(ind)
                 If Strati.LayerByIndex(pt.Layer).visibile = True Then
                     Contorni.ContornoByIndex(ind).Sel = True
                     EvidenziaContorno(ind)
@@ -94,7 +94,7 @@ Partial Public Class rito
             ElseIf n = 3 Then
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(2))
-                Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                 If Strati.LayerByIndex(pt.Layer).visibile = True Then
                     pt.Sel = True
                     EvidenziaPuntoTopo(IndPto)
@@ -114,7 +114,7 @@ Partial Public Class rito
             If n = 2 Then
                 'contorno
                 Dim ind As Integer = Convert.ToInt32(StrEstr(1))
-                Dim pt As PuntoTopo = PtiTopo.PointByIndex(ind)
+                Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(ind)
                 If Strati.LayerByIndex(pt.Layer).visibile = True Then
                     Contorni.ContornoByIndex(ind).Sel = True
                     EvidenziaContorno(ind)
@@ -124,7 +124,7 @@ Partial Public Class rito
             ElseIf n = 3 Then
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(2))
-                Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                 If Strati.LayerByIndex(pt.Layer).visibile = True Then
                     pt.Sel = True
                     EvidenziaPuntoTopo(IndPto)
@@ -141,7 +141,7 @@ Partial Public Class rito
             If n = 2 Then
                 'contorno
                 Dim ind As Integer = Convert.ToInt32(StrEstr(1))
-                Dim pt As PuntoTopo = PtiTopo.PointByIndex(ind)
+                Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(ind)
                 If Strati.LayerByIndex(pt.Layer).visibile = True Then
                     Contorni.ContornoByIndex(ind).Sel = True
                     EvidenziaContorno(ind)
@@ -151,7 +151,7 @@ Partial Public Class rito
             ElseIf n = 3 Then
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(2))
-                Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                 If Strati.LayerByIndex(pt.Layer).visibile = True Then
                     pt.Sel = True
                     EvidenziaPuntoTopo(IndPto)
@@ -310,7 +310,7 @@ Partial Public Class rito
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(1))
                 If ThpFinCAD = 1 Then
-                    Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                    Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     ' The plan window is the point plus or minus (3 * DimSimb + 1) on each axis.
                     ' For example, x = 100 with DimSimb = 2 gives MinX = 93 and MaxX = 107. The
                     ' extra 1 keeps the box at least 2 units wide even when DimSimb is 0, so the
@@ -336,7 +336,7 @@ Partial Public Class rito
                     Dim CosOri As Double = Math.Cos(AngOriz * Math.PI / 200)
                     Dim SenVer As Double = Math.Sin(AngVert * Math.PI / 200)
                     Dim CosVer As Double = Math.Cos(AngVert * Math.PI / 200)
-                    Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                    Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     ' The 3D window is the projected point, relative to OrigineVista3D, plus or
                     ' minus DimSimb only, with no x3 factor and no +1. DimSimb must be positive
                     ' here or the box has zero width.
@@ -369,7 +369,7 @@ Partial Public Class rito
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(2))
                 If ThpFinCAD = 1 Then
-                    Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                    Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     MinX = pt.Pos.x - (pt.DimSimb * 3) - 1
                     MaxX = pt.Pos.x + (pt.DimSimb * 3) + 1
                     MinY = pt.Pos.y - (pt.DimSimb * 3) - 1
@@ -384,7 +384,7 @@ Partial Public Class rito
                     Dim CosOri As Double = Math.Cos(AngOriz * Math.PI / 200)
                     Dim SenVer As Double = Math.Sin(AngVert * Math.PI / 200)
                     Dim CosVer As Double = Math.Cos(AngVert * Math.PI / 200)
-                    Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                    Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     MinX3D = From3Dto2DX(DistPtoVis, SenOri, SenVer, CosOri, CosVer, pt.Pos.x - OrigineVista3D.x, pt.Pos.y - OrigineVista3D.y, pt.Pos.z - OrigineVista3D.z) - (pt.DimSimb)
                     MaxX3D = From3Dto2DX(DistPtoVis, SenOri, SenVer, CosOri, CosVer, pt.Pos.x - OrigineVista3D.x, pt.Pos.y - OrigineVista3D.y, pt.Pos.z - OrigineVista3D.z) + (pt.DimSimb)
                     MinY3D = From3Dto2DY(DistPtoVis, SenOri, SenVer, CosOri, CosVer, pt.Pos.x - OrigineVista3D.x, pt.Pos.y - OrigineVista3D.y, pt.Pos.z - OrigineVista3D.z) - (pt.DimSimb)
@@ -412,7 +412,7 @@ Partial Public Class rito
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(2))
                 If ThpFinCAD = 1 Then
-                    Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                    Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     MinX = pt.Pos.x - (pt.DimSimb * 3) - 1
                     MaxX = pt.Pos.x + (pt.DimSimb * 3) + 1
                     MinY = pt.Pos.y - (pt.DimSimb * 3) - 1
@@ -427,7 +427,7 @@ Partial Public Class rito
                     Dim CosOri As Double = Math.Cos(AngOriz * Math.PI / 200)
                     Dim SenVer As Double = Math.Sin(AngVert * Math.PI / 200)
                     Dim CosVer As Double = Math.Cos(AngVert * Math.PI / 200)
-                    Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                    Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     MinX3D = From3Dto2DX(DistPtoVis, SenOri, SenVer, CosOri, CosVer, pt.Pos.x - OrigineVista3D.x, pt.Pos.y - OrigineVista3D.y, pt.Pos.z - OrigineVista3D.z) - (pt.DimSimb)
                     MaxX3D = From3Dto2DX(DistPtoVis, SenOri, SenVer, CosOri, CosVer, pt.Pos.x - OrigineVista3D.x, pt.Pos.y - OrigineVista3D.y, pt.Pos.z - OrigineVista3D.z) + (pt.DimSimb)
                     MinY3D = From3Dto2DY(DistPtoVis, SenOri, SenVer, CosOri, CosVer, pt.Pos.x - OrigineVista3D.x, pt.Pos.y - OrigineVista3D.y, pt.Pos.z - OrigineVista3D.z) - (pt.DimSimb)
@@ -453,7 +453,7 @@ Partial Public Class rito
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(2))
                 If ThpFinCAD = 1 Then
-                    Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                    Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     MinX = pt.Pos.x - (pt.DimSimb * 3) - 1
                     MaxX = pt.Pos.x + (pt.DimSimb * 3) + 1
                     MinY = pt.Pos.y - (pt.DimSimb * 3) - 1
@@ -468,7 +468,7 @@ Partial Public Class rito
                     Dim CosOri As Double = Math.Cos(AngOriz * Math.PI / 200)
                     Dim SenVer As Double = Math.Sin(AngVert * Math.PI / 200)
                     Dim CosVer As Double = Math.Cos(AngVert * Math.PI / 200)
-                    Dim pt As PuntoTopo = PtiTopo.PointByIndex(IndPto)
+                    Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     MinX3D = From3Dto2DX(DistPtoVis, SenOri, SenVer, CosOri, CosVer, pt.Pos.x - OrigineVista3D.x, pt.Pos.y - OrigineVista3D.y, pt.Pos.z - OrigineVista3D.z) - (pt.DimSimb)
                     MaxX3D = From3Dto2DX(DistPtoVis, SenOri, SenVer, CosOri, CosVer, pt.Pos.x - OrigineVista3D.x, pt.Pos.y - OrigineVista3D.y, pt.Pos.z - OrigineVista3D.z) + (pt.DimSimb)
                     MinY3D = From3Dto2DY(DistPtoVis, SenOri, SenVer, CosOri, CosVer, pt.Pos.x - OrigineVista3D.x, pt.Pos.y - OrigineVista3D.y, pt.Pos.z - OrigineVista3D.z) - (pt.DimSimb)

@@ -517,7 +517,7 @@ Partial Public Class rito
 
         Dim PuntiTopo As CubeDoc.CubePuntiTopo = Inf_Cubo.GetPuntiTopo()
 
-        Dim ptTopoGsi As CubeDoc.Types.PuntoTopo
+        Dim ptTopoGsi As CubeDoc.CubePuntoTopo
         Dim LayerPT As CubeDoc.Types.Layer
 
         Dim IndicePT As Integer

@@ -117,7 +117,7 @@ Partial Public Class rito
             Next
 
             For i As Integer = 1 To (PuntiTopo.GetCount())
-                Dim ptp As CubeDoc.Types.PuntoTopo = PuntiTopo.PointByIndex(i)
+                Dim ptp As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(i)
 
                 ' Points with an empty name never count, even on a visible layer; the 3D branch
                 ' applies the same rule.
@@ -283,7 +283,7 @@ Partial Public Class rito
             Next
 
             For i As Integer = 1 To (PuntiTopo.GetCount())
-                Dim ptp As CubeDoc.Types.PuntoTopo = PuntiTopo.PointByIndex(i)
+                Dim ptp As CubeDoc.CubePuntoTopo = PuntiTopo.PointByIndex(i)
 
                 If Layers.IsLayerVisible(ptp.Layer) And Not (ptp.Nome = "") Then
                     If From3Dto2DX(DistPtoVis, senzioa, senziob, cosenzioa, cosenziob, ptp.Pos.x - OrigineVista3D.x, ptp.Pos.y - OrigineVista3D.y, ptp.Pos.z - OrigineVista3D.z) < MinX3D Then MinX3D = From3Dto2DX(DistPtoVis, senzioa, senziob, cosenzioa, cosenziob, ptp.Pos.x - OrigineVista3D.x, ptp.Pos.y - OrigineVista3D.y, ptp.Pos.z - OrigineVista3D.z)

@@ -376,7 +376,7 @@ Partial Public Class rito
                     ' Entries with Tipo of -10 or less are not inserted, but the form's other
                     ' entries are.
                     If frmLibretto.CoordP(ii - 1).Tipo > -10 Then ' Punto digit.
-                        Dim puntotpo As PuntoTopo
+                        Dim puntotpo As CubeDoc.CubePuntoTopo
                         ' The search only runs when k is at least 2, that is when an earlier book
                         ' exists in LibrettiMisure. It does not depend on how many points the
                         ' drawing holds.
@@ -430,9 +430,9 @@ Partial Public Class rito
                         Northing = frmLibretto.CoordP(ii - 1).Cy
 
                         puntotpo.Nome = frmLibretto.CoordP(ii - 1).Nome
-                        puntotpo.Pos.x = Easting
-                        puntotpo.Pos.y = Northing
-                        puntotpo.Pos.z = frmLibretto.CoordP(ii - 1).Cz
+                        puntotpo.Pos = New CubeDoc.Types.co3d(Easting, puntotpo.Pos.y, puntotpo.Pos.z)
+                        puntotpo.Pos = New CubeDoc.Types.co3d(puntotpo.Pos.x, Northing, puntotpo.Pos.z)
+                        puntotpo.Pos = New CubeDoc.Types.co3d(puntotpo.Pos.x, puntotpo.Pos.y, frmLibretto.CoordP(ii - 1).Cz)
 
                         puntotpo.Descrizione = frmLibretto.CoordP(ii - 1).Info
                         puntotpo.Code = ""

@@ -567,7 +567,7 @@ Partial Public Class rito
             Dim strdelimitatori As String
             ' Fields in the exported file are separated by ChrW(1).
             strdelimitatori = ChrW(1)
-            Dim OutPointTopo As PuntoTopo
+            Dim OutPointTopo As CubeDoc.CubePuntoTopo
             ' The point count is taken before any point is added. The undo record stores this
             ' starting count, so it must be read before the loop.
             Dim NumeroPunto As Integer = NewCubePuntiTopo.GetCount()
@@ -607,9 +607,9 @@ Partial Public Class rito
                     ' Tipo, Code, Layer and idLibretto are forced after ValoriDefaultPuntiTopo, so
                     ' they override the defaults it set.
                     OutPointTopo.Tipo = 1
-                    OutPointTopo.Pos.x = Val(StrEstr(1))
-                    OutPointTopo.Pos.y = Val(StrEstr(2))
-                    OutPointTopo.Pos.z = Val(StrEstr(3))
+                    OutPointTopo.Pos = New CubeDoc.Types.co3d(Val(StrEstr(1)), OutPointTopo.Pos.y, OutPointTopo.Pos.z)
+                    OutPointTopo.Pos = New CubeDoc.Types.co3d(OutPointTopo.Pos.x, Val(StrEstr(2)), OutPointTopo.Pos.z)
+                    OutPointTopo.Pos = New CubeDoc.Types.co3d(OutPointTopo.Pos.x, OutPointTopo.Pos.y, Val(StrEstr(3)))
                     OutPointTopo.Descrizione = StrEstr(4)
                     OutPointTopo.Code = "NN"
                     OutPointTopo.Layer = LayerActive

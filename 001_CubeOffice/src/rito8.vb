@@ -70,7 +70,7 @@ Partial Public Class rito
     ''' less than 1, or the computed font size is out of range. On True, corners 1 to 4 are in
     ''' drawing units.
     ''' </summary>
-    Private Function RettangoloTestoPuntoTopo(ByVal Punto As PuntoTopo, ByRef VertRett() As co2d, ByVal On3D As Boolean) As Boolean
+    Private Function RettangoloTestoPuntoTopo(ByVal Punto As CubeDoc.CubePuntoTopo, ByRef VertRett() As co2d, ByVal On3D As Boolean) As Boolean
 
         Dim cSngd As Single
         Dim FontEtic As Font

@@ -568,7 +568,7 @@ Partial Public Class rito
         End If
 
         If Snap_i > 0 Then
-            Dim retPuntiTopo As PuntoTopo = entPuntiTopo.PointByIndex(Snap_i)
+            Dim retPuntiTopo As CubeDoc.CubePuntoTopo = entPuntiTopo.PointByIndex(Snap_i)
 
             ' With Shift held, the same click deselects instead of selecting.
             If Not ShiftPress Then
@@ -756,7 +756,7 @@ Partial Public Class rito
                 End If
 
                 If Snap_i > 0 Then
-                    Dim retPuntiTopo As PuntoTopo = entPuntiTopo.PointByIndex(Snap_i)
+                    Dim retPuntiTopo As CubeDoc.CubePuntoTopo = entPuntiTopo.PointByIndex(Snap_i)
                     If Not ShiftPress Then
                         retPuntiTopo.Sel = True
                         EvidenziaPuntoTopo(Snap_i)

@@ -502,15 +502,15 @@ Public Class undo
             For i = 1 To idc
                 'find point attrib
                 j = ReadUndo.ReadInt32
-                Dim Pto As CubeDoc.Types.PuntoTopo = Punti.PointByIndex(j)
+                Dim Pto As CubeDoc.CubePuntoTopo = Punti.PointByIndex(j)
                 With Pto
                     OldName = .Nome
 
                     .Nome = ReadUndo.ReadString
                     .Tipo = ReadUndo.ReadInt16
-                    .Pos.x = ReadUndo.ReadDouble
-                    .Pos.y = ReadUndo.ReadDouble
-                    .Pos.z = ReadUndo.ReadDouble
+                    .Pos = New CubeDoc.Types.co3d(ReadUndo.ReadDouble, .Pos.y, .Pos.z)
+                    .Pos = New CubeDoc.Types.co3d(.Pos.x, ReadUndo.ReadDouble, .Pos.z)
+                    .Pos = New CubeDoc.Types.co3d(.Pos.x, .Pos.y, ReadUndo.ReadDouble)
                     .OffsetX = ReadUndo.ReadSingle
                     .OffsetY = ReadUndo.ReadSingle
                     .Descrizione = ReadUndo.ReadString
@@ -1322,14 +1322,14 @@ Public Class undo
                 v = ReadUndo.ReadInt32
                 For i = 1 To v
                     idPt = ReadUndo.ReadInt32
-                    Dim Pto As CubeDoc.Types.PuntoTopo = Punti.PointByIndex(idPt)
+                    Dim Pto As CubeDoc.CubePuntoTopo = Punti.PointByIndex(idPt)
                     With Pto
                         OldName = .Nome
                         .Nome = ReadUndo.ReadString
                         .Tipo = ReadUndo.ReadInt16
-                        .Pos.x = ReadUndo.ReadDouble
-                        .Pos.y = ReadUndo.ReadDouble
-                        .Pos.z = ReadUndo.ReadDouble
+                        .Pos = New CubeDoc.Types.co3d(ReadUndo.ReadDouble, .Pos.y, .Pos.z)
+                        .Pos = New CubeDoc.Types.co3d(.Pos.x, ReadUndo.ReadDouble, .Pos.z)
+                        .Pos = New CubeDoc.Types.co3d(.Pos.x, .Pos.y, ReadUndo.ReadDouble)
                         .OffsetX = ReadUndo.ReadSingle
                         .OffsetY = ReadUndo.ReadSingle
                         .Descrizione = ReadUndo.ReadString

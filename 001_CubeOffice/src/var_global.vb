@@ -15,14 +15,14 @@ Module var_global
     Public Teta As Double
     Public StrEstr() As String
     Public ImpostDis(3) As Short
-    Public LibrettiMisure() As CubeDoc.Types.LibrettoMisureTot
+    Public LibrettiMisure() As LibrettoMisureTot
     Public Nuvole() As CubeDoc.Types.NuvolaPunti
     Public ThpDEM() As CubeDoc.Types.DEM
-    Public MappaDTM() As CubeDoc.Types.MappaTerreno
+    Public MappaDTM() As CubeDoc.CubeMappaTerreno
     Public LayerMappa As Short
-    Public PianiProgetto() As CubeDoc.Types.PianoCalcolo
+    Public PianiProgetto() As CubeDoc.CubePianoCalcolo
     Public ProgettiSez() As CubeDoc.Types.ProgSez
-    Public EntProgSez() As CubeDoc.Types.PoliProgSez
+    Public EntProgSez() As CubeDoc.CubePoliProgSez
     Public Simb As String = "c"
     Public idPianoAttivo As Short
     Public IndexLibrettoAttivo As Short
@@ -488,5 +488,33 @@ Module var_global
         Next i
         Return False
     End Function
+
+    ' Nomi precedenti della cartella temporanea, della grafica attiva e del documento attivo,
+    ' ancora usati da alcune parti del programma.
+    Public ReadOnly Property ZalvoroTempDir As String
+        Get
+            Return ThpTempDir
+        End Get
+    End Property
+
+    Public ReadOnly Property ZalvoroFinCAD As Short
+        Get
+            Return ThpFinCAD
+        End Get
+    End Property
+
+    Public ReadOnly Property ActiveDocument As CubeDoc.CubeDocument
+        Get
+            Return getActiveDocument()
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Valori di ThpFinCAD per la vista da disegnare: pianta o vista 3D.
+    ''' </summary>
+    Public Enum tipoDoc As Short
+        Pianta = 1
+        Oblique = 3
+    End Enum
 
 End Module

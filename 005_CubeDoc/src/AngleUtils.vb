@@ -32,6 +32,21 @@ Namespace Global.it.brivelix.math
             Ytr = ell4 * Ytr * (1 + ell6 * Ytr)
         End Sub
 
+        ''' <summary>
+        ''' Ascissa del punto x, y ruotato attorno al centro xc, yc dell'angolo di coseno cosA e seno
+        ''' sinA (verso antiorario). Es. 180°: XRotD(3, 0, 1, 0, -1, 0) = -1.
+        ''' </summary>
+        Public Shared Function XRotD(ByVal x As Double, ByVal y As Double, ByVal xc As Double, ByVal yc As Double, ByVal cosA As Double, ByVal sinA As Double) As Double
+            Return xc + (x - xc) * cosA - (y - yc) * sinA
+        End Function
+
+        ''' <summary>
+        ''' Ordinata del punto ruotato come in XRotD.
+        ''' </summary>
+        Public Shared Function YRotD(ByVal x As Double, ByVal y As Double, ByVal xc As Double, ByVal yc As Double, ByVal cosA As Double, ByVal sinA As Double) As Double
+            Return yc + (x - xc) * sinA + (y - yc) * cosA
+        End Function
+
     End Class
 
 End Namespace

@@ -114,6 +114,13 @@ Public Class CubeContorni
 	End Function
 
 	''' <summary>
+	''' Nome usato dal programma per AddNewContorno_AutoUID.
+	''' </summary>
+	Public Function AddNewContorno() As Contorno
+		Return (AddNewContorno_UseUID(-1))
+	End Function
+
+	''' <summary>
 	''' -1 asks for the next id reserved from the UID database. The new contour is appended but not
 	''' registered here.
 	''' </summary>

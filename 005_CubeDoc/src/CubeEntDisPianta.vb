@@ -114,6 +114,13 @@ Public Class CubeEntDisPianta
    End Function
 
    ''' <summary>
+   ''' Nome usato dal programma per AddNewEntityOfType_AutoUID.
+   ''' </summary>
+   Public Function AddNewEntityOfType(ByVal Type As Types.EntityTypeEnum) As Types.Disegno
+      Return Me.AddNewEntityOfType_UseUID(Type, -1)
+   End Function
+
+   ''' <summary>
    ''' Each typed wrapper casts with CType, so the enum value must match the class that
    ''' AllocNewEntity builds for it. Otherwise InvalidCastException is thrown.
    ''' </summary>

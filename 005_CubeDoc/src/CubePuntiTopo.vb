@@ -299,7 +299,7 @@ Public Class CubePuntiTopo
     ''' <summary>
     ''' -1 asks the UID database for the next free id. A Nothing name is stored as an empty string.
     ''' </summary>
-    Public Function AddNewPoint(ByVal name As String, Optional useThisUID As Long = -1L) As CubePuntoTopo
+    Public Function AddNewPoint(Optional ByVal name As String = Nothing, Optional useThisUID As Long = -1L) As CubePuntoTopo
         Dim UID As Long
         If useThisUID <> -1L Then
             UID = useThisUID
@@ -329,7 +329,7 @@ Public Class CubePuntiTopo
         Return AddNewPoint(name, useThisUID)
     End Function
 
-    Public Function AddNewPointEx(ByVal name As String, ByRef index As Integer, Optional useThisUID As Long = -1L) As CubePuntoTopo
+    Public Function AddNewPointEx(ByVal name As String, Optional ByRef index As Integer = 0, Optional useThisUID As Long = -1L) As CubePuntoTopo
         Dim UID As Long
         If useThisUID <> -1L Then
             UID = useThisUID

@@ -33,6 +33,25 @@ Public Class CubePuntoTopo : Implements IDisposable
     Public sqmE As Single
     Public sqmN As Single
     Public sqmZ As Single
+    ''' <summary>
+    ''' Nomi usati dal programma per sqmE e sqmN.
+    ''' </summary>
+    Public Property sqmX As Single
+        Get
+            Return sqmE
+        End Get
+        Set(value As Single)
+            sqmE = value
+        End Set
+    End Property
+    Public Property sqmY As Single
+        Get
+            Return sqmN
+        End Get
+        Set(value As Single)
+            sqmN = value
+        End Set
+    End Property
     Public idLibretto As Short 'libretto, stazione e punto da cui il punto è stato letto (0 = nessuno)
     Public idStaz As Short
     Public idPoint As Short
@@ -142,7 +161,13 @@ Public Class CubePuntoTopo : Implements IDisposable
     End Property
 
 
-    Public ReadOnly Property Pos As co3d
+    ''' <summary>
+    ''' Posizione del punto. Assegnarla equivale a dare al punto coordinate fisse (AddFixedCoords).
+    ''' </summary>
+    Public Property Pos As co3d
+        Set(value As co3d)
+            AddFixedCoords(False, value)
+        End Set
         Get
             ' No average is calculated while the document is loading. The stored avgPos is
             ' returned as is, because the sources may not be resolvable yet.

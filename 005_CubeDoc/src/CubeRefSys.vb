@@ -14,6 +14,11 @@ Public Class CubeRefSys
         rstPredefined
         rstCustom
         rstLocal
+        ' Tipi che il programma confronta ma che il documento non assume mai (nessun sistema,
+        ' sistema da immagine raster, Gauss-Boaga su tutti i fusi).
+        NONE
+        Immagine_Raster
+        SIST_GAUSS_BOAGA_ALL
     End Enum
 
     Class RefSysParams
@@ -199,7 +204,7 @@ Public Class CubeRefSys
     ''' With False the live object is returned, and changes to it bypass SetRefSysParams and its
     ''' derived state.
     ''' </summary>
-    Function GetRefSysParams(ByRef getClone As Boolean) As RefSysParams
+    Function GetRefSysParams(Optional ByRef getClone As Boolean = True) As RefSysParams
         If getClone = False Then
             Return Me.mParams
         Else

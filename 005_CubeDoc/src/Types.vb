@@ -540,7 +540,7 @@ Public Module Types
         Private mLineTypeScale As Single
         Private mSimbOFF As Boolean
         Private mNomiOFF As Boolean
-        Public Sub New(owner As CubeLayers)
+        Public Sub New(Optional owner As CubeLayers = Nothing)
             mOwner = owner
 
             ' An empty name is what IsDeleted tests, so a new layer counts as deleted until it is
@@ -711,7 +711,15 @@ Public Module Types
         ''' TranslateVerticesInRange clamps its start to 1. TextEntity still keeps its text width
         ''' and height in slot 0 (see RettangoloTesto), so slot 0 can carry data.
         ''' </summary>
-        Protected mVertices As List(Of co3d)      ''vector of vertices (starts from mVertices(1) !!)
+        Public Vertex() As co3d                   ''vector of vertices (starts from Vertex(1) !!); il programma lo usa come array
+        Protected Property mVertices As co3d()
+            Get
+                Return Vertex
+            End Get
+            Set(value As co3d())
+                Vertex = value
+            End Set
+        End Property
         Public Colore As Short                    ''color as an integer index table of colors
         Public Layer As Short        ''index of the layer in the document
         Public Stri As String
@@ -753,7 +761,7 @@ Public Module Types
 
             ' This sets capacity only. Count is 0 here, so until SetVertexCount is called
             ' GetVertexCount returns -1 and loops from 1 do nothing.
-            mVertices = New List(Of co3d)(2)  ''inizializza il puntatore vertici, partendo da 2 c'è almeno il primo e l'ultimo vertice
+            mVertices = New co3d() {}  ''inizializza il puntatore vertici, partendo da 2 c'è almeno il primo e l'ultimo vertice
 
             Colore = 256          ''uso il colore ByLayer (uguale a quanto definito per quel layer)
             Layer = owner.GetDocument.GetActiveLayerIndex    '''' kLayer iniziale
@@ -812,10 +820,25 @@ Public Module Types
         ''' <summary>
         ''' Same as GetVertexCount: it excludes slot 0.
         ''' </summary>
-        Public ReadOnly Property Num As Int32   ''DEPRECATED: da levare
+        Public Property Num As Int32   ''DEPRECATED: da levare
             Get
                 Return mVertices.Count - 1
             End Get
+            Set(value As Int32)
+                SetVertexCount(value, True)
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Nome usato dal programma per Flags.
+        ''' </summary>
+        Public Property Flag As Short
+            Get
+                Return Flags
+            End Get
+            Set(value As Short)
+                Flags = value
+            End Set
         End Property
 
         Function GetVertexCount() As Int32
@@ -908,18 +931,19 @@ Public Module Types
             Dim oldCount = mVertices.Count
             If count <> oldCount Then
                 If keepExisting = False Then
-                    mVertices = New List(Of co3d)(count)
+                    mVertices = New co3d(count - 1) {}
                     Dim c3000 As co3d : c3000.SetAllZero()
                     For i = 1 To count
-                        mVertices.Add(c3000)
+                        mVertices(i - 1) = c3000
                     Next
                 ElseIf count < oldCount Then
                     ' This drops vertices from the end; lower indices keep their values.
-                    mVertices.RemoveRange(count, oldCount - count)
+                    ReDim Preserve Vertex(count - 1)
                 Else
                     Dim c3000 As co3d : c3000.SetAllZero()
+                    ReDim Preserve Vertex(count - 1)
                     For i = 1 To count - oldCount
-                        mVertices.Add(c3000)
+                        mVertices(oldCount + i - 1) = c3000
                     Next
                 End If
             End If
@@ -1121,10 +1145,10 @@ Public Module Types
             ' The list is emptied again after SetVertexCount and refilled from index 0, so slot 0
             ' is copied too. With Vcopy False, other ends with an empty list and its
             ' GetVertexCount returns -1.
-            other.mVertices.Clear()
+            other.mVertices = New co3d(If(Vcopy, n, -1)) {}
             If Vcopy Then
                 For i = 0 To n
-                    other.mVertices.Add(mVertices(i))
+                    other.mVertices(i) = mVertices(i)
                 Next
             End If
             other.PhotoED = PhotoED

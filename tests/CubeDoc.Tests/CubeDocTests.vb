@@ -234,4 +234,53 @@ Public Class CubeDocTests
         Assert.Equal(0.0, all.min.x) : Assert.Equal(208.0, all.max.y)
     End Sub
 
+    <Fact>
+    Public Sub CadEntityFilledAsTheProgramDoes_DocumentReadsItsVertices()
+        ' the program asks for a type by number, sizes Vertex with ReDim and writes the fields
+        Dim doc = NewDoc()
+        Dim ent As Disegno = doc.GetEntDisPianta().AddNewEntityOfType(8)
+        Assert.IsType(Of PolylineEntity)(ent)
+        ent.Num = 3
+        ReDim Preserve ent.Vertex(3)
+        ent.Vertex(1).x = 1 : ent.Vertex(1).y = 2 : ent.Vertex(1).z = 3
+        ent.Vertex(2) = New co3d(-4, 8, 0)
+        ent.Vertex(3).x = 6 : ent.Vertex(3).y = -1
+        ent.Flag = 5
+        Assert.Equal(5S, ent.Flags)
+        Assert.Equal(3, ent.GetVertexCount())
+        Assert.Equal(-4.0, ent.VertexCoords(2).x) : Assert.Equal(3.0, ent.GetVertexZ(1))
+        Dim lim = doc.Get3DLimits()
+        Assert.Equal(-4.0, lim.min.x) : Assert.Equal(-1.0, lim.min.y) : Assert.Equal(8.0, lim.max.y)
+
+        ' the document's own sizing keeps the vertices below the new count, new ones are zero
+        ent.SetVertexCount(4)
+        Assert.Equal(4, ent.Vertex.GetUpperBound(0))
+        Assert.Equal(6.0, ent.Vertex(3).x) : Assert.Equal(0.0, ent.Vertex(4).x)
+        ent.Num = 2
+        Assert.Equal(2, ent.Vertex.GetUpperBound(0)) : Assert.Equal(8.0, ent.Vertex(2).y)
+
+        ' a copy made off the list has its own vertex array
+        Dim copy = ent.CloneExNoAddToEntityList(ent.EntityType)
+        copy.Vertex(1).x = 99
+        Assert.Equal(1.0, ent.Vertex(1).x) : Assert.Equal(2, copy.Num) : Assert.Equal(5S, copy.Flag)
+
+        Dim c As Contorno = doc.GetContorni().AddNewContorno()
+        Assert.Same(c, doc.GetContorni().ContornoByIndex(doc.GetContorni().ContornoIndexByContornoRef(c)))
+    End Sub
+
+    <Fact>
+    Public Sub TopoPointAddedUnnamed_PositionAssignedAsTheProgramDoes_BecomesFixed()
+        Dim doc = NewDoc()
+        Dim pt = doc.GetPuntiTopo().AddNewPoint()
+        pt.Nome = "P7"
+        pt.Pos = New co3d(1000.5, 2000.25, 12)
+        pt.Pos = New co3d(pt.Pos.x, pt.Pos.y, 15)             'one coordinate changed, as the program writes .Pos.z
+        Assert.True(pt.HasONLYFixedCoords())
+        Assert.Equal(1000.5, pt.Pos.x) : Assert.Equal(2000.25, pt.Pos.y) : Assert.Equal(15.0, pt.Pos.z)
+        Assert.Equal(1, pt.GetCoordSourcesCount())
+        pt.sqmX = 0.02F : pt.sqmY = 0.03F
+        Assert.Equal(0.02F, pt.sqmE) : Assert.Equal(0.03F, pt.sqmN)
+        Assert.Same(pt, doc.GetPuntiTopo().PointByName("P7"))
+    End Sub
+
 End Class

@@ -1,45 +1,9 @@
 Imports CubeOffice
 Imports CubeDoc
 
-Namespace Global.RalreTec
+Namespace Global.CubeOffice
 Partial Public Class frm_prop
     Inherits System.Windows.Forms.Form
-
-    ''' <summary>
-    ''' Inside AnalizzaSelezione these fields are hidden by ByRef parameters of the same names, so
-    ''' that method writes only to the caller's variables.
-    ''' </summary>
-    Private Layer As Short
-    Private Colore As Integer
-    Private TipoLin As Short
-    Private Spessore As Short
-    Private Flag As Short
-
-    Friend WithEvents btn_annulla As System.Windows.Forms.Button
-    Friend WithEvents btn_sel As System.Windows.Forms.Button
-    Friend WithEvents lbl_info As System.Windows.Forms.Label
-    Friend WithEvents lbl_coordinate As System.Windows.Forms.Label
-    Friend WithEvents lbl_pos_txt_qt As System.Windows.Forms.Label
-    Friend WithEvents lbl_rotaz_qt As System.Windows.Forms.Label
-    Friend WithEvents lbl_off1 As System.Windows.Forms.Label
-    Friend WithEvents lbl_h_testo_qt As System.Windows.Forms.Label
-    Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents lbl_layer As System.Windows.Forms.Label
-    Friend WithEvents lbl_suffisso_qt As System.Windows.Forms.Label
-    Friend WithEvents lbl_prefisso_qt As System.Windows.Forms.Label
-    Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents lbl_decimali_qt As System.Windows.Forms.Label
-    Friend WithEvents lbl_colore As System.Windows.Forms.Label
-    Friend WithEvents lbl_tl_title As System.Windows.Forms.Label
-    Friend WithEvents lbl_spess_title As System.Windows.Forms.Label
-    Friend WithEvents lbl_off2 As System.Windows.Forms.Label
-    Friend WithEvents lbl_flag As System.Windows.Forms.Label
-    Friend WithEvents lbl_scala_campit As System.Windows.Forms.Label
-    Friend WithEvents lbl_dim_font As System.Windows.Forms.Label
-    Friend WithEvents lbl_trasp_campit As System.Windows.Forms.Label
-    Friend WithEvents lbl_tit_font As System.Windows.Forms.Label
-    Friend WithEvents lbl_sfum_grad As System.Windows.Forms.Label
-    Friend WithEvents lbl_testo As System.Windows.Forms.Label
 
     ''' <summary>
     ''' Collects the shared properties of all selected entities. In the DM outputs, -1 means no

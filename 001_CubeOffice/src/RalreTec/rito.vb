@@ -2,29 +2,9 @@ Imports CubeOffice
 Imports CubeDoc
 Imports CubeDoc.Types
 
-Namespace Global.RalreTec
+Namespace Global.CubeOffice
 Partial Public Class rito
     Inherits System.Windows.Forms.RibbonForm
-
-#Region " Variabili per la CAD 3D"
-
-    Dim fCAD As ThpCAD
-
-#End Region
-
-    Friend WithEvents LblIstruz As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents PicCAD3D As System.Windows.Forms.PictureBox
-    Friend WithEvents PicCADPianta As System.Windows.Forms.PictureBox
-    ''' <summary>
-    ''' This holds the first corner of the SRTM3 rectangle between the two calls of DTMdaSRTM3.
-    ''' </summary>
-    Dim P1Click As co3d
-    Friend VarCmdS As Short 'declaro una variabile STATIC di tipo Short per contenere il numero del prompt da visualizzare
-    Friend VarCmdOpDef As String 'variabile per tenere il ricordo dell'opzione di default del cursore (sfruttata solo in CAD3d)
-    ''' <summary>
-    ''' Element 0 carries the index of the first face between the two clicks of InvertiFacce3D.
-    ''' </summary>
-    Dim LocalVarInteger() As Integer
 
 #Region " Inverti Facce in 3D"
 
@@ -211,8 +191,8 @@ Partial Public Class rito
                                 ' are overwritten vertex by vertex below while their old vertices
                                 ' are still needed. Reading them directly would pick up values
                                 ' already replaced.
-                                Dim ent3 As New Disegno
-                                Dim ent4 As New Disegno
+                                Dim ent3 As Disegno = ent1.CloneExNoAddToEntityList(ent1.EntityType)
+                                Dim ent4 As Disegno = ent2.CloneExNoAddToEntityList(ent2.EntityType)
                                 ent3.Vertex = New co3d(0) {}
                                 ent3.StriNomi = ""
                                 ent3.Stri = ""
@@ -579,7 +559,7 @@ CalcolaDinuovo:
 
             Dim TotPTpg = entPunti.GetCount()
             For Num1 = 1 To TotPTpg
-                Dim L As PuntoTopo = entPunti.PointByIndex(Num1)
+                Dim L As CubeDoc.CubePuntoTopo = entPunti.PointByIndex(Num1)
                 If L.Sel = True Then
                     L.Sel = False
                     StringaListEntPianta(StriRead, 1, Num1)
@@ -638,7 +618,7 @@ CalcolaDinuovo:
             'Trovato punto topo
             StringaListEntPianta(strappo, 1, Index1)
             If strappo <> "" Then
-                Dim L1 As PuntoTopo = entPunti.PointByIndex(Index1)
+                Dim L1 As CubeDoc.CubePuntoTopo = entPunti.PointByIndex(Index1)
                 If L1.Risorsa <> "" Then
                     PosizionaFormIntelliList(strappo, L1.Risorsa)
                 Else
@@ -702,7 +682,7 @@ CalcolaDinuovo:
             'Trovato punto topo
             StringaListEntPianta(strappo, 1, Index1)
             If strappo <> "" Then
-                Dim L1 As PuntoTopo = entPunti.PointByIndex(Index1)
+                Dim L1 As CubeDoc.CubePuntoTopo = entPunti.PointByIndex(Index1)
                 If L1.Risorsa <> "" Then
                     PosizionaFormIntelliList(strappo, L1.Risorsa)
                 Else

@@ -1,0 +1,23 @@
+#!/bin/sh
+# Avvia CubeOffice sotto Mono (dopo la build del README). Prima mette i file dati dove il programma li
+# cerca, come farebbe l'installazione: sotto Mono CommonApplicationData e' /usr/share, quindi
+#   /usr/share/Obsato/Cube-link/            cartella dati (initfile.lst e i file che elenca, version.ini,
+#                                           database dei datum ReferenceSystemsData.db3)
+#   /usr/share/Obsato/Cube-link/Language/   file delle lingue (Italiano.txt, English.txt)
+#   /usr/share/ObsatoSrl/Obsato.ini         lingua scelta (0 italiano, 1 inglese), se non c'e' gia'
+# Senza DISPLAY il programma parte sotto Xvfb.
+set -e
+cd "$(dirname "$0")/.."
+COMUNI=/usr/share
+DATI=$COMUNI/Obsato/Cube-link
+SU=; [ "$(id -u)" = 0 ] || SU=sudo
+$SU mkdir -p "$DATI/Language" "$COMUNI/ObsatoSrl"
+$SU cp -r 001_CubeOffice/Data/Obsato "$COMUNI/"
+$SU cp 001_CubeOffice/Language/*.txt "$DATI/Language/"
+$SU cp 006_RefSystemDatum/src/bin/Debug/ReferenceSystemsData.db3 "$DATI/"
+[ -f "$COMUNI/ObsatoSrl/Obsato.ini" ] || $SU cp 001_CubeOffice/Data/ObsatoSrl/Obsato.ini "$COMUNI/ObsatoSrl/"
+# il programma scrive nella cartella dati (Photos, Data, Jobs, attivazione) e nel file ini
+[ -z "$SU" ] || $SU chown -R "$(id -u):$(id -g)" "$COMUNI/Obsato" "$COMUNI/ObsatoSrl"
+export MONO_IOMAP=all
+PROGRAMMA=001_CubeOffice/src/bin/Debug/CubeOffice.exe
+if [ -n "$DISPLAY" ]; then exec mono "$PROGRAMMA" "$@"; else exec xvfb-run -a mono "$PROGRAMMA" "$@"; fi
