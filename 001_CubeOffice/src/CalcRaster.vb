@@ -585,7 +585,7 @@ Public Class CalcRaster
             Grfx.Dispose()
             BmpPrev.Dispose()
 
-            StriBmp = Convert.ToBase64String(vetbyte)
+            StriBmp = System.Convert.ToBase64String(vetbyte)
 
             Return True
         Catch ex As Exception
@@ -600,7 +600,7 @@ Public Class CalcRaster
         Try
             ' Invalid Base64, or a byte array too short for its header, makes this return False
             ' and leaves bmp unchanged.
-            byteArray = Convert.FromBase64String(patternStr)
+            byteArray = System.Convert.FromBase64String(patternStr)
             bmp = BitmapFromByteArray(byteArray)
             Return True
         Catch

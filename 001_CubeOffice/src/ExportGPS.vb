@@ -245,7 +245,7 @@ Public Class ExportGPS
 
                         Dim A0 As Integer = Year(System.DateTime.Now)
                         Dim A2 As Integer = Month(System.DateTime.Now)
-                        Dim A3 As Integer = Day(System.DateTime.Now)
+                        Dim A3 As Integer = DateAndTime.Day(System.DateTime.Now)
                         Dim A4 As Integer = Hour(System.DateTime.Now)
                         Dim A5 As Integer = Minute(System.DateTime.Now)
 

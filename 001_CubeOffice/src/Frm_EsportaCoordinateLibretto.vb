@@ -423,7 +423,7 @@ Friend Class Frm_EsportaCoordinateLibretto
                         ' Keeps the last two digits of the year, e.g. 2024 becomes 24.
                         If Len(AnnoStr2) > 2 Then AnnoStr2 = Mid(AnnoStr2, 3)
                         Dim MeseStr2 As Integer = Month(Date.Now)
-                        Dim GiornoStr2 As Integer = Day(Date.Now)
+                        Dim GiornoStr2 As Integer = DateAndTime.Day(Date.Now)
                         Dim OraStr2 As Integer = Hour(Date.Now)
                         Dim MinutiStr2 As Integer = Minute(Date.Now)
                         Dim SecondiStr2 As Integer = Int(Second(Date.Now))
@@ -475,7 +475,7 @@ Friend Class Frm_EsportaCoordinateLibretto
 
                         Dim AnnoStr2 As Integer = Year(Date.Now)
                         Dim MeseStr2 As Integer = Month(Date.Now)
-                        Dim GiornoStr2 As Integer = Day(Date.Now)
+                        Dim GiornoStr2 As Integer = DateAndTime.Day(Date.Now)
                         Dim OraStr2 As Integer = Hour(Date.Now)
                         Dim MinutiStr2 As Integer = Minute(Date.Now)
                         Dim SecondiStr2 As Integer = Int(Second(Date.Now))

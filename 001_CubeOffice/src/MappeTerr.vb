@@ -105,9 +105,9 @@ Public Class MappeTerr
                         ' Switch evaluates every argument and returns the value paired with
                         ' the first True condition, as Object. That value is then converted to
                         ' Integer.
-                        RedElem = Switch(ct = 0, 255 - j, ct = 1, 0, ct = 2, 0, ct = 3, j, ct = 4, 255)
-                        GreenElem = Switch(ct = 0, 0, ct = 1, j, ct = 2, 255, ct = 3, 255, ct = 4, 255 - j)
-                        BlueElem = Switch(ct = 0, 255, ct = 1, 255, ct = 2, 255 - j, ct = 3, 0, ct = 4, 0)
+                        RedElem = Interaction.Switch(ct = 0, 255 - j, ct = 1, 0, ct = 2, 0, ct = 3, j, ct = 4, 255)
+                        GreenElem = Interaction.Switch(ct = 0, 0, ct = 1, j, ct = 2, 255, ct = 3, 255, ct = 4, 255 - j)
+                        BlueElem = Interaction.Switch(ct = 0, 255, ct = 1, 255, ct = 2, 255 - j, ct = 3, 0, ct = 4, 0)
                         Colori(ct1) = Drawing.Color.FromArgb(Trasp, RedElem, GreenElem, BlueElem)
                         ct1 = ct1 + 1
                     Next

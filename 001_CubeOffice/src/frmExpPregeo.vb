@@ -65,7 +65,7 @@ Public Class frmExpPregeo
         Dim anno As String = CStr(Year(Date.Now))
         Dim mese As String = CStr(Month(Date.Now))
         If Len(mese) < 2 Then mese = "0" & mese
-        Dim giorno As String = CStr(Day(Date.Now))
+        Dim giorno As String = CStr(DateAndTime.Day(Date.Now))
         If Len(giorno) < 2 Then giorno = "0" & giorno
 
         TextBoxData.Text = giorno & mese & anno

@@ -60,9 +60,9 @@ Partial Public Class frm_dxf
             MyFile.WriteLine(MyOutFormat(Punto.Pos.z, prec_dec, 0))
         End If
         MyFile.WriteLine("11")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 2 * Math.PI() / 3), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 2 * Math.PI / 3), prec_dec, 0))
         MyFile.WriteLine("21")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 2 * Math.PI() / 3), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 2 * Math.PI / 3), prec_dec, 0))
         MyFile.WriteLine("31")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -88,9 +88,9 @@ Partial Public Class frm_dxf
         MyFile.WriteLine("100")
         MyFile.WriteLine("AcDbLine")
         MyFile.WriteLine("10")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 2 * Math.PI() / 3), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 2 * Math.PI / 3), prec_dec, 0))
         MyFile.WriteLine("20")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 2 * Math.PI() / 3), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 2 * Math.PI / 3), prec_dec, 0))
         MyFile.WriteLine("30")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -98,9 +98,9 @@ Partial Public Class frm_dxf
             MyFile.WriteLine(MyOutFormat(Punto.Pos.z, prec_dec, 0))
         End If
         MyFile.WriteLine("11")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 4 * Math.PI() / 3), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 4 * Math.PI / 3), prec_dec, 0))
         MyFile.WriteLine("21")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 4 * Math.PI() / 3), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 4 * Math.PI / 3), prec_dec, 0))
         MyFile.WriteLine("31")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -126,9 +126,9 @@ Partial Public Class frm_dxf
         MyFile.WriteLine("100")
         MyFile.WriteLine("AcDbLine")
         MyFile.WriteLine("10")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 4 * Math.PI() / 3), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 4 * Math.PI / 3), prec_dec, 0))
         MyFile.WriteLine("20")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 4 * Math.PI() / 3), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 4 * Math.PI / 3), prec_dec, 0))
         MyFile.WriteLine("30")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -208,9 +208,9 @@ Partial Public Class frm_dxf
         ' This stroke is perpendicular to the previous one and is the full DimSimb long. At the
         ' centre's height the triangle is only about 0.577 times DimSimb wide, so the stroke
         ' sticks out past both sides.
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("20")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("30")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -218,9 +218,9 @@ Partial Public Class frm_dxf
             MyFile.WriteLine(MyOutFormat(Punto.Pos.z, prec_dec, 0))
         End If
         MyFile.WriteLine("11")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("21")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("31")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -297,9 +297,9 @@ Partial Public Class frm_dxf
         MyFile.WriteLine("100")
         MyFile.WriteLine("AcDbLine")
         MyFile.WriteLine("10")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("20")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("30")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -307,9 +307,9 @@ Partial Public Class frm_dxf
             MyFile.WriteLine(MyOutFormat(Punto.Pos.z, prec_dec, 0))
         End If
         MyFile.WriteLine("11")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("21")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("31")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -338,9 +338,9 @@ Partial Public Class frm_dxf
         ' The diagonals at 45 and 135 degrees fill the gaps between the cross strokes, giving
         ' eight tips spaced 45 degrees apart. Example with DimSimb 2 and RotSimb 0: this stroke
         ' runs from (x-0.707, y-0.707) to (x+0.707, y+0.707).
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("20")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("30")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -348,9 +348,9 @@ Partial Public Class frm_dxf
             MyFile.WriteLine(MyOutFormat(Punto.Pos.z, prec_dec, 0))
         End If
         MyFile.WriteLine("11")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("21")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("31")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -376,9 +376,9 @@ Partial Public Class frm_dxf
         MyFile.WriteLine("100")
         MyFile.WriteLine("AcDbLine")
         MyFile.WriteLine("10")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 3 * Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 3 * Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("20")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 3 * Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 3 * Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("30")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -386,9 +386,9 @@ Partial Public Class frm_dxf
             MyFile.WriteLine(MyOutFormat(Punto.Pos.z, prec_dec, 0))
         End If
         MyFile.WriteLine("11")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 3 * Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 3 * Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("21")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 3 * Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 3 * Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("31")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -499,9 +499,9 @@ Partial Public Class frm_dxf
         MyFile.WriteLine("100")
         MyFile.WriteLine("AcDbLine")
         MyFile.WriteLine("10")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("20")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("30")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -509,9 +509,9 @@ Partial Public Class frm_dxf
             MyFile.WriteLine(MyOutFormat(Punto.Pos.z, prec_dec, 0))
         End If
         MyFile.WriteLine("11")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("21")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI() / 2), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI / 2), prec_dec, 0))
         MyFile.WriteLine("31")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -537,9 +537,9 @@ Partial Public Class frm_dxf
         MyFile.WriteLine("100")
         MyFile.WriteLine("AcDbLine")
         MyFile.WriteLine("10")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("20")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("30")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -547,9 +547,9 @@ Partial Public Class frm_dxf
             MyFile.WriteLine(MyOutFormat(Punto.Pos.z, prec_dec, 0))
         End If
         MyFile.WriteLine("11")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("21")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("31")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -575,9 +575,9 @@ Partial Public Class frm_dxf
         MyFile.WriteLine("100")
         MyFile.WriteLine("AcDbLine")
         MyFile.WriteLine("10")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 3 * Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x - Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 3 * Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("20")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 3 * Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y - Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 3 * Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("30")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
@@ -585,9 +585,9 @@ Partial Public Class frm_dxf
             MyFile.WriteLine(MyOutFormat(Punto.Pos.z, prec_dec, 0))
         End If
         MyFile.WriteLine("11")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 3 * Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.x + Punto.DimSimb / 2 * Math.Sin(Punto.RotSimb + 3 * Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("21")
-        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 3 * Math.PI() / 4), prec_dec, 0))
+        MyFile.WriteLine(MyOutFormat(Punto.Pos.y + Punto.DimSimb / 2 * Math.Cos(Punto.RotSimb + 3 * Math.PI / 4), prec_dec, 0))
         MyFile.WriteLine("31")
         If Op2D.Checked = True Then
             MyFile.WriteLine(MyOutFormat(0, prec_dec, 0))
