@@ -963,7 +963,7 @@ Public Class ClsCmd
                     ' shows the layer colour, and the label shows message 567 instead of a number.
                     ' That label text is what slot 5 receives below.
                     If pti.PointByIndex(NumVp).ColoreSimb = -1 Then
-                        Dim bgf As PuntoTopo = pti.PointByIndex(NumVp)
+                        Dim bgf As CubeDoc.CubePuntoTopo = pti.PointByIndex(NumVp)
                         Dim bgl As Layer = vLayers.LayerByIndex(bgf.Layer)
                         frm_NuovoPunto.lbl_colore_simb.BackColor = GlobalColorTable.ColorTable(bgl.colore)
                         frm_NuovoPunto.lbl_colore_simb.Text = MsgLoader.GetMsg(567)
@@ -979,7 +979,7 @@ Public Class ClsCmd
                 If NumVp > 0 Then
                     ' The same -1 rule applies to the text colour, and this label feeds slot 6.
                     If pti.PointByIndex(NumVp).ColoreTxt = -1 Then
-                        Dim fgf As PuntoTopo = pti.PointByIndex(NumVp)
+                        Dim fgf As CubeDoc.CubePuntoTopo = pti.PointByIndex(NumVp)
                         Dim fgl As Layer = vLayers.LayerByIndex(fgf.Layer)
                         frm_NuovoPunto.lbl_colore.BackColor = GlobalColorTable.ColorTable(fgl.colore)
                         frm_NuovoPunto.lbl_colore.Text = MsgLoader.GetMsg(567)

@@ -1724,8 +1724,8 @@ Public Class FrmImpCubeA
         If Me.RadioButtonDatumProiezione.Checked Then
             ' A UTM job system is switched to geographic, with its predefined parameters, before
             ' the datum dialog opens.
-            If rs.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.UTM_SYS Then
-                rs.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.GEO_SYS
+            If rs.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstLocal Then
+                rs.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstPredefined
                 rs.InitPredefinedParams()
             End If
             ' Latitudine and Longitudine hold the values last written during LeggeSQL: the last

@@ -624,11 +624,11 @@ Partial Public Class GrafPianta
                         BufferGr.FillPie(BrushTriangolo, RealToScreenX(STESSA.Vertex(2).x - (STESSA.Vertex(0).y * 0.75)),
                                                          RealToScreenY(STESSA.Vertex(2).y + (STESSA.Vertex(0).y * 0.75)),
                                                          CSng(STESSA.Vertex(0).y * 1.5 * FattScreen),
-                                                         CSng(STESSA.Vertex(0).y * 1.5 * FattScreen), 0.0, 90.0)
+                                                         CSng(STESSA.Vertex(0).y * 1.5 * FattScreen), 0.0F, 90.0F)
                         BufferGr.FillPie(BrushTriangolo, RealToScreenX(STESSA.Vertex(2).x - (STESSA.Vertex(0).y * 0.75)),
                                                          RealToScreenY(STESSA.Vertex(2).y + (STESSA.Vertex(0).y * 0.75)),
                                                          CSng(STESSA.Vertex(0).y * 1.5 * FattScreen),
-                                                         CSng(STESSA.Vertex(0).y * 1.5 * FattScreen), 180.0, 90.0)
+                                                         CSng(STESSA.Vertex(0).y * 1.5 * FattScreen), 180.0F, 90.0F)
                     End If
 
                     sectionFattor = CSng(STESSA.Vertex(0).x * CharFact * FattScreen)

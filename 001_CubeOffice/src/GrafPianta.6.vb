@@ -76,17 +76,17 @@ Partial Public Class GrafPianta
                         ' r = 2 with FattScreen = 10 gives a 40-unit square.
                         BufferGr.DrawEllipse(penItem, RealToScreenX(dis.Vertex(1).x + deltaX - dis.Vertex(2).x), _
                                              RealToScreenY(dis.Vertex(1).y + deltaY + dis.Vertex(2).x), _
-                                             dis.Vertex(2).x * 2 * FattScreen, _
-                                             dis.Vertex(2).x * 2 * FattScreen)
+                                             CSng(dis.Vertex(2).x * 2 * FattScreen), _
+                                             CSng(dis.Vertex(2).x * 2 * FattScreen))
                     Case 4      'ARCO
                         ' Start and sweep angles are kept in radians in Vertex(2).y and
                         ' Vertex(2).z; DrawArc takes degrees, so π/2 becomes 90.
                         BufferGr.DrawArc(penItem, RealToScreenX(dis.Vertex(1).x + deltaX - dis.Vertex(2).x), _
                                              RealToScreenY(dis.Vertex(1).y + deltaY + dis.Vertex(2).x), _
-                                             dis.Vertex(2).x * 2 * FattScreen, _
-                                             dis.Vertex(2).x * 2 * FattScreen, _
-                                             dis.Vertex(2).y * 180 / Math.PI, _
-                                             dis.Vertex(2).z * 180 / Math.PI)
+                                             CSng(dis.Vertex(2).x * 2 * FattScreen), _
+                                             CSng(dis.Vertex(2).x * 2 * FattScreen), _
+                                             CSng(dis.Vertex(2).y * 180 / Math.PI), _
+                                             CSng(dis.Vertex(2).z * 180 / Math.PI))
                     Case 5
                         ' The point is drawn as a line one pixel long in x and y, so it shows as a
                         ' dot.
@@ -318,26 +318,26 @@ Partial Public Class GrafPianta
                             If dis.Vertex(0).y * FattScreen > 3 Then
                                 BufferGr.DrawEllipse(penItem, RealToScreenX(dis.Vertex(2).x + deltaX - dis.Vertex(0).y * 0.75), _
                                                               RealToScreenY(dis.Vertex(2).y + deltaY + dis.Vertex(0).y * 0.75), _
-                                                         dis.Vertex(0).y * 1.5 * FattScreen, _
-                                                         dis.Vertex(0).y * 1.5 * FattScreen)
+                                                         CSng(dis.Vertex(0).y * 1.5 * FattScreen), _
+                                                         CSng(dis.Vertex(0).y * 1.5 * FattScreen))
                             End If
                         ElseIf dis.TipoLin = 4 Then 'PUNTO PIENO
                             If dis.Vertex(0).y * FattScreen > 3 Then
                                 BufferGr.DrawEllipse(penItem, RealToScreenX(dis.Vertex(2).x + deltaX - dis.Vertex(0).y * 0.75), _
                                                               RealToScreenY(dis.Vertex(2).y + deltaY + dis.Vertex(0).y * 0.75), _
-                                                         dis.Vertex(0).y * 1.5 * FattScreen, _
-                                                         dis.Vertex(0).y * 1.5 * FattScreen)
+                                                         CSng(dis.Vertex(0).y * 1.5 * FattScreen), _
+                                                         CSng(dis.Vertex(0).y * 1.5 * FattScreen))
 
                                 ' The two pies fill opposite quarters, 0-90 and 180-270 degrees,
                                 ' inside the same circle.
                                 BufferGr.FillPie(Sbaffo, RealToScreenX(dis.Vertex(2).x + deltaX - dis.Vertex(0).y * 0.75), _
                                                              RealToScreenY(dis.Vertex(2).y + deltaY + dis.Vertex(0).y * 0.75), _
-                                                         dis.Vertex(0).y * 1.5 * FattScreen, _
-                                                         dis.Vertex(0).y * 1.5 * FattScreen, 0.0F, 90.0F)
+                                                         CSng(dis.Vertex(0).y * 1.5 * FattScreen), _
+                                                         CSng(dis.Vertex(0).y * 1.5 * FattScreen), 0.0F, 90.0F)
                                 BufferGr.FillPie(Sbaffo, RealToScreenX(dis.Vertex(2).x + deltaX - dis.Vertex(0).y * 0.75), _
                                                              RealToScreenY(dis.Vertex(2).y + deltaY + dis.Vertex(0).y * 0.75), _
-                                                         dis.Vertex(0).y * 1.5 * FattScreen, _
-                                                         dis.Vertex(0).y * 1.5 * FattScreen, 180.0F, 90.0F)
+                                                         CSng(dis.Vertex(0).y * 1.5 * FattScreen), _
+                                                         CSng(dis.Vertex(0).y * 1.5 * FattScreen), 180.0F, 90.0F)
 
                             End If
                         End If

@@ -50,7 +50,7 @@ Partial Public Class GrafPianta
                     ' centred on the point only when RealToScreenY maps a larger plan Y to a
                     ' smaller screen Y. RotSimb is not applied, which makes no difference for
                     ' a circle.
-                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb * 0.5), RealToScreenY(PosY + Pt.DimSimb * 0.5), Pt.DimSimb * FattScreen, Pt.DimSimb * FattScreen)
+                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb * 0.5), RealToScreenY(PosY + Pt.DimSimb * 0.5), CSng(Pt.DimSimb * FattScreen), CSng(Pt.DimSimb * FattScreen))
                 End If
             Case 3 'triangolo vuoto
                 Dim linePoints(3) As Point
@@ -89,7 +89,7 @@ Partial Public Class GrafPianta
             ' circle.
             Case 5 'quadrato vuoto
                 If (Pt.DimSimb * FattScreen > 1.0 And Pt.DimSimb * FattScreen < 100000) Then
-                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb * 0.5), RealToScreenY(PosY + Pt.DimSimb * 0.5), Pt.DimSimb * FattScreen, Pt.DimSimb * FattScreen)
+                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb * 0.5), RealToScreenY(PosY + Pt.DimSimb * 0.5), CSng(Pt.DimSimb * FattScreen), CSng(Pt.DimSimb * FattScreen))
                 End If
                 Dim linePoints(3) As Point
                 linePoints(0).X = RealToScreenX(PosX - Pt.DimSimb * 0.5 * Math.Sin(Pt.RotSimb))
@@ -185,7 +185,7 @@ Partial Public Class GrafPianta
                 ' The rays have the same length as the circle's radius, so their tips touch
                 ' the circle.
                 If (Pt.DimSimb * FattScreen > 1.0 And Pt.DimSimb * FattScreen < 100000) Then
-                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb * 0.5), RealToScreenY(PosY + Pt.DimSimb * 0.5), Pt.DimSimb * FattScreen, Pt.DimSimb * FattScreen)
+                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb * 0.5), RealToScreenY(PosY + Pt.DimSimb * 0.5), CSng(Pt.DimSimb * FattScreen), CSng(Pt.DimSimb * FattScreen))
                 End If
                 Dim linePoints(7) As Point
                 linePoints(0).X = RealToScreenX(PosX - Pt.DimSimb * 0.5 * Math.Sin(Pt.RotSimb))
@@ -225,7 +225,7 @@ Partial Public Class GrafPianta
                 ' Both the test and the box use half the marker size here, so the small circle
                 ' has diameter DimSimb/2 while the cross arms keep the full DimSimb.
                 If (Pt.DimSimb / 2.0 * FattScreen > 1.0 And Pt.DimSimb / 2.0 * FattScreen < 100000) Then
-                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb / 4.0), RealToScreenY(PosY + Pt.DimSimb / 4.0), Pt.DimSimb / 2.0 * FattScreen, Pt.DimSimb / 2.0 * FattScreen)
+                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb / 4.0), RealToScreenY(PosY + Pt.DimSimb / 4.0), CSng(Pt.DimSimb / 2.0 * FattScreen), CSng(Pt.DimSimb / 2.0 * FattScreen))
                 End If
                 Dim linePoints(3) As Point
                 linePoints(0).X = RealToScreenX(PosX - Pt.DimSimb * 0.5 * Math.Sin(Pt.RotSimb))
@@ -269,8 +269,8 @@ Partial Public Class GrafPianta
             Case 13 'circolino pieno
                 'circolini
                 If (Pt.DimSimb / 2.0 * FattScreen > 1.0 And Pt.DimSimb / 2.0 * FattScreen < 100000) Then
-                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb * 0.5), RealToScreenY(PosY + Pt.DimSimb * 0.5), Pt.DimSimb * FattScreen, Pt.DimSimb * FattScreen)
-                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb / 4.0), RealToScreenY(PosY + Pt.DimSimb / 4.0), Pt.DimSimb / 2.0 * FattScreen, Pt.DimSimb / 2.0 * FattScreen)
+                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb * 0.5), RealToScreenY(PosY + Pt.DimSimb * 0.5), CSng(Pt.DimSimb * FattScreen), CSng(Pt.DimSimb * FattScreen))
+                    BufferGraphic.DrawEllipse(Penna, RealToScreenX(PosX - Pt.DimSimb / 4.0), RealToScreenY(PosY + Pt.DimSimb / 4.0), CSng(Pt.DimSimb / 2.0 * FattScreen), CSng(Pt.DimSimb / 2.0 * FattScreen))
                 End If
             Case 14 'quadratino vuoto
                 'primo quadrato

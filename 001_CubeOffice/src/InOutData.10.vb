@@ -21,8 +21,8 @@ Partial Public Class InOutData
 
         ' A plain RefSys type is switched to GpsDatum with predefined parameters, so gps_predef
         ' holds values for the datum dialog and the projection below.
-        If RefParams.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.RefSys Then
-            RefParams.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.GpsDatum
+        If RefParams.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstLocal Then
+            RefParams.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstPredefined
             RefParams.InitPredefinedParams()
         End If
         Dim Nomelib As String = ""
@@ -304,7 +304,7 @@ Partial Public Class InOutData
                                     DatumGeo = RefParams.gps_predef.Datum
 
                                     If NameFuseau <> "" Then
-                                        Geodesia.CaricaGrigliatoItaliano(NameFuseau, IndexGrigliato, FileGrigliato)
+                                        CubeRefSysItaly.CaricaGrigliatoItaliano(NameFuseau, IndexGrigliato)
 
                                         ' If the grid analysis fails, the new book is removed the
                                         ' same way and the import ends.
@@ -343,7 +343,7 @@ Partial Public Class InOutData
                                     ' SceltaProiezione is skipped only when the country is
                                     ' Netherlands and the projection is RDNAPTRANS2008 together.
                                     If NomePaese <> "Netherlands" Or Proiezione <> "RDNAPTRANS2008" Then
-                                        Geodesia.SceltaProiezione()
+                                        Geodesia.SceltaProiezione(RefParams.gps_predef)
                                     End If
                                     ' These values are taken once here and passed unchanged to
                                     ' every point conversion and offset-point calculation.
@@ -781,7 +781,7 @@ Partial Public Class InOutData
 
                                         newX = newX + Ltopo * Math.Sin(theAz)
                                         newY = newY + Ltopo * Math.Cos(theAz)
-                                        Geodesia.Da_Cartografiche_a_Geografiche(RefParams.gps_predef, newX, newY, LatPunto, LonPunto)
+                                        Geodesia.Da_Cartografiche_a_Geografiche(RefParams.gps_predef, newX, newY, theAlt, LatPunto, LonPunto, theAlt, True)
 
                                         ' UsaOndulGeoid is False only for a WGS 84 ellipsoid. In
                                         ' every other case the projected point goes through

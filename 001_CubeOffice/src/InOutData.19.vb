@@ -116,7 +116,7 @@ Partial Public Class InOutData
                                             ' Every vertex height is raised by Qsep, the mean
                                             ' height separation passed in by the caller.
                                             Q0 = .Vertex(m).z + Qsep
-                                            Geodesia.Da_Cartografiche_a_Geografiche(refSys.gps_predef, xg, yg, LL0, LAT0)
+                                            Geodesia.Da_Cartografiche_a_Geografiche(refSys.gps_predef, xg, yg, Q0, LL0, LAT0, Q0, True)
                                             If active Then
                                                 Geodesia.Da_Geografiche_a_Geocentriche(LL0, LAT0, Q0, xg7P, yg7P, zg7P, aMagg, ecc)
                                                 Geodesia.Calcola_con_7Parametri_Inverso(xg7P, yg7P, zg7P, xg, yg, zg, ds, txDM, tyDM, tzDM, rxDM, ryDM, rzDM)
@@ -134,7 +134,7 @@ Partial Public Class InOutData
                                         yg = .Vertex(m).y
                                         Q0 = .Vertex(m).z + Qsep
 
-                                        Geodesia.Da_Cartografiche_a_Geografiche(refSys.gps_predef, xg, yg, LL0, LAT0)
+                                        Geodesia.Da_Cartografiche_a_Geografiche(refSys.gps_predef, xg, yg, Q0, LL0, LAT0, Q0, True)
                                         If active Then
                                             Geodesia.Da_Geografiche_a_Geocentriche(LL0, LAT0, Q0, xg7P, yg7P, zg7P, aMagg, ecc)
                                             Geodesia.Calcola_con_7Parametri_Inverso(xg7P, yg7P, zg7P, xg, yg, zg, ds, txDM, tyDM, tzDM, rxDM, ryDM, rzDM)
@@ -163,7 +163,7 @@ Partial Public Class InOutData
                                             xg = .Vertex(m).x
                                             yg = .Vertex(m).y
                                             Q0 = .Vertex(m).z + Qsep
-                                            Geodesia.Da_Cartografiche_a_Geografiche(refSys.gps_predef, xg, yg, LL0, LAT0)
+                                            Geodesia.Da_Cartografiche_a_Geografiche(refSys.gps_predef, xg, yg, Q0, LL0, LAT0, Q0, True)
                                             If active Then
                                                 Geodesia.Da_Geografiche_a_Geocentriche(LL0, LAT0, Q0, xg7P, yg7P, zg7P, aMagg, ecc)
                                                 Geodesia.Calcola_con_7Parametri_Inverso(xg7P, yg7P, zg7P, xg, yg, zg, ds, txDM, tyDM, tzDM, rxDM, ryDM, rzDM)
@@ -633,7 +633,7 @@ Partial Public Class InOutData
                         yg = Ptrans.Pos.y
                         Altitudine = Ptrans.Pos.z
 
-                        Geodesia.Da_Cartografiche_a_Geografiche(refSys.gps_predef, xg, yg, LL0, LAT0)
+                        Geodesia.Da_Cartografiche_a_Geografiche(refSys.gps_predef, xg, yg, Altitudine, LL0, LAT0, Altitudine, True)
                         ' The local height is moved onto the GPS height reference by adding the
                         ' mean separation.
                         Q0 = Altitudine + Qsep

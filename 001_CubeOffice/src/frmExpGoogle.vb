@@ -75,7 +75,7 @@ Public Class frmExpGoogle
                         RefSystemDatum.Geodesia.ProiezioneRL.Az = RefSystemDatum.Geodesia.ProiezioneR.Az * Math.PI / 180
                         RefSystemDatum.Geodesia.ProiezioneRL.RectG = RefSystemDatum.Geodesia.ProiezioneR.RectG * Math.PI / 180
 
-                        RefSystemDatum.Geodesia.SceltaProiezione()
+                        RefSystemDatum.Geodesia.SceltaProiezione(rsParams.gps_predef)
                         ' An empty country name means no system was chosen. The parameters are
                         ' still saved below.
                         If rsParams.gps_predef.NomePaese = "" Then
@@ -102,7 +102,7 @@ Public Class frmExpGoogle
 
 
                 RefSystemDatum.Geodesia.LeggeDBSistemi(rsParams.gps_predef, path, NomePaese, Datum, Proiezione)
-                RefSystemDatum.Geodesia.SceltaProiezione()
+                RefSystemDatum.Geodesia.SceltaProiezione(rsParams.gps_predef)
             End If
 
 

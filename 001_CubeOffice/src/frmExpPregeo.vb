@@ -209,7 +209,6 @@ Public Class frmExpPregeo
         Dim i, k, j, nk As Int32
         Dim b As String = ""
         Dim lat, lon, quota As Double
-        Dim MyGeoWGS As RefSystemDatum.geocentriche = Nothing
         For k = 1 To LibrettiMisure.GetUpperBound(0)
             Try
                 i = LibrettiMisure(k).PuntiGPS.GetUpperBound(0)
@@ -228,7 +227,7 @@ Public Class frmExpPregeo
                             lon = LibrettiMisure(k).PuntiGPS(h).gpsCoordg(j).Lon * Math.PI / 180
                             quota = LibrettiMisure(k).PuntiGPS(h).gpsCoordg(j).Alt
                             Dim xg, yg, zg As Double
-                            MyGeoWGS = RefSystemDatum.Geodesia.Da_Geografiche_a_Geocentriche(lat, lon, quota, xg, yg, zg, _
+                            RefSystemDatum.Geodesia.Da_Geografiche_a_Geocentriche(lat, lon, quota, xg, yg, zg, _
                             AsseMaggioreWGS, eWGS)
                             TextBoxGx.Text = MyOutFormat(xg, "0.000", 0)
                             TextBoxGy.Text = MyOutFormat(yg, "0.000", 0)
@@ -957,8 +956,7 @@ Public Class frmExpPregeo
                                                         Dim lonh As Double = LibrettiMisure(NumLibretto).PuntiGPS(nj).gpsCoordg(ik).Lon * Math.PI / 180.0
                                                         Alt = LibrettiMisure(NumLibretto).PuntiGPS(nj).gpsCoordg(ik).Alt
                                                         Dim x, y, z As Double
-                                                        Dim MyGeoWGS As RefSystemDatum.geocentriche
-                                                        MyGeoWGS = RefSystemDatum.Geodesia.Da_Geografiche_a_Geocentriche(latg, lonh, Alt, x, y, _
+                                                        RefSystemDatum.Geodesia.Da_Geografiche_a_Geocentriche(latg, lonh, Alt, x, y, _
                                                         z, AsseMaggioreWGS, eWGS)
                                                         Dim dx, dy, dz As Double
                                                         ' The vector runs from the base to the point. The

@@ -41,7 +41,7 @@ Public Class frm_StileQt
             Brush1 = New HatchBrush(HatchStyle.BackwardDiagonal, Color.White, Color.Black)
             Brush2 = New SolidBrush(Color.LimeGreen)
             ' The font uses the same 20 px per unit scale as the other preview dimensions.
-            Font1 = New Font(ListFont.Text, Val(txt_DimFont.Text) * CharFact / 1000 * 20, _
+            Font1 = New Font(ListFont.Text, CSng(Val(txt_DimFont.Text) * CharFact / 1000 * 20), _
              FontStyle.Regular)
             With PicAnte
                 ' The preview is drawn straight onto the picture box outside any Paint handler, so

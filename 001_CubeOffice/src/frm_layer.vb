@@ -439,7 +439,7 @@ Public Class frm_layer
         Next
         '3) cerco punti topo
         MaxInd = PuntiTopo.GetCount
-        Dim ObjPunto As CubeDoc.Types.PuntoTopo
+        Dim ObjPunto As CubeDoc.CubePuntoTopo
         For IndD = 1 To MaxInd
             ObjPunto = PuntiTopo.PointByIndex(IndD)
             If ObjPunto.Nome <> "" Then

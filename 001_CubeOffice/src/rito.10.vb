@@ -368,15 +368,15 @@ Partial Public Class rito
 
             ' The red arms follow RotazAssi and the green arms are perpendicular to it.
             PicCADPianta.CreateGraphics.DrawLine(Pens.Red, RealToScreenX(PosPuntoCad.x), RealToScreenY(PosPuntoCad.y),
-                                  RealToScreenX(PosPuntoCad.x) + LungAss * Math.Sin(RotazAssi), RealToScreenY(PosPuntoCad.y) + LungAss * Math.Cos(RotazAssi))
+                                  RealToScreenX(PosPuntoCad.x) + CType(LungAss * Math.Sin(RotazAssi), Single), RealToScreenY(PosPuntoCad.y) + CType(LungAss * Math.Cos(RotazAssi), Single))
             PicCADPianta.CreateGraphics.DrawLine(Pens.Red, RealToScreenX(PosPuntoCad.x), RealToScreenY(PosPuntoCad.y),
-                                  RealToScreenX(PosPuntoCad.x) - LungAss * Math.Sin(RotazAssi), RealToScreenY(PosPuntoCad.y) - LungAss * Math.Cos(RotazAssi))
+                                  RealToScreenX(PosPuntoCad.x) - CType(LungAss * Math.Sin(RotazAssi), Single), RealToScreenY(PosPuntoCad.y) - CType(LungAss * Math.Cos(RotazAssi), Single))
             PicCADPianta.CreateGraphics.DrawLine(Pens.Green, RealToScreenX(PosPuntoCad.x), RealToScreenY(PosPuntoCad.y),
-                                  RealToScreenX(PosPuntoCad.x) + LungAss * Math.Sin(RotazAssi + Math.PI / 2),
-                                  RealToScreenY(PosPuntoCad.y) + LungAss * Math.Cos(RotazAssi + Math.PI / 2))
+                                  RealToScreenX(PosPuntoCad.x) + CType(LungAss * Math.Sin(RotazAssi + Math.PI / 2), Single),
+                                  RealToScreenY(PosPuntoCad.y) + CType(LungAss * Math.Cos(RotazAssi + Math.PI / 2), Single))
             PicCADPianta.CreateGraphics.DrawLine(Pens.Green, RealToScreenX(PosPuntoCad.x), RealToScreenY(PosPuntoCad.y),
-                                  RealToScreenX(PosPuntoCad.x) - LungAss * Math.Sin(RotazAssi + Math.PI / 2),
-                                  RealToScreenY(PosPuntoCad.y) - LungAss * Math.Cos(RotazAssi + Math.PI / 2))
+                                  RealToScreenX(PosPuntoCad.x) - CType(LungAss * Math.Sin(RotazAssi + Math.PI / 2), Single),
+                                  RealToScreenY(PosPuntoCad.y) - CType(LungAss * Math.Cos(RotazAssi + Math.PI / 2), Single))
             ' The snap symbol appears only with a snap type, an active command or grips, and the
             ' symbol option enabled.
             If ValTipoSnap > 0 And (VarCmdS > 0 Or TipoGrips > 0) AndAlso SiSimboloOsnap() Then

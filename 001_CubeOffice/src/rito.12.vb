@@ -252,10 +252,10 @@ Partial Public Class rito
                     ' gives 8 px, so a 4 px offset.
                     If ptTopo.Tipo > 100 And ptTopo.Tipo <= 200 Then
                         BrushPt.Color = Color.Blue
-                        BufferGraphic.FillEllipse(BrushPt, RealToScreenX(ptTopo.Pos.x) - (ptTopo.DimSimb / 4 * FattScreen), RealToScreenY(ptTopo.Pos.y) - (ptTopo.DimSimb / 4 * FattScreen), (ptTopo.DimSimb / 2 * FattScreen), (ptTopo.DimSimb / 2 * FattScreen))
+                        BufferGraphic.FillEllipse(BrushPt, RealToScreenX(ptTopo.Pos.x) - CType(ptTopo.DimSimb / 4 * FattScreen, Single), RealToScreenY(ptTopo.Pos.y) - CType(ptTopo.DimSimb / 4 * FattScreen, Single), CType(ptTopo.DimSimb / 2 * FattScreen, Single), CType(ptTopo.DimSimb / 2 * FattScreen, Single))
                     ElseIf ptTopo.Tipo > 200 And ptTopo.Tipo <= 300 Then
                         PenPt.Color = Color.Blue
-                        BufferGraphic.DrawEllipse(PenPt, RealToScreenX(ptTopo.Pos.x) - (ptTopo.DimSimb / 4 * FattScreen), RealToScreenY(ptTopo.Pos.y) - (ptTopo.DimSimb / 4 * FattScreen), (ptTopo.DimSimb / 2 * FattScreen), (ptTopo.DimSimb / 2 * FattScreen))
+                        BufferGraphic.DrawEllipse(PenPt, RealToScreenX(ptTopo.Pos.x) - CType(ptTopo.DimSimb / 4 * FattScreen, Single), RealToScreenY(ptTopo.Pos.y) - CType(ptTopo.DimSimb / 4 * FattScreen, Single), CType(ptTopo.DimSimb / 2 * FattScreen, Single), CType(ptTopo.DimSimb / 2 * FattScreen, Single))
                     End If
 
                 Else                               '----> modo ricalibratura e GoGo

@@ -586,8 +586,8 @@ Partial Public Class rito
                                     BufferGraphicTemp.DrawArc( _
                                             il_Pens _
                                             , RealToScreenX(VertiXG - r), RealToScreenY(VertiYG + r) _
-                                            , r * 2 * FattScreen, r * 2 * FattScreen _
-                                            , ApA * 180 / PI, ApL * 180 / PI)
+                                            , CType(r * 2 * FattScreen, Single), CType(r * 2 * FattScreen, Single) _
+                                            , CType(ApA * 180 / PI, Single), CType(ApL * 180 / PI, Single))
                                     BufferGraphicTemp.DrawLine(PensG, RealToScreenX(VertiXG), RealToScreenY(VertiYG) _
                                                                      , RealToScreenX(PuntoLatente.x), RealToScreenY(PuntoLatente.y))
 
@@ -627,8 +627,8 @@ Partial Public Class rito
                                 r = Sqrt((P1Click.x - PuntoLatente.x) ^ 2 + (P1Click.y - PuntoLatente.y) ^ 2)
                                 PensG.DashStyle = Drawing2D.DashStyle.Dash
                                 BufferGraphicTemp.DrawEllipse(il_Pens, RealToScreenX(P1Click.x - r), _
-                                        RealToScreenY(P1Click.y + r), r * 2 * FattScreen, _
-                                        r * 2 * FattScreen)
+                                        RealToScreenY(P1Click.y + r), CType(r * 2 * FattScreen, Single), _
+                                        CType(r * 2 * FattScreen, Single))
 
                                 BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), _
                                         RealToScreenY(P1Click.y), RealToScreenX(PuntoLatente.x), _
@@ -930,7 +930,7 @@ Partial Public Class rito
                                         ' constructor throw, which the outer Catch reports in a
                                         ' message box.
                                         r = .Vertex(10).x * CharFact * FattScreen
-                                        Dim dimensioniLocale As New System.Drawing.Font(.StriNomi, r, System.Drawing.FontStyle.Regular)
+                                        Dim dimensioniLocale As New System.Drawing.Font(.StriNomi, CType(r, Single), System.Drawing.FontStyle.Regular)
                                         BufferGraphicTemp.TranslateTransform(RealToScreenX(PuntoLatente.x), RealToScreenY(PuntoLatente.y))
                                         BufferGraphicTemp.RotateTransform(CType(.Vertex(11).x * 180 / PI, Single))
                                         BufferGraphicTemp.DrawString(StringaQuotatura(EntQuota), dimensioniLocale, Brushes.Gray, 0, 0)
@@ -949,7 +949,7 @@ Partial Public Class rito
                                         RealToScreenY(P1Click.y), RealToScreenX(PuntoLatente.x), _
                                         RealToScreenY(PuntoLatente.y))
                                         r = .Vertex(0).z * CharFact * FattScreen
-                                        Dim dimensioniLocale As New System.Drawing.Font(.StriNomi, r, System.Drawing.FontStyle.Regular)
+                                        Dim dimensioniLocale As New System.Drawing.Font(.StriNomi, CType(r, Single), System.Drawing.FontStyle.Regular)
 
                                         BufferGraphicTemp.TranslateTransform(RealToScreenX(PuntoLatente.x), RealToScreenY(PuntoLatente.y))
                                         xx = .Vertex(2).x - .Vertex(1).x
@@ -977,7 +977,7 @@ Partial Public Class rito
                                         RealToScreenY(P1Click.y), RealToScreenX(PuntoLatente.x), _
                                         RealToScreenY(PuntoLatente.y))
                                         r = .Vertex(0).z * CharFact * FattScreen
-                                        Dim dimensioniLocale As New System.Drawing.Font(.StriNomi, r, System.Drawing.FontStyle.Regular)
+                                        Dim dimensioniLocale As New System.Drawing.Font(.StriNomi, CType(r, Single), System.Drawing.FontStyle.Regular)
 
                                         BufferGraphicTemp.TranslateTransform(RealToScreenX(PuntoLatente.x), RealToScreenY(PuntoLatente.y))
                                         ' The perimeter label follows the last side. If that
@@ -1010,7 +1010,7 @@ Partial Public Class rito
                                         RealToScreenY(P1Click.y), RealToScreenX(PuntoLatente.x), _
                                         RealToScreenY(PuntoLatente.y))
                                         r = .Vertex(0).x * CharFact * FattScreen
-                                        Dim dimensioniLocale As New System.Drawing.Font(.StriNomi, r, System.Drawing.FontStyle.Regular)
+                                        Dim dimensioniLocale As New System.Drawing.Font(.StriNomi, CType(r, Single), System.Drawing.FontStyle.Regular)
 
                                         BufferGraphicTemp.DrawString(.Stri, dimensioniLocale, Brushes.Gray, RealToScreenX(PuntoLatente.x), RealToScreenY(PuntoLatente.y))
                                         BufferGraphicTemp.ResetTransform()
@@ -1028,7 +1028,7 @@ Partial Public Class rito
                                         RealToScreenY(P1Click.y), RealToScreenX(PuntoLatente.x), _
                                         RealToScreenY(PuntoLatente.y))
                                         r = .Vertex(0).z * CharFact * FattScreen
-                                        Dim dimensioniLocale As New System.Drawing.Font(.StriNomi, r, System.Drawing.FontStyle.Regular)
+                                        Dim dimensioniLocale As New System.Drawing.Font(.StriNomi, CType(r, Single), System.Drawing.FontStyle.Regular)
 
                                         BufferGraphicTemp.TranslateTransform(RealToScreenX(PuntoLatente.x), RealToScreenY(PuntoLatente.y))
                                         xx = .Vertex(2).x - .Vertex(1).x
@@ -1294,8 +1294,8 @@ Partial Public Class rito
                                     ' ApL taken before AzimutToDirez, which draws the bearing from
                                     ' north clockwise.
                                     BufferGraphicTemp.DrawArc(PensG, RealToScreenX(P1Click.x - CoordC) _
-                                        , RealToScreenY(P1Click.y + CoordC), CoordR, CoordR, 270, _
-                                                            ApL * 180 / PI)
+                                        , RealToScreenY(P1Click.y + CoordC), CType(CoordR, Single), CType(CoordR, Single), 270, _
+                                                            CType(ApL * 180 / PI, Single))
                                     ' The angle text sits at the mid-angle point of the arc,
                                     ' CoordC*(Sin, Cos)(ApL/2) from P1. Example: radius 10 and
                                     ' bearing 90° put it at about (7.07, 7.07). If that point
@@ -1379,8 +1379,8 @@ Partial Public Class rito
                                 If CoordC > teta Then 'RCir_Centro
                                     BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), RealToScreenY(P1Click.y), RealToScreenX(P1Click.x), RealToScreenY(P1Click.y + CoordC))
                                     BufferGraphicTemp.DrawArc(PensG, RealToScreenX(P1Click.x - CoordC) _
-                                        , RealToScreenY(P1Click.y + CoordC), CoordR, CoordR, 270, _
-                                                            ApL * 180 / PI)
+                                        , RealToScreenY(P1Click.y + CoordC), CType(CoordR, Single), CType(CoordR, Single), 270, _
+                                                            CType(ApL * 180 / PI, Single))
                                     If RealToScreenY(P1Click.y + CoordC * Cos(ApL / 2)) > _
                                          FinY - 18 Then
                                         'Dimensione e posizionamento del raggio
@@ -1405,7 +1405,7 @@ Partial Public Class rito
                             If VarCmdS = 2 Then
                                 CoordC = Abs((P1Click.x - PuntoLatente.x)) 'Diametro
                                 BufferGraphicTemp.DrawEllipse(Pens, RealToScreenX(P1Click.x - CoordC) _
-                                        , RealToScreenY(P1Click.y + CoordC), CoordC * 2 * FattScreen, CoordC * 2 * FattScreen)
+                                        , RealToScreenY(P1Click.y + CoordC), CType(CoordC * 2 * FattScreen, Single), CType(CoordC * 2 * FattScreen, Single))
                             End If
 
                             If VarCmdS = 3 Then 'Verso 2
@@ -1414,7 +1414,7 @@ Partial Public Class rito
                                 ' the first step is kept in LocalVarDouble(0). The vertical one
                                 ' follows the cursor's Y offset.
                                 BufferGraphicTemp.DrawEllipse(Pens, RealToScreenX(P1Click.x - LocalVarDouble(0)) _
-                                , RealToScreenY(P1Click.y + CoordC), LocalVarDouble(0) * 2 * FattScreen, CoordC * 2 * FattScreen)
+                                , RealToScreenY(P1Click.y + CoordC), CType(LocalVarDouble(0) * 2 * FattScreen, Single), CType(CoordC * 2 * FattScreen, Single))
                             End If
 
                             BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), RealToScreenY(P1Click.y), _
@@ -1454,7 +1454,7 @@ Partial Public Class rito
                             CoordC = Sqrt((P1Click.x - PuntoLatente.x) ^ 2 + (P1Click.y - PuntoLatente.y) ^ 2) 'Raggio
                             PensG.DashStyle = Drawing2D.DashStyle.Dash
                             BufferGraphicTemp.DrawEllipse(Pens, RealToScreenX(P1Click.x - CoordC) _
-                                        , RealToScreenY(P1Click.y + CoordC), CoordC * 2 * FattScreen, CoordC * 2 * FattScreen)
+                                        , RealToScreenY(P1Click.y + CoordC), CType(CoordC * 2 * FattScreen, Single), CType(CoordC * 2 * FattScreen, Single))
 
                             BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), RealToScreenY(P1Click.y), _
                                                                         RealToScreenX(PuntoLatente.x), RealToScreenY(PuntoLatente.y))
@@ -1496,7 +1496,7 @@ Partial Public Class rito
                                 PensG.DashStyle = Drawing2D.DashStyle.Dash
                                 BufferGraphicTemp.DrawEllipse(Pens _
                                         , RealToScreenX(VertiXG - r), RealToScreenY(VertiYG + r) _
-                                        , r * 2 * FattScreen, r * 2 * FattScreen)
+                                        , CType(r * 2 * FattScreen, Single), CType(r * 2 * FattScreen, Single))
 
 
                                 BufferGraphicTemp.DrawLine(PensG, RealToScreenX(VertiXG), RealToScreenY(VertiYG) _
@@ -1545,7 +1545,7 @@ Partial Public Class rito
                                 PensG.DashStyle = Drawing2D.DashStyle.Dash
                                 BufferGraphicTemp.DrawEllipse(Pens _
                                                 , RealToScreenX(VertiXG - r), RealToScreenY(VertiYG + r) _
-                                                , r * 2 * FattScreen, r * 2 * FattScreen)
+                                                , CType(r * 2 * FattScreen, Single), CType(r * 2 * FattScreen, Single))
                                 BufferGraphicTemp.DrawLine(PensG, RealToScreenX(VertiXG), RealToScreenY(VertiYG) _
                                                                  , RealToScreenX(PuntoLatente.x), RealToScreenY(PuntoLatente.y))
 
@@ -1620,8 +1620,8 @@ Partial Public Class rito
                                 PensG.DashStyle = Drawing2D.DashStyle.Dash
                                 BufferGraphicTemp.DrawArc( _
                                         Pens, RealToScreenX(VertiXG - r), RealToScreenY(VertiYG + r) _
-                                        , r * 2 * FattScreen, r * 2 * FattScreen _
-                                        , ApA * 180 / PI, ApL * 180 / PI)
+                                        , CType(r * 2 * FattScreen, Single), CType(r * 2 * FattScreen, Single) _
+                                        , CType(ApA * 180 / PI, Single), CType(ApL * 180 / PI, Single))
                                 BufferGraphicTemp.DrawLine(PensG, RealToScreenX(VertiXG), RealToScreenY(VertiYG) _
                                     , RealToScreenX(PuntoLatente.x), RealToScreenY(PuntoLatente.y))
 
@@ -1704,8 +1704,8 @@ Partial Public Class rito
                                 BufferGraphicTemp.DrawArc( _
                                         Pens, RealToScreenX(P1Click.x - LocalVarDouble(0)) _
                                         , RealToScreenY(P1Click.y + LocalVarDouble(0)) _
-                                        , LocalVarDouble(0) * 2 * FattScreen, LocalVarDouble(0) * 2 * FattScreen _
-                                        , ApA * 180 / PI, ApL * 180 / PI)
+                                        , CType(LocalVarDouble(0) * 2 * FattScreen, Single), CType(LocalVarDouble(0) * 2 * FattScreen, Single) _
+                                        , CType(ApA * 180 / PI, Single), CType(ApL * 180 / PI, Single))
                                 BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), RealToScreenY(P1Click.y), RealToScreenX(PuntoLatente.x), _
                                 RealToScreenY(PuntoLatente.y))
 
@@ -1762,8 +1762,8 @@ Partial Public Class rito
                                 PensG.DashStyle = Drawing2D.DashStyle.Dash
                                 BufferGraphicTemp.DrawArc( _
                                         Pens, RealToScreenX(VertiXG - r), RealToScreenY(VertiYG + r) _
-                                        , r * 2 * FattScreen, r * 2 * FattScreen _
-                                        , ApA * 180 / PI, ApL * 180 / PI)
+                                        , CType(r * 2 * FattScreen, Single), CType(r * 2 * FattScreen, Single) _
+                                        , CType(ApA * 180 / PI, Single), CType(ApL * 180 / PI, Single))
                                 BufferGraphicTemp.DrawLine(PensG, RealToScreenX(VertiXG), RealToScreenY(VertiYG) _
                                     , RealToScreenX(PuntoLatente.x), RealToScreenY(PuntoLatente.y))
 
@@ -1842,8 +1842,8 @@ Partial Public Class rito
                                 If CoordC > teta Then 'RCir_Centro
                                     BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), RealToScreenY(P1Click.y), RealToScreenX(P1Click.x), RealToScreenY(P1Click.y + CoordC))
                                     BufferGraphicTemp.DrawArc(PensG, RealToScreenX(P1Click.x - CoordC) _
-                                        , RealToScreenY(P1Click.y + CoordC), CoordR, CoordR, 270, _
-                                                            ApL * 180 / PI)
+                                        , RealToScreenY(P1Click.y + CoordC), CType(CoordR, Single), CType(CoordR, Single), 270, _
+                                                            CType(ApL * 180 / PI, Single))
                                     If RealToScreenY(P1Click.y + CoordC * Cos(ApL / 2)) > _
                                          FinY - 18 Then
                                         BufferGraphicTemp.DrawString(MsgLoader.GetMsg(1890) & " " & MyOutFormat(RadToUAng(ApL), dec_ang, 0), _
@@ -2255,8 +2255,8 @@ Partial Public Class rito
                                 If CoordC > teta Then 'RCir_Centro
                                     BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), RealToScreenY(P1Click.y), RealToScreenX(P1Click.x), RealToScreenY(P1Click.y + CoordC))
                                     BufferGraphicTemp.DrawArc(PensG, RealToScreenX(P1Click.x - CoordC) _
-                                        , RealToScreenY(P1Click.y + CoordC), CoordR, CoordR, 270, _
-                                                            ApL * 180 / PI)
+                                        , RealToScreenY(P1Click.y + CoordC), CType(CoordR, Single), CType(CoordR, Single), 270, _
+                                                            CType(ApL * 180 / PI, Single))
 
                                     BufferGraphicTemp.TranslateTransform(RealToScreenX(P1Click.x + CoordC * Sin(ApL / 2)), RealToScreenY(P1Click.y + CoordC * Cos(ApL / 2)))
                                     BufferGraphicTemp.DrawString(MsgLoader.GetMsg(1890) & " " & MyOutFormat(RadToUAng(ApL), dec_ang, 0), _
@@ -2358,13 +2358,13 @@ Partial Public Class rito
                                 BufferGraphicTemp.FillRectangle(Brush, RealToScreenX(.Origine.x _
                                             + PuntoLatente.x - P1Click.x), RealToScreenY(.Origine.y _
                                             + PuntoLatente.y - P1Click.y + .Bmp.Height * .FattScalaY), _
-                                            .Bmp.Width * .FattScalaX * FattScreen, .Bmp.Height _
-                                            * .FattScalaY * FattScreen)
+                                            CType(.Bmp.Width * .FattScalaX * FattScreen, Single), CType(.Bmp.Height _
+                                            * .FattScalaY * FattScreen, Single))
                                 BufferGraphicTemp.DrawRectangle(PensG, RealToScreenX(.Origine.x _
                                             + PuntoLatente.x - P1Click.x), RealToScreenY(.Origine.y _
                                             + PuntoLatente.y - P1Click.y + .Bmp.Height * .FattScalaY), _
-                                            .Bmp.Width * .FattScalaX * FattScreen, .Bmp.Height _
-                                            * .FattScalaY * FattScreen)
+                                            CType(.Bmp.Width * .FattScalaX * FattScreen, Single), CType(.Bmp.Height _
+                                            * .FattScalaY * FattScreen, Single))
                             End With
 
                             BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), RealToScreenY(P1Click.y), _
@@ -2463,8 +2463,8 @@ Partial Public Class rito
                                 If CoordC > teta Then 'RCir_Centro
                                     BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), RealToScreenY(P1Click.y), RealToScreenX(P1Click.x), RealToScreenY(P1Click.y + CoordC))
                                     BufferGraphicTemp.DrawArc(PensG, RealToScreenX(P1Click.x - CoordC) _
-                                        , RealToScreenY(P1Click.y + CoordC), CoordR, CoordR, 270, _
-                                                                ApL * 180 / PI)
+                                        , RealToScreenY(P1Click.y + CoordC), CType(CoordR, Single), CType(CoordR, Single), 270, _
+                                                                CType(ApL * 180 / PI, Single))
                                     BufferGraphicTemp.TranslateTransform(RealToScreenX(P1Click.x + CoordC * Sin(ApL / 2)) _
                                             , RealToScreenY(P1Click.y + CoordC * Cos(ApL / 2)))
                                     BufferGraphicTemp.DrawString(MsgLoader.GetMsg(1890) & MyOutFormat(RadToUAng(ApL), dec_ang, 0), _
@@ -2585,7 +2585,7 @@ Partial Public Class rito
                                 CoordR = CoordC * FattScreen * 2
                                 If CoordC > teta Then 'RCir_Centro
                                     BufferGraphicTemp.DrawArc(PensG, RealToScreenX(P2Click.x - CoordC) _
-                                    , RealToScreenY(P2Click.y + CoordC), CoordR, CoordR, ApA * 180 / PI, ApL * 180 / PI)
+                                    , RealToScreenY(P2Click.y + CoordC), CType(CoordR, Single), CType(CoordR, Single), CType(ApA * 180 / PI, Single), CType(ApL * 180 / PI, Single))
 
                                     'Testo Angolo
                                     If RealToScreenY(P2Click.y + CoordC * Cos(ApL / 2)) > _
@@ -2859,8 +2859,8 @@ Partial Public Class rito
                                 If CoordC > teta Then 'RCir_Centro
                                     BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), RealToScreenY(P1Click.y), RealToScreenX(P1Click.x), RealToScreenY(P1Click.y + CoordC))
                                     BufferGraphicTemp.DrawArc(PensG, RealToScreenX(P1Click.x - CoordC) _
-                                        , RealToScreenY(P1Click.y + CoordC), CoordR, CoordR, 270, _
-                                                            ApL * 180 / PI)
+                                        , RealToScreenY(P1Click.y + CoordC), CType(CoordR, Single), CType(CoordR, Single), 270, _
+                                                            CType(ApL * 180 / PI, Single))
                                     If RealToScreenY(P1Click.y + CoordC * Cos(ApL / 2)) > _
                                          FinY - 18 Then
                                         BufferGraphicTemp.DrawString(MsgLoader.GetMsg(1890) & " " & MyOutFormat(RadToUAng(ApL), dec_ang, 0), _
@@ -2919,8 +2919,8 @@ Partial Public Class rito
                                 If CoordC > teta Then 'RCir_Centro
                                     BufferGraphicTemp.DrawLine(PensG, RealToScreenX(P1Click.x), RealToScreenY(P1Click.y), RealToScreenX(P1Click.x), RealToScreenY(P1Click.y + CoordC))
                                     BufferGraphicTemp.DrawArc(PensG, RealToScreenX(P1Click.x - CoordC) _
-                                        , RealToScreenY(P1Click.y + CoordC), CoordR, CoordR, 270, _
-                                                            ApL * 180 / PI)
+                                        , RealToScreenY(P1Click.y + CoordC), CType(CoordR, Single), CType(CoordR, Single), 270, _
+                                                            CType(ApL * 180 / PI, Single))
                                     If RealToScreenY(P1Click.y + CoordC * Cos(ApL / 2)) > _
                                          FinY - 18 Then
                                         BufferGraphicTemp.DrawString(MsgLoader.GetMsg(1890) & " " & MyOutFormat(RadToUAng(ApL), dec_ang, 0), _

@@ -433,15 +433,15 @@ congela:
                                 anno = anno + codiceLib
                             ElseIf Len(anno) = 4 Then
                                 'HO UN ID LIBR A DUE CIFRE
-                                If Left(anno, 2) = "10" Then
+                                If Strings.Left(anno, 2) = "10" Then
                                     anno = "A" + Mid(anno, 3) + codiceLib
 
                                 End If
-                                If Left(anno, 2) = "11" Then
+                                If Strings.Left(anno, 2) = "11" Then
                                     anno = "B" + Mid(anno, 3) + codiceLib
 
                                 End If
-                                If Left(anno, 2) = "12" Then
+                                If Strings.Left(anno, 2) = "12" Then
                                     anno = "C" + Mid(anno, 3) + codiceLib
 
                                 End If
@@ -464,15 +464,15 @@ congela:
                                 app = app + codicePF
                             ElseIf Len(app) = 4 Then
                                 'HO UN ID LIBR A DUE CIFRE
-                                If Left(app, 2) = "10" Then
+                                If Strings.Left(app, 2) = "10" Then
                                     app = "A" + Mid(app, 3) + codicePF
 
                                 End If
-                                If Left(app, 2) = "11" Then
+                                If Strings.Left(app, 2) = "11" Then
                                     app = "B" + Mid(app, 3) + codicePF
 
                                 End If
-                                If Left(app, 2) = "12" Then
+                                If Strings.Left(app, 2) = "12" Then
                                     app = "C" + Mid(app, 3) + codicePF
 
                                 End If

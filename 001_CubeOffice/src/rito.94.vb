@@ -489,7 +489,7 @@ Partial Public Class rito
         Dim CubeP As CubeDoc.CubePuntiTopo = activeDoc.GetPuntiTopo
         Dim refSysPa As CubeDoc.CubeRefSys.RefSysParams
         refSysPa = activeDoc.GetRefSys.GetRefSysParams
-        If refSysPa.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.RefSysPredefinito Then
+        If refSysPa.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstPredefined Then
             ' The warning is asked only when the document still uses the predefined system.
             ' Cancelling leaves the document unchanged.
             If MessageBox.Show(GetMsg(2525), GetMsg(458), MessageBoxButtons.OKCancel, MessageBoxIcon.Warning) = DialogResult.Cancel Then Exit Sub
@@ -497,8 +497,8 @@ Partial Public Class rito
 
         ' Leaving the predefined system switches the document to an in-use system initialised with
         ' the predefined parameters, before the dialog edits them.
-        If refSysPa.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.RefSysPredefinito Then
-            refSysPa.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.RefSysInUso
+        If refSysPa.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstPredefined Then
+            refSysPa.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstCustom
             refSysPa.InitPredefinedParams()
         End If
         Dim param As New RefSystemDatum.Frm_refDatum.RefDatumDlgParams()
@@ -532,13 +532,13 @@ Partial Public Class rito
         Dim CubeRefSys As CubeDoc.CubeRefSys = activeDoc.GetRefSys
         ' Here the warning appears when the document is not on the predefined system, the opposite
         ' of the check in RibbonButtonPredefinito.
-        If CubeRefSys.GetRefSysParams().refSysType <> CubeDoc.CubeRefSys.RefSysTypeEnum.RefSysPredefinito Then
+        If CubeRefSys.GetRefSysParams().refSysType <> CubeDoc.CubeRefSys.RefSysTypeEnum.rstPredefined Then
             If MessageBox.Show(GetMsg(2524), GetMsg(458), MessageBoxButtons.OKCancel, MessageBoxIcon.Warning) = DialogResult.Cancel Then Exit Sub
         End If
         Dim pointlocaLs As CubeDoc.GeoPlusLocalsPtList = New CubeDoc.GeoPlusLocalsPtList
         ' Points are indexed from 1 to GetCount.
         For i = 1 To CubeP.GetCount
-            Dim pt As PuntoTopo = CubeP.PointByIndex(i)
+            Dim pt As CubeDoc.CubePuntoTopo = CubeP.PointByIndex(i)
             Dim locp As CubeDoc.GeoPlusLocalsPtList.GeoPlusLocalsPtRec = pointlocaLs.AddNewPtAndGetRefToIt
             locp.name = pt.Nome
             ' Geographic coordinates start as NaN. Points without a field book link, or with a

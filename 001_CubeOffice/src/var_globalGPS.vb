@@ -183,16 +183,16 @@ Module var_globalGPS
         Dim LatMaxC, LonMaxC, LatMinC, LonMinC, LatMaxA, LonMaxA, LatMinA, LonMinA As Double
 
 
-        LatMinC = RefSystemDatum.Geodesia.GrigliatoItaliano(Indg).LatMinAlt
-        LonMinC = RefSystemDatum.Geodesia.GrigliatoItaliano(Indg).LonMinAlt
-        LatMaxC = RefSystemDatum.Geodesia.GrigliatoItaliano(Indg).LatMaxAlt
-        LonMaxC = RefSystemDatum.Geodesia.GrigliatoItaliano(Indg).LonMaxAlt
+        LatMinC = CubeDoc.CubeRefSysItaly.GetGrigliatoIGMByIndex(Indg).params.LatMinAlt
+        LonMinC = CubeDoc.CubeRefSysItaly.GetGrigliatoIGMByIndex(Indg).params.LonMinAlt
+        LatMaxC = CubeDoc.CubeRefSysItaly.GetGrigliatoIGMByIndex(Indg).params.LatMaxAlt
+        LonMaxC = CubeDoc.CubeRefSysItaly.GetGrigliatoIGMByIndex(Indg).params.LonMaxAlt
 
 
-        LatMinA = RefSystemDatum.Geodesia.GrigliatoItaliano(Indg).LatMinAlt
-        LonMinA = RefSystemDatum.Geodesia.GrigliatoItaliano(Indg).LonMinAlt
-        LatMaxA = RefSystemDatum.Geodesia.GrigliatoItaliano(Indg).LatMaxAlt
-        LonMaxA = RefSystemDatum.Geodesia.GrigliatoItaliano(Indg).LonMaxAlt
+        LatMinA = CubeDoc.CubeRefSysItaly.GetGrigliatoIGMByIndex(Indg).params.LatMinAlt
+        LonMinA = CubeDoc.CubeRefSysItaly.GetGrigliatoIGMByIndex(Indg).params.LonMinAlt
+        LatMaxA = CubeDoc.CubeRefSysItaly.GetGrigliatoIGMByIndex(Indg).params.LatMaxAlt
+        LonMaxA = CubeDoc.CubeRefSysItaly.GetGrigliatoIGMByIndex(Indg).params.LonMaxAlt
         With LibrettiMisure(TotLib)
             For I As Integer = 1 To .PuntiGPS.GetUpperBound(0)
 
@@ -221,6 +221,8 @@ Module var_globalGPS
         Dim rad_Latid, rad_Longi, Xtr, Ytr, Ztr, Ztr1, Ytr1, Xtr1 As Double
 
         Dim Xe, Yn As Double
+        ' sistema di riferimento in uso: quello del documento attivo
+        Dim SistemaInUso As Geodesia.ReferenceSystem = var_global.getActiveDocument().GetRefSys().GetRefSysParams(False).gps_predef
 
 
         ' For this country and projection nothing is computed, so Est, Nord and Quota keep the
@@ -244,7 +246,7 @@ Module var_globalGPS
                 ' Same ellipsoid, so the height is kept as given.
                 Quota = Altitudine
             End If
-            Geodesia.Da_Geografiche_a_Cartesiane(Paese, rad_Latid, rad_Longi, Est, Nord)
+            Geodesia.Da_Geografiche_a_Cartesiane(SistemaInUso, Paese, rad_Latid, rad_Longi, Quota, Est, Nord, Quota, True)
             'geoide
 
 
@@ -259,10 +261,10 @@ Module var_globalGPS
             ' With a grid, the grid transformation takes the place of both the datum shift and the
             ' geoid step. It returns the target latitude in Xe and the longitude in Yn, in
             ' degrees. Quota is passed to it and is not set anywhere else in this branch.
-            Geodesia.TrasformaWGS84_Roma40(Latitudine, Longitudine, Altitudine, Gridind, Datum, a_ED50, Xe, Yn, Quota)
+            CubeDoc.CubeRefSysItaly.GetGrigliatoIGMByIndex(Gridind).TrasformaWGS84_Roma40(Latitudine, Longitudine, Altitudine, Latitudine, Longitudine, Altitudine, Gridind, Datum, a_ED50, Xe, Yn, Quota)
             rad_Latid = Xe * Pi / 180
             rad_Longi = Yn * Pi / 180
-            Geodesia.Da_Geografiche_a_Cartesiane(Paese, rad_Latid, rad_Longi, Est, Nord)
+            Geodesia.Da_Geografiche_a_Cartesiane(SistemaInUso, Paese, rad_Latid, rad_Longi, Quota, Est, Nord, Quota, True)
 
         End If
         'selezione catasto italiano
@@ -270,7 +272,7 @@ Module var_globalGPS
             ' The Cassini conversion works on the projected Est and Nord, so it must stay after
             ' the projection in both branches. IndCatasto is a 1-based index into
             ' Geodesia.CatastoItaliano.
-            Geodesia.da_Gauss_a_Cassini(Est, Nord, IndCatasto)
+            Geodesia.da_Gauss_a_Cassini(SistemaInUso, Est, Nord, IndCatasto)
 
         End If
 
@@ -284,7 +286,7 @@ Module var_globalGPS
         Dim RefSysParams As CubeDoc.CubeRefSys.RefSysParams = RefSys.GetRefSysParams(True)
         ' A local reference system has no geographic link, so nothing is transformed and the
         ' function returns False.
-        If RefSysParams.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.Locale Then Exit Function
+        If RefSysParams.refSysType = CubeDoc.CubeRefSys.RefSysTypeEnum.rstLocal Then Exit Function
 
         Dim x, y, z As Double
 
@@ -331,7 +333,7 @@ Module var_globalGPS
             Dim Datum As String = .Datum
             Dim IndCatasto, Gridind As Integer
             If NomeGrigliato <> "" Then
-                Geodesia.CaricaGrigliatoItaliano(NomeGrigliato, Gridind, Msg)
+                CubeDoc.CubeRefSysItaly.CaricaGrigliatoItaliano(NomeGrigliato, Gridind)
                 ' Every GPS point of the book is checked against the grid limits before any
                 ' coordinate is changed. A single point outside stops the whole transformation
                 ' with False.
@@ -361,7 +363,7 @@ Module var_globalGPS
 
             End If
 
-            If Not (NomePaese = "Netherlands" And Proiezione = "RDNAPTRANS2008") Then Call Geodesia.SceltaProiezione()
+            If Not (NomePaese = "Netherlands" And Proiezione = "RDNAPTRANS2008") Then Call Geodesia.SceltaProiezione(RefSysParams.gps_predef)
 
 
             Dim AsseMaggiore As Double = Geodesia.AsseMaggiore
@@ -469,7 +471,7 @@ Module var_globalGPS
                         Next j
 
                         For j = 1 To nc
-                            Dim tmp_co As CubeDoc.Types.Contorno = Contorni.ContornoByIndex(j)
+                            Dim tmp_co As CubeDoc.Contorno = Contorni.ContornoByIndex(j)
                             For i = 1 To maxRise
                                 If RiseravaGeografiche(i).Tipo = 0 And RiseravaGeografiche(i).Valido = 0 Then
                                     If RiseravaGeografiche(i).NumeroStruttura = j Then

@@ -3,6 +3,10 @@ Imports System.Windows.Forms
 Imports CubeOffice
 Imports Xunit
 
+' Le finestre di Windows Forms sotto Mono non reggono test in parallelo che creano controlli:
+' i test di questo assembly girano uno alla volta.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' Dialoghi del programma scritti per i lavori che li chiamano: importazione ASCII
 ' (InOutData.ImportaASCII_SuGrafica), DTM da SRTM3 (CalcDTM.DTMdaSRTM3), anteprima EMP
 ' (rito.AnteprimaEMP) e simulazione del volo del drone (rito.SimulaMissioneVolo).
