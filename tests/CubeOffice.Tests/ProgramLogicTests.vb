@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports CubeOffice
 Imports Xunit
@@ -7,9 +8,10 @@ Imports Xunit
 ' i test di questo assembly girano uno alla volta.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Dialoghi del programma scritti per i lavori che li chiamano: importazione ASCII
+' Dialoghi e letture del programma scritti per i lavori che li chiamano: importazione ASCII
 ' (InOutData.ImportaASCII_SuGrafica), DTM da SRTM3 (CalcDTM.DTMdaSRTM3), anteprima EMP
-' (rito.AnteprimaEMP) e simulazione del volo del drone (rito.SimulaMissioneVolo).
+' (rito.AnteprimaEMP), simulazione del volo del drone (rito.SimulaMissioneVolo) e lettura del
+' file GeoGis (FrmImpGeoGis, "Importa GeoGis").
 Public Class ProgramLogicTests
 
     Private Shared Function FileTemp(ByVal righe As String()) As String
@@ -149,6 +151,86 @@ Public Class ProgramLogicTests
         Assert.Equal(300.0, pos.x, 6)
         Assert.Equal(400.0, pos.y, 6)
         Assert.Equal(0.0, az, 6)
+    End Sub
+
+    Private Shared Sub StringaGeoGis(ByVal w As BinaryWriter, ByVal s As String)
+        ' Int16 lunghezza compreso il NUL finale, poi i caratteri (come ScriveStringaGeoGis)
+        s &= vbNullChar
+        w.Write(CShort(s.Length))
+        For Each c As Char In s
+            w.Write(c)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ImportazioneGeoGis_LibrettoGPSConSchede()
+        Dim nome As String = Path.Combine(Path.GetTempPath(), "t12_" & Guid.NewGuid().ToString("N") & ".gps")
+        Using w As New BinaryWriter(File.Create(nome))
+            ' testata: elementi, versione, ingombro, simboli, layer, disegni
+            w.Write(2) : w.Write(15001)
+            For i As Integer = 1 To 6 : w.Write(CDbl(i)) : Next
+            w.Write(1S) : StringaGeoGis(w, "croce")
+            w.Write(1S) : StringaGeoGis(w, "GPS")
+            w.Write(0S)
+            ' simbolo con blocco esteso (strumento 10 con le letture d'inclinazione)
+            w.Write(2S) : w.Write(100.0) : w.Write(200.0) : w.Write(10.0)
+            w.Write(4S) : w.Write(10S)
+            w.Write(45.1) : w.Write(9.2) : w.Write(150.0) : w.Write(2.0) : w.Write(0.1) : w.Write(CByte(1))
+            For i As Integer = 1 To 9 : w.Write(1.0) : Next
+            w.Write(4S) : w.Write(12) : w.Write(30)
+            StringaGeoGis(w, "2024-03-12 10:15:00") : StringaGeoGis(w, "2024-03-12 10:15:30") : StringaGeoGis(w, "B1") : StringaGeoGis(w, "RTCM3|MP1")
+            w.Write(1.0) : w.Write(2.0) : w.Write(3.0)
+            w.Write(2300S) : w.Write(100.5) : w.Write(2300S) : w.Write(130.5)
+            For i As Integer = 1 To 6 : w.Write(CDbl(i) / 1000) : Next
+            w.Write(0.01) : w.Write(0.02) : w.Write(0.03)
+            w.Write(3S) : w.Write(1500) : w.Write(5S) : w.Write(1S) : w.Write(0S)
+            StringaGeoGis(w, "P1") : StringaGeoGis(w, "PICCH")
+            w.Write(1S) : StringaGeoGis(w, "Rilievo") : w.Write(2S)
+            StringaGeoGis(w, "Uso") : StringaGeoGis(w, "agricolo") : StringaGeoGis(w, "Stato") : StringaGeoGis(w, "")
+            ' simbolo semplice senza base
+            w.Write(2S) : w.Write(110.0) : w.Write(190.0) : w.Write(11.0)
+            w.Write(1S) : w.Write(1.3) : w.Write(45.2) : w.Write(9.3) : w.Write(151.0) : w.Write(2.0) : StringaGeoGis(w, "t")
+            w.Write(1.0) : w.Write(1.0) : w.Write(0.0)
+            w.Write(2301S) : w.Write(1.0) : w.Write(2301S) : w.Write(2.0) : w.Write(0.1) : w.Write(0.2) : w.Write(0.3)
+            w.Write(1S) : w.Write(1000) : w.Write(0S) : w.Write(1S) : w.Write(0S)
+            StringaGeoGis(w, "P2") : StringaGeoGis(w, "") : w.Write(0S)
+        End Using
+        Try
+            Dim frm As New FrmImpGeoGis
+            Controllo(Of TextBox)(frm, "txt_file").Text = nome
+            ' come btnAvanti dopo le caratteristiche dei punti
+            GetType(FrmImpGeoGis).GetMethod("CaricaFileGeoGis", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, Nothing)
+            Dim Globali As Type = GetType(FrmImpGeoGis).Assembly.GetType("CubeOffice.var_global")
+            Dim Libretti As Object = Globali.GetField("LibrettiMisure").GetValue(Nothing)
+            Dim Lb As Object = Libretti(Libretti.GetUpperBound(0))
+            Assert.Equal(Path.GetFileName(nome), Lb.Titolo)
+            ' una stazione per base: B1 e NoBase
+            Assert.Equal(2, Lb.PuntiGPS.GetUpperBound(0))
+            Dim St As Object = Lb.PuntiGPS(1)
+            Assert.Equal("B1", St.gpsBase)
+            Assert.Equal("RTCM3", St.gpsRTCM)
+            Assert.Equal("P1", St.gpsNomiP(1))
+            Assert.Equal("PICCH", St.gpsCodeP(1))
+            Assert.Equal(100.0, St.gpsCoord(1).x)
+            Assert.Equal(45.1, St.gpsCoordg(1).Lat)
+            ' altezza dell'antenna meno il centro di fase; modo 4 = fisso
+            Assert.Equal(1.9, CDbl(St.gpsHantenna(1)), 6)
+            Assert.Equal("FIXED", St.gpsStatus(1))
+            Assert.Equal("0.001000,0.002000,0.003000,0.004000,0.005000,0.006000", St.gpsMat(1))
+            Assert.Equal("2024-03-12", St.gpsDataInizio)
+            Assert.Equal("10:15:30", St.gpsOraFine)
+            Assert.Equal("NoBase", Lb.PuntiGPS(2).gpsBase)
+            Assert.Equal("P2", Lb.PuntiGPS(2).gpsNomiP(1))
+            ' la scheda del punto: titoli e risposte separati da "|"
+            Dim Schede As Object = Assembly.GetAssembly(GetType(FrmImpGeoGis)).GetType("CubeOffice.var_globalGPS").GetField("GPSDataBase").GetValue(Nothing)
+            Dim Scheda As Object = Schede(Schede.GetUpperBound(0))
+            Assert.Equal("Uso|Stato", Scheda.Titolo)
+            Assert.Equal("agricolo| ", Scheda.Risposta)
+            Assert.Equal(1, Scheda.IndBase)
+            frm.Dispose()
+        Finally
+            File.Delete(nome)
+        End Try
     End Sub
 
 End Class
