@@ -5,7 +5,7 @@
 #                                           database dei datum ReferenceSystemsData.db3)
 #   /usr/share/Obsato/Cube-link/Language/   file delle lingue (Italiano.txt, English.txt)
 #   /usr/share/ObsatoSrl/Obsato.ini         lingua scelta (0 italiano, 1 inglese), se non c'e' gia'
-# Senza DISPLAY il programma parte sotto Xvfb.
+# Senza DISPLAY il programma parte sotto Xvfb. Con --dati mette solo i file (per i test che creano rito).
 set -e
 cd "$(dirname "$0")/.."
 COMUNI=/usr/share
@@ -18,6 +18,7 @@ $SU cp 006_RefSystemDatum/src/bin/Debug/ReferenceSystemsData.db3 "$DATI/"
 [ -f "$COMUNI/ObsatoSrl/Obsato.ini" ] || $SU cp 001_CubeOffice/Data/ObsatoSrl/Obsato.ini "$COMUNI/ObsatoSrl/"
 # il programma scrive nella cartella dati (Photos, Data, Jobs, attivazione) e nel file ini
 [ -z "$SU" ] || $SU chown -R "$(id -u):$(id -g)" "$COMUNI/Obsato" "$COMUNI/ObsatoSrl"
+[ "$1" != "--dati" ] || exit 0
 export MONO_IOMAP=all
 PROGRAMMA=001_CubeOffice/src/bin/Debug/CubeOffice.exe
 if [ -n "$DISPLAY" ]; then exec mono "$PROGRAMMA" "$@"; else exec xvfb-run -a mono "$PROGRAMMA" "$@"; fi

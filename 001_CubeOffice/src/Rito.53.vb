@@ -95,7 +95,7 @@ Partial Public Class rito
         If d = DialogResult.OK Then
 
             Dim FileModello As String = ""
-            Dim opzioni As CubeDocument.CreateCubeDocumentOptions
+            Dim opzioni As New CubeDocument.CreateCubeDocumentOptions
 
             If Not NewVuoto Then
 

@@ -291,6 +291,13 @@ Partial Public Class rito
         tbLayer.Items.Add(New ToolStripControlHost(ListSpess))
         AddHandler ListSpess.SelectedIndexChanged, AddressOf ListSpess_SelectedIndexChanged
 
+        ' TabTree lascia il pannello della pianta e torna alla larghezza del designer (220): sotto Mono
+        ' la scala del font lo allarga col pannello, e il Dock qui sotto lo riempirebbe; il pannello
+        ' del progetto coprirebbe la pianta.
+        ToolStripContainer1.ContentPanel.Controls.Remove(TabTree)
+        TabTree.Width = 220
+        ' Mono misura la riga comando vuota larga 0 (dal testo): resta larga come nel designer
+        RigaComando.TextBox.MinimumSize = New Size(250, 0)
         tbProject.Items.Add(New ToolStripControlHost(TabTree))
         TabTree.Dock = DockStyle.Fill
         ' The handlers are attached before the lists are filled, so any selection made while
@@ -553,7 +560,7 @@ Partial Public Class rito
     Private Sub VariabiliDiPartenza()
         'declae una struttura doccad
         'MyOpt non va piû utilizzata per rispetto deli standard CubeDoc, l'opzione da utilizzare deve seguire la convenzione di base.
-        Dim myOpt As CubeDoc.CubeDocument.CreateCubeDocumentOptions
+        Dim myOpt As New CubeDoc.CubeDocument.CreateCubeDocumentOptions
 
         myOpt.createLayer0 = True
         ' The document has to exist before GetLayers is called on it. Only createLayer0 is set,

@@ -341,9 +341,10 @@ Partial Public Class rito
         InviaComando(GetMsg(2029), False)
     End Sub
 
-    Private Sub rito_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub rito_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
         ' Activated fires every time the window regains focus. The flag makes this startup
         ' sequence run only the first time.
+        ' Shown starts it too: with no window manager (Xvfb) Mono raises no Activated.
         If AttivazioneForm = True Then Exit Sub
         AttivazioneForm = True
         ' The splash screen runs on its own thread in the VB application framework, so it is
