@@ -33,6 +33,9 @@ Public Class LibrettoDalProgrammaTests
         ' e il suo codice la usa per nome (p.es. rito.PicCADPianta in var_globalGPS.FattoreScalaPixel)
         Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
         Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
+        ' un'istanza predefinita fatta da un test precedente può avere perso la cartella temporanea (le
+        ' cartelle sono condivise in var_global): si parte da una nuova, come all'avvio
+        predefinita.SetValue(moduli, Nothing, Nothing)
         Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
             Dim documento = Function() CType(globali.GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
             Dim puntiPrima As Integer = documento().GetPuntiTopo().GetCount()
