@@ -247,6 +247,8 @@ Partial Public Class frm_dxf
             ' creo Layer
             ScriviLayer(MyFile)
             'Creare prima i blocchi che sono linkati in backgroud
+            ' dxfblk1.dxf: le tabelle rimaste (STYLE .. BLOCK_RECORD), la fine di TABLES e l'inizio di BLOCKS
+            ' con *Model_Space e *Paper_Space
             AggiungiBlocco(MyFile, GetDataFolder() & "Risorse\DXF\dxfblk1.dxf")
             ' Creazione Blocco punto di Stazione Topografica
             If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
@@ -261,11 +263,13 @@ Partial Public Class frm_dxf
                 ScriviEntitaCAD(MyFile, stFile)
             End If
 
+            ' dxfblk2.dxf: l'inizio di OBJECTS con il dizionario radice e quello dei gruppi
             AggiungiBlocco(MyFile, GetDataFolder() & "Risorse\DXF\dxfblk2.dxf")
             ' elemnti Raster
             ScriviRiferimentiRaster(MyFile)
             ' Campiture
             AggiungiGruppiCampiture(MyFile)
+            ' dxfblk3.dxf: il dizionario degli stili di stampa con lo stile F dei layer
             AggiungiBlocco(MyFile, GetDataFolder() & "Risorse\DXF\dxfblk3.dxf")
             MyFile.WriteLine("0")
             MyFile.WriteLine("ENDSEC")
