@@ -1,0 +1,79 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports Xunit
+
+' Campiture: campit.cat si installa nella cartella dati e initfile.lst lo copia, all'avvio, nella cartella
+' delle risorse (ThpResDir) dove lo leggono l'editor (editcampit), la scelta del tratteggio (frm_campit)
+' e il calcolo del tratteggio (fillPolygon.fill_polygon, usato da GeneraCampitura).
+Public Class CampitureTests
+
+    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+
+    ' il programma parte con l'istanza predefinita di rito, che copia i file di initfile.lst
+    Private Shared Sub ConRito(ByVal prova As Action(Of CubeOffice.rito))
+        Dim dati As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Obsato/Cube-link/campit.cat"
+        Assert.True(File.Exists(dati), "dati non installati: 001_CubeOffice/start.sh --dati")
+        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
+        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
+        predefinita.SetValue(moduli, Nothing, Nothing)
+        Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
+            prova(f)
+        End Using
+        predefinita.SetValue(moduli, Nothing, Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub EditorCampiture_MostraLeCampitureInstallate()
+        Dim testo As String = Nothing
+        ConRito(Sub(f)
+                    Dim inizio As Date = Date.Now
+                    Dim t As New Timer With {.Interval = 100}
+                    AddHandler t.Tick, Sub()
+                                           For Each d As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                               If Not d.Modal Then Continue For
+                                               If TypeOf d Is ThEditor.frmEdCampit AndAlso testo Is Nothing Then testo = d.Controls.Find("txt_file", True).First.Text
+                                               If testo IsNot Nothing OrElse (Date.Now - inizio).TotalSeconds > 20 Then d.Close()
+                                           Next
+                                       End Sub
+                    t.Start()
+                    f.InviaComando("editcampit", True)
+                    t.Stop()
+                    t.Dispose()
+                End Sub)
+        Assert.NotNull(testo)
+        Assert.Equal({"#1,Pieno", "#2,Linee a 45 gradi", "#3,Linee orizzontali", "#4,Griglia"},
+                     testo.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(r) r.StartsWith("#")).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SceltaCampitura_OgniCampituraTratteggiaUnPoligono()
+        Dim elenco As String() = Nothing
+        Dim tratti As New Dictionary(Of Short, Integer)
+        ConRito(Sub(f)
+                    Using scelta As New CubeOffice.frm_campit
+                        scelta.Show()
+                        elenco = CType(scelta.Controls.Find("ListPattern", True).First, ListBox).Items.Cast(Of String).ToArray()
+                        scelta.Close()
+                    End Using
+                    ' un rettangolo 10 x 10.5 con cella di tratteggio 1: ogni tratto resta dentro il rettangolo
+                    ' (i vertici fuori dalle righe del tratteggio, che partono a un passo di cella)
+                    Dim vx As Double() = {0, 0.3, 10.3, 10.3, 0.3}, vy As Double() = {0, 0.2, 0.2, 10.7, 10.7}
+                    For Each voce In elenco
+                        Dim numero As Short = CShort(voce.Split(")"c)(0))
+                        Dim lx As Double() = Nothing, ly As Double() = Nothing, n As Integer
+                        Dim riempi As New CubeOffice.fillPolygon With {.scale_pattern = 1, .angle_pattern = 0}
+                        Assert.True(riempi.fill_polygon(numero, vx, vy, 4, lx, ly, n), voce)
+                        Assert.True(n > 0 And n Mod 2 = 0, voce)
+                        For i As Integer = 1 To n
+                            Assert.True(lx(i) >= 0.299 And lx(i) <= 10.301 And ly(i) >= 0.199 And ly(i) <= 10.701, voce & " " & lx(i) & "," & ly(i))
+                        Next
+                        tratti(numero) = n \ 2
+                    Next
+                End Sub)
+        Assert.Equal({"1) Pieno", "2) Linee a 45 gradi", "3) Linee orizzontali", "4) Griglia"}, elenco)
+        ' il pieno: 10 righe per cella, contro una delle linee orizzontali
+        Assert.True(tratti(1) > 5 * tratti(3), String.Join(" ", tratti))
+    End Sub
+
+End Class
