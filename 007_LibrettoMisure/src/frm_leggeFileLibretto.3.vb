@@ -195,7 +195,7 @@ Partial Public Class frm_leggeFileLibretto
     Sub TraAngCG(ByRef angolo As Double)
         Dim gradi, primi, secondi As Double
         gradi = Int(angolo)
-        primi = (angolo - gradi) * 100
+        primi = Math.Round((angolo - gradi) * 100, 8)
         secondi = (primi - Int(primi)) * 100
         ' Converts an angle written as DD.MMSS into gon: degrees + minutes/60 + seconds/3600, then
         ' times 10/9. For example, 30.1530 gives 30 + (15 + 30/60)/60 = 30.2583 degrees, which is

@@ -1,0 +1,55 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+Imports LibrettoMisure
+Imports LibrettoMisure.VarGlobal
+Imports Xunit
+
+' Libretti con gli angoli in gradi, primi e secondi (GSI unità 4, FieldGenius .raw con AU0): la
+' lettura li porta in gon con TraAngCG. 120°15'00" = 133.611111 gon, 85°30'00" = 95 gon.
+Public Class LibrettoAngoliTests
+
+    <Theory>
+    <InlineData(".gsi", "110001+000000S1 84..10+01000000 85..10+02000000 86..10+00100000 88..10+00001500|" &
+                        "110002+000000P1 21.324+12015000 22.324+08530000 31..00+00100000 87..10+00001600")>
+    <InlineData(".raw", "MO,AD0,UN2,SF1.00000000,EC0,EO0.0,AU0|LS,HI1.500,HR1.600|OC,OPS1,N 2000.000,E 1000.000,EL100.000,--|" &
+                        "SS,OPS1,FPP1,AR120.1500,ZE85.3000,SD100.000,--")>
+    Public Sub AngoliSessagesimali_InGon(ByVal estensione As String, ByVal righe As String)
+        ' cartella dei dati, messaggi e simboli come li registra il programma (LibrettoTests)
+        Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(LibrettoTests).TypeHandle)
+        Dim cartella As String = Path.Combine(Path.GetTempPath(), "angoli_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(cartella)
+        Dim nomeFile As String = Path.Combine(cartella, "rilievo" & estensione)
+        File.WriteAllText(nomeFile, righe.Replace("|", vbCrLf) & vbCrLf)
+        ' il form come lo apre il programma: file e Avanti; altre finestre modali si chiudono, e dopo
+        ' 10 s anche il form
+        Dim f As New frm_leggeFileLibretto(New CubeDoc.CubeDocument(New CubeDoc.CubeDocument.CreateCubeDocumentOptions()))
+        f.TipoOperazione = "loadfieldbook"
+        f.ThpTempDir = cartella
+        f.CartellaLavoroAttuale = cartella
+        Dim inizio As Date = Date.Now
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each d As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If d.Modal AndAlso (d IsNot f OrElse (Date.Now - inizio).TotalSeconds > 10) Then d.Close()
+                               Next
+                           End Sub
+        AddHandler f.Shown, Sub()
+                                f.Controls.Find("txt_file", True)(0).Text = nomeFile
+                                CType(f.Controls.Find("btnAvanti", True)(0), Button).PerformClick()
+                                f.Close()
+                            End Sub
+        t.Start()
+        f.ShowDialog()
+        t.Dispose()
+        f.Dispose()
+        Directory.Delete(cartella, True)
+
+        Assert.Equal("P1", FieldBook(0).NomePunto(0))
+        Assert.Equal(133.611111, FieldBook(0).LOmedia(0), 6)
+        Assert.Equal(95.0, FieldBook(0).LVmedia(0), 6)
+        Assert.Equal(100.0, FieldBook(0).DTmedia(0), 6)
+        FieldBook = Nothing
+    End Sub
+
+End Class
