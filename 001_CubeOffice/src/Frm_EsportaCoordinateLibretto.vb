@@ -51,7 +51,6 @@ Friend Class Frm_EsportaCoordinateLibretto
         If Not InserisceFileDaCreare() Then
             annulla = True
             Me.Close()
-            Me.Dispose()
         Else
             LeggeTopoCreaFile()
         End If

@@ -296,9 +296,8 @@ Partial Public Class frm_leggeFileLibretto
 			Next
 		Else
 			o.Dispose()
-			' Cancelling the dialog closes and disposes the whole form.
+			' Cancelling the dialog closes the whole form; the caller's ShowDialog returns and disposes it.
 			Me.Close()
-			Me.Dispose()
 		End If
 	End Sub
 
