@@ -131,6 +131,7 @@ Partial Public Class FrmImpGeoGis
         If TotLib = TotLib0 Then
             TotLib += 1
             ReDim Preserve LibrettiMisure(TotLib)
+            AttualeTotLib = TotLib
             With LibrettiMisure(TotLib)
                 .Titolo = Path.GetFileName(txt_file.Text.Trim)
                 .idLibretto = TotLib
@@ -201,8 +202,8 @@ Partial Public Class FrmImpGeoGis
             End Select
             .gpsHantenna(i) = HAntenna - CentroFase
             .gpsHantennaMode(i) = 0
-            .gpsMat(i) = MyOutFormat(Covxx, "0.000000", 0) & "," & MyOutFormat(Covyy, "0.000000", 0) & "," & MyOutFormat(Covzz, "0.000000", 0) & "," &
-                         MyOutFormat(Covxy, "0.000000", 0) & "," & MyOutFormat(Covxz, "0.000000", 0) & "," & MyOutFormat(Covyz, "0.000000", 0)
+            .gpsMat(i) = MyOutFormat(Covxx, "0.000000", 0) & "," & MyOutFormat(Covxy, "0.000000", 0) & "," & MyOutFormat(Covxz, "0.000000", 0) & "," &
+                         MyOutFormat(Covyy, "0.000000", 0) & "," & MyOutFormat(Covyz, "0.000000", 0) & "," & MyOutFormat(Covzz, "0.000000", 0)
             .gpsEpoche(i) = CShort(Math.Min(Epoche, Short.MaxValue))
             .gpsSat(i) = CShort(Math.Min(Satelliti, Short.MaxValue))
             .gpsLocalTime(i) = TempoInizio

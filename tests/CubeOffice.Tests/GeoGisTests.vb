@@ -1,0 +1,103 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports Xunit
+
+' "Importa GeoGIS" dal ribbon: rito.ImportaFileGeogis apre FrmImpGeoGis; l'utente sceglie il file e
+' preme Avanti, conferma le caratteristiche dei punti GPS, e i punti del nuovo libretto GPS vanno nel
+' lavoro come punti topografici (importaGpsComePuntiTopo sul libretto AttualeTotLib).
+Public Class GeoGisTests
+
+    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+
+    ' Due punti GPS (elemento 2, modo 4) nel tracciato che legge FrmImpGeoGis.LeggeSimbolo; nel file
+    ' la covarianza è nell'ordine xx,yy,zz,xy,xz,yz (qui xx=p1, yy=p2, ... yz=p6, in decimillesimi).
+    Private Shared Sub ScriveGps(ByVal nomeFile As String)
+        Using w As New BinaryWriter(File.Create(nomeFile))
+            Dim testo = Sub(s As String)
+                            w.Write(CShort(s.Length + 1))
+                            w.Write((s & vbNullChar).ToCharArray())
+                        End Sub
+            w.Write(2) : w.Write(15100)
+            For Each v As Double In {1000, 2000, 100, 1010, 2010, 101} : w.Write(v) : Next
+            ' simboli, layer, disegni
+            w.Write(0S) : w.Write(1S) : testo("GPS") : w.Write(0S)
+            For p As Integer = 1 To 2
+                w.Write(2S)
+                For Each v As Double In {990 + 10 * p, 1990 + 10 * p, 99 + p} : w.Write(v) : Next
+                w.Write(4S) : w.Write(0S)
+                ' latitudine, longitudine, altezza, h antenna, centro di fase (non usato), pdop, hdop, vdop, tdop
+                For Each v As Double In {45, 11, 150, 2, 0} : w.Write(v) : Next
+                w.Write(CByte(0))
+                For Each v As Double In {1.5, 0.8, 1.2, 0.9} : w.Write(v) : Next
+                ' fix, satelliti, epoche, tempi, base, RTCM e coordinate della base, settimane e secondi
+                w.Write(4S) : w.Write(12) : w.Write(5)
+                testo("2024-05-01 10:00:00") : testo("2024-05-01 10:00:05") : testo("BASE1") : testo("RTCM3")
+                For Each v As Double In {4000000, 900000, 4900000} : w.Write(v) : Next
+                w.Write(2300S) : w.Write(36000.0) : w.Write(2300S) : w.Write(36005.0)
+                For c As Integer = 1 To 6 : w.Write((p * 10 + c) / 10000) : Next
+                For Each v As Double In {0.01, 0.02, 0.03} : w.Write(v) : Next
+                ' simbolo, dimensione, colore, layer, immagine, nome, info, nessuna scheda
+                w.Write(1S) : w.Write(1000) : w.Write(3S) : w.Write(1S) : w.Write(0S) : testo("G" & p) : testo("") : w.Write(0S)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImportaGeoGis_PuntiGpsNelLibrettoENelLavoro()
+        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "geogis_" & Guid.NewGuid.ToString("N") & ".gps")
+        ScriveGps(nomeFile)
+        Dim globali As Type = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global")
+        ' l'istanza predefinita di rito, nuova come all'avvio (vedi LibrettoDalProgrammaTests)
+        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
+        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
+        predefinita.SetValue(moduli, Nothing, Nothing)
+        Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
+            Dim punti As CubeDoc.CubePuntiTopo = CType(globali.GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument).GetPuntiTopo()
+            Dim puntiPrima As Integer = punti.GetCount()
+            Dim aperto As Boolean
+            Dim inizio As Date = Date.Now
+            ' FrmImpGeoGis: file e Avanti (fuori dal Tick); le altre finestre modali si confermano, e
+            ' dopo 20 s si chiude qualunque finestra rimasta aperta
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each d As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If Not d.Modal Then Continue For
+                                       If TypeOf d Is CubeOffice.FrmImpGeoGis AndAlso Not aperto Then
+                                           aperto = True
+                                           d.BeginInvoke(Sub()
+                                                             d.Controls.Find("txt_file", True).Cast(Of TextBox).First.Text = nomeFile
+                                                             d.Controls.Find("btnAvanti", True).Cast(Of Button).First.PerformClick()
+                                                         End Sub)
+                                       ElseIf Not TypeOf d Is CubeOffice.FrmImpGeoGis OrElse (Date.Now - inizio).TotalSeconds > 20 Then
+                                           If d.AcceptButton IsNot Nothing Then d.AcceptButton.PerformClick() Else d.Close()
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            Dim pulsante As Object = GetType(CubeOffice.rito).GetProperty("RibbonButtonImportaGeoGis", Privato).GetValue(f, Nothing)
+            pulsante.GetType.GetMethod("EseguiClick", Privato).Invoke(pulsante, Nothing)
+            t.Stop()
+            t.Dispose()
+            File.Delete(nomeFile)
+            Assert.True(aperto)
+
+            ' un nuovo libretto col nome del file, e i suoi due punti nel lavoro con le loro coordinate
+            Dim libretti As Array = CType(globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
+            Dim libretto As Object = libretti.GetValue(libretti.GetUpperBound(0))
+            Assert.Equal(Path.GetFileName(nomeFile), CStr(libretto.GetType.GetField("Titolo").GetValue(libretto)))
+            Dim nuovi = Enumerable.Range(puntiPrima + 1, punti.GetCount() - puntiPrima).Select(Function(i) punti.PointByIndex(i)).ToList()
+            Assert.Equal({"G1", "G2"}, nuovi.Select(Function(p) p.Nome).ToArray())
+            Assert.Equal({1000.0, 2000.0, 100.0}, {nuovi(0).Pos.x, nuovi(0).Pos.y, nuovi(0).Pos.z})
+            Assert.Equal({1010.0, 2010.0, 101.0}, {nuovi(1).Pos.x, nuovi(1).Pos.y, nuovi(1).Pos.z})
+            Assert.All(nuovi, Sub(p) Assert.Equal(libretti.GetUpperBound(0), p.idLibretto))
+            ' la covarianza nell'ordine del programma: xx,xy,xz,yy,yz,zz
+            Dim stazione As Object = CType(libretto.GetType.GetField("PuntiGPS").GetValue(libretto), Array).GetValue(1)
+            Dim matrici As Array = CType(stazione.GetType.GetField("gpsMat").GetValue(stazione), Array)
+            Assert.Equal("0.001100,0.001400,0.001500,0.001200,0.001600,0.001300", CStr(matrici.GetValue(1)))
+            Assert.Equal("0.002100,0.002400,0.002500,0.002200,0.002600,0.002300", CStr(matrici.GetValue(2)))
+        End Using
+        predefinita.SetValue(moduli, Nothing, Nothing)
+    End Sub
+
+End Class
