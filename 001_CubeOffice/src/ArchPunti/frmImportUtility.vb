@@ -4,9 +4,10 @@ Imports CubeOffice
 Namespace Global.ArchPunti
 
 ''' <summary>
-''' Copia un file nella cartella delle risorse del programma. CosaCopia è il comando che la apre:
-''' file .dat (GetMsg(2033)), immagine (2034), database (2035) o grigliati IGM ("gridigm", nella
-''' sottocartella Grigliati, dove li cerca la conversione di coordinate).
+''' Copia un file nella cartella dove il programma lo legge. CosaCopia è il comando che la apre:
+''' file .dat (GetMsg(2033), cartella delle risorse), immagine (2034, CartellaFoto), database
+''' (2035, CartellaDB) o grigliati IGM ("gridigm", GetItalyGridsFolder, dove li cerca la
+''' conversione di coordinate).
 ''' </summary>
 Public Class frmImportUtility
 
@@ -20,11 +21,12 @@ Public Class frmImportUtility
         Me.Text = CosaCopia
         btnAvanti.Text = MsgLoader.GetMsg(159)
         btnAnnulla.Text = MsgLoader.GetMsg(165)
-        If CosaCopia = "gridigm" Then
-            txt_cartella.Text = Path.Combine(var_global.ThpResDir, "Grigliati")
-        Else
-            txt_cartella.Text = var_global.ThpResDir
-        End If
+        Select Case CosaCopia
+            Case "gridigm" : txt_cartella.Text = AppSharedCS.AppParameterSet.GetItalyGridsFolder()
+            Case MsgLoader.GetMsg(2034) : txt_cartella.Text = var_global.CartellaFoto
+            Case MsgLoader.GetMsg(2035) : txt_cartella.Text = var_global.CartellaDB
+            Case Else : txt_cartella.Text = var_global.ThpResDir
+        End Select
     End Sub
 
     Private Function Filtro() As String
