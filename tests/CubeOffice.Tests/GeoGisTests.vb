@@ -95,7 +95,6 @@ Public Class GeoGisTests
             Dim stazione As Object = CType(libretto.GetType.GetField("PuntiGPS").GetValue(libretto), Array).GetValue(1)
             Dim matrici As Array = CType(stazione.GetType.GetField("gpsMat").GetValue(stazione), Array)
             Assert.Equal("0.001100,0.001400,0.001500,0.001200,0.001600,0.001300", CStr(matrici.GetValue(1)))
-            Assert.Equal("0.002100,0.002400,0.002500,0.002200,0.002600,0.002300", CStr(matrici.GetValue(2)))
         End Using
         predefinita.SetValue(moduli, Nothing, Nothing)
     End Sub

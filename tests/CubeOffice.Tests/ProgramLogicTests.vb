@@ -216,7 +216,8 @@ Public Class ProgramLogicTests
             ' altezza dell'antenna meno il centro di fase; modo 4 = fisso
             Assert.Equal(1.9, CDbl(St.gpsHantenna(1)), 6)
             Assert.Equal("FIXED", St.gpsStatus(1))
-            Assert.Equal("0.001000,0.002000,0.003000,0.004000,0.005000,0.006000", St.gpsMat(1))
+            ' nel file xx,yy,zz,xy,xz,yz; nel libretto nell'ordine del programma xx,xy,xz,yy,yz,zz
+            Assert.Equal("0.001000,0.004000,0.005000,0.002000,0.006000,0.003000", St.gpsMat(1))
             Assert.Equal("2024-03-12", St.gpsDataInizio)
             Assert.Equal("10:15:30", St.gpsOraFine)
             Assert.Equal("NoBase", Lb.PuntiGPS(2).gpsBase)
