@@ -77,7 +77,6 @@ Public Class GeoGisTests
             t.Start()
             Dim pulsante As Object = GetType(CubeOffice.rito).GetProperty("RibbonButtonImportaGeoGis", Privato).GetValue(f, Nothing)
             pulsante.GetType.GetMethod("EseguiClick", Privato).Invoke(pulsante, Nothing)
-            t.Stop()
             t.Dispose()
             File.Delete(nomeFile)
             Assert.True(aperto)

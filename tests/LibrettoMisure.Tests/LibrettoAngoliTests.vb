@@ -1,8 +1,6 @@
 Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
-Imports LibrettoMisure
-Imports LibrettoMisure.VarGlobal
 Imports Xunit
 
 ' Libretti con gli angoli in gradi, primi e secondi (GSI unità 4, FieldGenius .raw con AU0): la
