@@ -162,7 +162,7 @@ Partial Public Class rito
                 End If
                 NumEnt = entGrafiche.GetCount
                 NumEnt += 1
-                Dim lastent As Disegno = entGrafiche.EntDisPiantaByIndex(myent.Tipo)
+                Dim lastent As Disegno = entGrafiche.AddNewEntityOfType(myent.Tipo)
                 ReDim lastent.Vertex(2)
                 'Memorizzo i dati per l'undo
                 ReindirFileUndo()
@@ -197,7 +197,7 @@ Partial Public Class rito
             ElseIf myent.Tipo = 4 Then 'ARCO
                 NumEnt = entGrafiche.GetCount
                 NumEnt += 1
-                Dim lastent As Disegno = entGrafiche.EntDisPiantaByIndex(myent.Tipo)
+                Dim lastent As Disegno = entGrafiche.AddNewEntityOfType(myent.Tipo)
 
                 'Memorizzo i dati per l'undo
                 ReindirFileUndo()
@@ -314,7 +314,7 @@ Partial Public Class rito
 
                 NumTot = entGrafiche.GetCount
                 NumTot += 1
-                Dim lastent As Disegno = entGrafiche.EntDisPiantaByIndex(myent.Tipo)
+                Dim lastent As Disegno = entGrafiche.AddNewEntityOfType(myent.Tipo)
 
                 'Memorizzo i dati per l'undo
                 ReindirFileUndo()
