@@ -290,17 +290,16 @@ Partial Public Class rito
                                                 ' 5, IndEnt 2 gives Num 4. Vertices 3, 4 and 5 go to
                                                 ' slots 2 to 4 of ArrTemp, and slot 1 gets the
                                                 ' crossing point.
-                                                CurrEnt.Num = CurrEnt.Num - IndEnt + 1
-                                                ' ArrTemp gets Num + 1 slots because vertices are
-                                                ' numbered from 1. Slot 0 is copied back together
-                                                ' with the rest.
-                                                Dim ArrTemp((CurrEnt.Num)) As CubeDoc.Types.co3d
-                                                Array.Copy(CurrEnt.Vertex, IndEnt + 1, ArrTemp, 2, CurrEnt.Num - 1)
+                                                ' ArrTemp gets the new Num + 1 slots because
+                                                ' vertices are numbered from 1. Num is the length
+                                                ' of Vertex, so it changes only when Vertex takes
+                                                ' ArrTemp, slot 0 included.
+                                                Dim ArrTemp((CurrEnt.Num - IndEnt + 1)) As CubeDoc.Types.co3d
+                                                Array.Copy(CurrEnt.Vertex, IndEnt + 1, ArrTemp, 2, CurrEnt.Num - IndEnt)
                                                 ArrTemp(1).x = ArrGen(4).x
                                                 ArrTemp(1).y = ArrGen(4).y
                                                 ArrTemp(1).z = CurrEnt.Vertex(IndEnt).z
-                                                ReDim CurrEnt.Vertex(CurrEnt.Num)
-                                                Array.Copy(ArrTemp, CurrEnt.Vertex, CurrEnt.Num + 1)
+                                                CurrEnt.Vertex = ArrTemp
                                                 If CurrEnt.Num = 2 Then
                                                     If fCAD.PuntiCoincidenti(CurrEnt.Vertex(1).x, CurrEnt.Vertex(1).y, CurrEnt.Vertex(2).x, CurrEnt.Vertex(2).y) Then
                                                         CurrEnt.Tipo = 0

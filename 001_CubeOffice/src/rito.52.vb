@@ -57,12 +57,12 @@ Partial Public Class rito
 
                 'aggiungo un vertice
                 ReDim Preserve ent.Vertex(ent.Num + 1)
-                ' Shifts vertices IndexV+1..Num one slot right to open a gap after IndexV. With
-                ' Num 4 and IndexV 2, slots 3 and 4 move to 4 and 5 and the new point goes in slot
-                ' 3. The ReDim above must come first or the last copy has no destination.
-                Array.Copy(ent.Vertex, IndexV + 1, ent.Vertex, IndexV + 2, ent.Num - IndexV)
+                ' Num is the length of Vertex, so the ReDim has already raised it by one. Shifts
+                ' the old vertices IndexV+1..Num-1 one slot right to open a gap after IndexV. With
+                ' 4 vertices and IndexV 2, slots 3 and 4 move to 4 and 5 and the new point goes in
+                ' slot 3. The ReDim above must come first or the last copy has no destination.
+                Array.Copy(ent.Vertex, IndexV + 1, ent.Vertex, IndexV + 2, ent.Num - IndexV - 1)
                 ent.Vertex(IndexV + 1) = P1Click
-                ent.Num += 1
                 RigeneraGrafica(False)
                 LblIstruz.Text = MsgLoader.GetMsg(1190)
                 VarCmdS = 1
@@ -131,14 +131,12 @@ Partial Public Class rito
                         'cancello il vertice
                         If i = ent.Num Then
                             ReDim Preserve ent.Vertex(ent.Num - 1)
-                            ent.Num -= 1
                         Else
                             ' Shifts the vertices after i one slot left over the deleted one. With
                             ' Num 5 and i 2, slots 3..5 move to 2..4 before the array is shrunk to
                             ' 4.
                             Array.Copy(ent.Vertex, i + 1, ent.Vertex, i, ent.Num - i)
                             ReDim Preserve ent.Vertex(ent.Num - 1)
-                            ent.Num -= 1
                         End If
                         'se la polilinea deve essere aperta e il numero dei suoi vertici è inferiore a 3 devo cambiarle il flag "aperta/chiusa"
                         If ent.Flag = 1 AndAlso (i = 1 Or i = ent.Num) Then ent.Flag = 0
@@ -616,23 +614,22 @@ Loopentita:
             MemUndo.Seek(4, SeekOrigin.Begin)
             MemUndo.Write(contlinea)
             MemUndo.Close()
-            ' The loops below read ent1.Num as the old count, so Num is only increased after the
-            ' copy.
+            ' Num is the length of Vertex, so after the ReDim ent1.Num is n1 + n2 and the old
+            ' vertices of ent1 end at ent1.Num - ent2.Num.
             ReDim Preserve ent1.Vertex(ent1.Num + ent2.Num)
             ' Vertices are appended as stored; coinciding end points are not checked or merged, so
             ' a shared point appears twice.
             If startpoly Then
-                For i = ent1.Num + 1 To ent1.Num + ent2.Num
-                    ent1.Vertex(i) = ent2.Vertex(i - ent1.Num)
+                For i = ent1.Num - ent2.Num + 1 To ent1.Num
+                    ent1.Vertex(i) = ent2.Vertex(i - ent1.Num + ent2.Num)
                 Next
             Else
                 ' Appends ent2 reversed: slot n1+n2 gets ent2's vertex 1 and slot n1+1 gets its
                 ' last. With n1 3 and n2 2, slot 4 gets vertex 2 and slot 5 gets vertex 1.
-                For i = ent1.Num + ent2.Num To ent1.Num + 1 Step -1
-                    ent1.Vertex(i) = ent2.Vertex(ent1.Num + ent2.Num - i + 1)
+                For i = ent1.Num To ent1.Num - ent2.Num + 1 Step -1
+                    ent1.Vertex(i) = ent2.Vertex(ent1.Num - i + 1)
                 Next
             End If
-            ent1.Num += ent2.Num
             ent1.Sel = False
             ent2.Sel = False
             RigeneraGrafica(False)

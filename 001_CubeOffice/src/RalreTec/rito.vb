@@ -423,14 +423,12 @@ Partial Public Class rito
                             If X1 = PoliLine.Num Then
                                 'cancello l'ultimo
                                 ReDim Preserve PoliLine.Vertex(PoliLine.Num - 1)
-                                PoliLine.Num = PoliLine.Num - 1
                                 Exit Sub
                             Else
                                 ' This shifts vertices X1 + 1 to Num down by one. Slot 0 is not
                                 ' used, and the upper bound stays equal to Num after the ReDim.
                                 System.Array.Copy(PoliLine.Vertex, X1 + 1, PoliLine.Vertex, X1, PoliLine.Num - X1)
                                 ReDim Preserve PoliLine.Vertex(PoliLine.Num - 1)
-                                PoliLine.Num = PoliLine.Num - 1
                                 GoTo CalcolaDinuovo
                             End If
                         End If
