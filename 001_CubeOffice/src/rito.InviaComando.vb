@@ -95,8 +95,10 @@ Partial Public Class rito
         Return False
     End Function
 
-    'passa l'input al comando in corso; la parola di conferma del primo passo chiude la selezione
+    'passa l'input al comando in corso; la parola di conferma del primo passo chiude la selezione, e
+    'quella del secondo per estendi e copiaprop, che al primo scelgono il contorno o l'entità sorgente
     Private Sub InputComando(ByVal StriCmd As String)
+        If VarCmdS = 2 AndAlso (VarCmdP = MsgLoader.GetMsg(1114) OrElse VarCmdP = MsgLoader.GetMsg(1120)) AndAlso VarCmdOpDef = MsgLoader.GetMsg(601) AndAlso StriCmd = VarCmdOpDef Then VarCmdS = 3
         If VarCmdS = 1 AndAlso VarCmdOpDef = MsgLoader.GetMsg(601) AndAlso StriCmd = VarCmdOpDef Then VarCmdS = 2
         CompletaComando(StriCmd)
         RigaComando.Text = ""
