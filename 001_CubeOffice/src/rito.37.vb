@@ -613,12 +613,14 @@ ExitFunc:
 
 
                 LblIstruz.Text = MsgLoader.GetMsg(840)
-
+                Exit Sub
             Else
+                ' A typed radius stays in Raggio, so step 4 below draws the circle at once.
                 VarCmdS = 4
             End If
+        End If
 
-        ElseIf VarCmdS = 4 Then
+        If VarCmdS = 4 Then
 
             If Raggio = 0 Then
                 EstraiCoordinate(StriCmd, P1, tipo, Raggio, "")
