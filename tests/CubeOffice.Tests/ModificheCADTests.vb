@@ -1,0 +1,141 @@
+Imports System.IO
+Imports System.Linq
+Imports Xunit
+
+' Modifiche CAD dalla riga comando, come le scrive l'utente: le entità si disegnano con coordinate
+' scritte e si rileggono dal documento. rito non si mostra: il controllo di attivazione non parte.
+' Un messaggio modale inatteso si chiude da un Timer, e il test lo segnala.
+Public Class ModificheCADTests
+
+    Private Shared Function Messaggio(ByVal id As Integer) As String
+        Return CStr(GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.MsgLoader").GetMethod("GetMsg").Invoke(Nothing, New Object() {id}))
+    End Function
+
+    Private Shared Function Documento() As CubeDoc.CubeDocument
+        Return CType(GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global").GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
+    End Function
+
+    Private Shared Function Entita() As CubeDoc.CubeEntDisPianta
+        Return Documento().GetEntDisPianta()
+    End Function
+
+    Private Shared Function Vertici(ByVal ent As CubeDoc.Types.Disegno) As String
+        Return String.Join(" ", Enumerable.Range(1, ent.Num).Select(Function(i) ent.Vertex(i).x & "," & ent.Vertex(i).y))
+    End Function
+
+    ' un comando (pulsante) seguito dall'input scritto sulla riga comando; ogni modale si chiude
+    Private Shared Sub Comando(ByVal f As CubeOffice.rito, ByVal cmd As Integer, ParamArray righe() As String)
+        Dim modale As String = Nothing
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each d As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   ' solo i modali di questo thread: quelli di altri test non si toccano
+                                   If d.Modal AndAlso Not d.InvokeRequired Then modale = d.Text : d.Close()
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            f.InviaComando(Messaggio(cmd), True)
+            For Each r As String In righe
+                f.InviaComando(r, False)
+            Next
+        Finally
+            t.Dispose()
+        End Try
+        Assert.True(modale Is Nothing, "messaggio inatteso: " & modale)
+    End Sub
+
+    Private Shared Function NuovoRito() As CubeOffice.rito
+        Dim dati As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Obsato/Cube-link/initfile.lst"
+        Assert.True(File.Exists(dati), "dati non installati: 001_CubeOffice/start.sh --dati")
+        Dim f As New CubeOffice.rito
+        ' la vista 0..100 (zoom finestra): le entità si scelgono con le coordinate scritte
+        Comando(f, 1089, "0,0", "100,100")
+        Return f
+    End Function
+
+    ' un'entità disegnata con il comando linea o polilinea sui punti scritti, poi esci; dà il suo indice
+    Private Shared Function Disegna(ByVal f As CubeOffice.rito, ByVal cmd As Integer, ParamArray punti() As String) As Integer
+        Comando(f, cmd, punti.Concat({Messaggio(825)}).ToArray())
+        Return Entita().GetCount()
+    End Function
+
+    <Fact>
+    Public Sub VerticiPolilinea_InserisciRimuoviUnisci()
+        Using f As CubeOffice.rito = NuovoRito()
+            Dim primo As Integer = Disegna(f, 25, "10,10", "20,10", "20,20", "30,20")
+            Disegna(f, 25, "40,20", "50,20", "50,30")
+            Dim poli As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(primo)
+            ' insvertice: il nuovo vertice, poi il lato 20,10-20,20 dove va
+            Comando(f, 1189, "22,15", "20,16")
+            Assert.Equal("10,10 20,10 22,15 20,20 30,20", Vertici(poli))
+            ' rimvertice: la polilinea, poi il vertice: due volte
+            Comando(f, 1192, "15,10", "22,15", "15,10", "20,20")
+            Assert.Equal("10,10 20,10 30,20", Vertici(poli))
+            ' giunzione all'inizio della seconda: una polilinea con tutti i vertici in ordine
+            Comando(f, 1204, "15,10", "45,20", Messaggio(1067))
+            Assert.Equal("10,10 20,10 30,20 40,20 50,20 50,30", Vertici(poli))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Taglia_PolilineaTieneLaParteOltreIlContorno()
+        Using f As CubeOffice.rito = NuovoRito()
+            Dim primo As Integer = Disegna(f, 25, "10,40", "20,40", "20,50", "30,50", "30,60")
+            Disegna(f, 24, "25,35", "25,65")
+            ' il contorno, poi la polilinea dal lato del suo inizio: resta la parte dopo l'incrocio
+            Comando(f, 1113, "25,38", "15,40")
+            Assert.Equal("25,50 30,50 30,60", Vertici(Entita().EntDisPiantaByIndex(primo)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Spezza_SecondoPezzoNuovaEntita()
+        Using f As CubeOffice.rito = NuovoRito()
+            Dim primo As Integer = Disegna(f, 24, "60,60", "70,60")
+            Disegna(f, 24, "10,80", "30,80")
+            ' la linea 10,80-30,80 spezzata a 13 e 17; la prima resta com'era
+            Comando(f, 1115, "20,80", "13,80", "17,80")
+            Assert.Equal(primo + 2, Entita().GetCount())
+            Assert.Equal("60,60 70,60", Vertici(Entita().EntDisPiantaByIndex(primo)))
+            Assert.Equal("10,80 13,80", Vertici(Entita().EntDisPiantaByIndex(primo + 1)))
+            Assert.Equal("17,80 30,80", Vertici(Entita().EntDisPiantaByIndex(primo + 2)))
+            Assert.Equal(CubeDoc.Types.EntityTypeEnum.Line, Entita().EntDisPiantaByIndex(primo + 2).Tipo)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EstendiECopiaProp_ConfermaDopoLaSelezione()
+        Using f As CubeOffice.rito = NuovoRito()
+            Dim primo As Integer = Disegna(f, 24, "90,10", "90,90")
+            Disegna(f, 24, "60,50", "70,50")
+            Dim limite As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(primo)
+            Dim linea As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(primo + 1)
+            ' estendi: il contorno, la linea, conferma
+            Comando(f, 1114, "90,30", "65,50", Messaggio(601))
+            Assert.Equal("60,50 90,50", Vertici(linea))
+            ' copiaprop: l'entità di origine, quella di destinazione, conferma
+            Dim strade As Integer = Documento().GetLayers().AddNewLayerAndGetIndex("Strade")
+            limite.Colore = 3 : limite.Layer = CShort(strade) : limite.TipoLin = 2 : limite.Spessore = 4
+            Comando(f, 1120, "90,70", "75,50", Messaggio(601))
+            Assert.Equal({3, strade, 2, 4}, {CInt(linea.Colore), CInt(linea.Layer), CInt(linea.TipoLin), CInt(linea.Spessore)})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CerchioTangente_RaggioScritto()
+        Using f As CubeOffice.rito = NuovoRito()
+            Dim primo As Integer = Disegna(f, 24, "50,40", "50,90")
+            Disegna(f, 24, "20,30", "45,30")
+            ' le due linee, poi il raggio 10: il cerchio si disegna subito
+            Comando(f, 1233, "50,70", "30,30", "10")
+            Assert.Equal(primo + 2, Entita().GetCount())
+            Dim cerchio As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(primo + 2)
+            Assert.Equal(CubeDoc.Types.EntityTypeEnum.Circle, cerchio.Tipo)
+            Assert.Equal(40.0, cerchio.Vertex(1).x, 6)
+            Assert.Equal(40.0, cerchio.Vertex(1).y, 6)
+            Assert.Equal(10.0, cerchio.Vertex(2).x, 6)
+        End Using
+    End Sub
+
+End Class
