@@ -818,16 +818,20 @@ Public Module Types
         End Property
 
         ''' <summary>
-        ''' Same as GetVertexCount: it excludes slot 0.
+        ''' Same as GetVertexCount: it excludes slot 0. For a hatch, once set, it stays the count
+        ''' of the outline, whose vertices come first; the fill's vertices follow them.
         ''' </summary>
         Public Property Num As Int32   ''DEPRECATED: da levare
             Get
+                If _tipoEnt = EntityTypeEnum.Hatch AndAlso mNum >= 0 Then Return mNum
                 Return mVertices.Count - 1
             End Get
             Set(value As Int32)
+                mNum = value
                 SetVertexCount(value, True)
             End Set
         End Property
+        Private mNum As Int32 = -1   ''ultimo Num impostato: per la campitura i vertici del contorno
 
         ''' <summary>
         ''' Nome usato dal programma per Flags.
@@ -1150,6 +1154,7 @@ Public Module Types
                 For i = 0 To n
                     other.mVertices(i) = mVertices(i)
                 Next
+                other.mNum = mNum
             End If
             other.PhotoED = PhotoED
         End Sub
