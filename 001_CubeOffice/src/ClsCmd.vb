@@ -1161,7 +1161,7 @@ Public Class ClsCmd
                 TipoSelAttiva = 0
                 SiReset = True
                 EseguiComandoInviato = True
-            Case MsgLoader.GetMsg(912)
+            Case MsgLoader.GetMsg(912), MsgLoader.GetMsg(2369)
                 VarCmdP = StriCmd
                 StriIstruz = MsgLoader.GetMsg(1261)
                 VarCmdS = 1

@@ -563,7 +563,8 @@ Partial Public Class rito
                 EstraiDTMdaDEM(StriCmd, StruttDisPianta)
             Case MsgLoader.GetMsg(1290) 'trasforma polilinee in spline
                 PolilineeToCurve(StriCmd, StruttDisPianta)
-            Case MsgLoader.GetMsg(923)
+            Case MsgLoader.GetMsg(923) 'trasforma curve in polilinee
+                CurveToPolilinee(StriCmd, StruttDisPianta)
             Case MsgLoader.GetMsg(925) 'trasforma polilinee in B-Spline
                 PolilineeToB_Spline(StriCmd, StruttDisPianta)
             Case MsgLoader.GetMsg(1294) 'regola arrotondamento curve

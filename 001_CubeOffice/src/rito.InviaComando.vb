@@ -69,7 +69,7 @@ Partial Public Class rito
             Return True
         End If
 
-        'comandi senza stato in EseguiComandoInviato: il primo passo attende un punto
+        'comandi senza stato in EseguiComandoInviato: il primo passo attende un punto o un nome, anche dopo un dialogo
         Select Case StriCmd
             Case MsgLoader.GetMsg(401), MsgLoader.GetMsg(491), MsgLoader.GetMsg(1084)
                 ResettaComandi()
@@ -77,10 +77,73 @@ Partial Public Class rito
                 VarCmdS = 1
                 TipoSelAttiva = 0
                 If StriCmd = MsgLoader.GetMsg(401) Then
+                    'NomePuntoProposto parte da LocalVarString(0), che ogni punto rinominato aggiorna
+                    LocalVarString(0) = ""
                     LblIstruz.Text = MsgLoader.GetMsg(652)
                 Else
                     LblIstruz.Text = MsgLoader.GetMsg(435)
                 End If
+                RigaComando.Text = ""
+                Return True
+            Case MsgLoader.GetMsg(30), MsgLoader.GetMsg(2364), MsgLoader.GetMsg(2368)
+                'campitura: frm_campit dà il motivo (PubInteger(0)), la rotazione (PubInteger(1)), la scala o il
+                'gradiente (PubPoint) e il contorno per punti (PubInteger(2) = 0) o da una polilinea (1)
+                ResettaComandi()
+                Annulla = False
+                frm_campit.ShowDialog()
+                If Annulla Then
+                    Annulla = False
+                Else
+                    VarCmdS = 1
+                    TipoSelAttiva = 0
+                    If PubInteger(2) = 0 Then
+                        VarCmdP = MsgLoader.GetMsg(2364)
+                        LblIstruz.Text = MsgLoader.GetMsg(435)
+                    Else
+                        VarCmdP = MsgLoader.GetMsg(2368)
+                        LblIstruz.Text = MsgLoader.GetMsg(1677)
+                    End If
+                End If
+                RigaComando.Text = ""
+                Return True
+            Case MsgLoader.GetMsg(8)
+                'inserisci blocco: il file del blocco va in LocalVarString(0), poi il punto di inserimento
+                ResettaComandi()
+                Using dlg As New OpenFileDialog
+                    dlg.Filter = MsgLoader.GetMsg(593) & " (*." & var_globalGPS.fileExtens & ")|*." & var_globalGPS.fileExtens
+                    If dlg.ShowDialog = DialogResult.OK Then
+                        LocalVarString(0) = dlg.FileName
+                        VarCmdP = StriCmd
+                        VarCmdS = 1
+                        TipoSelAttiva = 0
+                        LblIstruz.Text = MsgLoader.GetMsg(1132)
+                    End If
+                End Using
+                RigaComando.Text = ""
+                Return True
+            Case "contornonc", "contornorc", "contornovc", "contornont", "contornort", "contornovt", "contornonp", "contornorp", "contornovp",
+                 "contornopart", "contornofabb", "contornocorte", "contornostrad", "contornoh2o", MsgLoader.GetMsg(2479), MsgLoader.GetMsg(2502)
+                'contorni: il primo passo attende il nome; LocalVarInteger(0) è lo stile del tratto (1-9 da NC a VP,
+                '10 vincolo, 11 esclusione) e LocalVarInteger(1) il tipo del contorno, come in frm_PropCont
+                ResettaComandi()
+                VarCmdP = StriCmd
+                VarCmdS = 1
+                TipoSelAttiva = 0
+                AspettaStringa = True
+                LocalVarInteger(0) = Array.IndexOf({"contornonc", "contornorc", "contornovc", "contornont", "contornort", "contornovt", "contornonp", "contornorp", "contornovp"}, StriCmd) + 1
+                LocalVarInteger(1) = 1
+                If StriCmd = MsgLoader.GetMsg(2479) Then
+                    LocalVarInteger(0) = 10
+                    LocalVarInteger(1) = 10
+                ElseIf StriCmd = MsgLoader.GetMsg(2502) Then
+                    LocalVarInteger(0) = 11
+                    LocalVarInteger(1) = 11
+                ElseIf LocalVarInteger(0) = 0 Then
+                    'particella 2, fabbricato 3, area interna 4, strada 5, acqua 6: tratto nero continuo
+                    LocalVarInteger(0) = 1
+                    LocalVarInteger(1) = Array.IndexOf({"contornopart", "contornofabb", "contornocorte", "contornostrad", "contornoh2o"}, StriCmd) + 2
+                End If
+                LblIstruz.Text = MsgLoader.GetMsg(1949)
                 RigaComando.Text = ""
                 Return True
         End Select
@@ -180,7 +243,7 @@ Partial Public Class rito
                  MsgLoader.GetMsg(2016), MsgLoader.GetMsg(2024), MsgLoader.GetMsg(2025), MsgLoader.GetMsg(2026), MsgLoader.GetMsg(2028),
                  MsgLoader.GetMsg(2029), MsgLoader.GetMsg(2030), MsgLoader.GetMsg(2031), MsgLoader.GetMsg(2032), MsgLoader.GetMsg(2033),
                  MsgLoader.GetMsg(2034), MsgLoader.GetMsg(2035), MsgLoader.GetMsg(2036), MsgLoader.GetMsg(2498), MsgLoader.GetMsg(2499),
-                 MsgLoader.GetMsg(2519),
+                 MsgLoader.GetMsg(2519), MsgLoader.GetMsg(2003), MsgLoader.GetMsg(1385), MsgLoader.GetMsg(2504), "rilgoogle", "rilbing",
                  "r1plus", "r2/r2splus", "r2lplus", "r2wfg", "r2wsc", "r2wam", "expr1plus", "expr2plus", "expr2lplus", "expr2plusraw",
                  "expr2plusrw5", "expr2wcsv", "expgsi8", "expgsi16", "gridigm", "PregeoExp", "pregeostart", "prgcontout", "archmisurate",
                  "archpunti", "empin", "gestlibp", "firmapdf", "sisterout"
@@ -209,9 +272,7 @@ Partial Public Class rito
                 AnnullaComando()
             Case MsgLoader.GetMsg(4) 'fine
                 Me.Close()
-            Case MsgLoader.GetMsg(5) 'informazioni
-                InformazioniSu()
-            Case MsgLoader.GetMsg(14)
+            Case MsgLoader.GetMsg(5), MsgLoader.GetMsg(14) 'configura, impostazioni
                 ImpostazioniGenerali()
             Case MsgLoader.GetMsg(15)
                 AvviaGuida()
@@ -257,6 +318,8 @@ Partial Public Class rito
                 ImportaRasterGIS()
             Case MsgLoader.GetMsg(2004)
                 ImportaCXF()
+            Case MsgLoader.GetMsg(2003)
+                ImportaFileShape()
             Case MsgLoader.GetMsg(1078)
                 ImportaFileCubeA()
             Case MsgLoader.GetMsg(1081)
@@ -273,6 +336,14 @@ Partial Public Class rito
                 CreaKMLGoogle()
             Case MsgLoader.GetMsg(2029)
                 CreaSHAPE()
+            Case MsgLoader.GetMsg(2504) 'DTM da Google Earth
+                Dim CalcoloDTM As New CalcDTM
+                CalcoloDTM.DTMdaGoogle(IndexLibrettoAttivo)
+                RigeneraGrafica(False)
+            Case "rilgoogle"
+                DisegnaRilievoSuMappa(1)
+            Case "rilbing"
+                DisegnaRilievoSuMappa(2)
             Case MsgLoader.GetMsg(2033), MsgLoader.GetMsg(2034), MsgLoader.GetMsg(2035), "gridigm"
                 CaricaUtilità(StriCmd)
             '--------- punti e libretti
@@ -302,6 +373,9 @@ Partial Public Class rito
                 CercaPuntiGPSdaPostprocessare()
             Case "archpunti"
                 ArchivioPunti()
+            Case MsgLoader.GetMsg(1385) 'tabella punti, non modale: la sua chiusura la elimina
+                Dim Tabella As New frm_tabCoord
+                Tabella.Show(Me)
             '--------- pregeo
             Case MsgLoader.GetMsg(945)
                 ImportaLavoroPregeo()
