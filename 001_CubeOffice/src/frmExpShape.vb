@@ -1545,6 +1545,12 @@ Public Class frmExpShape
                     End If
 
             End Select
+            ' The .shp length in 16-bit words (bytes 24-27 of the header) is known only now that
+            ' every record is written. A file that got no header is left empty.
+            If FileSHP.Length > 0 Then
+                binary_SHP.Seek(24, IO.SeekOrigin.Begin)
+                Call Inverso(binary_SHP, FileSHP.Length / 2)
+            End If
             ' Closing the FileStream flushes its buffer. The writer Close calls that follow close
             ' the same stream again.
             FileSHP.Close()
@@ -1915,8 +1921,6 @@ Public Class frmExpShape
         Dim MDouble As Double
         On Error Resume Next
 
-        ContaDBFL = ContaDBFL + 1
-
         PosizioneFile = FileSHP.Position / 2
 
         '----- definisce il contenuto file record
@@ -2019,8 +2023,6 @@ Public Class frmExpShape
         Dim j As Integer
 
         Try
-            ContaDBFL = ContaDBFL + 1
-
             PosizioneFile = FileSHP.Position / 2
 
             '----- definisce il contenuto file record
@@ -2100,8 +2102,6 @@ Public Class frmExpShape
         Dim ContenutoFile As Integer
         Dim MDouble As Double
         Dim j As Integer
-
-        ContaDBFL = ContaDBFL + 1
 
         PosizioneFile = FileSHP.Position / 2
 
@@ -2184,6 +2184,8 @@ Public Class frmExpShape
             binary_SHP.Write(Valore)
         Next
 
+        ' The file length is written as 0 here; btnAvanti_Click puts the real length in once the
+        ' records are written.
         Valore = 0
 
         binary_SHP.Write(Valore)
