@@ -157,8 +157,8 @@ Partial Public Class InOutData
         Dim Righe As Integer
         Dim Colonne As Integer
         Dim dmin As Double
-        Dim Mx As Single
-        Dim Mn As Single
+        Dim Mx As Single = Single.MinValue
+        Dim Mn As Single = Single.MaxValue
         Dim linea As String
         Dim ii As Integer
         Dim jj As Integer
@@ -265,8 +265,8 @@ Partial Public Class InOutData
                     End If
                     For ii = 1 To UltC
                         ThpDEM(idx).quotaM(ii, jj) = Val(StrEstr(ii - 1))
-                        ' NODATA cells are set to 0 here and filled later. Mx and Mn start at 0,
-                        ' so heights on only one side of zero leave one bound at 0.
+                        ' NODATA cells are set to 0 here and filled later. Mx and Mn start at the
+                        ' ends of the Single range, so the first height read sets both.
                         If ThpDEM(idx).quotaM(ii, jj) <> dmin Then
                             If ThpDEM(idx).quotaM(ii, jj) > Mx Then
                                 Mx = ThpDEM(idx).quotaM(ii, jj)
