@@ -1046,11 +1046,11 @@ ProssimoPunto:
         ed = CEDP.EntDisPiantaByIndex(idEnt)
         ' Trapezoid sum (x[i+1]-x[i])(y[i+1]+y[i])/2 over consecutive vertices. The closing edge
         ' is not added, so the last vertex must repeat the first. (0,0),(0,1),(1,1),(1,0),(0,0)
-        ' gives +1; the reverse order gives -1.
+        ' gives +1; the reverse order gives -1, so the area is shown without its sign.
         For i = 1 To ed.Num - 1
             Sup = Sup + ((ed.Vertex(i + 1).x - ed.Vertex(i).x) * (ed.Vertex(i + 1).y + ed.Vertex(i).y)) / 2
         Next
-        LblInfoSup.Text = MsgLoader.GetMsg(2177) + " " + MyOutFormat(Sup, "0.00", 0)
+        LblInfoSup.Text = MsgLoader.GetMsg(2177) + " " + MyOutFormat(Math.Abs(Sup), "0.00", 0)
     End Sub
 
     ''' <summary>
@@ -1109,9 +1109,10 @@ ProssimoPunto:
 
         If GSC > 0 Then
             GSC = GSC * 1000000
-            ' sp is the ground area of one pixel in square centimetres: 10805 cm × 14410 cm over
-            ' 20 MP ≈ 7.8. Without a pixel count the GSD label keeps its previous text.
-            Dim sp As Single = (DL * 100) * (DD * 100) / GSC
+            ' sp is the side of one pixel on the ground in centimetres, the square root of its
+            ' area: 10805 cm × 14410 cm over 20 MP ≈ 7.8 cm², so 2.8 cm/pixel. Without a pixel
+            ' count the GSD label keeps its previous text.
+            Dim sp As Single = Math.Sqrt((DL * 100) * (DD * 100) / GSC)
             LblInfoGSD.Text = MsgLoader.GetMsg(2178) + vbCrLf + MsgLoader.GetMsg(2179) + ": " + MyOutFormat(sp, "0.0", 0) + " " + MsgLoader.GetMsg(2180)
         End If
 
