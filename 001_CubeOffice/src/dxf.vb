@@ -256,6 +256,9 @@ Partial Public Class InOutData
                     LineType = -1
                     layer = ""
                     PrintOFF = False
+                    ' The LAYER state ends here; the next LAYER record (below) starts it again,
+                    ' while ENDTAB leaves it, so no empty layer is committed after the table.
+                    stato = 0
                 End If
             Else
                 'Oggetto nuovo: lo mette in memoria se il precedente era completo 
