@@ -256,8 +256,7 @@ Partial Public Class frm_leggeFileLibretto
         sw.WriteLine(c5 & "END POINTS")
         sw.WriteLine("END DATABASE")
         sw.WriteLine("METEO")
-        sw.WriteLine(c5 & "ELEMENTS (StnNo, StnID, Date, DryTemp, AtmPress, RefCoeff)" &
-        "StnNo, StnID, Date, DryTemp, AtmPress, RefCoeff")
+        sw.WriteLine(c5 & "ELEMENTS (StnNo, StnID, Date, DryTemp, AtmPress, RefCoeff)")
         For i1 = 1 To NumerrStaz
             If FieldBook(i1 - 1).NomeStazione <> "" Then 'solo se il nome della stazione è non vuoto
                 'Estrapolo il numero della stazione
@@ -311,7 +310,7 @@ Partial Public Class frm_leggeFileLibretto
         ' An empty instrument name is written as NN so the Name field is never blank.
         If riga = "" Then riga = "NN"
         riga = c5 & c5 & """" & riga & """," & c5
-        riga = riga & SerialNumber & "," & c5 & "0" & c5 & "ZENITH;"
+        riga = riga & SerialNumber & "," & c5 & "0," & c5 & "ZENITH;"
         sw.WriteLine(riga)
         sw.WriteLine(c5 & "END INSTRUMENTS")
         '-----------------------------------------------------------------------------------------------------
