@@ -288,7 +288,8 @@ Public Class PtiTopo
                                 End If
                             Case 2
                                 If StrEstr(0) = "dm" Then
-                                    ' "dm" gives the upper bound of the layer array. More
+                                    ' "dm" gives the upper bound of the layer array; its
+                                    ' slots are empty and each row creates its layer. More
                                     ' layer rows than that throw, and the exception is
                                     ' reported as error (4).
                                     ReDim LayersBlocco(Val(StrEstr(1)))
@@ -302,6 +303,7 @@ Public Class PtiTopo
                                     Modo1 = 0
                                 ElseIf Modo = 1 Then
                                     elemento3d = elemento3d + 1
+                                    LayersBlocco(elemento3d) = New Types.Layer()
                                     ' Convert.ToBoolean accepts only "True" or "False" in any
                                     ' case. Other text throws and is reported as error (4).
                                     LayersBlocco(elemento3d).bloccato = Convert.ToBoolean(StrEstr(0))
@@ -334,6 +336,9 @@ Public Class PtiTopo
                                     If Modo = 1 Then
                                         If StrEstr(0) = "ec" Then
                                             elemento3d = elemento3d + 1
+                                            ' The entity of the row's type is created as the
+                                            ' document creates its own, then filled.
+                                            EntBlocco(elemento3d) = CubeEntDisPianta.AllocNewEntity(disp, Val(StrEstr(1)), -1)
                                             EntBlocco(elemento3d).Tipo = Val(StrEstr(1))
                                             EntBlocco(elemento3d).Colore = Val(StrEstr(2))
                                             EntBlocco(elemento3d).Flag = Val(StrEstr(3))
