@@ -61,8 +61,10 @@ Partial Public Class rito
                 ' The layer name is taken before the type switch, so every shape type below relies
                 ' on sp.Layer being a valid layer index.
                 l1 = xCLy.LayerByIndex(sp.Layer)
-                ' There is no Case Else and no Case 2 here. For any other shape type, StriList
-                ' keeps whatever the caller passed in, because it is ByRef.
+                ' The Case numbers are the values of CubeDoc.Types.EntityTypeEnum (Line 1, Circle
+                ' 3, Arc 4, Point 5, Polyline 8, Face3D 9, Text 10). There is no Case Else and no
+                ' Case 2 here. For any other shape type, StriList keeps whatever the caller passed
+                ' in, because it is ByRef.
                 Select Case sp.Tipo
                     Case 1
                         '*** linea
@@ -119,14 +121,14 @@ Partial Public Class rito
                         dx = sp.Vertex(2).x * sp.Vertex(2).x * Math.PI
                         dy = sp.Vertex(2).x * 2 * Math.PI
                         StriList = MsgLoader.GetMsg(619) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(626) & vbCrLf & vbCrLf
+                        StriList = StriList & MsgLoader.GetMsg(633) & vbCrLf & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(605) & " " & l1.Nome & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(1970) & ": " & var_global.MyOutFormat(sp.Vertex(1).x, var_global.dec_coord, 0) & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(1971) & ": " & var_global.MyOutFormat(sp.Vertex(1).y, var_global.dec_coord, 0) & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(1972) & ": " & var_global.MyOutFormat(sp.Vertex(1).z, var_global.dec_coord, 0) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(627) & " " & var_global.MyOutFormat(sp.Vertex(2).x, var_global.dec_mis, 0) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(628) & " " & var_global.MyOutFormat(dy, var_global.dec_mis, 0) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(1973) & " " & var_global.MyOutFormat(dx, var_global.dec_mis, 0)
+                        StriList = StriList & MsgLoader.GetMsg(635) & " " & var_global.MyOutFormat(sp.Vertex(2).x, var_global.dec_mis, 0) & vbCrLf
+                        StriList = StriList & MsgLoader.GetMsg(639) & " " & var_global.MyOutFormat(dy, var_global.dec_mis, 0) & vbCrLf
+                        StriList = StriList & MsgLoader.GetMsg(342) & ": " & var_global.MyOutFormat(dx, var_global.dec_mis, 0)
 
                         If sp.NumBlocco > 0 Then
                             StriList = StriList & vbCrLf & MsgLoader.GetMsg(625) & " " & sp.NumBlocco.ToString.Trim
@@ -134,25 +136,25 @@ Partial Public Class rito
                     Case 4
                         '*** Arco
                         StriList = MsgLoader.GetMsg(619) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(629) & vbCrLf & vbCrLf
+                        StriList = StriList & MsgLoader.GetMsg(640) & vbCrLf & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(605) & " " & l1.Nome & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(1970) & ": " & var_global.MyOutFormat(sp.Vertex(1).x, var_global.dec_coord, 0) & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(1971) & ": " & var_global.MyOutFormat(sp.Vertex(1).y, var_global.dec_coord, 0) & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(1972) & ": " & var_global.MyOutFormat(sp.Vertex(1).z, var_global.dec_coord, 0) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(627) & " " & var_global.MyOutFormat(sp.Vertex(2).x, var_global.dec_mis, 0) & vbCrLf
+                        StriList = StriList & MsgLoader.GetMsg(635) & " " & var_global.MyOutFormat(sp.Vertex(2).x, var_global.dec_mis, 0) & vbCrLf
                         ' Vertex(2).x is the radius and Vertex(2).z the swept angle. Their product
                         ' is the arc length when the angle is in radians, which is what RadToUAng
                         ' on the next line expects. For example, r 10 and angle 0.5 give 5.
-                        StriList = StriList & MsgLoader.GetMsg(630) & " " & var_global.MyOutFormat(sp.Vertex(2).x * sp.Vertex(2).z, var_global.dec_mis, 0) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(631) & " " & var_global.MyOutFormat(var_global.RadToUAng(sp.Vertex(2).z), var_global.dec_ang, 0) & " " & var_global.TxtUAng()
+                        StriList = StriList & MsgLoader.GetMsg(621) & " " & var_global.MyOutFormat(sp.Vertex(2).x * sp.Vertex(2).z, var_global.dec_mis, 0) & vbCrLf
+                        StriList = StriList & MsgLoader.GetMsg(337) & ": " & var_global.MyOutFormat(var_global.RadToUAng(sp.Vertex(2).z), var_global.dec_ang, 0) & " " & var_global.TxtUAng()
 
                         If sp.NumBlocco > 0 Then
                             StriList = StriList & vbCrLf & MsgLoader.GetMsg(625) & " " & sp.NumBlocco.ToString.Trim
                         End If
-                    Case 5
+                    Case 10
                         '*** Testo
                         StriList = MsgLoader.GetMsg(619) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(632) & vbCrLf & vbCrLf
+                        StriList = StriList & MsgLoader.GetMsg(626) & vbCrLf & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(605) & " " & l1.Nome & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(1974) & ": " & var_global.MyOutFormat(sp.Vertex(1).x, var_global.dec_coord, 0) & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(1975) & ": " & var_global.MyOutFormat(sp.Vertex(1).y, var_global.dec_coord, 0) & vbCrLf
@@ -161,30 +163,31 @@ Partial Public Class rito
                         If sp.NumBlocco > 0 Then
                             StriList = StriList & vbCrLf & MsgLoader.GetMsg(625) & " " & sp.NumBlocco.ToString.Trim
                         End If
-                    Case 6
-                        '*** Spezzata aperta
-                        d1 = LunghezzaSpezzata(sp.Num, sp.Vertex)
-                        StriList = MsgLoader.GetMsg(619) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(633) & vbCrLf & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(605) & ": " & l1.Nome & vbCrLf
-                        ' Only the first vertex's elevation is shown, as if the whole open
-                        ' polyline sat at one height.
-                        StriList = StriList & MsgLoader.GetMsg(634) & " " & var_global.MyOutFormat(sp.Vertex(1).z, var_global.dec_mis, 0) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(635) & " " & var_global.MyOutFormat(d1, var_global.dec_mis, 0)
-                        ' Flag 0 selects message 636, and any other value selects 637.
-                        If sp.Flag = 0 Then StriList = StriList & vbCrLf & MsgLoader.GetMsg(636) Else StriList = StriList & vbCrLf & MsgLoader.GetMsg(637)
-
-                        If sp.NumBlocco > 0 Then
-                            StriList = StriList & vbCrLf & MsgLoader.GetMsg(625) & " " & sp.NumBlocco.ToString.Trim
+                    Case 8
+                        ' A polyline is open or closed by bit 0 of Flag: an open one is described
+                        ' by its length, a closed one by its area and perimeter.
+                        If (sp.Flag And 1) = 0 Then
+                            '*** Spezzata aperta
+                            d1 = LunghezzaSpezzata(sp.Num, sp.Vertex)
+                            StriList = MsgLoader.GetMsg(619) & vbCrLf
+                            StriList = StriList & MsgLoader.GetMsg(638) & vbCrLf & vbCrLf
+                            StriList = StriList & MsgLoader.GetMsg(605) & ": " & l1.Nome & vbCrLf
+                            ' Only the first vertex's elevation is shown, as if the whole open
+                            ' polyline sat at one height.
+                            StriList = StriList & MsgLoader.GetMsg(634) & " " & var_global.MyOutFormat(sp.Vertex(1).z, var_global.dec_mis, 0) & vbCrLf
+                            StriList = StriList & MsgLoader.GetMsg(621) & " " & var_global.MyOutFormat(d1, var_global.dec_mis, 0)
+                        Else
+                            '*** Spezzata chiusa
+                            d1 = AreaPoligono(sp.Num, sp.Vertex, d2, 0, 0, PuO, early_2)
+                            StriList = MsgLoader.GetMsg(619) & vbCrLf
+                            StriList = StriList & MsgLoader.GetMsg(638) & vbCrLf & vbCrLf
+                            StriList = StriList & MsgLoader.GetMsg(605) & " " & l1.Nome & vbCrLf
+                            ' AreaPoligono signs the area by the vertex order; it is shown without.
+                            StriList = StriList & MsgLoader.GetMsg(342) & ": " & var_global.MyOutFormat(Math.Abs(d1), var_global.dec_mis, 0) & vbCrLf
+                            StriList = StriList & MsgLoader.GetMsg(639) & " " & var_global.MyOutFormat(d2, var_global.dec_mis, 0)
                         End If
-                    Case 7
-                        '*** Spezzata chiusa
-                        d1 = AreaPoligono(sp.Num, sp.Vertex, d2, 0, 0, PuO, early_2)
-                        StriList = MsgLoader.GetMsg(619) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(638) & vbCrLf & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(605) & " " & l1.Nome & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(1973) & " " & var_global.MyOutFormat(d1, var_global.dec_mis, 0) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(639) & " " & var_global.MyOutFormat(d2, var_global.dec_mis, 0)
+                        ' Bit 0 of Flag clear selects message 636, set selects 637.
+                        If (sp.Flag And 1) = 0 Then StriList = StriList & vbCrLf & MsgLoader.GetMsg(636) Else StriList = StriList & vbCrLf & MsgLoader.GetMsg(637)
 
                         If sp.NumBlocco > 0 Then
                             StriList = StriList & vbCrLf & MsgLoader.GetMsg(625) & " " & sp.NumBlocco.ToString.Trim
@@ -220,10 +223,10 @@ Partial Public Class rito
                         If sp.NumBlocco > 0 Then
                             StriList = StriList & vbCrLf & MsgLoader.GetMsg(625) & " " & sp.NumBlocco.ToString.Trim
                         End If
-                    Case 10
+                    Case 5
                         '*** Punto
                         StriList = MsgLoader.GetMsg(619) & vbCrLf
-                        StriList = StriList & MsgLoader.GetMsg(1387) & vbCrLf & vbCrLf
+                        StriList = StriList & MsgLoader.GetMsg(604).ToUpper & vbCrLf & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(605) & " " & l1.Nome & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(1977) & " " & var_global.MyOutFormat(sp.Vertex(1).x, var_global.dec_coord, 0) & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(1978) & " " & var_global.MyOutFormat(sp.Vertex(1).y, var_global.dec_coord, 0) & vbCrLf
