@@ -1,0 +1,107 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+' Esportazione SHAPE (frmExpShape, "espshape") e importazione DEM (InOutData.ImportaDEMascPuglia,
+' "importadem") con il codice del programma; i file si fanno e si cancellano nella cartella temporanea.
+Public Class EsportazioniImportazioniTests
+
+    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+
+    Private Shared ReadOnly Globali As Type = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global")
+
+    ' Intero big-endian come lo scrive frmExpShape.Inverso
+    Private Shared Function BigEndian(ByVal b As Byte(), ByVal pos As Integer) As Integer
+        Return (CInt(b(pos)) << 24) Or (CInt(b(pos + 1)) << 16) Or (CInt(b(pos + 2)) << 8) Or b(pos + 3)
+    End Function
+
+    <Fact>
+    Public Sub EsportazioneShape_TreLinee_LunghezzaENumeriDeiRecord()
+        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
+        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
+        ' il programma parte: l'istanza predefinita di rito crea il lavoro vuoto
+        predefinita.SetValue(moduli, Nothing, Nothing)
+        Dim base As String = Path.Combine(Path.GetTempPath(), "shape_" & Guid.NewGuid.ToString("N"))
+        Dim t As New Timer With {.Interval = 100}
+        Try
+            Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
+                Dim documento As CubeDoc.CubeDocument = CType(Globali.GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
+                ' tre linee sul layer "0"
+                For i As Integer = 1 To 3
+                    Dim linea As CubeDoc.Types.Disegno = documento.GetEntDisPianta.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
+                    linea.Num = 2
+                    ReDim linea.Vertex(2)
+                    linea.Vertex(1).x = 100 : linea.Vertex(1).y = i * 10
+                    linea.Vertex(2).x = 100 + i * 10 : linea.Vertex(2).y = i * 10
+                    linea.Layer = 1
+                Next
+
+                ' come dopo la scelta del file col pulsante "...": nome, elenco dei file, poi Procedi
+                Dim frm As New CubeOffice.frmExpShape
+                Dim elenco As String() = Nothing
+                ' (dentro il ciclo della finestra modale, che Procedi chiude ed elimina)
+                AddHandler frm.Shown, Sub() frm.BeginInvoke(Sub()
+                                                                frm.Controls.Find("txt_file", True).Cast(Of TextBox).First.Text = base & ".shp"
+                                                                GetType(CubeOffice.frmExpShape).GetField("NomeShape", Privato).SetValue(frm, base & ".shp")
+                                                                frm.VeirificaShapeDaCreare()
+                                                                elenco = frm.Controls.Find("ListaShape", True).Cast(Of ListBox).First.Items.Cast(Of Object).Select(Function(o) CStr(o)).ToArray
+                                                                frm.Controls.Find("btnAvanti", True).Cast(Of Button).First.PerformClick()
+                                                            End Sub)
+                ' se resta aperta una finestra (anche un messaggio) la si chiude dopo 10 s
+                Dim inizio As DateTime = DateTime.Now
+                AddHandler t.Tick, Sub()
+                                       If (DateTime.Now - inizio).TotalSeconds < 10 Then Return
+                                       For Each d As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                           If d.Modal Then d.Close()
+                                       Next
+                                   End Sub
+                t.Start()
+                frm.ShowDialog()
+                t.Stop()
+                Assert.Equal({base & "_linee"}, elenco)
+
+                ' 100 byte di intestazione e tre record di 8 + 80 byte: la lunghezza in parole di 16 bit
+                ' sta nei byte 24-27; i record sono numerati 1, 2, 3
+                Dim shp As Byte() = File.ReadAllBytes(base & "_linee.shp")
+                Assert.Equal(364, shp.Length)
+                Assert.Equal(9994, BigEndian(shp, 0))
+                Assert.Equal(182, BigEndian(shp, 24))
+                Assert.Equal({1, 2, 3}, {BigEndian(shp, 100), BigEndian(shp, 188), BigEndian(shp, 276)})
+                ' l'indice: 100 byte + 8 per record
+                Assert.Equal(62, BigEndian(File.ReadAllBytes(base & "_linee.shx"), 24))
+            End Using
+        Finally
+            t.Dispose()
+            predefinita.SetValue(moduli, Nothing, Nothing)
+            For Each est As String In {".shp", ".shx", ".dbf"}
+                File.Delete(base & "_linee" & est)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ImportazioneDEM_QuoteTutteSopraZero_MinimoEMassimo()
+        Dim nome As String = Path.Combine(Path.GetTempPath(), "dem_" & Guid.NewGuid.ToString("N") & ".asc")
+        File.WriteAllLines(nome, {"ncols 3", "nrows 3", "xllcorner 1000", "yllcorner 2000", "cellsize 10", "NODATA_value -9999",
+                                  "200 210 220", "230 240 250", "260 -9999 255"})
+        Dim campo As FieldInfo = Globali.GetField("ThpDEM", Privato)
+        Dim salvato As Object = campo.GetValue(Nothing)
+        Try
+            campo.SetValue(Nothing, New CubeDoc.Types.DEM(0) {})
+            Dim idN As Short = 0
+            Call New CubeOffice.InOutData().ImportaDEMascPuglia(nome, "collina", idN)
+            Assert.Equal(1S, idN)
+            Dim dem As CubeDoc.Types.DEM = CType(campo.GetValue(Nothing), CubeDoc.Types.DEM())(idN)
+            Assert.Equal(200.0F, dem.quotaMIN)
+            Assert.Equal(260.0F, dem.quotaMAX)
+            ' la cella senza dato prende la quota minima
+            Assert.Equal(200.0F, dem.quotaM(2, 1))
+        Finally
+            campo.SetValue(Nothing, salvato)
+            File.Delete(nome)
+        End Try
+    End Sub
+
+End Class
