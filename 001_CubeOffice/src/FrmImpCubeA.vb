@@ -162,16 +162,16 @@ Public Class FrmImpCubeA
 
         'individua la cartella del progetto PRJ e delle foto(se presenti)
         Try
-            ' Walks the path right to left for a backslash whose left part ends in "\data", in any
+            ' Walks the path right to left for a backslash or slash whose left part ends in "\data" or "/data", in any
             ' case; that folder's parent is the project folder. Example: C:\Jobs\P1\Data\job.pd
             ' gives C:\Jobs\P1, so photos are sought in C:\Jobs\P1\Photos. A deeper file such as
             ' ...\Data\sub\job.pd still finds the Data folder higher up. Without such a folder
             ' folderPrj stays empty and no photos are linked.
             For i = Len(Me.txt_file.Text) To 1 Step -1
-                If (Mid(Me.txt_file.Text, i, 1) = Chr(92)) Then
-                    'carattere è "\"
+                If (Mid(Me.txt_file.Text, i, 1) = Chr(92)) Or (Mid(Me.txt_file.Text, i, 1) = "/") Then
+                    'carattere è "\" o "/"
                     folderData = Mid(Me.txt_file.Text, 1, i - 1)
-                    If (folderData.ToLower.EndsWith("\data")) Then
+                    If (folderData.ToLower.EndsWith("\data")) Or (folderData.ToLower.EndsWith("/data")) Then
                         folderPrj = Mid(folderData, 1, Len(folderData) - 5)
                         Exit For
                     End If
@@ -183,9 +183,9 @@ Public Class FrmImpCubeA
                 Try
                     ' GetFiles throws when Photos is missing, and the catch leaves photoFiles as
                     ' Nothing. CartellaFoto is set only for a non-empty folder.
-                    photoFiles = Directory.GetFiles(folderPrj & "\Photos")
+                    photoFiles = Directory.GetFiles(Path.Combine(folderPrj, "Photos"))
                     If (photoFiles.Length > 0) Then
-                        CartellaFoto = folderPrj & "\Photos"
+                        CartellaFoto = Path.Combine(folderPrj, "Photos")
                     End If
                 Catch Ex As Exception
                 End Try
@@ -812,14 +812,14 @@ Public Class FrmImpCubeA
                     If Not (IsNothing(photoFiles)) Then
                         For i = 1 To photoFiles.Length
                             ' controlla se foto già inserita
-                            If (Replace(photoFiles(i - 1), CartellaFoto & "\", "") = PCode & ".jpg") Then
+                            If (Path.GetFileName(photoFiles(i - 1)) = PCode & ".jpg") Then
                                 Totph += 1
                                 ReDim Preserve GPSPhoto(Totph)
                                 GPSPhoto(Totph).Tipo = 0
                                 GPSPhoto(Totph).IndLibretto = totlib
                                 GPSPhoto(Totph).IndBase = itemp
                                 GPSPhoto(Totph).IndPunto = IdP
-                                GPSPhoto(Totph).Photo = CartellaFoto & "\" & PCode & ".jpg"
+                                GPSPhoto(Totph).Photo = Path.Combine(CartellaFoto, PCode & ".jpg")
                                 GPSPhoto(Totph).Delete = 0
                                 np += 1
                             End If
@@ -1899,7 +1899,7 @@ Public Class FrmImpCubeA
         If Not (txt_file.Text.Trim = "") Then
             Dim taName As String = Me.txt_file.Text.Trim
             For i = Len(txt_file.Text.Trim) To 1 Step -1
-                If (Mid(txt_file.Text.Trim, i, 1) = Chr(92)) Or (Mid(txt_file.Text.Trim, i, 1) = Chr(58)) Then
+                If (Mid(txt_file.Text.Trim, i, 1) = Chr(92)) Or (Mid(txt_file.Text.Trim, i, 1) = "/") Or (Mid(txt_file.Text.Trim, i, 1) = Chr(58)) Then
                     CartellaLavoroAttuale = Mid(txt_file.Text.Trim, 1, i)
                     My.Settings.CartellaLavoroAttuale = CartellaLavoroAttuale
                     taName = Mid(txt_file.Text.Trim, i + 1)

@@ -183,7 +183,7 @@ Friend Class Frm_EsportaCoordinateLibretto
                     ' Strips the folder to compare only the file name, e.g. C:\Rilievi\job3.dat
                     ' gives job3.
                     For kk As Integer = Len(nome) To 1 Step -1
-                        If Mid(nome, kk, 1) = "\" Or _
+                        If Mid(nome, kk, 1) = "\" Or Mid(nome, kk, 1) = "/" Or _
                            Mid(txt_file.Text.Trim, kk, 1) = ":" Then
                             nome = Mid(nome, kk + 1)
                             Exit For
@@ -325,7 +325,7 @@ Friend Class Frm_EsportaCoordinateLibretto
         For kk = Len(txt_file.Text.Trim) To 1 Step -1
             If Mid(txt_file.Text.Trim, kk, 1) = "." Then _
                 NomeFile = Mid(txt_file.Text.Trim, 1, kk - 1)
-            If Mid(txt_file.Text.Trim, kk, 1) = "\" Or _
+            If Mid(txt_file.Text.Trim, kk, 1) = "\" Or Mid(txt_file.Text.Trim, kk, 1) = "/" Or _
                Mid(txt_file.Text.Trim, kk, 1) = ":" Then
                 NomeFile = Mid(NomeFile, kk + 1)
                 Exit For
@@ -653,14 +653,14 @@ Friend Class Frm_EsportaCoordinateLibretto
         Dim FileBase As String = txt_file.Text.Trim
 
         For k5 As Integer = Len(txt_file.Text.Trim) To 1 Step -1
-            If Mid(txt_file.Text.Trim, k5, 1) = "\" Or _
+            If Mid(txt_file.Text.Trim, k5, 1) = "\" Or Mid(txt_file.Text.Trim, k5, 1) = "/" Or _
                Mid(txt_file.Text.Trim, k5, 1) = ":" Then
                 FileBase = Mid(FileBase, k5 + 1)
                 Exit For
             End If
         Next
 
-        Dim FileDest As String = cartella & "\" & FileBase
+        Dim FileDest As String = IO.Path.Combine(cartella, FileBase)
 
         Dim eseguito As Boolean = True
 

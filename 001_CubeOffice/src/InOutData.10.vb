@@ -27,10 +27,10 @@ Partial Public Class InOutData
         End If
         Dim Nomelib As String = ""
         If File.Exists(Filedat) Then
-            ' The title is the text after the last "\" or ":", so "C:\rilievi\a.dat" gives
-            ' "a.dat". With neither separator, Nomelib stays empty.
+            ' The title is the text after the last "\", "/" or ":", so "C:\rilievi\a.dat" gives
+            ' "a.dat". With no separator, Nomelib stays empty.
             For i = Len(Filedat) To 1 Step -1
-                If Mid(Filedat, i, 1) = "\" Or
+                If Mid(Filedat, i, 1) = "\" Or Mid(Filedat, i, 1) = "/" Or
                     Mid(Filedat, i, 1) = ":" Then
                     Nomelib = Mid(Filedat, i + 1)
                     Exit For
@@ -174,6 +174,8 @@ Partial Public Class InOutData
                                     ReDim Preserve LibrettiMisure(NuovoLib)
                                     AttualeTotLib = NuovoLib
                                     ContaPuntiComuni = 0
+                                    ' le stazioni di ogni libretto si contano da 1
+                                    AttualePunto = 0
 
                                     LibrettiMisure(NuovoLib).Titolo = Nomelib
                                     LibrettiMisure(NuovoLib).idLibretto = NuovoLib 'Indice numerico monotono
@@ -380,6 +382,8 @@ Partial Public Class InOutData
                                     ReDim Preserve LibrettiMisure(NuovoLib)
                                     AttualeTotLib = NuovoLib
                                     ContaPuntiComuni = 0
+                                    ' le stazioni di ogni libretto si contano da 1
+                                    AttualePunto = 0
 
                                     LibrettiMisure(NuovoLib).Titolo = Nomelib
                                     LibrettiMisure(NuovoLib).idLibretto = NuovoLib 'Indice numerico monotono

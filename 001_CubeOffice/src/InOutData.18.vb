@@ -509,9 +509,9 @@ ProxScp:
             ScriviStiliKML(Writer, Alpha, Spess)
 
             Dim DirFile As String = ""
-            ' Takes the text before the last "\" as the folder. "C:\out\a.kml" gives "C:\out".
+            ' Takes the text before the last "\" or "/" as the folder. "C:\out\a.kml" gives "C:\out".
             For i As Integer = Len(NomeFile) To 1 Step -1
-                If Mid(NomeFile, i, 1) = "\" Or Mid(NomeFile, i - 1) = ":" Then
+                If Mid(NomeFile, i, 1) = "\" Or Mid(NomeFile, i, 1) = "/" Or Mid(NomeFile, i - 1) = ":" Then
                     DirFile = Mid(NomeFile, 1, i - 1)
                     Exit For
                 End If

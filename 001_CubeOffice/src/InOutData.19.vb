@@ -213,7 +213,7 @@ Partial Public Class InOutData
             ' Convert.ToInt32 throw, and a 0-byte file gives an empty buffer.
             ReDim Buf(Convert.ToInt32(fs.Length - 1))
             fs.Read(Buf, 0, Buf.Length)
-            entry = New ICSharpCode.SharpZipLib.Zip.ZipEntry(strFile)
+            entry = New ICSharpCode.SharpZipLib.Zip.ZipEntry(IO.Path.GetFileName(strFile))
             entry.DateTime = DateTime.Now
             ' The entry size is set before PutNextEntry so the zip header records it.
             entry.Size = fs.Length
@@ -525,7 +525,7 @@ Partial Public Class InOutData
                                             ' becomes "p1.jpg". The same name is used as the img
                                             ' src and as the archive entry name, so the two must
                                             ' stay identical.
-                                            NomeImg = Replace(GPSPhoto(nVar).Photo.ToLower, CartellaFoto.ToLower & "\", "")
+                                            NomeImg = Replace(Replace(GPSPhoto(nVar).Photo.ToLower, CartellaFoto.ToLower & "\", ""), CartellaFoto.ToLower & "/", "")
                                             Dim strFoto As String = GPSPhoto(nVar).Photo
                                             ' When the photo folder differs from the KMZ folder, a
                                             ' copy is placed next to the KML so Comprimi can find
@@ -533,7 +533,7 @@ Partial Public Class InOutData
                                             ' first because File.Copy without overwrite throws if
                                             ' the target exists.
                                             If CartellaKMZ.ToLower <> CartellaFoto.ToLower Then
-                                                strFoto = CartellaKMZ & "\" & NomeImg
+                                                strFoto = IO.Path.Combine(CartellaKMZ, NomeImg)
                                                 If File.Exists(strFoto) Then File.Delete(strFoto)
                                                 File.Copy(GPSPhoto(nVar).Photo, strFoto)
                                             End If

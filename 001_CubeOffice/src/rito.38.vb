@@ -61,11 +61,11 @@ Partial Public Class rito
                             Cursor.Current = Cursors.WaitCursor
 
                             Dim currentImage = entRasters.AddNewEntRaster()
-                            IndexRaster = entRasters.GetCount - 1
+                            IndexRaster = entRasters.GetCount
                             ' The temp name is the full path length followed by the file name, so
                             ' "C:\maps\a.tif" becomes "13a.tif". Files with the same name from
                             ' paths of different length get separate copies.
-                            PathFileVar = ThpTempDir & "\" & st.Length.ToString.Trim & st.Substring(st.LastIndexOf("\") + 1)
+                            PathFileVar = IO.Path.Combine(ThpTempDir, st.Length.ToString.Trim & IO.Path.GetFileName(st))
                             IO.File.Copy(st, PathFileVar, True)
                             ' The bitmap is read from the temp copy while FileRaster keeps the
                             ' user's path. A Bitmap holds its source file open while it lives, so
@@ -218,7 +218,7 @@ Partial Public Class rito
             Else
                 ' Locals do not survive between calls, so the raster is found again as the last
                 ' one in the list. This assumes nothing was added since step 1.
-                IndexRaster = entRasters.GetCount - 1
+                IndexRaster = entRasters.GetCount
 
                 Dim currentImage = entRasters.EntRasterByIndex(IndexRaster)
                 currentImage.FattScalaX = DoubleVar
@@ -238,7 +238,7 @@ Partial Public Class rito
             If DoubleVar <= 0 Then
                 MessageBox.Show(MsgLoader.GetMsg(1708), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Else
-                IndexRaster = entRasters.GetCount - 1
+                IndexRaster = entRasters.GetCount
 
                 Dim currentImage = entRasters.EntRasterByIndex(IndexRaster)
                 currentImage.FattScalaY = DoubleVar

@@ -253,7 +253,7 @@ Partial Public Class rito
                             ' same-named images from different folders are less likely to
                             ' overwrite each other. The bitmap is loaded from this copy because a
                             ' file-based Bitmap keeps its file locked while in use.
-                            FileTmp = ThpTempDir & "\" & FileRaster.Length.ToString.Trim & FileRaster.Substring(FileRaster.LastIndexOf("\") + 1)
+                            FileTmp = IO.Path.Combine(ThpTempDir, FileRaster.Length.ToString.Trim & IO.Path.GetFileName(FileRaster))
                             File.Copy(FileRaster, FileTmp, True)
 
                             ImgRaster.Bmp = New Bitmap(FileTmp, True)

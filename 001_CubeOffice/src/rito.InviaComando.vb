@@ -273,7 +273,9 @@ Partial Public Class rito
                 CreaKMLGoogle()
             Case MsgLoader.GetMsg(2029)
                 CreaSHAPE()
-            Case MsgLoader.GetMsg(2033), MsgLoader.GetMsg(2034), MsgLoader.GetMsg(2035), "gridigm"
+            Case MsgLoader.GetMsg(2033)
+                ImportaFileDat()
+            Case MsgLoader.GetMsg(2034), MsgLoader.GetMsg(2035), "gridigm"
                 CaricaUtilità(StriCmd)
             '--------- punti e libretti
             Case MsgLoader.GetMsg(2009)

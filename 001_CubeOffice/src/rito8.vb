@@ -255,11 +255,11 @@ Partial Public Class rito
         NomeFile = FrmImport.FileTesto
         TitoloFile = ""
 
-        ' Scans backward for the last "\" or ":". "C:\lav\a.dat" gives folder "C:\lav\" and title
-        ' "a.dat". With neither character, TitoloFile stays "" and the working folder is
+        ' Scans backward for the last "\", "/" or ":". "C:\lav\a.dat" gives folder "C:\lav\" and title
+        ' "a.dat". With none of them, TitoloFile stays "" and the working folder is
         ' unchanged.
         For j As Integer = Len(NomeFile) To 1 Step -1
-            If Mid(NomeFile, j, 1) = "\" Or Mid(NomeFile, j, 1) = ":" Then
+            If Mid(NomeFile, j, 1) = "\" Or Mid(NomeFile, j, 1) = "/" Or Mid(NomeFile, j, 1) = ":" Then
                 CartellaLavoroAttuale = Mid(NomeFile, 1, j)
                 TitoloFile = Mid(NomeFile, j + 1)
                 Exit For

@@ -288,7 +288,7 @@ Partial Public Class frm_leggeFileLibretto
 			NomeLibretto = Replace(LCase(FileLibretto), ".cubefbk", "")
 			Dim i As Integer
 			For i = Len(NomeLibretto) To 1 Step -1
-				If Mid(NomeLibretto, i, 1) = "\" Or Mid(NomeLibretto, i, 1) = ":" Then
+				If Mid(NomeLibretto, i, 1) = "\" Or Mid(NomeLibretto, i, 1) = "/" Or Mid(NomeLibretto, i, 1) = ":" Then
 					CartellaLavoroAttuale = Mid(NomeLibretto, 1, i)
 					NomeLibretto = Mid(NomeLibretto, i + 1)
 					Exit For

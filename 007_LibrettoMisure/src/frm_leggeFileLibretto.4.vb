@@ -92,10 +92,10 @@ Partial Public Class frm_leggeFileLibretto
 
         NomeLibretto = txt_file.Text
         Dim i As Integer
-        ' Keeps only the text after the last backslash or colon; for example, "C:\dati\lib.txt"
+        ' Keeps only the text after the last backslash, slash or colon; for example, "C:\dati\lib.txt"
         ' becomes "lib.txt".
         For i = Len(NomeLibretto) To 1 Step -1
-            If Mid$(NomeLibretto, i, 1) = "\" Or Mid$(NomeLibretto, i, 1) = ":" Then
+            If Mid$(NomeLibretto, i, 1) = "\" Or Mid$(NomeLibretto, i, 1) = "/" Or Mid$(NomeLibretto, i, 1) = ":" Then
                 NomeLibretto = Mid$(NomeLibretto, i + 1)
                 Exit For
             End If

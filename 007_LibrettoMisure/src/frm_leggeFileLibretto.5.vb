@@ -24,10 +24,10 @@ Partial Public Class frm_leggeFileLibretto
         Dim misura As Boolean
         Dim puntoStazione As Boolean
         NomeLibretto = txt_file.Text
-        ' Keeps only the file name by cutting at the last backslash or drive colon. A name with
+        ' Keeps only the file name by cutting at the last backslash, slash or drive colon. A name with
         ' neither stays unchanged.
         For i = Len(NomeLibretto) To 1 Step -1
-            If Mid(NomeLibretto, i, 1) = "\" Or Mid(NomeLibretto, i, 1) = ":" Then
+            If Mid(NomeLibretto, i, 1) = "\" Or Mid(NomeLibretto, i, 1) = "/" Or Mid(NomeLibretto, i, 1) = ":" Then
                 NomeLibretto = Mid(NomeLibretto, i + 1)
                 Exit For
             End If

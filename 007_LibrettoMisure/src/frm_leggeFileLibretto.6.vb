@@ -36,9 +36,9 @@ Partial Public Class frm_leggeFileLibretto
     Dim IndiceLibretto As Integer = Len(Me.NomeLibretto)
 
     While IndiceLibretto >= 1
-      ' Keeps only the text after the last "\" or ":", e.g. "C:\dati\lib.txt" gives "lib.txt".
+      ' Keeps only the text after the last "\", "/" or ":", e.g. "C:\dati\lib.txt" gives "lib.txt".
       ' Without either character the whole path stays.
-      If Mid(Me.NomeLibretto, IndiceLibretto, 1) = "\" Or Mid(Me.NomeLibretto, IndiceLibretto, 1) = ":" Then
+      If Mid(Me.NomeLibretto, IndiceLibretto, 1) = "\" Or Mid(Me.NomeLibretto, IndiceLibretto, 1) = "/" Or Mid(Me.NomeLibretto, IndiceLibretto, 1) = ":" Then
         Me.NomeLibretto = Mid(Me.NomeLibretto, IndiceLibretto + 1)
         Exit While
       End If

@@ -26,7 +26,7 @@ Partial Public Class frm_leggeFileLibretto
         NomeLibretto = txt_file.Text
 
         For npt As Integer = Len(NomeLibretto) To 1 Step -1
-            If Mid(NomeLibretto, npt, 1) = "\" Or Mid(NomeLibretto, npt, 1) = ":" Then
+            If Mid(NomeLibretto, npt, 1) = "\" Or Mid(NomeLibretto, npt, 1) = "/" Or Mid(NomeLibretto, npt, 1) = ":" Then
                 NomeLibretto = Mid(NomeLibretto, npt + 1)
                 Exit For
             End If

@@ -31,11 +31,11 @@ Partial Public Class frm_leggeFileLibretto
         Me.Cursor = Cursors.WaitCursor
 
         NomeLibretto = txt_file.Text
-        ' Strip the folder part by scanning back to the last "\" or ":"; a name with neither is
+        ' Strip the folder part by scanning back to the last "\", "/" or ":"; a name with neither is
         ' kept whole, so "C:\rilievi\job.gsi" gives "job.gsi".
         Dim Nf As Integer = Len(NomeLibretto)
         Do While Nf >= 1
-            If Mid(NomeLibretto, Nf, 1) = "\" Or Mid(NomeLibretto, Nf, 1) = ":" Then
+            If Mid(NomeLibretto, Nf, 1) = "\" Or Mid(NomeLibretto, Nf, 1) = "/" Or Mid(NomeLibretto, Nf, 1) = ":" Then
                 NomeLibretto = Mid(NomeLibretto, Nf + 1)
                 Exit Do
             End If
