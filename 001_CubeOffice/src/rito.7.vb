@@ -71,7 +71,7 @@ Partial Public Class rito
         frmImpostazioni.opOsnap10.Checked = Osnap(10)
         frmImpostazioni.opOsnap11.Checked = Osnap(11)
         frmImpostazioni.opOsnap12.Checked = Osnap(12)
-        frmImpostazioni.opOsnap14.Checked = Osnap(13)
+        frmImpostazioni.opOsnap13.Checked = Osnap(13)
         frmImpostazioni.opOsnap14.Checked = Osnap(14)
         frmImpostazioni.txtDimOsnap.Text = var_global.MyOutFormat(DimSimbOsnap, "0", 0)
         frmImpostazioni.txtDimSa.Text = var_global.MyOutFormat(dim_sa, "0", 0)
@@ -260,7 +260,7 @@ Partial Public Class rito
         Osnap(10) = frmImpostazioni.opOsnap10.Checked
         Osnap(11) = frmImpostazioni.opOsnap11.Checked
         Osnap(12) = frmImpostazioni.opOsnap12.Checked
-        Osnap(13) = frmImpostazioni.opOsnap14.Checked
+        Osnap(13) = frmImpostazioni.opOsnap13.Checked
         Osnap(14) = frmImpostazioni.opOsnap14.Checked
         ' The ribbon toggles mirror all fourteen snap flags, and the checkboxes below mirror flags
         ' 1 to 8. Both must be set before AttivaDisattivaSnapOggetto runs.
