@@ -364,6 +364,26 @@ Partial Public Class rito
         simb.LoadSimboli()
         AppShared.LocalizeSimb.setSimbManager(simb)
 
+        ' sotto Mono un dialogo chiuso con Me.Hide() lascia disabilitata la finestra sotto di sé:
+        ' quando il programma è in attesa, RidaiInput ridà l'input alle finestre (finché rito c'è)
+        AddHandler Application.Idle, AddressOf RidaiInput
+        AddHandler Disposed, Sub() RemoveHandler Application.Idle, AddressOf RidaiInput
+
+    End Sub
+
+    ''' <summary>
+    ''' Tra le finestre visibili, nell'ordine di apertura, quelle sotto l'ultimo dialogo modale restano
+    ''' disabilitate; il dialogo e quelle aperte dopo prendono l'input (tutte, se nessun dialogo è aperto).
+    ''' </summary>
+    Private Sub RidaiInput(ByVal sender As Object, ByVal e As EventArgs)
+        Try
+            Dim aperte As List(Of Form) = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).ToList()
+            Dim modale As Integer = aperte.FindLastIndex(Function(f) f.Modal)
+            For i As Integer = 0 To aperte.Count - 1
+                If aperte(i).Enabled <> (i >= modale) Then aperte(i).Enabled = i >= modale
+            Next
+        Catch
+        End Try
     End Sub
 
 
