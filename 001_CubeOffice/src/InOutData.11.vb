@@ -328,7 +328,7 @@ SaltaPto:
 
                     ' The vertex field is the upper bound, not the count: a value of 1 means two
                     ' x/y/z triples follow, for indices 0 and 1.
-                    ouf.WriteLine("ec" & sep & .Tipo.ToString.Trim() & sep & .Colore.ToString().Trim() & sep & .Flag.ToString().Trim() & sep &
+                    ouf.WriteLine("ec" & sep & CInt(.Tipo).ToString() & sep & .Colore.ToString().Trim() & sep & .Flag.ToString().Trim() & sep &
                                   .Layer.ToString().Trim() & sep & .Num.ToString.Trim() & sep & .NumBlocco.ToString.Trim() & sep & .Spessore.ToString().Trim() & sep &
                                   .Stri & sep & .StriNomi.Trim & sep & .TipoLin.ToString().Trim() & sep & .Vertex.GetUpperBound(0).ToString().Trim() & sep & lay.Nome)
 

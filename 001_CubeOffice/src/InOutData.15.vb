@@ -172,7 +172,7 @@ Partial Public Class InOutData
                     Dim lay As CubeDoc.Types.Layer = DLayers.LayerByIndex(elem.Layer)
                     ' Both the layer index and the layer name are stored, so the reference can be
                     ' matched by name.
-                    sw.WriteLine("ec" & ControlChars.SOH & elem.Tipo.ToString().Trim() & ControlChars.SOH &
+                    sw.WriteLine("ec" & ControlChars.SOH & CInt(elem.Tipo).ToString() & ControlChars.SOH &
                                     elem.Colore.ToString().Trim() & ControlChars.SOH & elem.Flag.ToString().Trim() & ControlChars.SOH &
                                     elem.Layer.ToString().Trim() & ControlChars.SOH & elem.Num.ToString().Trim() & ControlChars.SOH &
                                     elem.NumBlocco.ToString().Trim() & ControlChars.SOH & elem.Spessore.ToString().Trim() & ControlChars.SOH &
@@ -265,7 +265,7 @@ Partial Public Class InOutData
                 End If
                 ' The "et" tag is followed by 25 fields, the last one being the layer name.
                 sw.WriteLine("et" & ControlChars.SOH & point.Nome.Trim() & ControlChars.SOH &
-                             point.Tipo.ToString().Trim() & ControlChars.SOH &
+                             CInt(point.Tipo).ToString() & ControlChars.SOH &
                              point.Pos.x.ToString().Trim().Replace(",", ".") & ControlChars.SOH &
                              point.Pos.y.ToString().Trim().Replace(",", ".") & ControlChars.SOH &
                              point.Pos.z.ToString().Trim().Replace(",", ".") & ControlChars.SOH &

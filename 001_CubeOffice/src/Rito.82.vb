@@ -143,6 +143,7 @@ Partial Public Class rito
         Dim IdPuntoCont As Integer
         Dim IdTratto As Integer
         Dim NumVert As Integer
+        Dim NumUndo As Integer
         Dim KV As Int16
         Dim QualitaNewLin As String
 
@@ -184,20 +185,19 @@ Partial Public Class rito
                         ' only after MemorizzaDatiUndoContorno has run, and it is then written
                         ' back at byte offset 4.
                         var_global.MemUndo.Seek(4, SeekOrigin.Current)
-                        NumVert = 0
-                        MemorizzaDatiUndoContorno(NumVert, Cont, IdPuntoCont)
+                        NumUndo = 0
+                        MemorizzaDatiUndoContorno(NumUndo, Cont, IdPuntoCont)
                         ' Writes back the count that MemorizzaDatiUndoContorno returned in
-                        ' NumVert. Undo reads this slot, so the stream must be closed only after
+                        ' NumUndo. Undo reads this slot, so the stream must be closed only after
                         ' this write.
                         var_global.MemUndo.Seek(4, SeekOrigin.Begin)
-                        var_global.MemUndo.Write(NumVert)
+                        var_global.MemUndo.Write(NumUndo)
                         var_global.MemUndo.Close()
 
                         QualitaNewLin = ""
-                        ' From here on, NumVert is the value MemorizzaDatiUndoContorno returned,
-                        ' not the count from estrai. The point name goes right after vertex
-                        ' IdTratto, i.e. inside segment IdTratto. Example: "A|B|C|" with IdTratto
-                        ' 2 becomes "A|B|P|C|".
+                        ' NumVert is still the vertex count from estrai. The point name goes
+                        ' right after vertex IdTratto, i.e. inside segment IdTratto. Example:
+                        ' "A|B|C|" with IdTratto 2 becomes "A|B|P|C|".
                         For KV = 1 To NumVert
                             QualitaNewLin = QualitaNewLin & var_global.StrEstr(KV - 1) & "|"
                             If (KV = IdTratto) Then
@@ -237,6 +237,7 @@ Partial Public Class rito
         Dim IdPuntoCont As Integer
         Dim IdTratto As Integer
         Dim NumVert As Integer
+        Dim NumUndo As Integer
         Dim Qconta As Integer
         Dim KV As Int16
         Dim QualitaNewLin As String
@@ -268,10 +269,10 @@ Partial Public Class rito
                         var_global.MemUndo.Write(CType(45, Int16))
                         var_global.MemUndo.Write(var_global.ThpFinCAD)
                         var_global.MemUndo.Seek(4, SeekOrigin.Current)
-                        NumVert = 0
-                        MemorizzaDatiUndoContorno(NumVert, Cont, IdPuntoCont)
+                        NumUndo = 0
+                        MemorizzaDatiUndoContorno(NumUndo, Cont, IdPuntoCont)
                         var_global.MemUndo.Seek(4, SeekOrigin.Begin)
-                        var_global.MemUndo.Write(NumVert)
+                        var_global.MemUndo.Write(NumUndo)
                         var_global.MemUndo.Close()
 
                         QualitaNewLin = ""

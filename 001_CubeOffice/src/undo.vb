@@ -507,7 +507,7 @@ Public Class undo
                     OldName = .Nome
 
                     .Nome = ReadUndo.ReadString
-                    .Tipo = ReadUndo.ReadInt16
+                    .Tipo = ReadUndo.ReadInt32
                     .Pos = New CubeDoc.Types.co3d(ReadUndo.ReadDouble, .Pos.y, .Pos.z)
                     .Pos = New CubeDoc.Types.co3d(.Pos.x, ReadUndo.ReadDouble, .Pos.z)
                     .Pos = New CubeDoc.Types.co3d(.Pos.x, .Pos.y, ReadUndo.ReadDouble)
@@ -1326,7 +1326,7 @@ Public Class undo
                     With Pto
                         OldName = .Nome
                         .Nome = ReadUndo.ReadString
-                        .Tipo = ReadUndo.ReadInt16
+                        .Tipo = ReadUndo.ReadInt32
                         .Pos = New CubeDoc.Types.co3d(ReadUndo.ReadDouble, .Pos.y, .Pos.z)
                         .Pos = New CubeDoc.Types.co3d(.Pos.x, ReadUndo.ReadDouble, .Pos.z)
                         .Pos = New CubeDoc.Types.co3d(.Pos.x, .Pos.y, ReadUndo.ReadDouble)
@@ -1447,7 +1447,7 @@ Public Class undo
                     For i = 1 To idc
                         idd = ReadUndo.ReadInt32
                         With .EntDisPiantaByIndex(idd)
-                            .Tipo = ReadUndo.ReadInt16
+                            .Tipo = ReadUndo.ReadInt32
                             .Colore = ReadUndo.ReadInt16
                             .Flag = ReadUndo.ReadInt16
                             .Layer = ReadUndo.ReadInt16
@@ -1657,7 +1657,7 @@ Public Class undo
                     .DeleteAllPointsAfterIndex(idd)
                     idd = ReadUndo.ReadInt32
                     With .EntDisPiantaByIndex(idd)
-                        .Tipo = ReadUndo.ReadInt16
+                        .Tipo = ReadUndo.ReadInt32
                         SizeArray = ReadUndo.ReadInt32
                         .Num = SizeArray
                         ReDim .Vertex(SizeArray)
@@ -1686,7 +1686,7 @@ Public Class undo
                     For i = 1 To NumD
                         idd = ReadUndo.ReadInt32
                         With .EntDisPiantaByIndex(idd)
-                            .Tipo = ReadUndo.ReadInt16
+                            .Tipo = ReadUndo.ReadInt32
                             .Colore = ReadUndo.ReadInt16
                             .Flag = ReadUndo.ReadInt16
                             .Layer = ReadUndo.ReadInt16
