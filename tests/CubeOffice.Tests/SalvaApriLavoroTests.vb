@@ -1,0 +1,165 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports Xunit
+
+' Un lavoro salvato si riapre uguale (SalvaLavoro del programma, poi ApriFileRecente, che legge il file
+' con ApriFileLavoro come il menu dei lavori recenti); la cancellazione di una linea annullata la riporta
+' com'era. rito non si mostra: il controllo di attivazione non parte. Un timer chiude ogni finestra
+' modale (messaggi di errore del lettore o dell'annulla) e ne tiene il testo, così il test non si blocca.
+Public Class SalvaApriLavoroTests
+
+    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+
+    Private Shared ReadOnly Globali As Type = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global")
+
+    Private Shared Function Documento() As CubeDoc.CubeDocument
+        Return CType(Globali.GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
+    End Function
+
+    ' una nuova istanza predefinita di rito, come all'avvio (le cartelle temporanee sono in var_global)
+    Private Shared Function NuovoRito(ByRef moduli As Object, ByRef predefinita As PropertyInfo) As CubeOffice.rito
+        moduli = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
+        predefinita = moduli.GetType.GetProperty("rito", Privato)
+        predefinita.SetValue(moduli, Nothing, Nothing)
+        Return CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
+    End Function
+
+    ' chiude le finestre modali che si aprono e ne raccoglie i testi
+    Private Shared Function ChiudiModali(ByVal testi As List(Of String)) As Timer
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each d As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If d.Modal Then
+                                       testi.Add(d.Text & ": " & String.Join(" ", d.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                                       d.Close()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    Private Shared Sub Clicca(ByVal f As CubeOffice.rito, ByVal nome As String)
+        Dim pulsante As Object = GetType(CubeOffice.rito).GetProperty(nome, Privato).GetValue(f, Nothing)
+        pulsante.GetType.GetMethod("EseguiClick", Privato).Invoke(pulsante, Nothing)
+    End Sub
+
+    ' ApriFileRecente aggiorna i lavori recenti e ApriFileLavoro salva le impostazioni: si rimettono
+    ' com'erano (l'oggetto è legato in ritardo, senza riferimento a System.Configuration)
+    Private Shared Function Impostazioni() As Object
+        Return GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MySettings").GetProperty("Default", Privato).GetValue(Nothing, Nothing)
+    End Function
+
+    Private Shared Function ValoriImpostazioni() As Dictionary(Of String, Object)
+        Dim valori As New Dictionary(Of String, Object)
+        For Each p As Object In Impostazioni().Properties
+            valori(CStr(p.Name)) = Impostazioni().Item(CStr(p.Name))
+        Next
+        Return valori
+    End Function
+
+    Private Shared Sub RipristinaImpostazioni(ByVal valori As Dictionary(Of String, Object))
+        For Each kv In valori
+            If Not Object.Equals(Impostazioni().Item(kv.Key), kv.Value) Then Impostazioni().Item(kv.Key) = kv.Value
+        Next
+        Impostazioni().Save()
+    End Sub
+
+    Private Shared Function NuovaLinea(ByVal ents As CubeDoc.CubeEntDisPianta, ByVal colore As Short, ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As CubeDoc.Types.Disegno
+        Dim l As CubeDoc.Types.Disegno = ents.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
+        l.Colore = colore
+        l.Layer = 1
+        l.Flag = 0
+        l.Num = 2
+        l.Vertex(1) = New CubeDoc.Types.co3d(x1, y1, 0)
+        l.Vertex(2) = New CubeDoc.Types.co3d(x2, y2, 1.5)
+        Return l
+    End Function
+
+    Private Shared Function Descrivi(ByVal e As CubeDoc.Types.Disegno) As String
+        Return String.Join(";", {e.Tipo.ToString, e.Colore.ToString, e.Layer.ToString, e.Flag.ToString, e.Num.ToString,
+                                 String.Join(" ", e.Vertex.Select(Function(v) v.x & "," & v.y & "," & v.z))})
+    End Function
+
+    <Fact>
+    Public Sub LavoroSalvato_SiRiapreUguale()
+        Dim moduli As Object = Nothing, predefinita As PropertyInfo = Nothing
+        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "lavoro_" & Guid.NewGuid.ToString("N") & ".thp")
+        Dim testi As New List(Of String)
+        Dim valori As Dictionary(Of String, Object) = ValoriImpostazioni()
+        Using f As CubeOffice.rito = NuovoRito(moduli, predefinita)
+            Dim ents As CubeDoc.CubeEntDisPianta = Documento().GetEntDisPianta()
+            Dim punti As CubeDoc.CubePuntiTopo = Documento().GetPuntiTopo()
+            ents.DeleteAll()
+            punti.DeleteAll()
+            NuovaLinea(ents, 3, 0, 0, 10, 0)
+            NuovaLinea(ents, 5, 0, 5, 10, 5.5)
+            For i As Integer = 1 To 3
+                Dim p As CubeDoc.CubePuntoTopo = punti.AddNewPoint()
+                p.Nome = "P" & i
+                p.Layer = 1
+                p.Descrizione = "punto " & i
+                p.Pos = New CubeDoc.Types.co3d(i, 2 * i + 0.25, 100 + i)
+            Next
+            Dim attesi As String() = Enumerable.Range(1, ents.GetCount()).Select(Function(i) Descrivi(ents.EntDisPiantaByIndex(i))).ToArray()
+
+            Dim t As Timer = ChiudiModali(testi)
+            Try
+                GetType(CubeOffice.rito).GetMethod("SalvaLavoro", Privato).Invoke(f, {nomeFile, False, 1S})
+                ' lavoro nuovo, poi il file riaperto
+                ents.DeleteAll()
+                punti.DeleteAll()
+                GetType(CubeOffice.rito).GetMethod("ApriFileRecente", Privato).Invoke(f, {nomeFile})
+            Finally
+                t.Stop()
+                t.Dispose()
+                File.Delete(nomeFile)
+                File.Delete(Path.ChangeExtension(nomeFile, "tbk"))
+                RipristinaImpostazioni(valori)
+            End Try
+
+            Assert.Empty(testi)
+            ents = Documento().GetEntDisPianta()
+            punti = Documento().GetPuntiTopo()
+            Assert.Equal(attesi, Enumerable.Range(1, ents.GetCount()).Select(Function(i) Descrivi(ents.EntDisPiantaByIndex(i))).ToArray())
+            Assert.Equal(3, punti.GetCount())
+            For i As Integer = 1 To 3
+                Dim p As CubeDoc.CubePuntoTopo = punti.PointByIndex(i)
+                Assert.Equal({"P" & i, "pttImported", "punto " & i}, {p.Nome, p.Tipo.ToString, p.Descrizione})
+                Assert.Equal({i, 2 * i + 0.25, 100 + i}, {p.Pos.x, p.Pos.y, p.Pos.z})
+            Next
+        End Using
+        predefinita.SetValue(moduli, Nothing, Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub LineaCancellata_AnnullaLaRiportaComEra()
+        Dim moduli As Object = Nothing, predefinita As PropertyInfo = Nothing
+        Dim testi As New List(Of String)
+        Using f As CubeOffice.rito = NuovoRito(moduli, predefinita)
+            Dim ents As CubeDoc.CubeEntDisPianta = Documento().GetEntDisPianta()
+            ents.DeleteAll()
+            NuovaLinea(ents, 3, 0, 0, 10, 0)
+            Dim linea As CubeDoc.Types.Disegno = NuovaLinea(ents, -1, 0, 5, 10, 5.5)
+            Dim attesa As String = Descrivi(linea)
+
+            Dim t As Timer = ChiudiModali(testi)
+            Try
+                ' la linea selezionata, i pulsanti Cancella e Annulla del ribbon
+                linea.Sel = True
+                Clicca(f, "RibbonButtonCanc")
+                Assert.Equal(CubeDoc.Types.EntityTypeEnum.Deleted, ents.EntDisPiantaByIndex(2).Tipo)
+                Clicca(f, "RibbonButtonUndo")
+            Finally
+                t.Stop()
+                t.Dispose()
+            End Try
+
+            Assert.Empty(testi)
+            Assert.Equal(attesa, Descrivi(ents.EntDisPiantaByIndex(2)))
+        End Using
+        predefinita.SetValue(moduli, Nothing, Nothing)
+    End Sub
+
+End Class
