@@ -60,10 +60,11 @@ Public Class SalvaApriLavoroTests
     End Function
 
     Private Shared Sub RipristinaImpostazioni(ByVal valori As Dictionary(Of String, Object))
-        For Each kv In valori
-            If Not Object.Equals(Impostazioni().Item(kv.Key), kv.Value) Then Impostazioni().Item(kv.Key) = kv.Value
+        Dim cambiate = valori.Where(Function(kv) Not Object.Equals(Impostazioni().Item(kv.Key), kv.Value)).ToList()
+        For Each kv In cambiate
+            Impostazioni().Item(kv.Key) = kv.Value
         Next
-        Impostazioni().Save()
+        If cambiate.Count > 0 Then Impostazioni().Save()
     End Sub
 
     Private Shared Function NuovaLinea(ByVal ents As CubeDoc.CubeEntDisPianta, ByVal colore As Short, ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As CubeDoc.Types.Disegno
