@@ -5,8 +5,9 @@ Imports Xunit
 
 ' Un lavoro salvato si riapre uguale (SalvaLavoro del programma, poi ApriFileRecente, che legge il file
 ' con ApriFileLavoro come il menu dei lavori recenti); la cancellazione di una linea annullata la riporta
-' com'era. rito non si mostra: il controllo di attivazione non parte. Un timer chiude ogni finestra
-' modale (messaggi di errore del lettore o dell'annulla) e ne tiene il testo, così il test non si blocca.
+' com'era; un contorno tiene tutti i suoi vertici dopo l'inserimento e la rimozione di un punto.
+' rito non si mostra: il controllo di attivazione non parte. Un timer chiude ogni finestra modale
+' (messaggi di errore del lettore o dell'annulla) e ne tiene il testo, così il test non si blocca.
 Public Class SalvaApriLavoroTests
 
     Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
@@ -159,6 +160,64 @@ Public Class SalvaApriLavoroTests
 
             Assert.Empty(testi)
             Assert.Equal(attesa, Descrivi(ents.EntDisPiantaByIndex(2)))
+        End Using
+        predefinita.SetValue(moduli, Nothing, Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub ContornoConPuntoInseritoERimosso_TieneTuttiIVertici()
+        Dim moduli As Object = Nothing, predefinita As PropertyInfo = Nothing
+        Dim testi As New List(Of String)
+        Using f As CubeOffice.rito = NuovoRito(moduli, predefinita)
+            Dim punti As CubeDoc.CubePuntiTopo = Documento().GetPuntiTopo()
+            Dim contorni As CubeDoc.CubeContorni = Documento().GetContorni()
+            punti.DeleteAll()
+            Dim posizioni(,) As Double = {{1, 2}, {3, 4.25}, {5, 6}, {8, 2}}
+            For i As Integer = 0 To 3
+                Dim p As CubeDoc.CubePuntoTopo = punti.AddNewPoint()
+                p.Nome = "P" & (i + 1)
+                p.Layer = 1
+                p.Pos = New CubeDoc.Types.co3d(posizioni(i, 0), posizioni(i, 1), 0)
+            Next
+            ' il contorno P1-P2-P3, come lo legge ApriFileLavoro
+            Dim c As CubeDoc.Contorno = contorni.AddNewContorno()
+            c.Nome = "C1"
+            c.Tipo = 1
+            c.layer = 1
+            c.NumV = 3
+            c.Qualita = ""
+            c.StriPunti = "P1|P2|P3|"
+            ReDim c.vertex(3)
+            ReDim c.ColTl(3)
+            For i As Integer = 1 To 3
+                c.vertex(i) = punti.PointByIndex(i).Pos
+            Next
+            Dim indice As Integer = contorni.GetCount()
+
+            ' i comandi dei contorni sono dell'edizione Cubemanager
+            Dim edizione As CubeDoc.ModuleAppID.appIDEnum = CubeDoc.ModuleAppID.appID
+            CubeDoc.ModuleAppID.appID = CubeDoc.ModuleAppID.appIDEnum.Cubemanager
+            Dim t As Timer = ChiudiModali(testi)
+            Try
+                ' pulsante "inserisci punto": il punto P4, poi il primo tratto (P1-P2)
+                Clicca(f, "RibbonButtonInserPtoCont")
+                f.InviaComando("8,2", False)
+                f.InviaComando("2,3.125", False)
+                Assert.Equal("P1|P4|P2|P3|", contorni.ContornoByIndex(indice).StriPunti)
+                Assert.Equal(4, CInt(contorni.ContornoByIndex(indice).NumV))
+                ' pulsante "elimina punto": il punto P2, poi il contorno
+                Clicca(f, "RibbonButtonElimPtoCont")
+                f.InviaComando("3,4.25", False)
+                f.InviaComando("4,5.125", False)
+            Finally
+                CubeDoc.ModuleAppID.appID = edizione
+                t.Stop()
+                t.Dispose()
+            End Try
+
+            Assert.Empty(testi)
+            Assert.Equal("P1|P4|P3|", contorni.ContornoByIndex(indice).StriPunti)
+            Assert.Equal(3, CInt(contorni.ContornoByIndex(indice).NumV))
         End Using
         predefinita.SetValue(moduli, Nothing, Nothing)
     End Sub
