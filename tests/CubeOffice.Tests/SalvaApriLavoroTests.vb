@@ -18,13 +18,17 @@ Public Class SalvaApriLavoroTests
         Return CType(Globali.GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
     End Function
 
-    ' una nuova istanza predefinita di rito, come all'avvio (le cartelle temporanee sono in var_global)
-    Private Shared Function NuovoRito(ByRef moduli As Object, ByRef predefinita As PropertyInfo) As CubeOffice.rito
-        moduli = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
-        predefinita = moduli.GetType.GetProperty("rito", Privato)
+    ' una nuova istanza predefinita di rito, come all'avvio (le cartelle temporanee sono in var_global),
+    ' tolta di nuovo alla fine
+    Private Shared Sub ConRito(ByVal azione As Action(Of CubeOffice.rito))
+        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
+        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
         predefinita.SetValue(moduli, Nothing, Nothing)
-        Return CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
-    End Function
+        Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
+            azione(f)
+        End Using
+        predefinita.SetValue(moduli, Nothing, Nothing)
+    End Sub
 
     ' chiude le finestre modali che si aprono e ne raccoglie i testi
     Private Shared Function ChiudiModali(ByVal testi As List(Of String)) As Timer
@@ -86,11 +90,10 @@ Public Class SalvaApriLavoroTests
 
     <Fact>
     Public Sub LavoroSalvato_SiRiapreUguale()
-        Dim moduli As Object = Nothing, predefinita As PropertyInfo = Nothing
         Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "lavoro_" & Guid.NewGuid.ToString("N") & ".thp")
         Dim testi As New List(Of String)
         Dim valori As Dictionary(Of String, Object) = ValoriImpostazioni()
-        Using f As CubeOffice.rito = NuovoRito(moduli, predefinita)
+        ConRito(Sub(f)
             Dim ents As CubeDoc.CubeEntDisPianta = Documento().GetEntDisPianta()
             Dim punti As CubeDoc.CubePuntiTopo = Documento().GetPuntiTopo()
             ents.DeleteAll()
@@ -131,15 +134,13 @@ Public Class SalvaApriLavoroTests
                 Assert.Equal({"P" & i, "pttImported", "punto " & i}, {p.Nome, p.Tipo.ToString, p.Descrizione})
                 Assert.Equal({i, 2 * i + 0.25, 100 + i}, {p.Pos.x, p.Pos.y, p.Pos.z})
             Next
-        End Using
-        predefinita.SetValue(moduli, Nothing, Nothing)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub LineaCancellata_AnnullaLaRiportaComEra()
-        Dim moduli As Object = Nothing, predefinita As PropertyInfo = Nothing
         Dim testi As New List(Of String)
-        Using f As CubeOffice.rito = NuovoRito(moduli, predefinita)
+        ConRito(Sub(f)
             Dim ents As CubeDoc.CubeEntDisPianta = Documento().GetEntDisPianta()
             ents.DeleteAll()
             NuovaLinea(ents, 3, 0, 0, 10, 0)
@@ -160,15 +161,13 @@ Public Class SalvaApriLavoroTests
 
             Assert.Empty(testi)
             Assert.Equal(attesa, Descrivi(ents.EntDisPiantaByIndex(2)))
-        End Using
-        predefinita.SetValue(moduli, Nothing, Nothing)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub ContornoConPuntoInseritoERimosso_TieneTuttiIVertici()
-        Dim moduli As Object = Nothing, predefinita As PropertyInfo = Nothing
         Dim testi As New List(Of String)
-        Using f As CubeOffice.rito = NuovoRito(moduli, predefinita)
+        ConRito(Sub(f)
             Dim punti As CubeDoc.CubePuntiTopo = Documento().GetPuntiTopo()
             Dim contorni As CubeDoc.CubeContorni = Documento().GetContorni()
             punti.DeleteAll()
@@ -218,8 +217,7 @@ Public Class SalvaApriLavoroTests
             Assert.Empty(testi)
             Assert.Equal("P1|P4|P3|", contorni.ContornoByIndex(indice).StriPunti)
             Assert.Equal(3, CInt(contorni.ContornoByIndex(indice).NumV))
-        End Using
-        predefinita.SetValue(moduli, Nothing, Nothing)
+        End Sub)
     End Sub
 
 End Class
