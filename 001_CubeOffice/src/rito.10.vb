@@ -245,9 +245,9 @@ Partial Public Class rito
         ' Type 12 never gets a line type: idLine stays 0 and ETl is left as the caller passed it.
         If EntCAD.Tipo <> 12 Then
             If EntCAD.TipoLin = -1 Then
-                ' Table indices 0 to NumLine are searched for a matching Tipo. With no match,
+                ' Table indices 0 to NumLine - 1 (NumLine is the count) are searched for a matching Tipo. With no match,
                 ' idLine stays 0 and the pen is solid; a match at index 0 is also drawn solid.
-                For Cont = 0 To NumLine
+                For Cont = 0 To NumLine - 1
                     If tltab.LineTypeByIndex(Cont).Tipo = EntLay.tipo_linea Then
                         idLine = Cont
                         Exit For
@@ -255,7 +255,7 @@ Partial Public Class rito
                 Next Cont
                 ETl = EntLay.tipo_linea
             Else
-                For Cont = 0 To NumLine
+                For Cont = 0 To NumLine - 1
                     If tltab.LineTypeByIndex(Cont).Tipo = EntCAD.TipoLin Then
                         idLine = Cont
                         Exit For
