@@ -8,19 +8,10 @@ Imports Xunit
 ' e il calcolo del tratteggio (fillPolygon.fill_polygon, usato da GeneraCampitura).
 Public Class CampitureTests
 
-    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
     ' il programma parte con l'istanza predefinita di rito, che copia i file di initfile.lst
     Private Shared Sub ConRito(ByVal prova As Action(Of CubeOffice.rito))
-        Dim dati As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Obsato/Cube-link/campit.cat"
-        Assert.True(File.Exists(dati), "dati non installati: 001_CubeOffice/start.sh --dati")
-        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
-        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
-        predefinita.SetValue(moduli, Nothing, Nothing)
-        Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
-            prova(f)
-        End Using
-        predefinita.SetValue(moduli, Nothing, Nothing)
+        DatiInstallati("campit.cat")
+        Programma.ConRito(prova)
     End Sub
 
     <Fact>

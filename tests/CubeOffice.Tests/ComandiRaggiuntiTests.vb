@@ -9,74 +9,17 @@ Imports Xunit
 ' modali; passati 20 s le chiude tutte, così nessun test resta appeso.
 Public Class ComandiRaggiuntiTests
 
-    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
-    Private Shared Function Messaggio(ByVal id As Integer) As String
-        Return CStr(GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.MsgLoader").GetMethod("GetMsg").Invoke(Nothing, New Object() {id}))
-    End Function
-
-    Private Shared Function Documento() As CubeDoc.CubeDocument
-        Return CType(GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global").GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
-    End Function
-
     Private Shared Function Valore(ByVal f As CubeOffice.rito, ByVal nome As String) As Object
         Dim p As PropertyInfo = GetType(CubeOffice.rito).GetProperty(nome, Privato)
         If p IsNot Nothing Then Return p.GetValue(f, Nothing)
         Return GetType(CubeOffice.rito).GetField(nome, Privato).GetValue(f)
     End Function
 
-    ' il clic su un pulsante del ribbon
-    Private Shared Sub Clic(ByVal f As CubeOffice.rito, ByVal nome As String)
-        Dim pulsante As Object = GetType(CubeOffice.rito).GetProperty(nome, Privato).GetValue(f, Nothing)
-        pulsante.GetType.GetMethod("EseguiClick", Privato).Invoke(pulsante, Nothing)
+    ' Esegue azione sul rito dell'avvio con l'edizione manager; risposta(form) tratta una finestra modale
+    ' e dice se l'ha trattata, le altre si chiudono (Programma.ConRito).
+    Private Shared Sub ConRito(ByVal azione As Action(Of CubeOffice.rito), ByVal risposta As Func(Of Form, Boolean?))
+        Programma.ConRito(Sub(f) DaManager(Sub() azione(f)), risposta)
     End Sub
-
-    Private Shared Function Pulsante(ByVal c As Control, ByVal nome As String) As Button
-        Return c.Controls.Find(nome, True).OfType(Of Button).First()
-    End Function
-
-    ' Esegue azione sul rito dell'avvio; risposta(form) tratta una finestra modale e dice se l'ha
-    ' trattata, le altre si chiudono. Ogni finestra si tratta una volta, fuori dal Tick.
-    Private Shared Sub ConRito(ByVal azione As Action(Of CubeOffice.rito), ByVal risposta As Func(Of Form, Boolean))
-        Assert.True(File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Obsato/Cube-link/initfile.lst"),
-                    "dati non installati: 001_CubeOffice/start.sh --dati")
-        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
-        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
-        predefinita.SetValue(moduli, Nothing, Nothing)
-        Dim trattate As New HashSet(Of Form)
-        Dim scadenza As Date = Now.AddSeconds(20)
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each d As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
-                                   If Now > scadenza Then d.Close() : Continue For
-                                   If Not trattate.Add(d) Then Continue For
-                                   d.BeginInvoke(Sub() If Not risposta(d) AndAlso d.Visible Then d.Close())
-                               Next
-                           End Sub
-        Dim edizione As CubeDoc.ModuleAppID.appIDEnum = CubeDoc.ModuleAppID.appID
-        Try
-            Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
-                ' a rito già costruito: la cartella dei dati resta quella dell'edizione installata
-                CubeDoc.ModuleAppID.appID = CubeDoc.ModuleAppID.appIDEnum.Cubemanager
-                t.Start()
-                azione(f)
-            End Using
-        Finally
-            CubeDoc.ModuleAppID.appID = edizione
-            t.Stop()
-            t.Dispose()
-            predefinita.SetValue(moduli, Nothing, Nothing)
-        End Try
-    End Sub
-
-    ' Il dialogo dei file di Mono: il nome nella sua casella, poi Apri.
-    Private Shared Function ScegliFile(ByVal d As Form, ByVal nomeFile As String) As Boolean
-        Dim dialogo As FileDialog = TryCast(d.GetType.GetField("owner", Privato)?.GetValue(d), FileDialog)
-        If dialogo Is Nothing Then Return False
-        CType(GetType(FileDialog).GetField("fileNameComboBox", Privato).GetValue(dialogo), ComboBox).Text = nomeFile
-        CType(GetType(FileDialog).GetField("openSaveButton", Privato).GetValue(dialogo), Button).PerformClick()
-        Return True
-    End Function
 
     ' tre punti del rilievo, e la vista su di loro (la selezione di un punto cerca sullo schermo)
     Private Shared Sub TrePunti(ByVal f As CubeOffice.rito, ByVal nomi() As String)

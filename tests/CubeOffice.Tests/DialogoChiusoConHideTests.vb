@@ -9,8 +9,7 @@ Public Class DialogoChiusoConHideTests
 
     <Fact>
     Public Sub ColoreScelto_FinestraSottoRiprendeInput()
-        Dim dati As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Obsato/Cube-link/initfile.lst"
-        Assert.True(File.Exists(dati), "dati non installati: 001_CubeOffice/start.sh --dati")
+        DatiInstallati("initfile.lst")
         Dim scelto As Short = 0
         Dim abilitata As Boolean = False
         Using f As New CubeOffice.rito, sotto As New Form, t As New Timer With {.Interval = 100}

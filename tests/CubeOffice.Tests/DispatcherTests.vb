@@ -7,30 +7,21 @@ Imports Xunit
 ' Il costruttore legge i dati installati da "001_CubeOffice/start.sh --dati" (initfile.lst e lingue).
 Public Class DispatcherTests
 
-    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
     Private Shared Function Valore(ByVal tipo As Type, ByVal oggetto As Object, ByVal nome As String) As Object
         Dim p As PropertyInfo = tipo.GetProperty(nome, Privato)
         If p IsNot Nothing Then Return p.GetValue(oggetto, Nothing)
         Return tipo.GetField(nome, Privato).GetValue(oggetto)
     End Function
 
-    Private Shared Function Messaggio(ByVal id As Integer) As String
-        Return CStr(GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.MsgLoader").GetMethod("GetMsg").Invoke(Nothing, New Object() {id}))
-    End Function
-
     Private Shared Function NuovoRito() As CubeOffice.rito
-        Dim dati As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Obsato/Cube-link/initfile.lst"
         ' senza initfile.lst il costruttore chiude il processo (VerificaFileUtente)
-        Assert.True(File.Exists(dati), "dati non installati: 001_CubeOffice/start.sh --dati")
+        DatiInstallati("initfile.lst")
         Return New CubeOffice.rito
     End Function
 
     <Fact>
     Public Sub ParolaComando_VariabileEZoomFinestra()
         Using f As CubeOffice.rito = NuovoRito()
-            Dim globali As Type = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global")
-
             ' "Elevazione" scritta sulla riga comando: variabile, il valore va a InputVariabili
             Assert.True(f.InviaComando(Messaggio(1518), False))
             Assert.Equal("var" & Messaggio(1518), Valore(GetType(CubeOffice.rito), f, "VarCmdP"))

@@ -8,19 +8,13 @@ Imports Xunit
 ' M(11909) e il DXF non ha la sezione BLOCKS né OBJECTS chiuse come si deve.
 Public Class EsportaDxfTests
 
-    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
     <Fact>
     Public Sub EsportaDxf_SezioniValideConLeEntitaDelLavoro()
-        Dim dati As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Obsato/Cube-link/Risorse/DXF/dxfblk1.dxf"
-        Assert.True(File.Exists(dati), "dati non installati: 001_CubeOffice/start.sh --dati")
+        DatiInstallati("Risorse/DXF/dxfblk1.dxf")
         Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "esporta_" & Guid.NewGuid.ToString("N") & ".dxf")
-        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
-        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
-        predefinita.SetValue(moduli, Nothing, Nothing)
         Dim avvisi As New List(Of String)
         Dim esportato As Boolean
-        Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
+        Using f As CubeOffice.rito = NuovoRitoPredefinito()
             ' il form dell'esportazione scrive il file dal suo CreaFileDXF (il pulsante apre prima la
             ' finestra di salvataggio); il testo si conferma nel suo form; ogni avviso si annota e si chiude
             Dim inizio As Date = Date.Now
@@ -60,7 +54,7 @@ Public Class EsportaDxfTests
             t.Stop()
             t.Dispose()
         End Using
-        predefinita.SetValue(moduli, Nothing, Nothing)
+        TogliRito()
         Assert.True(esportato)
         Assert.Empty(avvisi)
         Dim righe As String() = File.ReadAllLines(nomeFile)

@@ -8,10 +8,6 @@ Imports Xunit
 ' "importadem") con il codice del programma; i file si fanno e si cancellano nella cartella temporanea.
 Public Class EsportazioniImportazioniTests
 
-    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
-    Private Shared ReadOnly Globali As Type = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global")
-
     ' Intero big-endian come lo scrive frmExpShape.Inverso
     Private Shared Function BigEndian(ByVal b As Byte(), ByVal pos As Integer) As Integer
         Return (CInt(b(pos)) << 24) Or (CInt(b(pos + 1)) << 16) Or (CInt(b(pos + 2)) << 8) Or b(pos + 3)
@@ -19,15 +15,12 @@ Public Class EsportazioniImportazioniTests
 
     <Fact>
     Public Sub EsportazioneShape_TreLinee_LunghezzaENumeriDeiRecord()
-        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
-        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
-        ' il programma parte: l'istanza predefinita di rito crea il lavoro vuoto
-        predefinita.SetValue(moduli, Nothing, Nothing)
         Dim base As String = Path.Combine(Path.GetTempPath(), "shape_" & Guid.NewGuid.ToString("N"))
         Dim t As New Timer With {.Interval = 100}
         Try
-            Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
-                Dim documento As CubeDoc.CubeDocument = CType(Globali.GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
+            ' il programma parte: l'istanza predefinita di rito crea il lavoro vuoto
+            Using f As CubeOffice.rito = NuovoRitoPredefinito()
+                Dim documento As CubeDoc.CubeDocument = Programma.Documento()
                 ' tre linee sul layer "0"
                 For i As Integer = 1 To 3
                     Dim linea As CubeDoc.Types.Disegno = documento.GetEntDisPianta.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
@@ -74,7 +67,7 @@ Public Class EsportazioniImportazioniTests
             End Using
         Finally
             t.Dispose()
-            predefinita.SetValue(moduli, Nothing, Nothing)
+            TogliRito()
             For Each est As String In {".shp", ".shx", ".dbf"}
                 File.Delete(base & "_linee" & est)
             Next

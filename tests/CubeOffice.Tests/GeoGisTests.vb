@@ -8,8 +8,6 @@ Imports Xunit
 ' lavoro come punti topografici (importaGpsComePuntiTopo sul libretto AttualeTotLib).
 Public Class GeoGisTests
 
-    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
     ' Due punti GPS (elemento 2, modo 4) nel tracciato che legge FrmImpGeoGis.LeggeSimbolo; nel file
     ' la covarianza è nell'ordine xx,yy,zz,xy,xz,yz (qui xx=p1, yy=p2, ... yz=p6, in decimillesimi).
     Private Shared Sub ScriveGps(ByVal nomeFile As String)
@@ -47,13 +45,9 @@ Public Class GeoGisTests
     Public Sub ImportaGeoGis_PuntiGpsNelLibrettoENelLavoro()
         Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "geogis_" & Guid.NewGuid.ToString("N") & ".gps")
         ScriveGps(nomeFile)
-        Dim globali As Type = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global")
         ' l'istanza predefinita di rito, nuova come all'avvio (vedi LibrettoDalProgrammaTests)
-        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
-        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
-        predefinita.SetValue(moduli, Nothing, Nothing)
-        Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
-            Dim punti As CubeDoc.CubePuntiTopo = CType(globali.GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument).GetPuntiTopo()
+        Using f As CubeOffice.rito = NuovoRitoPredefinito()
+            Dim punti As CubeDoc.CubePuntiTopo = Documento().GetPuntiTopo()
             Dim puntiPrima As Integer = punti.GetCount()
             Dim aperto As Boolean
             Dim inizio As Date = Date.Now
@@ -75,14 +69,13 @@ Public Class GeoGisTests
                                    Next
                                End Sub
             t.Start()
-            Dim pulsante As Object = GetType(CubeOffice.rito).GetProperty("RibbonButtonImportaGeoGis", Privato).GetValue(f, Nothing)
-            pulsante.GetType.GetMethod("EseguiClick", Privato).Invoke(pulsante, Nothing)
+            Clic(f, "RibbonButtonImportaGeoGis")
             t.Dispose()
             File.Delete(nomeFile)
             Assert.True(aperto)
 
             ' un nuovo libretto col nome del file, e i suoi due punti nel lavoro con le loro coordinate
-            Dim libretti As Array = CType(globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
+            Dim libretti As Array = CType(Globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
             Dim libretto As Object = libretti.GetValue(libretti.GetUpperBound(0))
             Assert.Equal(Path.GetFileName(nomeFile), CStr(libretto.GetType.GetField("Titolo").GetValue(libretto)))
             Dim nuovi = Enumerable.Range(puntiPrima + 1, punti.GetCount() - puntiPrima).Select(Function(i) punti.PointByIndex(i)).ToList()
@@ -95,7 +88,7 @@ Public Class GeoGisTests
             Dim matrici As Array = CType(stazione.GetType.GetField("gpsMat").GetValue(stazione), Array)
             Assert.Equal("0.001100,0.001400,0.001500,0.001200,0.001600,0.001300", CStr(matrici.GetValue(1)))
         End Using
-        predefinita.SetValue(moduli, Nothing, Nothing)
+        TogliRito()
     End Sub
 
 End Class

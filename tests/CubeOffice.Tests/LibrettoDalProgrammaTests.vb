@@ -8,8 +8,6 @@ Imports Xunit
 ' all'inserimento, poi i punti vanno nel lavoro. rito non si mostra: il controllo di attivazione non parte.
 Public Class LibrettoDalProgrammaTests
 
-    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
     ' Leica GSI 8: due stazioni note; ogni punto letto nelle due posizioni del cannocchiale.
     Private Shared Function LibrettoGsi() As String
         Dim v = Function(x As Double) "+" & Math.Round(x).ToString("0").PadLeft(8, "0"c)
@@ -24,21 +22,15 @@ Public Class LibrettoDalProgrammaTests
 
     <Fact>
     Public Sub CaricaLibretto_PuntiNelLavoro()
-        Dim dati As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Obsato/Cube-link/initfile.lst"
-        Assert.True(File.Exists(dati), "dati non installati: 001_CubeOffice/start.sh --dati")
+        DatiInstallati("initfile.lst")
         Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "rilievo_" & Guid.NewGuid.ToString("N") & ".gsi")
         File.WriteAllText(nomeFile, LibrettoGsi())
-        Dim globali As Type = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global")
         ' il programma parte con l'istanza predefinita di rito (My.Forms.rito, MainForm di My.Application),
         ' e il suo codice la usa per nome (p.es. rito.PicCADPianta in var_globalGPS.FattoreScalaPixel)
-        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
-        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
         ' un'istanza predefinita fatta da un test precedente può avere perso la cartella temporanea (le
         ' cartelle sono condivise in var_global): si parte da una nuova, come all'avvio
-        predefinita.SetValue(moduli, Nothing, Nothing)
-        Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
-            Dim documento = Function() CType(globali.GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
-            Dim puntiPrima As Integer = documento().GetPuntiTopo().GetCount()
+        Using f As CubeOffice.rito = NuovoRitoPredefinito()
+            Dim puntiPrima As Integer = Documento().GetPuntiTopo().GetCount()
             Dim aperto As Boolean
             ' il form modale del libretto: file, Avanti (lettura), Avanti (punti), Avanti (inserimento);
             ' alle domande si risponde Sì/OK, altre finestre si chiudono
@@ -65,15 +57,14 @@ Public Class LibrettoDalProgrammaTests
                                End Sub
             t.Start()
             ' il pulsante "Crea libretto da file" del ribbon
-            Dim pulsante As Object = GetType(CubeOffice.rito).GetProperty("RibbonButtonCaricaLibretto", Privato).GetValue(f, Nothing)
-            pulsante.GetType.GetMethod("EseguiClick", Privato).Invoke(pulsante, Nothing)
+            Clic(f, "RibbonButtonCaricaLibretto")
             t.Stop()
             t.Dispose()
             File.Delete(nomeFile)
             Assert.True(aperto)
 
             ' i punti del libretto nel lavoro attivo, con le coordinate calcolate dal form
-            Dim punti As CubeDoc.CubePuntiTopo = documento().GetPuntiTopo()
+            Dim punti As CubeDoc.CubePuntiTopo = Documento().GetPuntiTopo()
             Dim nuovi = Enumerable.Range(puntiPrima + 1, punti.GetCount() - puntiPrima).Select(Function(i) punti.PointByIndex(i)).ToList()
             Assert.Equal({"S1", "S2", "P1", "P2"}, nuovi.Select(Function(p) p.Nome).ToArray())
             ' le stazioni con le loro coordinate; i punti battuti con la quota della livellazione trigonometrica
@@ -85,13 +76,13 @@ Public Class LibrettoDalProgrammaTests
                 Assert.Equal(atteso(i, 2), nuovi(i).Pos.z, 3)
             Next
             ' e il libretto tra quelli del lavoro, con le sue stazioni
-            Dim libretti As Array = CType(globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
+            Dim libretti As Array = CType(Globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
             Dim libretto As Object = libretti.GetValue(libretti.GetUpperBound(0))
             Dim stazioni As Array = CType(libretto.GetType.GetField("FieldBook").GetValue(libretto), Array)
             Assert.Equal({"S1", "S2"}, Enumerable.Range(1, 2).Select(Function(i) CStr(stazioni.GetValue(i).GetType.GetField("NomeStazione").GetValue(stazioni.GetValue(i)))).ToArray())
             Assert.Equal(nuovi(2).idLibretto, libretti.GetUpperBound(0))
         End Using
-        predefinita.SetValue(moduli, Nothing, Nothing)
+        TogliRito()
     End Sub
 
     Private Shared Function Conferma(ByVal c As Control) As Button

@@ -7,14 +7,6 @@ Imports Xunit
 ' Un messaggio modale inatteso si chiude da un Timer, e il test lo segnala.
 Public Class ModificheCADTests
 
-    Private Shared Function Messaggio(ByVal id As Integer) As String
-        Return CStr(GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.MsgLoader").GetMethod("GetMsg").Invoke(Nothing, New Object() {id}))
-    End Function
-
-    Private Shared Function Documento() As CubeDoc.CubeDocument
-        Return CType(GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global").GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
-    End Function
-
     Private Shared Function Entita() As CubeDoc.CubeEntDisPianta
         Return Documento().GetEntDisPianta()
     End Function
@@ -46,8 +38,7 @@ Public Class ModificheCADTests
     End Sub
 
     Private Shared Function NuovoRito() As CubeOffice.rito
-        Dim dati As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Obsato/Cube-link/initfile.lst"
-        Assert.True(File.Exists(dati), "dati non installati: 001_CubeOffice/start.sh --dati")
+        DatiInstallati("initfile.lst")
         Dim f As New CubeOffice.rito
         ' la vista 0..100 (zoom finestra): le entità si scelgono con le coordinate scritte
         Comando(f, 1089, "0,0", "100,100")
@@ -58,6 +49,13 @@ Public Class ModificheCADTests
     Private Shared Function Disegna(ByVal f As CubeOffice.rito, ByVal cmd As Integer, ParamArray punti() As String) As Integer
         Comando(f, cmd, punti.Concat({Messaggio(825)}).ToArray())
         Return Entita().GetCount()
+    End Function
+
+    ' due linee disegnate sui punti scritti; dà l'indice della prima
+    Private Shared Function DueLinee(ByVal f As CubeOffice.rito, ByVal prima() As String, ByVal seconda() As String) As Integer
+        Dim primo As Integer = Disegna(f, 24, prima)
+        Disegna(f, 24, seconda)
+        Return primo
     End Function
 
     <Fact>
@@ -92,8 +90,7 @@ Public Class ModificheCADTests
     <Fact>
     Public Sub Spezza_SecondoPezzoNuovaEntita()
         Using f As CubeOffice.rito = NuovoRito()
-            Dim primo As Integer = Disegna(f, 24, "60,60", "70,60")
-            Disegna(f, 24, "10,80", "30,80")
+            Dim primo As Integer = DueLinee(f, {"60,60", "70,60"}, {"10,80", "30,80"})
             ' la linea 10,80-30,80 spezzata a 13 e 17; la prima resta com'era
             Comando(f, 1115, "20,80", "13,80", "17,80")
             Assert.Equal(primo + 2, Entita().GetCount())
@@ -107,8 +104,7 @@ Public Class ModificheCADTests
     <Fact>
     Public Sub EstendiECopiaProp_ConfermaDopoLaSelezione()
         Using f As CubeOffice.rito = NuovoRito()
-            Dim primo As Integer = Disegna(f, 24, "90,10", "90,90")
-            Disegna(f, 24, "60,50", "70,50")
+            Dim primo As Integer = DueLinee(f, {"90,10", "90,90"}, {"60,50", "70,50"})
             Dim limite As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(primo)
             Dim linea As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(primo + 1)
             ' estendi: il contorno, la linea, conferma
@@ -125,8 +121,7 @@ Public Class ModificheCADTests
     <Fact>
     Public Sub CerchioTangente_RaggioScritto()
         Using f As CubeOffice.rito = NuovoRito()
-            Dim primo As Integer = Disegna(f, 24, "50,40", "50,90")
-            Disegna(f, 24, "20,30", "45,30")
+            Dim primo As Integer = DueLinee(f, {"50,40", "50,90"}, {"20,30", "45,30"})
             ' le due linee, poi il raggio 10: il cerchio si disegna subito
             Comando(f, 1233, "50,70", "30,30", "10")
             Assert.Equal(primo + 2, Entita().GetCount())

@@ -8,9 +8,6 @@ Imports Xunit
 ' risponde alle finestre modali; passati 20 s le chiude tutte, così nessun test resta appeso.
 Public Class PercorsiImportazioniTests
 
-    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-    Private Shared ReadOnly Globali As Type = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global")
-
     ' Il file .dat come lo scrive l'esportazione Pregeo del programma: un libretto GPS (base e due
     ' vettori) e uno topografico (stazione S1, punto P1).
     Private Shared ReadOnly DatPregeo() As String = {
@@ -27,10 +24,6 @@ Public Class PercorsiImportazioniTests
         Return c
     End Function
 
-    Private Shared Function Messaggio(ByVal id As Integer) As String
-        Return CStr(GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.MsgLoader").GetMethod("GetMsg").Invoke(Nothing, New Object() {id}))
-    End Function
-
     Private Shared Function Campo(ByVal o As Object, ByVal nome As String) As Object
         Return o.GetType.GetField(nome).GetValue(o)
     End Function
@@ -43,19 +36,11 @@ Public Class PercorsiImportazioniTests
         Return If(Libretti() Is Nothing, 0, Libretti().GetUpperBound(0))
     End Function
 
-    Private Shared Function Documento() As CubeDoc.CubeDocument
-        Return CType(Globali.GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
-    End Function
-
     ' Il controllo per nome, o dal campo del form dove il controllo non ha nome.
     Private Shared Function Controllo(Of T As Control)(ByVal c As Control, ByVal nome As String) As T
         Dim trovato As T = c.Controls.Find(nome, True).OfType(Of T).FirstOrDefault()
         If trovato Is Nothing Then trovato = CType(c.GetType.GetProperty(nome, Privato).GetValue(c, Nothing), T)
         Return trovato
-    End Function
-
-    Private Shared Function Pulsante(ByVal c As Control, ByVal nome As String) As Button
-        Return c.Controls.Find(nome, True).OfType(Of Button).FirstOrDefault()
     End Function
 
     ' Risposta di base: nei messaggi No (così non si apre il browser) o OK, le altre finestre si annullano.
@@ -66,44 +51,10 @@ Public Class PercorsiImportazioniTests
         If d.Visible Then d.Close()
     End Sub
 
-    ' Il dialogo dei file di Mono: il nome nella sua casella, poi Apri/Salva.
-    Private Shared Sub ScegliFile(ByVal d As Form, ByVal nomeFile As String)
-        Dim dialogo As Object = d.GetType.GetField("owner", Privato).GetValue(d)
-        CType(GetType(FileDialog).GetField("fileNameComboBox", Privato).GetValue(dialogo), ComboBox).Text = nomeFile
-        CType(GetType(FileDialog).GetField("openSaveButton", Privato).GetValue(dialogo), Button).PerformClick()
-    End Sub
-
     ' Esegue azione sul rito dell'avvio; risposta(form) tratta una finestra modale e dice se l'ha
-    ' trattata (Nothing: non ancora), le altre vanno a Chiudi. Ogni finestra si tratta una volta, fuori dal Tick.
+    ' trattata (Nothing: non ancora), le altre vanno a Chiudi (Programma.ConRito).
     Private Shared Sub ConRito(ByVal azione As Action(Of CubeOffice.rito), ByVal risposta As Func(Of Form, Boolean?))
-        Assert.True(File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Obsato/Cube-link/initfile.lst"),
-                    "dati non installati: 001_CubeOffice/start.sh --dati")
-        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
-        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
-        predefinita.SetValue(moduli, Nothing, Nothing)
-        Dim trattate As New HashSet(Of Form)
-        Dim scadenza As Date = Now.AddSeconds(20)
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each d As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
-                                   If Now > scadenza Then d.Close() : Continue For
-                                   If Not trattate.Add(d) Then Continue For
-                                   d.BeginInvoke(Sub()
-                                                     Dim r As Boolean? = risposta(d)
-                                                     If Not r.HasValue Then trattate.Remove(d) Else If Not r.Value Then Chiudi(d)
-                                                 End Sub)
-                               Next
-                           End Sub
-        Try
-            Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
-                t.Start()
-                azione(f)
-            End Using
-        Finally
-            t.Stop()
-            t.Dispose()
-            predefinita.SetValue(moduli, Nothing, Nothing)
-        End Try
+        Programma.ConRito(azione, risposta, AddressOf Chiudi)
     End Sub
 
     ' "Importa file DAT" (filedat): la finestra del file, poi il sistema di riferimento del libretto GPS.
@@ -156,8 +107,7 @@ Public Class PercorsiImportazioniTests
         ConRito(Sub(f)
                     f.InviaComando(Messaggio(2033), True)
                     ' il pulsante "Esporta in Google (file kmz)" del ribbon
-                    Dim p As Object = GetType(CubeOffice.rito).GetProperty("RibbonButtonExpGoogle", Privato).GetValue(f, Nothing)
-                    p.GetType.GetMethod("EseguiClick", Privato).Invoke(p, Nothing)
+                    Clic(f, "RibbonButtonExpGoogle")
                 End Sub, Function(d As Form) As Boolean?
                              If d.GetType.Name <> "frmExpGoogle" Then Return ImportaDat(d, dat)
                              d.Controls.Find("txt_file", True)(0).Text = kmz
@@ -217,19 +167,15 @@ Public Class PercorsiImportazioniTests
                     raster = Documento().GetEntRaster()
                     primo = raster.GetCount() + 1
                     ' "raster" è dell'edizione manager (a rito già costruito: la cartella dei dati segue l'edizione)
-                    Dim edizione As CubeDoc.ModuleAppID.appIDEnum = CubeDoc.ModuleAppID.appID
-                    CubeDoc.ModuleAppID.appID = CubeDoc.ModuleAppID.appIDEnum.Cubemanager
-                    Try
-                        For Each i As String In immagini
-                            f.InviaComando(Messaggio(868), True)
-                            ' punto d'inserimento (apre il file), scala X e Y
-                            f.InviaComando("0,0", False)
-                            f.InviaComando("2", False)
-                            f.InviaComando("3", False)
-                        Next
-                    Finally
-                        CubeDoc.ModuleAppID.appID = edizione
-                    End Try
+                    DaManager(Sub()
+                                  For Each i As String In immagini
+                                      f.InviaComando(Messaggio(868), True)
+                                      ' punto d'inserimento (apre il file), scala X e Y
+                                      f.InviaComando("0,0", False)
+                                      f.InviaComando("2", False)
+                                      f.InviaComando("3", False)
+                                  Next
+                              End Sub)
                 End Sub, Function(d As Form) As Boolean?
                              If d.GetType.Name <> "DialogForm" Then Return False
                              ScegliFile(d, immagini(prossimo))

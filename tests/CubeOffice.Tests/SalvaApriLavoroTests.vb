@@ -10,28 +10,10 @@ Imports Xunit
 ' (messaggi di errore del lettore o dell'annulla) e ne tiene il testo, così il test non si blocca.
 Public Class SalvaApriLavoroTests
 
-    Private Const Privato As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
-    Private Shared ReadOnly Globali As Type = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.var_global")
-
-    Private Shared Function Documento() As CubeDoc.CubeDocument
-        Return CType(Globali.GetMethod("getActiveDocument").Invoke(Nothing, Nothing), CubeDoc.CubeDocument)
-    End Function
-
-    ' una nuova istanza predefinita di rito, come all'avvio (le cartelle temporanee sono in var_global),
-    ' tolta di nuovo alla fine
-    Private Shared Sub ConRito(ByVal azione As Action(Of CubeOffice.rito))
-        Dim moduli As Object = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.My.MyProject").GetProperty("Forms", Privato).GetValue(Nothing, Nothing)
-        Dim predefinita As PropertyInfo = moduli.GetType.GetProperty("rito", Privato)
-        predefinita.SetValue(moduli, Nothing, Nothing)
-        Using f As CubeOffice.rito = CType(predefinita.GetValue(moduli, Nothing), CubeOffice.rito)
-            azione(f)
-        End Using
-        predefinita.SetValue(moduli, Nothing, Nothing)
-    End Sub
-
-    ' chiude le finestre modali che si aprono e ne raccoglie i testi
-    Private Shared Function ChiudiModali(ByVal testi As List(Of String)) As Timer
+    ' esegue azione mentre un timer chiude le finestre modali che si aprono (messaggi di errore del lettore o
+    ' dell'annulla) e ne tiene i testi: nessuna doveva aprirsi
+    Private Shared Sub SenzaModali(ByVal azione As Action)
+        Dim testi As New List(Of String)
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each d As Form In Application.OpenForms.Cast(Of Form).ToList()
@@ -42,12 +24,13 @@ Public Class SalvaApriLavoroTests
                                Next
                            End Sub
         t.Start()
-        Return t
-    End Function
-
-    Private Shared Sub Clicca(ByVal f As CubeOffice.rito, ByVal nome As String)
-        Dim pulsante As Object = GetType(CubeOffice.rito).GetProperty(nome, Privato).GetValue(f, Nothing)
-        pulsante.GetType.GetMethod("EseguiClick", Privato).Invoke(pulsante, Nothing)
+        Try
+            azione()
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
+        Assert.Empty(testi)
     End Sub
 
     ' ApriFileRecente aggiorna i lavori recenti e ApriFileLavoro salva le impostazioni: si rimettono
@@ -91,7 +74,6 @@ Public Class SalvaApriLavoroTests
     <Fact>
     Public Sub LavoroSalvato_SiRiapreUguale()
         Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "lavoro_" & Guid.NewGuid.ToString("N") & ".thp")
-        Dim testi As New List(Of String)
         Dim valori As Dictionary(Of String, Object) = ValoriImpostazioni()
         ConRito(Sub(f)
             Dim ents As CubeDoc.CubeEntDisPianta = Documento().GetEntDisPianta()
@@ -109,22 +91,20 @@ Public Class SalvaApriLavoroTests
             Next
             Dim attesi As String() = Enumerable.Range(1, ents.GetCount()).Select(Function(i) Descrivi(ents.EntDisPiantaByIndex(i))).ToArray()
 
-            Dim t As Timer = ChiudiModali(testi)
-            Try
-                GetType(CubeOffice.rito).GetMethod("SalvaLavoro", Privato).Invoke(f, {nomeFile, False, 1S})
-                ' lavoro nuovo, poi il file riaperto
-                ents.DeleteAll()
-                punti.DeleteAll()
-                GetType(CubeOffice.rito).GetMethod("ApriFileRecente", Privato).Invoke(f, {nomeFile})
-            Finally
-                t.Stop()
-                t.Dispose()
-                File.Delete(nomeFile)
-                File.Delete(Path.ChangeExtension(nomeFile, "tbk"))
-                RipristinaImpostazioni(valori)
-            End Try
+            SenzaModali(Sub()
+                            Try
+                                GetType(CubeOffice.rito).GetMethod("SalvaLavoro", Privato).Invoke(f, {nomeFile, False, 1S})
+                                ' lavoro nuovo, poi il file riaperto
+                                ents.DeleteAll()
+                                punti.DeleteAll()
+                                GetType(CubeOffice.rito).GetMethod("ApriFileRecente", Privato).Invoke(f, {nomeFile})
+                            Finally
+                                File.Delete(nomeFile)
+                                File.Delete(Path.ChangeExtension(nomeFile, "tbk"))
+                                RipristinaImpostazioni(valori)
+                            End Try
+                        End Sub)
 
-            Assert.Empty(testi)
             ents = Documento().GetEntDisPianta()
             punti = Documento().GetPuntiTopo()
             Assert.Equal(attesi, Enumerable.Range(1, ents.GetCount()).Select(Function(i) Descrivi(ents.EntDisPiantaByIndex(i))).ToArray())
@@ -139,7 +119,6 @@ Public Class SalvaApriLavoroTests
 
     <Fact>
     Public Sub LineaCancellata_AnnullaLaRiportaComEra()
-        Dim testi As New List(Of String)
         ConRito(Sub(f)
             Dim ents As CubeDoc.CubeEntDisPianta = Documento().GetEntDisPianta()
             ents.DeleteAll()
@@ -147,26 +126,20 @@ Public Class SalvaApriLavoroTests
             Dim linea As CubeDoc.Types.Disegno = NuovaLinea(ents, -1, 0, 5, 10, 5.5)
             Dim attesa As String = Descrivi(linea)
 
-            Dim t As Timer = ChiudiModali(testi)
-            Try
-                ' la linea selezionata, i pulsanti Cancella e Annulla del ribbon
-                linea.Sel = True
-                Clicca(f, "RibbonButtonCanc")
-                Assert.Equal(CubeDoc.Types.EntityTypeEnum.Deleted, ents.EntDisPiantaByIndex(2).Tipo)
-                Clicca(f, "RibbonButtonUndo")
-            Finally
-                t.Stop()
-                t.Dispose()
-            End Try
+            SenzaModali(Sub()
+                            ' la linea selezionata, i pulsanti Cancella e Annulla del ribbon
+                            linea.Sel = True
+                            Clic(f, "RibbonButtonCanc")
+                            Assert.Equal(CubeDoc.Types.EntityTypeEnum.Deleted, ents.EntDisPiantaByIndex(2).Tipo)
+                            Clic(f, "RibbonButtonUndo")
+                        End Sub)
 
-            Assert.Empty(testi)
             Assert.Equal(attesa, Descrivi(ents.EntDisPiantaByIndex(2)))
         End Sub)
     End Sub
 
     <Fact>
     Public Sub ContornoConPuntoInseritoERimosso_TieneTuttiIVertici()
-        Dim testi As New List(Of String)
         ConRito(Sub(f)
             Dim punti As CubeDoc.CubePuntiTopo = Documento().GetPuntiTopo()
             Dim contorni As CubeDoc.CubeContorni = Documento().GetContorni()
@@ -194,27 +167,19 @@ Public Class SalvaApriLavoroTests
             Dim indice As Integer = contorni.GetCount()
 
             ' i comandi dei contorni sono dell'edizione Cubemanager
-            Dim edizione As CubeDoc.ModuleAppID.appIDEnum = CubeDoc.ModuleAppID.appID
-            CubeDoc.ModuleAppID.appID = CubeDoc.ModuleAppID.appIDEnum.Cubemanager
-            Dim t As Timer = ChiudiModali(testi)
-            Try
-                ' pulsante "inserisci punto": il punto P4, poi il primo tratto (P1-P2)
-                Clicca(f, "RibbonButtonInserPtoCont")
-                f.InviaComando("8,2", False)
-                f.InviaComando("2,3.125", False)
-                Assert.Equal("P1|P4|P2|P3|", contorni.ContornoByIndex(indice).StriPunti)
-                Assert.Equal(4, CInt(contorni.ContornoByIndex(indice).NumV))
-                ' pulsante "elimina punto": il punto P2, poi il contorno
-                Clicca(f, "RibbonButtonElimPtoCont")
-                f.InviaComando("3,4.25", False)
-                f.InviaComando("4,5.125", False)
-            Finally
-                CubeDoc.ModuleAppID.appID = edizione
-                t.Stop()
-                t.Dispose()
-            End Try
+            SenzaModali(Sub() DaManager(Sub()
+                                            ' pulsante "inserisci punto": il punto P4, poi il primo tratto (P1-P2)
+                                            Clic(f, "RibbonButtonInserPtoCont")
+                                            f.InviaComando("8,2", False)
+                                            f.InviaComando("2,3.125", False)
+                                            Assert.Equal("P1|P4|P2|P3|", contorni.ContornoByIndex(indice).StriPunti)
+                                            Assert.Equal(4, CInt(contorni.ContornoByIndex(indice).NumV))
+                                            ' pulsante "elimina punto": il punto P2, poi il contorno
+                                            Clic(f, "RibbonButtonElimPtoCont")
+                                            f.InviaComando("3,4.25", False)
+                                            f.InviaComando("4,5.125", False)
+                                        End Sub))
 
-            Assert.Empty(testi)
             Assert.Equal("P1|P4|P3|", contorni.ContornoByIndex(indice).StriPunti)
             Assert.Equal(3, CInt(contorni.ContornoByIndex(indice).NumV))
         End Sub)

@@ -13,34 +13,11 @@ Public Class LibrettoAngoliTests
     <InlineData(".raw", "MO,AD0,UN2,SF1.00000000,EC0,EO0.0,AU0|LS,HI1.500,HR1.600|OC,OPS1,N 2000.000,E 1000.000,EL100.000,--|" &
                         "SS,OPS1,FPP1,AR120.1500,ZE85.3000,SD100.000,--")>
     Public Sub AngoliSessagesimali_InGon(ByVal estensione As String, ByVal righe As String)
-        ' cartella dei dati, messaggi e simboli come li registra il programma (LibrettoTests)
-        Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(LibrettoTests).TypeHandle)
-        Dim cartella As String = Path.Combine(Path.GetTempPath(), "angoli_" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(cartella)
+        Dim cartella As String = NuovaCartella()
         Dim nomeFile As String = Path.Combine(cartella, "rilievo" & estensione)
         File.WriteAllText(nomeFile, righe.Replace("|", vbCrLf) & vbCrLf)
-        ' il form come lo apre il programma: file e Avanti; altre finestre modali si chiudono, e dopo
-        ' 10 s anche il form
-        Dim f As New frm_leggeFileLibretto(New CubeDoc.CubeDocument(New CubeDoc.CubeDocument.CreateCubeDocumentOptions()))
-        f.TipoOperazione = "loadfieldbook"
-        f.ThpTempDir = cartella
-        f.CartellaLavoroAttuale = cartella
-        Dim inizio As Date = Date.Now
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each d As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If d.Modal AndAlso (d IsNot f OrElse (Date.Now - inizio).TotalSeconds > 10) Then d.Close()
-                               Next
-                           End Sub
-        AddHandler f.Shown, Sub()
-                                f.Controls.Find("txt_file", True)(0).Text = nomeFile
-                                CType(f.Controls.Find("btnAvanti", True)(0), Button).PerformClick()
-                                f.Close()
-                            End Sub
-        t.Start()
-        f.ShowDialog()
-        t.Dispose()
-        f.Dispose()
+        ' il form come lo apre il programma: file e Avanti
+        LeggeLibretto(cartella, nomeFile).Dispose()
         Directory.Delete(cartella, True)
 
         Assert.Equal("P1", FieldBook(0).NomePunto(0))
