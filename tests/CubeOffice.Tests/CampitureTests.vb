@@ -67,4 +67,20 @@ Public Class CampitureTests
         Assert.True(tratti(1) > 5 * tratti(3), String.Join(" ", tratti))
     End Sub
 
+    ' il disegno di una campitura col tratteggio 4 (Griglia), numero che non è un tipo di linea: la
+    ' ricerca del tipo di linea si ferma all'ultimo della tabella e la penna resta continua
+    <Fact>
+    Public Sub CampituraGriglia_PennaContinua()
+        ConRito(Sub(f)
+                    Dim campitura As CubeDoc.Types.Disegno = Documento().GetEntDisPianta().AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Hatch)
+                    campitura.Num = 4
+                    campitura.TipoLin = 4
+                    Dim penna As New Drawing.Pen(Drawing.Color.Black), pennello As New Drawing.SolidBrush(Drawing.Color.Black)
+                    Dim idLinea, spessore, colore, tipoLinea As Short
+                    f.MakePenBrush(penna, pennello, campitura, CShort(Documento().GetLineTable().GetCount()), idLinea, spessore, colore, tipoLinea)
+                    Assert.Equal(0S, idLinea)
+                    Assert.Equal(Drawing.Drawing2D.DashStyle.Solid, penna.DashStyle)
+                End Sub)
+    End Sub
+
 End Class
