@@ -548,7 +548,9 @@ Partial Public Class InOutData
                     ' GpsValido stores the running count that includes this point.
                     LibrettiMisure(AttualeTotLib).PuntiGPS(I1).GpsValido(I2) = nPT
                     Dim xxp As CubeDoc.CubePuntoTopo = AllPuntiTopo.AddNewPoint
-                    xxp.Nome = LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsNomiP(I2)
+                    ' A name the job already holds gets a duplicate number (S1 becomes S1(2)); the
+                    ' common-points table then merges or renames the point.
+                    xxp.Nome = AllPuntiTopo.FindUniqueDuplicateName(LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsNomiP(I2))
                     xxp.Pos = New CubeDoc.Types.co3d(LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsCoord(I2).x, xxp.Pos.y, xxp.Pos.z)
                     xxp.Pos = New CubeDoc.Types.co3d(xxp.Pos.x, LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsCoord(I2).y, xxp.Pos.z)
                     xxp.Pos = New CubeDoc.Types.co3d(xxp.Pos.x, xxp.Pos.y, LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsCoord(I2).z)
@@ -587,7 +589,7 @@ Partial Public Class InOutData
                         If LibrettiMisure(AttualeTotLib).PuntiGPS(I1).gpsPhoto(I2) > 0 Then
                             For L1 = 1 To GPSPhoto.GetUpperBound(0)
                                 If GPSPhoto(L1).Delete = 0 Then
-                                    If GPSPhoto(L1).IndLibretto = AttualeTotLib And GPSPhoto(L1).IndLibretto = I1 And GPSPhoto(L1).IndPunto = I2 Then
+                                    If GPSPhoto(L1).IndLibretto = AttualeTotLib And GPSPhoto(L1).IndBase = I1 And GPSPhoto(L1).IndPunto = I2 Then
                                         xxp.Risorsa = GPSPhoto(L1).Photo
                                         Exit For
                                     End If

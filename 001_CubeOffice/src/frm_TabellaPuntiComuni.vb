@@ -354,7 +354,9 @@ Public Class frm_TabellaPuntiComuni
             For n = 1 To ContaPuntiComuni
                 If PuntiComuni(n - 1).IdTopo = i Then
 
-                    PuntoSrc.Nome = PuntiComuni(n - 1).NuovoNome
+                    ' A point whose name another point already holds is merged into it: the empty
+                    ' name takes it out of the job, and the other keeps the mean.
+                    PuntoSrc.Nome = If(PuntiTopo.PointExistsByNameExcludeOne(PuntiComuni(n - 1).NuovoNome, PuntoSrc), "", PuntiComuni(n - 1).NuovoNome)
                     PuntoSrc.Pos = New CubeDoc.Types.co3d(PuntiComuni(n - 1).coord.x, PuntoSrc.Pos.y, PuntoSrc.Pos.z)
                     PuntoSrc.Pos = New CubeDoc.Types.co3d(PuntoSrc.Pos.x, PuntiComuni(n - 1).coord.y, PuntoSrc.Pos.z)
                     PuntoSrc.Pos = New CubeDoc.Types.co3d(PuntoSrc.Pos.x, PuntoSrc.Pos.y, PuntiComuni(n - 1).coord.z)
@@ -534,11 +536,11 @@ Public Class frm_TabellaPuntiComuni
                 NomePuntoSrc = PuntiComuni(k - 1).Nome
                 IndicePuntoSrc = k
                 Ultimo = 0
-                ' Searched from the last drawing point down, so with duplicate names in the
-                ' drawing the highest index wins. If no name matches, IdTopo keeps the value it
-                ' already had.
+                ' Searched from the last drawing point down, leaving out the duplicate number that
+                ' the import gave the new point (S1(2) counts as S1), so the newest point wins. If
+                ' no name matches, IdTopo keeps the value it already had.
                 For j = PuntiTopo.GetCount To 1 Step -1
-                    If String.Compare(PuntiTopo.PointByIndex(j).Nome, NomePuntoSrc, True) = 0 Then
+                    If String.Compare(New PointStdName(PuntiTopo.PointByIndex(j).Nome).ResetDuplicateNumber().ToString(), NomePuntoSrc, True) = 0 Then
                         PuntiComuni(k - 1).IdTopo = j
                         Exit For
                     End If

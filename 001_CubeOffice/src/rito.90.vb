@@ -429,7 +429,9 @@ Partial Public Class rito
                         Easting = frmLibretto.CoordP(ii - 1).Cx
                         Northing = frmLibretto.CoordP(ii - 1).Cy
 
-                        puntotpo.Nome = frmLibretto.CoordP(ii - 1).Nome
+                        ' A name the job already holds gets a duplicate number (S1 becomes S1(2)); the
+                        ' common-points table then merges or renames the point.
+                        puntotpo.Nome = puntitopo.FindUniqueDuplicateName(frmLibretto.CoordP(ii - 1).Nome)
                         puntotpo.Pos = New CubeDoc.Types.co3d(Easting, puntotpo.Pos.y, puntotpo.Pos.z)
                         puntotpo.Pos = New CubeDoc.Types.co3d(puntotpo.Pos.x, Northing, puntotpo.Pos.z)
                         puntotpo.Pos = New CubeDoc.Types.co3d(puntotpo.Pos.x, puntotpo.Pos.y, frmLibretto.CoordP(ii - 1).Cz)
