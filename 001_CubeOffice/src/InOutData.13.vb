@@ -487,7 +487,7 @@ Partial Public Class InOutData
                                             puntoTopo.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)), puntoTopo.Pos.y, puntoTopo.Pos.z)
                                             puntoTopo.Pos = New CubeDoc.Types.co3d(puntoTopo.Pos.x, Val(StrEstr(4)), puntoTopo.Pos.z)
                                             puntoTopo.Pos = New CubeDoc.Types.co3d(puntoTopo.Pos.x, puntoTopo.Pos.y, Val(StrEstr(5)))
-                                            lay = LayerByName(StrEstr(23), False)
+                                            lay = LayerByName(StrEstr(25), False)
                                             If lay = -1 Then lay = 1
                                             puntoTopo.Layer = lay
                                             If Layers.LayerByIndex(puntoTopo.Layer).visibile Then
