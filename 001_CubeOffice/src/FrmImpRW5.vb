@@ -162,7 +162,7 @@ Public Class FrmImpRW5
         End If
         fd.Dispose()
         ' Scanning from the end, the extension follows a '.', and folder and file name split at
-        ' the last '\' or ':'. With no '.', Estensione stays rw5.
+        ' the last '\', '/' or ':'. With no '.', Estensione stays rw5.
         If txt_file.Text.Trim <> "" Then
             Estensione = "rw5"
             Dim NomeTxt As String = txt_file.Text.Trim
@@ -170,7 +170,7 @@ Public Class FrmImpRW5
                 If Mid(txt_file.Text.Trim, nn, 1) = "." Then
                     Estensione = Mid(txt_file.Text.Trim, nn + 1).ToLower
                 End If
-                If Mid(txt_file.Text.Trim, nn, 1) = "\" Or Mid(txt_file.Text.Trim, nn, 1) = ":" Then
+                If Mid(txt_file.Text.Trim, nn, 1) = "\" Or Mid(txt_file.Text.Trim, nn, 1) = "/" Or Mid(txt_file.Text.Trim, nn, 1) = ":" Then
                     CartellaLavoroAttuale = Mid(txt_file.Text.Trim, 1, nn)
                     ' The chosen folder is kept in settings as the next starting folder.
                     My.Settings.CartellaLavoroAttuale = CartellaLavoroAttuale
@@ -588,10 +588,10 @@ Public Class FrmImpRW5
 
         Dim strLeg As String = txt_file.Text
         NomeTitolo = strLeg
-        ' The title is the file name after the last '\' or ':'. A JB record's name replaces it
+        ' The title is the file name after the last '\', '/' or ':'. A JB record's name replaces it
         ' when one is read.
         For nn As Int32 = Len(strLeg) To 1 Step -1
-            If Mid(strLeg, nn, 1) = "\" Or Mid(strLeg, nn, 1) = ":" Then
+            If Mid(strLeg, nn, 1) = "\" Or Mid(strLeg, nn, 1) = "/" Or Mid(strLeg, nn, 1) = ":" Then
                 NomeTitolo = Mid(strLeg, nn + 1)
                 Exit For
             End If
@@ -1135,7 +1135,7 @@ Public Class FrmImpRW5
         Dim strLeg As String = txt_file.Text
         NomeTitolo = strLeg
         For nn As Int32 = Len(strLeg) To 1 Step -1
-            If Mid(strLeg, nn, 1) = "\" Or Mid(strLeg, nn, 1) = ": " Then
+            If Mid(strLeg, nn, 1) = "\" Or Mid(strLeg, nn, 1) = "/" Or Mid(strLeg, nn, 1) = ":" Then
                 NomeTitolo = Mid(strLeg, nn + 1)
                 Exit For
             End If
@@ -1269,7 +1269,7 @@ Public Class FrmImpRW5
                                 ' 12.345 / 60) / 60 = 45.5034292 degrees.
                                 Ica = Math.Abs(Ica)
                                 gradi = Int(Ica)
-                                Ica = (Ica - Int(Ica)) * 100
+                                Ica = Math.Round((Ica - Int(Ica)) * 100, 8)
                                 minuti = Int(Ica)
                                 secondi = (Ica - Int(Ica)) * 100
                                 LatitudineBase = (gradi + ((minuti + secondi / 60) / 60)) * mio_segno
@@ -1280,7 +1280,7 @@ Public Class FrmImpRW5
                                 End If
                                 Ica = Math.Abs(Ica)
                                 gradi = Int(Ica)
-                                Ica = (Ica - Int(Ica)) * 100
+                                Ica = Math.Round((Ica - Int(Ica)) * 100, 8)
                                 minuti = Int(Ica)
                                 secondi = (Ica - Int(Ica)) * 100
                                 LongitudineBase = (gradi + ((minuti + secondi / 60) / 60)) * mio_segno
@@ -1357,7 +1357,7 @@ Public Class FrmImpRW5
                                 End If
                                 Ica = Math.Abs(Ica)
                                 gradi = Int(Ica)
-                                Ica = (Ica - Int(Ica)) * 100
+                                Ica = Math.Round((Ica - Int(Ica)) * 100, 8)
                                 minuti = Int(Ica)
                                 secondi = (Ica - Int(Ica)) * 100
                                 Latitudine = (gradi + ((minuti + secondi / 60) / 60)) * mio_segno
@@ -1368,7 +1368,7 @@ Public Class FrmImpRW5
                                 End If
                                 Ica = Math.Abs(Ica)
                                 gradi = Int(Ica)
-                                Ica = (Ica - Int(Ica)) * 100
+                                Ica = Math.Round((Ica - Int(Ica)) * 100, 8)
                                 minuti = Int(Ica)
                                 secondi = (Ica - Int(Ica)) * 100
                                 Longitudine = (gradi + ((minuti + secondi / 60) / 60)) * mio_segno
@@ -1742,7 +1742,7 @@ Public Class FrmImpRW5
                                                         End If
                                                         Ica = Math.Abs(Ica)
                                                         gradi = Int(Ica)
-                                                        Ica = (Ica - Int(Ica)) * 100
+                                                        Ica = Math.Round((Ica - Int(Ica)) * 100, 8)
                                                         minuti = Int(Ica)
                                                         secondi = (Ica - Int(Ica)) * 100
                                                         vLaB(ContaPunti - 1) = (gradi + ((minuti + secondi / 60) / 60)) * mio_segno
@@ -1753,7 +1753,7 @@ Public Class FrmImpRW5
                                                         End If
                                                         Ica = Math.Abs(Ica)
                                                         gradi = Int(Ica)
-                                                        Ica = (Ica - Int(Ica)) * 100
+                                                        Ica = Math.Round((Ica - Int(Ica)) * 100, 8)
                                                         minuti = Int(Ica)
                                                         secondi = (Ica - Int(Ica)) * 100
                                                         vLoB(ContaPunti - 1) = (gradi + ((minuti + secondi / 60) / 60)) * mio_segno
@@ -1775,7 +1775,7 @@ Public Class FrmImpRW5
                                                         End If
                                                         Ica = Math.Abs(Ica)
                                                         gradi = Int(Ica)
-                                                        Ica = (Ica - Int(Ica)) * 100
+                                                        Ica = Math.Round((Ica - Int(Ica)) * 100, 8)
                                                         minuti = Int(Ica)
                                                         secondi = (Ica - Int(Ica)) * 100
                                                         Id0(ContaPunti - 1) = (gradi + ((minuti + secondi / 60) / 60)) * mio_segno
@@ -1786,7 +1786,7 @@ Public Class FrmImpRW5
                                                         End If
                                                         Ica = Math.Abs(Ica)
                                                         gradi = Int(Ica)
-                                                        Ica = (Ica - Int(Ica)) * 100
+                                                        Ica = Math.Round((Ica - Int(Ica)) * 100, 8)
                                                         minuti = Int(Ica)
                                                         secondi = (Ica - Int(Ica)) * 100
                                                         Id1(ContaPunti - 1) = (gradi + ((minuti + secondi / 60) / 60)) * mio_segno
