@@ -260,6 +260,10 @@ Partial Public Class InOutData
                     ' while ENDTAB leaves it, so no empty layer is committed after the table.
                     stato = 0
                 End If
+            ElseIf stato = 11 Then
+                ' The LTYPE state ends the same way at the next group 0: an LTYPE entry is no
+                ' object, so it is not committed and adds no empty layer.
+                If num = 0 Then stato = 0
             Else
                 'Oggetto nuovo: lo mette in memoria se il precedente era completo 
                 If (AttributeON = False And num = 0 And stato <> 0 And stato <> 6 And Line <> "VERTEX" And np >= 0) _
