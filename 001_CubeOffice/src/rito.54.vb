@@ -241,7 +241,7 @@ Partial Public Class rito
                                         pref = pref.Replace(" ", "_").Replace("|", "_").Replace(".", "_")
                                     ElseIf frm_OpCalc.OpRinomPoste.Checked Then
                                         RinomPt = 2
-                                        pref = frm_OpCalc.TxtRinomAnte.Text.Trim.ToUpper
+                                        pref = frm_OpCalc.TxtRinomPoste.Text.Trim.ToUpper
                                         pref = pref.Replace(" ", "_").Replace("|", "_").Replace(".", "_")
                                     ElseIf frm_OpCalc.OpRinomSeq.Checked Then
                                         RinomPt = 3
