@@ -57,7 +57,7 @@ Partial Public Class rito
         Me.RibbonOrbMenuItemImpostazioni.Text = MsgLoader.GetMsg(161) & "..." 'Impostazioni
         Me.RibbonOrbMenuItemImpostaStili.Text = MsgLoader.GetMsg(414)
         Me.RibbonOrbOptionButtonGuida.Text = MsgLoader.GetMsg(163) 'Guida
-        Me.RibbonOrbOptionButtonConfig.Text = MsgLoader.GetMsg(164) 'Configurazione
+        Me.RibbonOrbOptionButtonConfig.Text = MsgLoader.GetMsg(164) 'Informazioni
         Me.RibbonOrbOptionButtonChiudi.Text = MsgLoader.GetMsg(165) 'Esci
 
         'TAB UNISCI
@@ -1027,10 +1027,10 @@ Partial Public Class rito
         Me.RibbonOrbOptionButtonChiudi.ToolTip = MsgLoader.GetMsg(166) 'Chiudi il programma
         Me.RibbonOrbOptionButtonChiudi.ToolTipTitle = MsgLoader.GetMsg(167) 'Esci
 
-        ' The configuration item's caption came from id 164 near the top. Its tooltip ids, 795 and
+        ' The information item's caption came from id 164 near the top. Its tooltip ids, 795 and
         ' 796, are outside that run.
-        Me.RibbonOrbOptionButtonConfig.ToolTip = MsgLoader.GetMsg(795) 'configurazione
-        Me.RibbonOrbOptionButtonConfig.ToolTipTitle = MsgLoader.GetMsg(796) 'Configura   
+        Me.RibbonOrbOptionButtonConfig.ToolTip = MsgLoader.GetMsg(795) 'Informazioni sul programma e sulla licenza
+        Me.RibbonOrbOptionButtonConfig.ToolTipTitle = MsgLoader.GetMsg(796) 'Informazioni
 
         '*********ORB MENU**************************************
         'ribbon Home

@@ -274,7 +274,9 @@ Partial Public Class rito
                 AnnullaComando()
             Case MsgLoader.GetMsg(4) 'fine
                 Me.Close()
-            Case MsgLoader.GetMsg(5), MsgLoader.GetMsg(14) 'configura, impostazioni
+            Case MsgLoader.GetMsg(5) 'informazioni su
+                InformazioniSu()
+            Case MsgLoader.GetMsg(14) 'impostazioni
                 ImpostazioniGenerali()
             Case MsgLoader.GetMsg(15)
                 AvviaGuida()
