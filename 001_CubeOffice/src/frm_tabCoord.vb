@@ -6,7 +6,7 @@ Imports System.ComponentModel
 Public Class frm_tabCoord
     ''' <summary>
     ''' Declared As Object, so SortColumn and Order in ListPunti_ColumnClick are late-bound. The
-    ''' same instance is set as ListPunti.ListViewItemSorter.
+    ''' same instance is set as ListPunti.ListViewItemSorter when a column is clicked.
     ''' </summary>
     Private lvwColumnSorter As Object = New ListViewColumnSorter
 
@@ -98,8 +98,6 @@ Public Class frm_tabCoord
         ' The title set here stays only until CostruisciTabella replaces it with the point count.
         ApplicaMessaggi()
 
-        ListPunti.ListViewItemSorter = lvwColumnSorter
-
         ' The keys "on" and "off" must match the image keys passed to Items.Add in
         ' CostruisciTabella.
         ImgList.Images.Add("on", My.Resources.layer_on)
@@ -179,7 +177,9 @@ Public Class frm_tabCoord
             lvwColumnSorter.Order = SortOrder.Ascending
         End If
 
-        ' Perform the sort with these new sort options.
+        ' Perform the sort with these new sort options. The sorter is set here, not before the rows
+        ' are added: Mono sorts the rows on each add, and with no column chosen scrambles their order.
+        ListPunti.ListViewItemSorter = lvwColumnSorter
         ListPunti.Sort()
     End Sub
 
