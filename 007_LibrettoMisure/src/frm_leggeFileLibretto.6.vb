@@ -31,7 +31,7 @@ Partial Public Class frm_leggeFileLibretto
     Me.NomeLibretto = Me.txt_file.Text
 
     Dim Rigarimossa As String
-    Dim PuntAperta, fer As Boolean
+    Dim PuntAperta, fer, StazioneInAttesa As Boolean
 
     Dim IndiceLibretto As Integer = Len(Me.NomeLibretto)
 
@@ -117,6 +117,12 @@ Partial Public Class frm_leggeFileLibretto
       IndicePar = VarGlobal.estrai(",", Rigarimossa)
 
       If IndicePar > 0 Then
+
+        ' la stazione dell'OC entra nel libretto al primo rigo dopo i suoi LS, che ne danno l'altezza
+        If StazioneInAttesa And VarGlobal.StrEstr(0) <> "LS" Then
+          StazioneInAttesa = False
+          ComponeElementoLibretto(True, True, EstStazRif, NordStazRif, quotaStazRif, IndiceInListboxStazioni, NomeStazione)
+        End If
 
         Select Case VarGlobal.StrEstr(0)
 
@@ -232,9 +238,11 @@ Partial Public Class frm_leggeFileLibretto
 
                 Me.Info = Replace(VarGlobal.StrEstr(5), "--", "")
 
-                ' SP lines set only PuntoValido, not these two flags.
-                PuntAperta = True
-                fer = True
+                ' SP lines set only PuntoValido, not these two flags. In the book the station
+                ' waits for its LS lines (StazioneInAttesa).
+                PuntAperta = Not Me.TrasferisceInLibretto
+                fer = PuntAperta
+                StazioneInAttesa = Me.TrasferisceInLibretto
 
                 Me.PuntoValido = True
 
@@ -472,6 +480,7 @@ Partial Public Class frm_leggeFileLibretto
       End If ' termine IF in caso di righe vuote
 
     End While 'LOOP LETTURA FILE
+    If StazioneInAttesa Then ComponeElementoLibretto(True, True, EstStazRif, NordStazRif, quotaStazRif, IndiceInListboxStazioni, NomeStazione)
 
 
 
