@@ -1007,7 +1007,7 @@ Public Class frm_CalcoliTopografici
             '********************************************************************************************************************************************************'
         Else 'E' una poligonale aperta senza orientamenti a partire da una stazione
             'Il coeficiente esatto  la letteratura della stazione di partenza
-            dd = ListaStazioniPoliginale(0).LOAvanti
+            kart = ListaStazioniPoliginale(0).LOAvanti
         End If
 
         '******************************************************************************************************************************************************'
