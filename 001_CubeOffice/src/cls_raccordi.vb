@@ -160,7 +160,7 @@ Public Class cls_raccordi
         For i = 1 To ntr
             p.Vertex(idv + i - 1).x = pp2.x + Raggio * Math.Sin(AngCtr)
             p.Vertex(idv + i - 1).y = pp2.y + Raggio * Math.Cos(AngCtr)
-            p.Vertex(idv + i - 1).z = pp3a.z + (pp3b.z - pp3a.z) / ntr * (i - 1)
+            p.Vertex(idv + i - 1).z = pp3a.z + (pp3b.z - pp3a.z) / (ntr - 1) * (i - 1)
             AngCtr = AngCtr + phi / (ntr - 1)
         Next
         ' Type 15 also gets a segment from each tangent point to the centre. The 177 undo record
@@ -291,7 +291,7 @@ Public Class cls_raccordi
         ReDim Preserve p.Vertex(p.Num)
         Array.Copy(p.Vertex, idv + 1, p.Vertex, idv + ntr, p.Num - idv - ntr + 1)
         For k = 1 To ntr
-            Dx = (k - 1) * x / ntr
+            Dx = (k - 1) * x / (ntr - 1)
             p.Vertex(idv + k - 1).x = pki.x + Dx
             p.Vertex(idv + k - 1).y = pki.y + a * Dx ^ 2 + b * Dx
             ' Only x and y of Vertex(idv) are overwritten, so every point takes the corner's
