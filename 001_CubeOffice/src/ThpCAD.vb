@@ -682,11 +682,11 @@ vai_prossimo:
                 End If
 
 
-                ' Both ratios get the same magnitude while keeping their signs before the corner
-                ' is computed.
+                ' Both ratios get the same magnitude, M2 with the sign opposite to M1's, so the
+                ' two sides come out perpendicular (M2 = -M1) before the corner is computed.
                 m0 = (Math.Abs(M1) + Math.Abs(M2)) / 2
                 M1 = Math.Sign(M1) * m0
-                M2 = Math.Sign(M2) * m0
+                M2 = -Math.Sign(M1) * m0
                 If (M1 * M2) - 1 <> 0 Then
                     ' The corner is where the line x = M1·(y - y(i-1)) + x(i-1) through vertex i-1
                     ' meets the line of slope M2 through vertex i+1.
