@@ -8,8 +8,9 @@ Namespace Global.TriVinc
     ''' prima il contorno esterno (PTC(1..N_pt_topo), chiuso), poi le catene di esclusione con le
     ''' lunghezze di PuntiRemove(1..), poi le linee di vincolo con le lunghezze di CorrectVxC(1..).
     ''' I lati del contorno e delle linee di vincolo sono lati della triangolazione (cigli); i
-    ''' triangoli fuori dal contorno si tolgono. Le catene di esclusione non fanno ciglio: si tolgono
-    ''' i triangoli che hanno tutti e tre i vertici sulla stessa catena (piccole superfici intercise).
+    ''' triangoli fuori dal contorno si tolgono. Le catene di esclusione non fanno ciglio: i punti al
+    ''' loro interno restano fuori e si tolgono i triangoli che hanno tutti e tre i vertici sulla
+    ''' stessa catena (piccole superfici intercise).
     ''' Il risultato e' in VX/VY/VZ a tre vertici per triangolo (senso antiorario) dall'indice 1.
     ''' Restituisce True se ha prodotto triangoli; i problemi incontrati vanno in FileLog e
     ''' accendono ErroreTri.
@@ -82,11 +83,6 @@ Namespace Global.TriVinc
             ' il terzo vertice del supertriangolo va nell'indice 0, che i punti non usano
             px(0) = -20 * lato : py(0) = 40 * lato
             AggiungeTriangolo(n + 1, n + 2, 0)
-            For i As Integer = 1 To n
-                If mappa(i) = i Then InseriscePunto(i)
-                If i Mod 200 = 0 Then RaiseEvent ProgBar(CShort(60 * i \ n))
-            Next
-            RaiseEvent ProgBar(60)
 
             ' catene di PTC
             Dim catene As New List(Of Integer())
@@ -103,6 +99,13 @@ Namespace Global.TriVinc
                     catene.Add(LeggeCatena(PTC, pos, CorrectVxC(k), mappa))
                 Next
             End If
+
+            ' i punti dentro una catena di esclusione restano fuori dalla triangolazione
+            For i As Integer = 1 To n
+                If mappa(i) = i AndAlso Not esclusioni.Exists(Function(e) Array.IndexOf(e, i) < 0 AndAlso DentroPoligono(e, px(i), py(i))) Then InseriscePunto(i)
+                If i Mod 200 = 0 Then RaiseEvent ProgBar(CShort(60 * i \ n))
+            Next
+            RaiseEvent ProgBar(60)
 
             ' lati vincolati: contorno (chiuso) e linee di vincolo
             vincoli = New HashSet(Of Long)
