@@ -5,6 +5,8 @@
 #                                           database dei datum ReferenceSystemsData.db3)
 #   /usr/share/Obsato/Cube-link/Language/   file delle lingue (Italiano.txt, English.txt)
 #   /usr/share/ObsatoSrl/Obsato.ini         lingua scelta (0 italiano, 1 inglese), se non c'e' gia'
+#   /etc/fonts/conf.d/31-cubeoffice-arial.conf   Liberation Sans offerto come Arial (fonts-liberation)
+# e, dove non c'e' nessuna stampante, la stampante CUPS "PDF" che scrive file PDF (cups-pdf, in ~/PDF di chi stampa).
 # Senza DISPLAY il programma parte sotto Xvfb. Con --dati mette solo i file (per i test che creano rito).
 set -e
 cd "$(dirname "$0")/.."
@@ -18,6 +20,11 @@ $SU cp 006_RefSystemDatum/src/bin/Debug/ReferenceSystemsData.db3 "$DATI/"
 [ -f "$COMUNI/ObsatoSrl/Obsato.ini" ] || $SU cp 001_CubeOffice/Data/ObsatoSrl/Obsato.ini "$COMUNI/ObsatoSrl/"
 # il programma scrive nella cartella dati (Photos, Data, Jobs, attivazione) e nel file ini
 [ -z "$SU" ] || $SU chown -R "$(id -u):$(id -g)" "$COMUNI/Obsato" "$COMUNI/ObsatoSrl"
+ARIAL=001_CubeOffice/Data/fontconfig/31-cubeoffice-arial.conf
+cmp -s $ARIAL /etc/fonts/conf.d/31-cubeoffice-arial.conf || { $SU cp $ARIAL /etc/fonts/conf.d/ && $SU fc-cache -f; }
+# stampante: cupsd si avvia se non gira; la stampante PDF si aggiunge solo se non ce n'e' nessuna
+LC_ALL=C lpstat -r | grep -qx "scheduler is running" || $SU cupsd
+lpstat -v >/dev/null 2>&1 || { $SU lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd && $SU lpadmin -d PDF; }
 [ "$1" != "--dati" ] || exit 0
 export MONO_IOMAP=all
 PROGRAMMA=001_CubeOffice/src/bin/Debug/CubeOffice.exe

@@ -551,6 +551,8 @@ Partial Public Class frm_stampa
             ListTavole.LargeImageList = ImageList
             CaricaTavoleStampa()
             MemorizzaLimiti()
+            ' ImpostaScala legge la scala dalla casella, che senza una scelta è vuota: l'indice 2 è "1:200".
+            ListScale.SelectedIndex = 2
             ImpostaScala()
             ' The style arrays must be filled before ImpostaTabellaStili reads them into the grid.
             StiliDefault()
@@ -574,6 +576,16 @@ Partial Public Class frm_stampa
         If Not op_finestra.Checked OrElse ImpostaLimitiStampa() Then
             Dim Anteprima As New PrintPreviewDialog()
             Anteprima.Document = PreparePrintDocument(MyPrinterSetting)
+            ' Sotto Mono il pulsante di stampa dell'anteprima (il primo della sua ToolBar) non stampa, e
+            ' l'anteprima lascia al documento il suo PrintController: qui il documento va alla stampante,
+            ' come su Windows (dove la barra è una ToolStrip).
+            For Each Barra As ToolBar In Anteprima.Controls.OfType(Of ToolBar)()
+                AddHandler Barra.ButtonClick, Sub(s, ev)
+                                                  If ev.Button IsNot Barra.Buttons(0) Then Exit Sub
+                                                  Anteprima.Document.PrintController = New StandardPrintController()
+                                                  Anteprima.Document.Print()
+                                              End Sub
+            Next
             ' The preview takes the main form's size, or fills the screen when the main form is
             ' maximized.
             If My.Forms.rito.WindowState = FormWindowState.Maximized Then
