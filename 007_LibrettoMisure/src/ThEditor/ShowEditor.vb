@@ -5,7 +5,8 @@ Namespace Global.ThEditor
     ''' <summary>
     ''' Mostra un report del programma (file .prt: comandi PAGESIZE, PAGEMARGIN, ADDTABLE, ROWMERGE,
     ''' ROWFORMAT e CELLTEXT, ognuno seguito dai suoi valori uno per riga) come tabella, o un altro
-    ''' file come testo, e permette di salvarlo. Nomereport è il file salvato, vuoto se non si salva.
+    ''' file come testo, e permette di salvarlo e di stamparlo sulla stampante predefinita. Nomereport è
+    ''' il file salvato, vuoto se non si salva.
     ''' </summary>
     Public Class ShowEditor
         Inherits System.Windows.Forms.Form
@@ -18,6 +19,10 @@ Namespace Global.ThEditor
         Private WithEvents Testo As New TextBox
         Private WithEvents btnSalva As New Button
         Private WithEvents btnChiudi As New Button
+        Private WithEvents btnStampa As New Button
+        Private WithEvents Documento As New Printing.PrintDocument
+        Private RigaStampa As Integer
+        Private ColonneStampa() As Single
 
         Public Sub New()
             Dim Piede As New Panel
@@ -29,8 +34,12 @@ Namespace Global.ThEditor
             btnChiudi.Text = "Chiudi"
             btnChiudi.Location = New Point(136, 8)
             btnChiudi.Size = New Size(120, 28)
+            btnStampa.Text = "Stampa"
+            btnStampa.Location = New Point(264, 8)
+            btnStampa.Size = New Size(120, 28)
             Piede.Controls.Add(btnSalva)
             Piede.Controls.Add(btnChiudi)
+            Piede.Controls.Add(btnStampa)
             Griglia.Dock = DockStyle.Fill
             Griglia.ReadOnly = True
             Griglia.AllowUserToAddRows = False
@@ -112,6 +121,8 @@ Namespace Global.ThEditor
                     Case Else : i += 1
                 End Select
             Loop
+            ' Mono non applica AutoSizeColumnsMode: le colonne si allargano qui al loro testo
+            Griglia.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
         End Sub
 
         Private Sub DimensionaGriglia(ByVal NumRighe As Integer, ByVal NumColonne As Integer)
@@ -129,6 +140,53 @@ Namespace Global.ThEditor
                 Nomereport = s.FileName
             End If
             s.Dispose()
+        End Sub
+
+        Private Sub btnStampa_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnStampa.Click
+            RigaStampa = 0
+            Documento.DocumentName = Path.GetFileName(FileAperto)
+            Documento.Print()
+        End Sub
+
+        ''' <summary>
+        ''' Stampa le righe del report dall'alto di ogni pagina, tra i margini; ogni colonna della tabella
+        ''' è larga quanto il suo testo più largo misurato sulla stampante, più 8 punti; il testo ha il
+        ''' carattere della finestra. Si stampa in punti (1/72 di pollice): sotto Mono il testo si colloca
+        ''' in punti qualunque sia l'unità della pagina; i margini sono in centesimi di pollice. Una tabella
+        ''' più larga dei margini si stampa ridotta alla loro larghezza.
+        ''' </summary>
+        Private Sub Documento_PrintPage(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs) Handles Documento.PrintPage
+            e.Graphics.PageUnit = GraphicsUnit.Point
+            If RigaStampa = 0 Then
+                ReDim ColonneStampa(Griglia.ColumnCount)
+                For Each Riga As DataGridViewRow In Griglia.Rows
+                    For Each Cella As DataGridViewCell In Riga.Cells
+                        ColonneStampa(Cella.ColumnIndex) = Math.Max(ColonneStampa(Cella.ColumnIndex), e.Graphics.MeasureString(CStr(Cella.Value), If(Riga.DefaultCellStyle.Font, Griglia.Font)).Width + 8)
+                    Next
+                Next
+            End If
+            Dim Scala As Single = Math.Min(1.0F, e.MarginBounds.Width * 0.72F / Math.Max(1.0F, ColonneStampa.Sum()))
+            e.Graphics.ScaleTransform(Scala, Scala)
+            Dim Margini As New RectangleF(e.MarginBounds.Left * 0.72F / Scala, e.MarginBounds.Top * 0.72F / Scala, e.MarginBounds.Width * 0.72F / Scala, e.MarginBounds.Height * 0.72F / Scala)
+            Dim Righe() As String = Testo.Lines
+            Dim NumRighe As Integer = If(Griglia.Visible, Griglia.RowCount, Righe.Length)
+            Dim y As Single = Margini.Top
+            Do While RigaStampa < NumRighe
+                Dim Carattere As Font = If(Griglia.Visible, If(Griglia.Rows(RigaStampa).DefaultCellStyle.Font, Griglia.Font), Testo.Font)
+                If y > Margini.Top And y + Carattere.GetHeight(e.Graphics) > Margini.Bottom Then Exit Do
+                If Griglia.Visible Then
+                    Dim x As Single = Margini.Left
+                    For Each Cella As DataGridViewCell In Griglia.Rows(RigaStampa).Cells
+                        e.Graphics.DrawString(CStr(Cella.Value), Carattere, Brushes.Black, x, y)
+                        x += ColonneStampa(Cella.ColumnIndex)
+                    Next
+                Else
+                    e.Graphics.DrawString(Righe(RigaStampa), Carattere, Brushes.Black, Margini.Left, y)
+                End If
+                y += Carattere.GetHeight(e.Graphics)
+                RigaStampa += 1
+            Loop
+            e.HasMorePages = RigaStampa < NumRighe
         End Sub
 
         Private Sub btnChiudi_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnChiudi.Click
