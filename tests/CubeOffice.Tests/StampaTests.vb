@@ -100,17 +100,21 @@ Public Class StampaTests
     ' lo stile di quota (M(10)) propone Arial, che fontconfig offre (fonts-liberation), e lo salva
     <Fact>
     Public Sub StileQuote_ArialSiSceglieESiSalva()
-        Dim carattere As String = Nothing
+        Dim proposto As String = Nothing, salvato As String = Nothing
+        ' Annulla (var_global) è False all'avvio; un test precedente può averlo lasciato True
+        Globali.GetField("Annulla").SetValue(Nothing, False)
         ConRito(Sub(f)
                     DaManager(Sub() f.InviaComando(Messaggio(10), True))
-                    carattere = CStr(GetType(CubeOffice.rito).GetField("DMFont", Privato).GetValue(f))
+                    salvato = CStr(GetType(CubeOffice.rito).GetField("DMFont", Privato).GetValue(f))
                 End Sub,
                 Function(d)
                     If Not TypeOf d Is CubeOffice.frm_StileQt Then Return False
+                    proposto = d.Controls.Find("ListFont", True)(0).Text
                     Pulsante(d, "btn_sel").PerformClick()
                     Return True
                 End Function)
-        Assert.Equal("Arial", carattere)
+        Assert.Equal("Arial", proposto)
+        Assert.Equal("Arial", salvato)
     End Sub
 
 End Class
