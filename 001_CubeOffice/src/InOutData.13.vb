@@ -433,7 +433,7 @@ Partial Public Class InOutData
                                         If System.IO.File.Exists(StrEstr(1)) Then
                                             nAccCar = nAccCar + 1
                                             Dim Raster As CubeDoc.Types.RasterImage = EntRaster.AddNewEntRaster
-                                            appStr = ThpTempDir & "\" & StrEstr(1).Length.ToString.Trim & Path.GetFileName(StrEstr(1))
+                                            appStr = IO.Path.Combine(ThpTempDir, StrEstr(1).Length.ToString.Trim & Path.GetFileName(StrEstr(1)))
                                             System.IO.File.Copy(StrEstr(1), appStr, True)
                                             Raster.FileRaster = StrEstr(1)
                                             Raster.FattScalaX = Val(StrEstr(2))

@@ -446,7 +446,7 @@ Partial Public Class InOutData
                 IndRas = EntR.GetCount()
                 ' The copy's name is the source path length followed by the file name, so
                 ' same-named images from folders with different path lengths get separate copies.
-                NomeFileLocTemp = ThpTempDir & "\" & FileRaster.Length.ToString.Trim & FileRaster.Substring(FileRaster.LastIndexOf("\") + 1)
+                NomeFileLocTemp = IO.Path.Combine(ThpTempDir, FileRaster.Length.ToString.Trim & IO.Path.GetFileName(FileRaster))
 
                 System.IO.File.Copy(FileRaster, NomeFileLocTemp, True)
                 ' A Bitmap keeps the file it was opened from locked, so loading from the temp copy

@@ -116,8 +116,8 @@ Partial Public Class rito
                         ' bare file name, so same-named files from different folders are less
                         ' likely to collide. For example, C:\a\x.png is 10 characters long and
                         ' becomes ThpTempDir\10x.png.
-                        NomeFileRasterTemp = ThpTempDir & "\" & NomeFileRaster.Length.ToString.Trim & _
-                            NomeFileRaster.Substring(NomeFileRaster.LastIndexOf("\") + 1)
+                        NomeFileRasterTemp = IO.Path.Combine(ThpTempDir, NomeFileRaster.Length.ToString.Trim & _
+                            IO.Path.GetFileName(NomeFileRaster))
                         File.Copy(NomeFileRaster, NomeFileRasterTemp, True)
                         ' The bitmap is loaded from the temporary copy rather than the chosen
                         ' file, because a GDI+ Bitmap built from a file keeps that file locked
@@ -216,7 +216,7 @@ Partial Public Class rito
                             Cursor.Current = Cursors.WaitCursor
                             Oggetto = objCollRaster.AddNewEntRaster
                             IndexR = objCollRaster.GetCount - 1
-                            NomeFileRasterTemp = ThpTempDir & "\" & NomeFileRaster.Length.ToString.Trim & NomeFileRaster.Substring(NomeFileRaster.LastIndexOf("\") + 1)
+                            NomeFileRasterTemp = IO.Path.Combine(ThpTempDir, NomeFileRaster.Length.ToString.Trim & IO.Path.GetFileName(NomeFileRaster))
                             File.Copy(NomeFileRaster, NomeFileRasterTemp, True)
                             Oggetto.Bmp = New Drawing.Bitmap(NomeFileRasterTemp, True)
                             Oggetto.FileRaster = NomeFileRaster

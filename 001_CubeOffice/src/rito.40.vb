@@ -472,7 +472,7 @@ Partial Public Class rito
                         ' The temporary copy name is the length of the full original path followed
                         ' by the file name: "D:\a\b.png" (10 characters) gives "10b.png" in
                         ' ThpTempDir.
-                        Dim FileRasterOld As String = ThpTempDir & "\" & xImgRaster.FileRaster.Length.ToString.Trim & xImgRaster.FileRaster.Substring(xImgRaster.FileRaster.LastIndexOf("\") + 1)
+                        Dim FileRasterOld As String = IO.Path.Combine(ThpTempDir, xImgRaster.FileRaster.Length.ToString.Trim & IO.Path.GetFileName(xImgRaster.FileRaster))
                         ' The copy is deleted only when FileReady returns True; otherwise it is
                         ' left in place.
                         If FileReady(FileRasterOld) Then

@@ -547,9 +547,9 @@ Partial Public Class rito
                 ' The index and counter are joined with no separator, so image 1 with counter 12
                 ' and image 11 with counter 2 both give "pngtemp112.png". The existence check
                 ' keeps one undo image from overwriting another.
-                If Not (File.Exists(ThpTempDir & "\" & "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png")) Then
-                    ImgShort.Bmp.Save(ThpTempDir & "\" & "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png", System.Drawing.Imaging.ImageFormat.Png)
-                    MemUndo.Write(ThpTempDir & "\" & "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png")
+                If Not (File.Exists(IO.Path.Combine(ThpTempDir, "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png"))) Then
+                    ImgShort.Bmp.Save(IO.Path.Combine(ThpTempDir, "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png"), System.Drawing.Imaging.ImageFormat.Png)
+                    MemUndo.Write(IO.Path.Combine(ThpTempDir, "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png"))
                     Exit For
                 End If
             Next viswork

@@ -254,7 +254,7 @@ Partial Public Class rito
                     ' The temp copy is named by the length of the full raster path followed by its
                     ' file name. For example, "C:\img\a.tif" (12 characters) becomes
                     ' ThpTempDir\12a.tif.
-                    fname = ThpTempDir & "\" & entTemp.FileRaster.Length.ToString.Trim & entTemp.FileRaster.Substring(entTemp.FileRaster.LastIndexOf("\") + 1)
+                    fname = IO.Path.Combine(ThpTempDir, entTemp.FileRaster.Length.ToString.Trim & IO.Path.GetFileName(entTemp.FileRaster))
                     If FileReady(fname) Then File.Delete(fname)
                 End If
             Next

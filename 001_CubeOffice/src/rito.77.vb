@@ -231,7 +231,7 @@ Partial Public Class rito
                                     ' by the file name, e.g. "C:\img\a.tif" (12 characters)
                                     ' becomes "12a.tif". Files with the same name in folders whose
                                     ' paths differ in length therefore get different copies.
-                                    Dim imgTempDir As String = ThpTempDir & "\" & StrEstr(1).Length.ToString.Trim & StrEstr(1).Substring(StrEstr(1).LastIndexOf("\") + 1)
+                                    Dim imgTempDir As String = IO.Path.Combine(ThpTempDir, StrEstr(1).Length.ToString.Trim & IO.Path.GetFileName(StrEstr(1)))
 
                                     File.Copy(StrEstr(1), imgTempDir, True)
 
