@@ -444,7 +444,11 @@ Partial Public Class rito
 
                 ' Tipo 1 flips horizontally and 2 vertically. Any other value still writes an undo
                 ' record but leaves the bitmap as it is. The size does not change, so Origine
-                ' stays valid.
+                ' stays valid. libgdiplus ignores a flip in place of a bitmap already drawn, so
+                ' a copy is flipped and takes its place.
+                Dim BmpOld As Bitmap = Rimg.Bmp
+                Rimg.Bmp = CType(BmpOld.Clone, Bitmap)
+                BmpOld.Dispose()
                 Select Case Tipo
                     Case 1
                         Rimg.Bmp.RotateFlip(RotateFlipType.RotateNoneFlipX)
