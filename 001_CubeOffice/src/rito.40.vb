@@ -377,13 +377,13 @@ Partial Public Class rito
                                     If Not FileImg.ToLower.EndsWith(".bmp") Then FileImg += ".bmp"
                                     .Bmp.Save(FileImg, Imaging.ImageFormat.Bmp)
                                     '
-                                    ExtWorldFile = FileImg.Substring(0, FileImg.Length - 3) + "bmw"
+                                    ExtWorldFile = FileImg.Substring(0, FileImg.Length - 3) + "bpw"
 
                                 Case 2
                                     If Not FileImg.ToLower.EndsWith(".gif") Then FileImg += ".gif"
                                     .Bmp.Save(FileImg, Imaging.ImageFormat.Gif)
                                     '
-                                    ExtWorldFile = FileImg.Substring(0, FileImg.Length - 3) + "giw"
+                                    ExtWorldFile = FileImg.Substring(0, FileImg.Length - 3) + "gfw"
 
                                 Case 3
                                     If Not FileImg.ToLower.EndsWith(".exif") Then FileImg += ".exif"
@@ -401,7 +401,7 @@ Partial Public Class rito
                                     If Not FileImg.ToLower.EndsWith(".png") Then FileImg += ".png"
                                     .Bmp.Save(FileImg, Imaging.ImageFormat.Png)
                                     '
-                                    ExtWorldFile = FileImg.Substring(0, FileImg.Length - 3) + "pgw"
+                                    ExtWorldFile = FileImg.Substring(0, FileImg.Length - 3) + "pngw"
 
                                 Case 6
                                     If Not FileImg.ToLower.EndsWith(".tif") Then FileImg += ".tif"
@@ -415,11 +415,12 @@ Partial Public Class rito
                             Dim sw As New StreamWriter(ExtWorldFile)
 
                             ' Line order: x pixel size, two rotation terms written as zero, y
-                            ' pixel size, then the x and y of the reference point.
+                            ' pixel size (negative, as the reference point is the top edge),
+                            ' then the x and y of the reference point.
                             sw.WriteLine(MyOutFormat(.FattScalaX, "0.0000000000"))
                             sw.WriteLine("0.0000000000")
                             sw.WriteLine("0.0000000000")
-                            sw.WriteLine(MyOutFormat(.FattScalaY, "0.0000000000"))
+                            sw.WriteLine(MyOutFormat(-.FattScalaY, "0.0000000000"))
                             sw.WriteLine(MyOutFormat(.Origine.x, "0.0000000000"))
                             ' The y is shifted by the image height in drawing units: Origine.y
                             ' 1000, height 500 px and FattScalaY 0.2 give 1100.
