@@ -46,7 +46,7 @@ Partial Public Class frm_trasf_coord
         ReDim PuntiOrig(CoordRel.GetUpperBound(0))
         ReDim vtest(CoordRel.GetUpperBound(0))
 
-        MemorizzaPuntiCalcolo(PuntiDest, PuntiOrig, vtest)
+        MemorizzaPuntiCalcolo(PuntiOrig, PuntiDest, vtest)
 
         ' NES is the upper bound and every loop starts at 1, so index 0 of the point arrays is
         ' never read.
