@@ -217,7 +217,7 @@ Partial Class frm_OpCalc
         Me.Pannello2.Controls.Add(Me.lbl_file_img)
         Me.Pannello2.Controls.Add(Me.btn_sel_folder)
         Me.Pannello2.Controls.Add(Me.Label1)
-        Me.Pannello2.Location = New System.Drawing.Point(0, 0)
+        Me.Pannello2.Location = New System.Drawing.Point(10, 65)
         Me.Pannello2.Name = "Pannello2"
         Me.Pannello2.Size = New System.Drawing.Size(420, 319)
         Me.Pannello2.TabIndex = 60
@@ -705,7 +705,6 @@ Partial Class frm_OpCalc
         Me.Pannello19.Controls.Add(Me.OpPtiCarCC)
         Me.Pannello19.Controls.Add(Me.OpPtiCacPC)
         Me.Pannello19.Controls.Add(Me.OpPtiCarVF)
-        Me.Pannello19.Controls.Add(Me.Pannello2)
         Me.Pannello19.Controls.Add(Me.OpPtiCarVC)
         Me.Pannello19.Controls.Add(Me.OpPtiCarVP)
         Me.Pannello19.Controls.Add(Me.OpPtiCarML)
@@ -1549,6 +1548,7 @@ Partial Class frm_OpCalc
         Me.ClientSize = New System.Drawing.Size(441, 444)
         Me.ControlBox = False
         Me.Controls.Add(Me.Pannello19)
+        Me.Controls.Add(Me.Pannello2)
         Me.Controls.Add(Me.Pannello7)
         Me.Controls.Add(Me.Pannello6)
         Me.Controls.Add(Me.Pannello5)
