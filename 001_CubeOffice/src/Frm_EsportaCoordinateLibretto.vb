@@ -126,9 +126,9 @@ Friend Class Frm_EsportaCoordinateLibretto
             Select Case TipoOperazione
                 Case "expr1plus", "expr2plus", "expr2lplus"
 
-                    ' Lowercases the whole destination path and replaces every ".dat", e.g.
-                    ' C:\Jobs\JOB3.DAT gives c:\jobs\job3.inx.
-                    FileDest = Replace(LCase(FileDest), ".dat", ".inx")
+                    ' Replaces every ".dat" in any case, e.g. C:\Jobs\JOB3.DAT gives
+                    ' C:\Jobs\JOB3.inx.
+                    FileDest = Replace(FileDest, ".dat", ".inx", , , CompareMethod.Text)
 
                     If System.IO.File.Exists(FileDest) Then _
                          System.IO.File.Delete(FileDest)
@@ -688,7 +688,7 @@ Friend Class Frm_EsportaCoordinateLibretto
             Select Case TipoOperazione
                 Case "expr1plus", "expr2plus", "expr2lplus"
 
-                    FileDest = Replace(LCase(FileDest), ".dat", ".inx")
+                    FileDest = Replace(FileDest, ".dat", ".inx", , , CompareMethod.Text)
 
                     If System.IO.File.Exists(FileDest) Then _
                           System.IO.File.Delete(FileDest)
