@@ -16,6 +16,8 @@ $SU cp -r 001_CubeOffice/Data/Obsato "$COMUNI/"
 $SU cp 001_CubeOffice/Language/*.txt "$DATI/Language/"
 $SU cp 006_RefSystemDatum/src/bin/Debug/ReferenceSystemsData.db3 "$DATI/"
 [ -f "$COMUNI/ObsatoSrl/Obsato.ini" ] || $SU cp 001_CubeOffice/Data/ObsatoSrl/Obsato.ini "$COMUNI/ObsatoSrl/"
+# il convertitore conv (JPEG -> TIFF) che frmGeoTif chiama: il sostituto stubs/conv, sul PATH
+$SU ln -sf "$PWD/stubs/conv/conv" /usr/local/bin/conv
 # il programma scrive nella cartella dati (Photos, Data, Jobs, attivazione) e nel file ini
 [ -z "$SU" ] || $SU chown -R "$(id -u):$(id -g)" "$COMUNI/Obsato" "$COMUNI/ObsatoSrl"
 [ "$1" != "--dati" ] || exit 0

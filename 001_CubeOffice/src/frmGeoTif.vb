@@ -180,7 +180,9 @@ Public Class frmGeoTif
     End Sub '0
     Public Function ConversioneGeoTiff(ByVal i As Integer, ByRef FotoTif As String) As Boolean
 
-        Dim DataDir As String = GetDataFolder()
+        ' geotifcp takes the name of its output as it is, so the folder goes with this system's
+        ' separator.
+        Dim DataDir As String = GetDataFolder().Replace("\", IO.Path.DirectorySeparatorChar)
         Dim Photofile As String
 
         ' i is 1-based and must lie within the list. This read is outside the Try, so a bad index
@@ -198,7 +200,7 @@ Public Class frmGeoTif
             lbl_errore.Text = ""
 
             ' elimina file eventuali preesistenti
-            FotoTif = Replace(LCase(Photofile), ".jpg", ".tif")
+            FotoTif = Replace(Photofile, ".jpg", ".tif", , , CompareMethod.Text)
             If IO.File.Exists(FotoTif) Then
                 IO.File.Delete(FotoTif)
             End If
@@ -218,13 +220,15 @@ Public Class frmGeoTif
             ' "None" selects a .tfw world file. Any other combo text selects a GeoTIFF metadata
             ' .txt and is written as the projected CS key.
             If CSGeotif = "None" Then
-                NomeWorldFile = Replace(LCase(picout), ".tif", ".tfw")
+                NomeWorldFile = Replace(picout, ".tif", ".tfw")
             Else
-                NomeWorldFile = Replace(LCase(picout), ".tif", ".txt")
+                NomeWorldFile = Replace(picout, ".tif", ".txt")
             End If
 
             ' definizione del World file 
-            Dim WorldFile As New IO.StreamWriter(NomeWorldFile, False, System.Text.Encoding.Default)
+            ' Without a byte order mark (Mono's default encoding writes one), which geotifcp cannot
+            ' parse.
+            Dim WorldFile As New IO.StreamWriter(NomeWorldFile, False, New System.Text.UTF8Encoding(False))
             Dim Scala As Double = ScalaGeoTif
             Dim Est1, Nord1 As Double
             If CoordinateGeoTif = 1 Then
