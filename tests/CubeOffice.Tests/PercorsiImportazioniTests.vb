@@ -128,7 +128,8 @@ Public Class PercorsiImportazioniTests
 
     <Fact>
     Public Sub EsportaR2Plus_NomeDelJobDalFile()
-        Dim nomeFile As String = Path.Combine(Cartella(), "JOB3.dat")
+        ' in una cartella con maiuscole, dove va anche l'indice .inx (issue 34)
+        Dim nomeFile As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Cartella(), "Esporta")).FullName, "JOB3.dat")
         ConRito(Sub(f)
                     Dim p As CubeDoc.CubePuntoTopo = Documento().GetPuntiTopo().AddNewPoint("P1")
                     Dim pos = p.Pos : pos.x = 10 : pos.y = 20 : pos.z = 30 : p.Pos = pos
@@ -151,6 +152,7 @@ Public Class PercorsiImportazioniTests
                          End Function)
 
         Assert.StartsWith(" JOB3,", File.ReadAllLines(nomeFile)(0))
+        Assert.True(File.Exists(Path.ChangeExtension(nomeFile, "inx")))
     End Sub
 
     <Fact>
