@@ -444,7 +444,11 @@ Partial Public Class rito
 
                 ' Tipo 1 flips horizontally and 2 vertically. Any other value still writes an undo
                 ' record but leaves the bitmap as it is. The size does not change, so Origine
-                ' stays valid.
+                ' stays valid. libgdiplus ignores a flip in place of a bitmap already drawn, so
+                ' a copy is flipped and takes its place.
+                Dim BmpOld As Bitmap = Rimg.Bmp
+                Rimg.Bmp = CType(BmpOld.Clone, Bitmap)
+                BmpOld.Dispose()
                 Select Case Tipo
                     Case 1
                         Rimg.Bmp.RotateFlip(RotateFlipType.RotateNoneFlipX)
@@ -547,9 +551,9 @@ Partial Public Class rito
                 ' The index and counter are joined with no separator, so image 1 with counter 12
                 ' and image 11 with counter 2 both give "pngtemp112.png". The existence check
                 ' keeps one undo image from overwriting another.
-                If Not (File.Exists(ThpTempDir & "\" & "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png")) Then
-                    ImgShort.Bmp.Save(ThpTempDir & "\" & "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png", System.Drawing.Imaging.ImageFormat.Png)
-                    MemUndo.Write(ThpTempDir & "\" & "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png")
+                If Not (File.Exists(IO.Path.Combine(ThpTempDir, "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png"))) Then
+                    ImgShort.Bmp.Save(IO.Path.Combine(ThpTempDir, "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png"), System.Drawing.Imaging.ImageFormat.Png)
+                    MemUndo.Write(IO.Path.Combine(ThpTempDir, "pngtemp" & LocalVarInteger(0).ToString.Trim & viswork.ToString.Trim & ".png"))
                     Exit For
                 End If
             Next viswork
