@@ -38,7 +38,7 @@ Public Class ClsCmd
                 TipoSelAttiva = 2
                 SiReset = False
                 EseguiComandoInviato = True
-            Case MsgLoader.GetMsg(11) '"modprop"
+            Case MsgLoader.GetMsg(11) '"copiaappunti"
                 VarCmdP = StriCmd
                 ' With ThpFinCAD 1 or 3 the command gets one prompt and mode 1; with 2 it gets
                 ' another prompt and mode 5. Any other value leaves StriIstruz and TipoSelAttiva
@@ -56,7 +56,7 @@ Public Class ClsCmd
                 CmdTrasp = False
                 SiReset = False
                 EseguiComandoInviato = True
-            Case MsgLoader.GetMsg(12) '"opzioni"
+            Case MsgLoader.GetMsg(12) '"incollaappunti"
                 VarCmdP = StriCmd
                 StriIstruz = MsgLoader.GetMsg(1132)
                 VarCmdS = 1

@@ -273,14 +273,14 @@ Partial Public Class rito
                 Exit Sub
             End If
             VarCmdS = 3
-            LblIstruz.Text = MsgLoader.GetMsg(1901) '"Indicare il nuovo punto di riferimento grafico ..."
+            LblIstruz.Text = MsgLoader.GetMsg(1901) '"Indicare il punto di riferimento originario in rispetto alla codifica attivata."
             Exit Sub
         End If
         If VarCmdS = 3 Then
             If EstraiCoordinate(StriCmd, Vet1, IsLast, 0, "") = True Then
                 P1Click = Vet1
                 VarCmdS = 4
-                LblIstruz.Text = MsgLoader.GetMsg(1902) '"Indicare il punto di riferimento originario in rispetto alla codifica attivata."
+                LblIstruz.Text = MsgLoader.GetMsg(1902) '"Indicare il nuovo punto di riferimento grafico ..."
                 Exit Sub
             End If
         ElseIf VarCmdS = 4 Then
