@@ -268,7 +268,7 @@ Public Class Frm_propPuntoLibretto
             ' The book is marked for reprocessing only when at least one field differed from the
             ' stored value.
             LibrettiMisure(param.idlib).daRielaborare = True
-            MessageBox.Show(MsgLoader.GetMsg(2358), MsgLoader.GetMsg(164), MessageBoxButtons.OK, MessageBoxIcon.Information) 'La Stazione è cambiata.|E necessario rielaborare il libretto!
+            MessageBox.Show(MsgLoader.GetMsg(2358), MsgLoader.GetMsg(164), MessageBoxButtons.OK, MessageBoxIcon.Information) 'Il libretto è cambiato: rielaborarlo
         End If
 
     End Sub

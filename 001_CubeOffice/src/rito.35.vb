@@ -89,7 +89,7 @@ Partial Public Class rito
 
             MessageBox.Show(MyValNum, MsgLoader.GetMsg(347), MessageBoxButtons.OK, MessageBoxIcon.Information)
             LblIstruz.Text = MyValNum
-            LblIstruz.Text = MsgLoader.GetMsg(1223) '"specificare elevazione referimento volumi"
+            LblIstruz.Text = MsgLoader.GetMsg(1223) '"selezionare le facce del volume"
             VarCmdS = 1
             VarCmdOpDef = MsgLoader.GetMsg(601)
             RigeneraGrafica(False)
