@@ -97,12 +97,12 @@ Partial Public Class FrmImpGeoGis
                                 CollegamentoDB(3, EntDis.GetCount, 0, 0)
                             End If
                         Case Else
-                            MessageBox.Show("Elemento GeoGis di tipo non previsto: la lettura si ferma all'elemento " & k.ToString, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            MessageBox.Show(MsgLoader.GetMsg(10111) & " " & k.ToString, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                             Exit For
                     End Select
                 Next
             Catch ex As EndOfStreamException
-                MessageBox.Show("Il file GeoGis è incompleto.", MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(MsgLoader.GetMsg(10110), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Finally
                 binary_r.Close()
             End Try

@@ -88,7 +88,7 @@ Namespace Global.Postprocessing
         End Property
 
         Private Sub frm_postprocessing_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-            lbl_esito.Text = "Osservazioni grezze non disponibili: i punti restano come misurati."
+            lbl_esito.Text = MsgLoader.GetMsg(10112)
         End Sub
 
         Private Sub btn_ok_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn_ok.Click
