@@ -467,6 +467,8 @@ Partial Public Class rito
             tbLayer.Visible = True
         End If
         If tbLayout.Parent.AccessibleName = "SfondoCAD" Then
+            'Mono sceglie la riga del pannello con la larghezza attuale (non aggiornata finche' la barra e' nascosta)
+            tbLayout.Size = tbLayout.PreferredSize
             tbLayout.Parent = ToolStripContainer1.TopToolStripPanel
             tbLayout.Visible = True
         End If
