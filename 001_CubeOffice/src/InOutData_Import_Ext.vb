@@ -117,7 +117,9 @@ Partial Public Class InOutData
                                     NumP = NumP + 1
                                     ContPunti = ContPunti + 1
                                     Dim xxp As CubeDoc.CubePuntoTopo = AllPuntiTopo.AddNewPoint
-                                    xxp.Nome = StrEstr(1)
+                                    ' A name another booklet already holds gets a duplicate
+                                    ' number (12* becomes 12*(2)).
+                                    xxp.Nome = AllPuntiTopo.FindUniqueDuplicateName(StrEstr(1))
                                     ' Field 3 becomes x and field 2 becomes y; the two fields
                                     ' are swapped relative to their order in the line.
                                     xxp.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)), xxp.Pos.y, xxp.Pos.z)

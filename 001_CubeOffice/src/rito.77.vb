@@ -177,7 +177,10 @@ Partial Public Class rito
                                     If Not PuntoEsistente(StrEstr(0).ToUpper, LibrettiMisure(IndexLibrettoAttivo).idLibretto, 0) Then
                                         NumCampi += 1
                                         pb = thePuntiTopo.AddNewPoint
-                                        pb.Nome = StrEstr(0).ToUpper
+                                        ' A name another booklet already holds gets a duplicate
+                                        ' number (S1 becomes S1(2)); the common-points table then
+                                        ' merges or renames the point.
+                                        pb.Nome = thePuntiTopo.FindUniqueDuplicateName(StrEstr(0).ToUpper)
                                         pb.Tipo = 3
                                         ' Val always parses "." as the decimal separator, whatever
                                         ' the culture, so a comma decimal is replaced first:
@@ -391,10 +394,11 @@ Partial Public Class rito
                                         LibrettiMisure(UpBDaTemp).PuntiGPS(IdStazAct).gpsBase = StrEstr(1)
                                         PuntoRec = 0
                                         ' The first point with this name among those added by this
-                                        ' import becomes the base point.
+                                        ' import becomes the base point, its duplicate number left
+                                        ' out (S1(2) counts as S1).
                                         For ci = ContaPuntiLib To pContaPuntiTot
                                             Dim pibase As CubeDoc.CubePuntoTopo = thePuntiTopo.PointByIndex(ci)
-                                            If pibase.Nome = StrEstr(1) Then
+                                            If New PointStdName(pibase.Nome).ResetDuplicateNumber().ToString() = StrEstr(1) Then
                                                 pibase.idLibretto = UpBDaTemp
                                                 pibase.Layer = IdLayerPuntoBase
                                                 If IdLavoroIndex = -1 Then
@@ -540,7 +544,7 @@ Partial Public Class rito
                                     If IsSchedaOPE Then
                                         For ci = ContaPuntiLib To pContaPuntiTot
                                             Dim pibase As CubeDoc.CubePuntoTopo = thePuntiTopo.PointByIndex(ci)
-                                            If pibase.Nome = StrEstr(1) Then
+                                            If New PointStdName(pibase.Nome).ResetDuplicateNumber().ToString() = StrEstr(1) Then
                                                 pibase.idLibretto = UpBDaTemp
                                                 PuntoRec = ci
                                                 Exit For
