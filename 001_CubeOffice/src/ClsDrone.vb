@@ -197,7 +197,8 @@ Public Class ClsDrone
 
                             PP = PT.AddNewPoint
                             ValoriDefaultPuntiTopo(PP)
-                            PP.Nome = NomePuntoProposto(StrField, LibrettiMisure(idxLib).idLibretto)
+                            ' A name another booklet already holds gets a duplicate number.
+                            PP.Nome = PT.FindUniqueDuplicateName(NomePuntoProposto(StrField, LibrettiMisure(idxLib).idLibretto))
                             PP.Pos = VertFoto
                             ' The photo point takes the flight height from Vertex 0 of the
                             ' polyline, not the GPS altitude.

@@ -114,7 +114,8 @@ Partial Public Class InOutData
 
                 ValoriDefaultPuntiTopo(puntoT)
                 With puntoT
-                    .Nome = NomeP
+                    ' A name another booklet already holds gets a duplicate number (S1 becomes S1(2)).
+                    .Nome = myPtoTopo.FindUniqueDuplicateName(NomeP)
                     .Pos = New CubeDoc.Types.co3d(Cx(j), .Pos.y, .Pos.z)
                     .Pos = New CubeDoc.Types.co3d(.Pos.x, Cy(j), .Pos.z)
                     .Pos = New CubeDoc.Types.co3d(.Pos.x, .Pos.y, Cz(j))

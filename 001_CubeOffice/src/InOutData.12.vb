@@ -360,7 +360,9 @@ Partial Public Class InOutData
                                                 count = count + 1
                                                 Dim Pto2 As CubeDoc.CubePuntoTopo = PtiTopo.AddNewPoint()
 
-                                                Pto2.Nome = StrEstr(1)
+                                                ' A name another booklet already holds gets a
+                                                ' duplicate number (S1 becomes S1(2)).
+                                                Pto2.Nome = PtiTopo.FindUniqueDuplicateName(StrEstr(1))
                                                 Pto2.Tipo = 1
                                                 Pto2.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)) + P2ClickX - P1ClickX, Pto2.Pos.y, Pto2.Pos.z)
                                                 Pto2.Pos = New CubeDoc.Types.co3d(Pto2.Pos.x, Val(StrEstr(4)) + P2ClickY - P1ClickY, Pto2.Pos.z)

@@ -430,8 +430,9 @@ ProxScp:
                             LineLetti += 1
                             PtiLetti += 1
                             Dim NewPto As CubeDoc.CubePuntoTopo = CubePuntiTopo.AddNewPoint
-                            ' Point names run 1, 2, 3… within this import only.
-                            NewPto.Nome = PtiLetti.ToString()
+                            ' Point names run 1, 2, 3… within this import only; a name the
+                            ' job already holds gets a duplicate number (1 becomes 1(2)).
+                            NewPto.Nome = CubePuntiTopo.FindUniqueDuplicateName(PtiLetti.ToString())
                             NewPto.Pos = New CubeDoc.Types.co3d(X(LineLetti), NewPto.Pos.y, NewPto.Pos.z)
                             NewPto.Pos = New CubeDoc.Types.co3d(NewPto.Pos.x, Y(LineLetti), NewPto.Pos.z)
                             NewPto.Pos = New CubeDoc.Types.co3d(NewPto.Pos.x, NewPto.Pos.y, Z(LineLetti))

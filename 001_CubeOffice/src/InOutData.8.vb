@@ -120,7 +120,8 @@ Partial Public Class InOutData
                             ' ID cycles through 1 to 1000.
                             If ID = 1001 Then ID = 1
                             Dim PT As CubeDoc.CubePuntoTopo = Puntitopo.AddNewPoint
-                            PT.Nome = Pref & StrEstr(1)
+                            ' A name another booklet already holds gets a duplicate number (S1 becomes S1(2)).
+                            PT.Nome = Puntitopo.FindUniqueDuplicateName(Pref & StrEstr(1))
                             ' Coordinate fields come north first: field 3 is x and field 2 is y.
                             PT.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)), PT.Pos.y, PT.Pos.z)
                             PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, Val(StrEstr(2)), PT.Pos.z)
@@ -155,7 +156,8 @@ Partial Public Class InOutData
                                 If ID = 1001 Then ID = 1
 
                                 Dim PT As CubeDoc.CubePuntoTopo = Puntitopo.AddNewPoint
-                                PT.Nome = Pref & StrEstr(1)
+                                ' A name another booklet already holds gets a duplicate number (S1 becomes S1(2)).
+                                PT.Nome = Puntitopo.FindUniqueDuplicateName(Pref & StrEstr(1))
                                 PT.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)), PT.Pos.y, PT.Pos.z)
                                 PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, Val(StrEstr(2)), PT.Pos.z)
                                 PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, PT.Pos.y, 0)
@@ -196,7 +198,8 @@ Partial Public Class InOutData
                                 ID = ID + 1
                                 If ID = 1001 Then ID = 1
                                 Dim PT As CubeDoc.CubePuntoTopo = Puntitopo.AddNewPoint
-                                PT.Nome = Pref & StrEstr(1)
+                                ' A name another booklet already holds gets a duplicate number (S1 becomes S1(2)).
+                                PT.Nome = Puntitopo.FindUniqueDuplicateName(Pref & StrEstr(1))
                                 PT.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)), PT.Pos.y, PT.Pos.z)
                                 PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, Val(StrEstr(2)), PT.Pos.z)
                                 PT.Pos = New CubeDoc.Types.co3d(PT.Pos.x, PT.Pos.y, 0)

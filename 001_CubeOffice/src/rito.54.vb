@@ -459,7 +459,9 @@ Partial Public Class rito
                                                     IndexPt = IndexPt + 1
 
                                                     Dim MyObj As CubeDoc.CubePuntoTopo = CubePuntiTopo.AddNewPoint
-                                                    MyObj.Nome = StrEstr(1)
+                                                    ' A name another booklet already holds gets a
+                                                    ' duplicate number (S1 becomes S1(2)).
+                                                    MyObj.Nome = CubePuntiTopo.FindUniqueDuplicateName(StrEstr(1))
                                                     MyObj.Tipo = 1
                                                     MyObj.Pos = New CubeDoc.Types.co3d(Val(StrEstr(3)) + P2Click.x - P1Click.x, MyObj.Pos.y, MyObj.Pos.z)
                                                     MyObj.Pos = New CubeDoc.Types.co3d(MyObj.Pos.x, Val(StrEstr(4)) + P2Click.y - P1Click.y, MyObj.Pos.z)
