@@ -107,6 +107,8 @@ Partial Public Class InOutData
         If ContaPuntiComuni > 0 Then
             frm_TabellaPuntiComuni.ShowDialog()
             If Annulla = True Then
+                ' The table has dropped the book: its points go too.
+                Doc.GetPuntiTopo().DeleteAllPointsAfterIndex(tot)
                 Return False
 
             End If
@@ -163,6 +165,8 @@ Partial Public Class InOutData
         If ContaPuntiComuni > 0 Then
             frm_TabellaPuntiComuni.ShowDialog()
             If Annulla = True Then
+                ' The table has dropped the book: its points go too.
+                Doc.GetPuntiTopo().DeleteAllPointsAfterIndex(tot)
                 Return False
 
             End If
@@ -259,6 +263,8 @@ Partial Public Class InOutData
         If ContaPuntiComuni > 0 Then
             frm_TabellaPuntiComuni.ShowDialog()
             If Annulla = True Then
+                ' The table has dropped the book: its points go too.
+                Doc.GetPuntiTopo().DeleteAllPointsAfterIndex(tot)
                 Return False
 
             End If
