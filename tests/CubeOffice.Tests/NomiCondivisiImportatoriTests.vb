@@ -1,0 +1,137 @@
+Imports System.Data.SQLite
+Imports System.IO
+Imports System.Linq
+Imports Xunit
+
+' Altri importatori con nomi già nel lavoro (issue 35): il lavoro Pregeo dall'archivio e la proposta di
+' aggiornamento danno al punto nuovo il numero di doppione invece di fermarsi sull'eccezione; Annulla nella
+' tabella dei punti comuni dopo Cube.A toglie col libretto anche i suoi punti.
+Public Class NomiCondivisiImportatoriTests
+
+    Private Shared Function PuntiVivi() As CubeDoc.CubePuntoTopo()
+        Return Documento().GetPuntiTopo().ListOfPoints.Where(Function(p) p.Nome <> "").ToArray()
+    End Function
+
+    Private Shared Sub Esegui(ByVal con As SQLiteConnection, ByVal sql As String, ParamArray valori() As Object)
+        Using cmd As SQLiteCommand = con.CreateCommand
+            cmd.CommandText = sql
+            For i As Integer = 0 To valori.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, valori(i))
+            Next
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ' Archivio di Pregeo (arch\arch2.db) con due lavori GPS che misurano entrambi G1 (2 cm più a est nel
+    ' secondo); importati uno dopo l'altro, alla tabella "Media tutti i punti comuni", poi Avanti.
+    <Fact>
+    Public Sub LavoroPregeo_IlPuntoComuneVaAllaTabellaEdEUnito()
+        Dim cartella As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "pregeo_" & Guid.NewGuid.ToString("N"), "arch")).Parent.FullName
+        Dim archivio As String = Path.Combine(cartella, "arch", "arch2.db")
+        SQLiteConnection.CreateFile(archivio)
+        Using con As New SQLiteConnection("Data Source=" & archivio & ";Version=3")
+            con.Open()
+            Esegui(con, "CREATE TABLE Lavori (ID INTEGER PRIMARY KEY, Nome TEXT, Libretto TEXT);")
+            Esegui(con, "CREATE TABLE Punti (IDLavoro INTEGER, Nome TEXT, X REAL, Y REAL, Z REAL, SqmX REAL, SqmY REAL, SqmZ REAL, Descrizione TEXT, Simbolo INTEGER);")
+            Esegui(con, "CREATE TABLE Raster (IDLavoro INTEGER, NomeFile TEXT, ScalaX REAL, ScalaY REAL, OrigineX REAL, OrigineY REAL);")
+            For Each l As Object() In {New Object() {1, "LAV1", "BASE1", "G2"}, New Object() {2, "LAV2", "BASE2", "G3"}}
+                Esegui(con, "INSERT INTO Lavori VALUES (@p0, @p1, @p2);", l(0), l(1), String.Join(vbCrLf,
+                    "1|" & CStr(l(2)) & "|4462041.679,706717.974,4487419.12|0|",
+                    "2|G1|10,5,-3|0.0001,0.0000,0.0000,0.0001,0.0000,0.0001|PDOP=1|0|pt|",
+                    "2|" & CStr(l(3)) & "|-20,15,7|0.0001,0.0000,0.0000,0.0001,0.0000,0.0001|PDOP=1|0|pt|") & vbCrLf)
+                For Each p As Object() In {New Object() {l(2), 1000, 2000, 100}, New Object() {"G1", 1010 + 0.02 * (CInt(l(0)) - 1), 2005, 97}, New Object() {l(3), 980 + CInt(l(0)), 2015, 107}}
+                    Esegui(con, "INSERT INTO Punti VALUES (@p0, @p1, @p2, @p3, @p4, 0, 0, 0, 'pt', 1);", l(0), p(0), p(1), p(2), p(3))
+                Next
+            Next
+        End Using
+        SQLiteConnection.ClearAllPools()
+
+        Dim chiave As String = Messaggio(657), prima As String = GetSetting(chiave, "pregeo", "dir", "")
+        Dim lavoro As String = "", tabella As Boolean, punti As CubeDoc.CubePuntoTopo() = Nothing
+        SaveSetting(chiave, "pregeo", "dir", cartella)
+        Try
+            ConRito(Sub(f)
+                        For Each lavoro In {"LAV1", "LAV2"}
+                            f.InviaComando(Messaggio(945), True)
+                        Next
+                        punti = PuntiVivi()
+                    End Sub,
+                    Function(d)
+                        If d.Name = "frm_sceltaLavoro" Then
+                            Dim l As ListBox = d.Controls.Find("lst_lavori", True).Cast(Of ListBox).First
+                            l.SelectedIndex = l.Items.IndexOf(lavoro)
+                            Pulsante(d, "btn_ok").PerformClick()
+                        ElseIf d.Name = "frm_TabellaPuntiComuni" Then
+                            tabella = True
+                            CType(d.GetType.GetProperty("MediaTuttoMenuItem", Privato).GetValue(d, Nothing), ToolStripMenuItem).PerformClick()
+                            Pulsante(d, "btnAvanti").PerformClick()
+                        End If
+                        Return d.Name = "frm_sceltaLavoro" OrElse d.Name = "frm_TabellaPuntiComuni"
+                    End Function)
+        Finally
+            If prima = "" Then DeleteSetting(chiave, "pregeo", "dir") Else SaveSetting(chiave, "pregeo", "dir", prima)
+            Directory.Delete(cartella, True)
+        End Try
+
+        Assert.True(tabella)
+        ' G1 una volta sola, con la media; gli altri punti del secondo lavoro restano col loro nome
+        Assert.Equal({"BASE1", "G1", "G2", "BASE2", "G3"}, punti.Select(Function(p) p.Nome).ToArray())
+        Assert.Equal({1010.01, 2005, 97}, {Math.Round(punti(1).Pos.x, 3), punti(1).Pos.y, punti(1).Pos.z})
+    End Sub
+
+    ' La proposta di aggiornamento (libretto 2) porta il punto 12*, che il libretto 1 ha già.
+    <Fact>
+    Public Sub PropostaAggiornamento_NomeDiUnAltroLibretto()
+        Dim punti As CubeDoc.CubePuntoTopo() = Nothing
+        ConRito(Sub(f)
+                    Documento().GetPuntiTopo().AddNewPoint("12*").idLibretto = 1
+                    Call New CubeOffice.InOutData().ImportaPropostaAgg("6|ESTRATTO DI MAPPA AGGIORNATO|" & vbCrLf & "8|12*|5000.5|1000.25|" & vbCrLf, 2)
+                    punti = PuntiVivi()
+                End Sub)
+
+        Assert.Equal({"12*", "12*(2)"}, punti.Select(Function(p) p.Nome).ToArray())
+        Assert.Equal({1000.25, 5000.5, 2}, {punti(1).Pos.x, punti(1).Pos.y, CDbl(punti(1).idLibretto)})
+    End Sub
+
+    ' Lo stesso rilievo Cube.A due volte; alla tabella dei punti comuni Annulla e Sì: il libretto e il suo
+    ' punto Q100(2) se ne vanno, resta il primo.
+    <Fact>
+    Public Sub CubeA_AnnullaNellaTabellaTogliePuntiELibretto()
+        Dim rilievo As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "cubea_" & Guid.NewGuid.ToString("N"), "Data")).FullName, "rilievo.pd")
+        SQLiteConnection.CreateFile(rilievo)
+        Using con As New SQLiteConnection("Data Source=" & rilievo & ";Version=3")
+            con.Open()
+            For Each sql As String In {CubeADriver.Table_Point.TableCreateSQL, CubeADriver.Table_GPSCoordinate.TableCreateSQL, CubeADriver.Table_GPSBackup.TableCreateSQL}
+                Esegui(con, sql)
+            Next
+            Esegui(con, "INSERT INTO Point (ID, Name, GPSID, East, North, Height, DeleteSign) VALUES (1, 'Q100', 'g1', 600000, 5000000, 100, 0);")
+        End Using
+        SQLiteConnection.ClearAllPools()
+
+        ' il pulsante di ogni finestra: file e Avanti, OK alle caratteristiche dei punti, Annulla nella tabella
+        Dim risposte As New Dictionary(Of String, String) From {{"FrmImpCubeA", "btnAvanti"}, {"frm_caratteristichePuntiGPS", "btn_ok"}, {"frm_TabellaPuntiComuni", "btnAnnulla"}}
+        Dim punti As Integer, libretti As Integer
+        ConRito(Sub(f)
+                    Clic(f, "RibbonButtonCubeA")
+                    Clic(f, "RibbonButtonCubeA")
+                    punti = Documento().GetPuntiTopo().GetCount()
+                    libretti = CType(Globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array).GetUpperBound(0)
+                End Sub,
+                Function(d)
+                    If d.Name = "FrmImpCubeA" Then d.Controls.Find("txt_file", True)(0).Text = rilievo
+                    Dim nome As String = Nothing
+                    If risposte.TryGetValue(d.Name, nome) Then
+                        Pulsante(d, nome).PerformClick()
+                        Return True
+                    End If
+                    ' la domanda di Annulla: Sì
+                    Dim si As Button = d.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.DialogResult = DialogResult.Yes)
+                    If si IsNot Nothing Then si.PerformClick()
+                    Return si IsNot Nothing
+                End Function)
+        Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(rilievo)), True)
+
+        Assert.Equal({1, 1}, {punti, libretti})
+    End Sub
+
+End Class
