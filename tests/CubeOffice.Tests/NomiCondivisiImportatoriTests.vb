@@ -93,6 +93,30 @@ Public Class NomiCondivisiImportatoriTests
         Assert.Equal({1000.25, 5000.5, 2}, {punti(1).Pos.x, punti(1).Pos.y, CDbl(punti(1).idLibretto)})
     End Sub
 
+    ' La tabella ASCII "Q100,600005,5000005,99" in un lavoro dove il libretto 1 ha già Q100.
+    <Fact>
+    Public Sub TabellaAscii_NomeDiUnLibretto()
+        Dim tabella As String = Path.Combine(Path.GetTempPath(), "tabella_" & Guid.NewGuid.ToString("N") & ".csv")
+        File.WriteAllText(tabella, "Q100,600005,5000005,99" & vbCrLf)
+        Dim punti As CubeDoc.CubePuntoTopo() = Nothing
+        ConRito(Sub(f)
+                    Documento().GetPuntiTopo().AddNewPoint("Q100").idLibretto = 1
+                    f.InviaComando(Messaggio(1083), True)
+                    punti = PuntiVivi()
+                End Sub,
+                Function(d)
+                    If d.Name <> "FrmImpASCII_graf" Then Return False
+                    d.Controls.Find("txt_file", True)(0).Text = tabella
+                    d.Controls.Find("TxtSepASCII", True)(0).Text = ","
+                    Pulsante(d, "btn_sel").PerformClick()
+                    Return True
+                End Function)
+        File.Delete(tabella)
+
+        Assert.Equal({"Q100", "Q100(2)"}, punti.Select(Function(p) p.Nome).ToArray())
+        Assert.Equal({600005, 5000005, 99}, {punti(1).Pos.x, punti(1).Pos.y, punti(1).Pos.z})
+    End Sub
+
     ' Lo stesso rilievo Cube.A due volte; alla tabella dei punti comuni Annulla e Sì: il libretto e il suo
     ' punto Q100(2) se ne vanno, resta il primo.
     <Fact>
