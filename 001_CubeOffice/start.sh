@@ -2,7 +2,7 @@
 # Avvia CubeOffice sotto Mono (dopo la build del README). Prima mette i file dati dove il programma li
 # cerca, come farebbe l'installazione: sotto Mono CommonApplicationData e' /usr/share, quindi
 #   /usr/share/Obsato/Cube-link/            cartella dati (initfile.lst e i file che elenca, version.ini,
-#                                           database dei datum ReferenceSystemsData.db3)
+#                                           database dei datum ReferenceSystemsData.db3, vect/ras2vec.exe)
 #   /usr/share/Obsato/Cube-link/Language/   file delle lingue (Italiano.txt, English.txt)
 #   /usr/share/ObsatoSrl/Obsato.ini         lingua scelta (0 italiano, 1 inglese), se non c'e' gia'
 #   /etc/fonts/conf.d/31-cubeoffice-arial.conf   Liberation Sans offerto come Arial (fonts-liberation)
@@ -13,10 +13,14 @@ cd "$(dirname "$0")/.."
 COMUNI=/usr/share
 DATI=$COMUNI/Obsato/Cube-link
 SU=; [ "$(id -u)" = 0 ] || SU=sudo
-$SU mkdir -p "$DATI/Language" "$COMUNI/ObsatoSrl"
+$SU mkdir -p "$DATI/Language" "$DATI/vect" "$COMUNI/ObsatoSrl"
 $SU cp -r 001_CubeOffice/Data/Obsato "$COMUNI/"
 $SU cp 001_CubeOffice/Language/*.txt "$DATI/Language/"
 $SU cp 006_RefSystemDatum/src/bin/Debug/ReferenceSystemsData.db3 "$DATI/"
+# il vettorizzatore ras2vec.exe del comando Vettorizza (initfile.lst lo copia nella vect delle risorse): il sostituto stubs/ras2vec
+$SU cp stubs/ras2vec/bin/Debug/ras2vec.exe "$DATI/vect/"
+# la calcolatrice calc.exe del pulsante accanto alla riga di comando: il sostituto stubs/calc (xcalc), sul PATH
+$SU ln -sf "$PWD/stubs/calc/calc.exe" /usr/local/bin/calc.exe
 [ -f "$COMUNI/ObsatoSrl/Obsato.ini" ] || $SU cp 001_CubeOffice/Data/ObsatoSrl/Obsato.ini "$COMUNI/ObsatoSrl/"
 # il convertitore conv (JPEG -> TIFF) che frmGeoTif chiama: il sostituto stubs/conv, sul PATH
 $SU ln -sf "$PWD/stubs/conv/conv" /usr/local/bin/conv

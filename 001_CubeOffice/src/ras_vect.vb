@@ -82,7 +82,7 @@ Public Class ras_vect
 
         Dim EntRaster As CubeEntRaster = getActiveDocument.GetEntRaster
         Try
-            EntRaster.EntRasterByIndex(idImg).Bmp.Save(ThpResDir & "\vect\bmpvect.bmp", System.Drawing.Imaging.ImageFormat.Bmp)
+            EntRaster.EntRasterByIndex(idImg).Bmp.Save((ThpResDir & "\vect\bmpvect.bmp").Replace("\", IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Bmp)
             Return True
         Catch ex As Exception
             Return False

@@ -600,7 +600,7 @@ Partial Public Class rito
                 'Invoca form opzioni di calcolo
                 If OpzioniDiCalcolo(14, MsgLoader.GetMsg(1753), MsgLoader.GetMsg(1754) & vbCrLf & MsgLoader.GetMsg(1755), 0, Nothing) Then
                     'Converte immagine
-                    Dim layerid As Short = LayerByName(frm_OpCalc.lbl_layer_vettras.Text, False)
+                    Dim layerid As Short = LayerByName(frm_OpCalc.lbl_layer_vettras.Text, True)
                     Dim LinPoly As Boolean
                     If frm_OpCalc.op_poli_rasvett.Checked Then LinPoly = True Else LinPoly = False
                     ' The entered value is divided by 10, for example 5 gives 0.5.

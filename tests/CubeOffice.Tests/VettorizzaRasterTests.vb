@@ -1,0 +1,46 @@
+Imports System.Linq
+Imports Xunit
+
+' Il comando Vettorizza (issue 38) dal programma come lo usa l'utente, con il sostituto stubs/ras2vec
+' (potrace) che la cartella dei dati installa: le polilinee stanno sul contorno della figura del raster.
+Public Class VettorizzaRasterTests
+
+    ' un raster in bianco e nero 40 x 20 con un rettangolo nero da x 8 a 24 e da y 4 a 12 (dall'alto),
+    ' in (0, 0) a scala 0.5: nel disegno da 4 a 12 in x e da 4 a 8 in y
+    <Fact>
+    Public Sub RasterBiancoNero_DaPolilineeSulContorno()
+        Dim b As New Bitmap(40, 20, Imaging.PixelFormat.Format1bppIndexed)
+        Dim d As Imaging.BitmapData = b.LockBits(New Rectangle(0, 0, 40, 20), Imaging.ImageLockMode.WriteOnly, b.PixelFormat)
+        Dim bit(d.Stride * 20 - 1) As Byte
+        For y As Integer = 0 To 19
+            For x As Integer = 0 To d.Stride - 1
+                If y < 4 Or y >= 12 Or x < 1 Or x > 2 Then bit(y * d.Stride + x) = &HFF
+            Next
+        Next
+        Runtime.InteropServices.Marshal.Copy(bit, 0, d.Scan0, bit.Length)
+        b.UnlockBits(d)
+
+        ConRito(Sub(f)
+                    Dim r As CubeDoc.Types.RasterImage = Documento().GetEntRaster().AddNewEntRaster()
+                    r.Bmp = b : r.Layer = 1
+                    r.FattScalaX = 0.5 : r.FattScalaY = 0.5
+                    GetType(CubeOffice.rito).GetMethod("RigeneraGrafica", Privato).Invoke(f, {False})
+                    DaManager(Sub()
+                                  f.InviaComando(Messaggio(1282), True)
+                                  f.InviaComando("6,6", False)
+                              End Sub)
+                End Sub, Function(m)
+                             If m.GetType.Name <> "frm_OpCalc" Then Return False
+                             Pulsante(m, "btn_sel").PerformClick()
+                             Return True
+                         End Function)
+
+        Dim cad As CubeDoc.CubeEntDisPianta = Documento().GetEntDisPianta()
+        Assert.Equal(1, cad.GetCount())
+        Dim v As CubeDoc.Types.co3d() = cad.EntDisPiantaByIndex(1).Vertex.Skip(1).ToArray()
+        Assert.Equal("LAYER_DEFAULT", Documento().GetLayers().LayerByIndex(cad.EntDisPiantaByIndex(1).Layer).Nome)
+        Assert.Equal({4.0, 12.0, 4.0, 8.0}, {v.Min(Function(p) p.x), v.Max(Function(p) p.x), v.Min(Function(p) p.y), v.Max(Function(p) p.y)})
+        Assert.All(v, Sub(p) Assert.True(p.x = 4 Or p.x = 12 Or p.y = 4 Or p.y = 8))
+    End Sub
+
+End Class
