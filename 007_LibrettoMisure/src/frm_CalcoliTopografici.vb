@@ -975,7 +975,7 @@ Public Class frm_CalcoliTopografici
 
                     Dim DOk As Double
                     For i As Integer = 1 To ContaOrientamenti
-                        DOk = dd - ListaStazioniPoliginale(ContaStazioniPoligonale - 1).LOOrientamento(i - 1)
+                        DOk = dd - ListaStazioniPoliginale(ContaStazioniPoligonale - 1).Azimut(i - 1)
                         If Math.Abs(DOk) > 200.0# Then
                             If DOk < 0.0# Then
                                 DOk += 400.0#
@@ -1084,6 +1084,20 @@ Public Class frm_CalcoliTopografici
             End If
 
         Next
+
+        'report: le stazioni con le coordinate calcolate, nelle tabelle del dettaglio
+        RigheTab = 3
+        myStream = New StreamWriter(ThpTempDir & "\reportDetail_2.prt")
+        For jj As Integer = 1 To ContaStazioniPoligonale
+            With ListaStazioniPoliginale(jj - 1)
+                AggiungeTabellaStazione(.IndiLibretto, .CoorrdinateMisurate.x, .CoorrdinateMisurate.y, .CoorrdinateMisurate.z)
+            End With
+        Next
+        myStream.Close()
+        myStream = New StreamWriter(ThpTempDir & "\reportDetail_1.prt")
+        TestaTabellaDettaglio()
+        myStream.Close()
+        FormaFileTabella()
 
         ' Reached only when every leg was processed.
         btn_report.Visible = True

@@ -226,6 +226,9 @@ Partial Public Class frm_leggeFileLibretto
         '== calcola la poligonale aperta
         Dim frm_calcolipoligonale As New frm_CalcoliTopografici
         frm_calcolipoligonale.TipoCalcolo = "poligonale"
+        frm_calcolipoligonale.ThpTempDir = ThpTempDir
+        frm_calcolipoligonale.NomeLibretto = NomeLibretto
+        frm_calcolipoligonale.CartellaLavoroAttuale = CartellaLavoroAttuale
         frm_calcolipoligonale.lbl_istruz.Text = MsgLoader.GetMsg(40100)
         frm_calcolipoligonale.ShowDialog()
     End Sub

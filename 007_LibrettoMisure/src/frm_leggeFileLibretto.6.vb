@@ -30,7 +30,7 @@ Partial Public Class frm_leggeFileLibretto
     'crea nome file libretto
     Me.NomeLibretto = Me.txt_file.Text
 
-    Dim Rigarimossa As String
+    Dim Rigarimossa, RigaRimandata As String
     Dim PuntAperta, fer, StazioneInAttesa As Boolean
 
     Dim IndiceLibretto As Integer = Len(Me.NomeLibretto)
@@ -100,10 +100,17 @@ Partial Public Class frm_leggeFileLibretto
     VarGlobal.QuotaMediaLavoro = 0
     contaelev = 0
 
-    While Not myStreamReader.EndOfStream
+    RigaRimandata = ""
+    While Not myStreamReader.EndOfStream Or RigaRimandata <> ""
 
 
-      Rigarimossa = myStreamReader.ReadLine
+      ' il rigo rimandato (un BK prima dei LS della stazione, o il rigo che lo ha fatto leggere) viene prima del file
+      If RigaRimandata <> "" And (Not StazioneInAttesa Or myStreamReader.EndOfStream) Then
+        Rigarimossa = RigaRimandata
+        RigaRimandata = ""
+      Else
+        Rigarimossa = myStreamReader.ReadLine
+      End If
 
       ' Blank lines are skipped before splitting, so they never reach ComponeElementoLibretto.
       If (Rigarimossa.Trim = "") Then Continue While
@@ -118,10 +125,21 @@ Partial Public Class frm_leggeFileLibretto
 
       If IndicePar > 0 Then
 
-        ' la stazione dell'OC entra nel libretto al primo rigo dopo i suoi LS, che ne danno l'altezza
+        ' la stazione dell'OC entra nel libretto al primo rigo dopo i suoi LS, che ne danno l'altezza;
+        ' un BK che li precede (OC, BK, LS, SS) si legge dopo la stazione
+        If StazioneInAttesa And VarGlobal.StrEstr(0) = "BK" And RigaRimandata = "" And Not myStreamReader.EndOfStream Then
+          RigaRimandata = Rigarimossa
+          Continue While
+        End If
         If StazioneInAttesa And VarGlobal.StrEstr(0) <> "LS" Then
           StazioneInAttesa = False
           ComponeElementoLibretto(True, True, EstStazRif, NordStazRif, quotaStazRif, IndiceInListboxStazioni, NomeStazione)
+          If RigaRimandata <> "" Then
+            Dim RigaBK As String = RigaRimandata
+            RigaRimandata = Rigarimossa
+            Rigarimossa = RigaBK
+            IndicePar = VarGlobal.estrai(",", Rigarimossa)
+          End If
         End If
 
         Select Case VarGlobal.StrEstr(0)
