@@ -114,6 +114,7 @@ Partial Public Class rito
                 frm_trasf_coord.idPto = 0
                 frm_trasf_coord.TipoOp = 0 ' a default
                 frm_trasf_coord.GeorefFast = My.Settings.GeorefFast
+                Annulla = False
                 frm_trasf_coord.ShowDialog()
 
                 ' Annulla is reset so the next command does not see it; the step and the collected

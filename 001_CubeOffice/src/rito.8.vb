@@ -29,7 +29,9 @@ Partial Public Class rito
         If DMTpSimbQt = 3 Then frm_StileQt.OpSimbAlti3.Checked = True
         If DMTpSimbQt = 4 Then frm_StileQt.OpSimbAlti4.Checked = True
         frm_StileQt.TxtDimSimbAltim.Text = MyOutFormat(DMSimbQt, dec_mis, 0)
-        ' ShowDialog blocks until the dialog closes, so Annulla is read only afterwards.
+        ' ShowDialog blocks until the dialog closes, so Annulla is read only afterwards; it starts
+        ' cleared, so a flag left by another dialog does not discard the values.
+        Annulla = False
         frm_StileQt.ShowDialog()
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         If Annulla = True Then

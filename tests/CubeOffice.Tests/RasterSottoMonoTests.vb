@@ -111,8 +111,8 @@ Public Class RasterSottoMonoTests
     Public Sub GeoreferenziaBaricentrica_PortaIPuntiDoveVanno()
         Dim r As CubeDoc.Types.RasterImage = Nothing
         Dim testi As New List(Of String)
-        ' come all'avvio: l'annullamento lasciato da un test precedente fermerebbe il primo calcolo
-        Globali.GetField("Annulla").SetValue(Nothing, False)
+        ' un annullamento lasciato acceso da un altro dialogo non ferma il calcolo
+        Globali.GetField("Annulla").SetValue(Nothing, True)
         ConRito(Sub(f)
                     r = NuovoRaster(Path.Combine(Cartella(), "a.png"), 0, 0)
                     Comandi(f, 1262, "10,10", "100", "0,0", "5000,6000", "40,0", "5080,6000", "40,20", "5080,6040", "0,20", "5000,6040", Messaggio(1733))
