@@ -32,6 +32,7 @@ Partial Public Class rito
         Dim st As String
         Dim Indietro As Short
         Dim ScalaRaster As Single
+        Dim ScalaRasterY As Single
         Dim PtIns As co2d
         Dim FlagInvScY As Boolean
 
@@ -110,6 +111,7 @@ Partial Public Class rito
                             IO.File.Exists(st.Substring(0, st.Length - 3) & "bpw") Or _
                             IO.File.Exists(st.Substring(0, st.Length - 3) & "jgw") Or _
                             IO.File.Exists(st.Substring(0, st.Length - 3) & "gfw") Or _
+                            IO.File.Exists(st.Substring(0, st.Length - 4) & "exw") Or _
                             IO.File.Exists(st.Substring(0, st.Length - 3) & "pngw") Then
 
                             If MessageBox.Show(MsgLoader.GetMsg(1703), MsgLoader.GetMsg(1704), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
@@ -120,6 +122,7 @@ Partial Public Class rito
                                 If IO.File.Exists(st.Substring(0, st.Length - 3) & "bpw") Then PathFileWorld = st.Substring(0, st.Length - 3) & "bpw"
                                 If IO.File.Exists(st.Substring(0, st.Length - 3) & "jgw") Then PathFileWorld = st.Substring(0, st.Length - 3) & "jgw"
                                 If IO.File.Exists(st.Substring(0, st.Length - 3) & "gfw") Then PathFileWorld = st.Substring(0, st.Length - 3) & "gfw"
+                                If IO.File.Exists(st.Substring(0, st.Length - 4) & "exw") Then PathFileWorld = st.Substring(0, st.Length - 4) & "exw"
                                 If IO.File.Exists(st.Substring(0, st.Length - 3) & "pngw") Then PathFileWorld = st.Substring(0, st.Length - 3) & "pngw"
 
                                 Using SR As New IO.StreamReader(PathFileWorld, System.Text.Encoding.Default)
@@ -132,6 +135,7 @@ Partial Public Class rito
                                             Indietro = estrai(vbLf, st)
                                             If Indietro >= 6 Then
                                                 ScalaRaster = Val(StrEstr(0))
+                                                ScalaRasterY = Math.Abs(Val(StrEstr(3)))
                                                 If Val(StrEstr(3)) < 0 Then FlagInvScY = True
                                                 PtIns.x = Val(StrEstr(4))
                                                 PtIns.y = Val(StrEstr(5))
@@ -146,6 +150,7 @@ Partial Public Class rito
                                         If Stato = 1 Then ScalaRaster = Val(st)
 
                                         'RotY
+                                        If Stato = 4 Then ScalaRasterY = Math.Abs(Val(st))
                                         If Stato = 4 And Val(st) < 0 Then FlagInvScY = True
 
                                         'PtInsX
@@ -166,7 +171,7 @@ Partial Public Class rito
                                 Else
                                     Dim currentImage = entRasters.EntRasterByIndex(IndexRaster)
                                     currentImage.FattScalaX = ScalaRaster
-                                    currentImage.FattScalaY = ScalaRaster
+                                    currentImage.FattScalaY = ScalaRasterY
                                     currentImage.Origine.x = PtIns.x
                                     If FlagInvScY Then
                                         ' With a negative Y size the world file gives the top row,

@@ -390,7 +390,7 @@ Partial Public Class rito
                                     If Not FileImg.ToLower.EndsWith(".exif") Then FileImg += ".exif"
                                     .Bmp.Save(FileImg, Imaging.ImageFormat.Exif)
                                     '
-                                    ExtWorldFile = FileImg.Substring(0, FileImg.Length - 3) + "exw"
+                                    ExtWorldFile = FileImg.Substring(0, FileImg.Length - 4) + "exw"
 
                                 Case 4
                                     If Not FileImg.ToLower.EndsWith(".jpg") Then FileImg += ".jpg"

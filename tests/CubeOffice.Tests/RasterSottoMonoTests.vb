@@ -134,7 +134,7 @@ Public Class RasterSottoMonoTests
         Dim testi As New List(Of String)
         ConRito(Sub(f)
                     Dim r As CubeDoc.Types.RasterImage = NuovoRaster(Path.Combine(Cartella(), "a.png"), 1000, 2000)
-                    r.FattScalaX = 0.5 : r.FattScalaY = 0.5
+                    r.FattScalaX = 0.25 : r.FattScalaY = 0.5
                     Comandi(f, 872, "1005,2005")
                     Comandi(f, 868, "0,0")
                 End Sub, Function(d)
@@ -143,7 +143,7 @@ Public Class RasterSottoMonoTests
                          End Function)
 
         Dim riaperto As CubeDoc.Types.RasterImage = Documento().GetEntRaster().EntRasterByIndex(2)
-        Assert.Equal({1000.0, 2000.0, 0.5, 0.5}, {riaperto.Origine.x, riaperto.Origine.y, riaperto.FattScalaX, riaperto.FattScalaY})
+        Assert.Equal({1000.0, 2000.0, 0.25, 0.5}, {riaperto.Origine.x, riaperto.Origine.y, riaperto.FattScalaX, riaperto.FattScalaY})
     End Sub
 
     <Fact>
