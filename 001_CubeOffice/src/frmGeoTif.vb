@@ -244,8 +244,8 @@ Public Class frmGeoTif
                 ' Rad is the length CalcolaArcoSecondo gives for that step, and the scale is
                 ' divided by it.
                 Scala = Scala * 0.001# / Rad
-                Est1 = Latitudine(i - 1)
-                Nord1 = Longitudine(i - 1)
+                Est1 = Longitudine(i - 1)
+                Nord1 = Latitudine(i - 1)
             Else
                 Est1 = Est(i - 1)
                 Nord1 = Nord(i - 1)
@@ -261,21 +261,21 @@ Public Class frmGeoTif
             If PosizioneGeoTif = 4 Then Est1 -= Larg * Scala : Nord1 += Alt * Scala
             If PosizioneGeoTif = 0 Then Est1 -= Larg / 2 * Scala : Nord1 += Alt / 2 * Scala
             '
-            Dim Est2, Nord2 As String
+            Dim Est2, Nord2, FormatoCoord As String
             If CoordinateGeoTif = 1 Then
-                Est2 = MyOutFormat(Est1, "0.00000000", 0)
-                Nord2 = MyOutFormat(Nord1, "0.00000000", 0)
+                FormatoCoord = "0.00000000"
             Else
-                Est2 = MyOutFormat(Est1, "0.0000", 0)
-                Nord2 = MyOutFormat(Nord1, "0.0000", 0)
+                FormatoCoord = "0.0000"
             End If
+            Est2 = MyOutFormat(Est1, FormatoCoord, 0)
+            Nord2 = MyOutFormat(Nord1, FormatoCoord, 0)
             If CSGeotif = "None" Then
                 ' World file layout: pixel width, two rotation terms, then negative pixel height
                 ' because rows run downward, then the upper-left coordinates.
-                WorldFile.WriteLine(MyOutFormat(Scala, "0.00", 0))
+                WorldFile.WriteLine(MyOutFormat(Scala, FormatoCoord, 0))
                 WorldFile.WriteLine("0")
                 WorldFile.WriteLine("0")
-                WorldFile.WriteLine(MyOutFormat(-Scala, "0.00", 0))
+                WorldFile.WriteLine(MyOutFormat(-Scala, FormatoCoord, 0))
                 WorldFile.WriteLine(Est2)
                 WorldFile.WriteLine(Nord2)
                 WorldFile.Close()
