@@ -40,6 +40,7 @@ Partial Public Class rito
         Dim NomePto() As String, IdxLIB() As Short, Contorno As CubeDoc.Contorno
         Dim k As Integer, kk As Integer, o As Integer, l As Integer, NumEnt As Integer
         Dim PoliRemove As Integer, PuntiRemove() As Integer, CorrectVxC() As Integer, PoliCorrect As Integer, NV_OK As Integer
+        Dim NumAnelli As Integer
         Dim j As Integer
 
         If IdxContorno > 0 Then '    Contorno
@@ -213,6 +214,7 @@ Partial Public Class rito
             End If
           Next
           ReDim Preserve PuntiRemove(PoliRemove)
+          NumAnelli = PoliRemove
           ' Resyncs TotVertici with PTC after the per-boundary growth.
           TotVertici = PTC.GetUpperBound(0)
           '****************************************************
@@ -364,6 +366,7 @@ NestPoli:
         ' The same path is checked below before the log is shown.
         PerformTri.FileLog = ThpTempDir + "\trilog.dat"
         PerformTri.ErroreTri = False
+        PerformTri.NumAnelli = NumAnelli
         Errore = PerformTri.TriangolaPunti(VXC, VYC, VZC, PTC, N_pt_topo, PuntiRemove, CorrectVxC, VX, VY, VZ, 0)
         If Errore Then
 

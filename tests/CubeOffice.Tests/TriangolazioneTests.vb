@@ -5,14 +5,15 @@ Public Class TriangolazioneTests
 
     ' Triangoli restituiti, ciascuno come testo "x,y|x,y|x,y" con i vertici in ordine.
     Private Shared Function Triangola(ByVal pti As Double(,), ByVal PTC As Integer(), ByVal nContorno As Integer,
-                                      ByVal remove As Integer(), ByVal correct As Integer()) As List(Of String)
+                                      ByVal remove As Integer(), ByVal correct As Integer(),
+                                      Optional ByVal anelli As Integer = Integer.MaxValue) As List(Of String)
         Dim n As Integer = pti.GetLength(0)
         Dim VXC(n), VYC(n), VZC(n) As Double
         For i As Integer = 1 To n
             VXC(i) = pti(i - 1, 0) : VYC(i) = pti(i - 1, 1) : VZC(i) = i
         Next
         Dim VX(0), VY(0), VZ(0) As Double
-        Dim tri As New TriVinc.ClassTri
+        Dim tri As New TriVinc.ClassTri With {.NumAnelli = anelli}
         Assert.True(tri.TriangolaPunti(VXC, VYC, VZC, PTC, nContorno, remove, correct, VX, VY, VZ, 0))
         Dim lista As New List(Of String)
         For k As Integer = 1 To VX.GetUpperBound(0) \ 3

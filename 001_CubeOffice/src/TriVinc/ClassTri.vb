@@ -8,9 +8,9 @@ Namespace Global.TriVinc
     ''' prima il contorno esterno (PTC(1..N_pt_topo), chiuso), poi le catene di esclusione con le
     ''' lunghezze di PuntiRemove(1..), poi le linee di vincolo con le lunghezze di CorrectVxC(1..).
     ''' I lati del contorno e delle linee di vincolo sono lati della triangolazione (cigli); i
-    ''' triangoli fuori dal contorno si tolgono. Le catene di esclusione non fanno ciglio: i punti al
-    ''' loro interno restano fuori e si tolgono i triangoli che hanno tutti e tre i vertici sulla
-    ''' stessa catena (piccole superfici intercise).
+    ''' triangoli fuori dal contorno si tolgono. Le catene di esclusione non fanno ciglio: i punti
+    ''' dentro le prime NumAnelli (gli anelli) restano fuori e si tolgono i triangoli che hanno tutti e
+    ''' tre i vertici sulla stessa catena (piccole superfici intercise).
     ''' Il risultato e' in VX/VY/VZ a tre vertici per triangolo (senso antiorario) dall'indice 1.
     ''' Restituisce True se ha prodotto triangoli; i problemi incontrati vanno in FileLog e
     ''' accendono ErroreTri.
@@ -19,6 +19,8 @@ Namespace Global.TriVinc
 
         Public FileLog As String = ""
         Public ErroreTri As Boolean
+        ' quante catene di PuntiRemove, dalla prima, sono anelli; le altre sono polilinee chiuse
+        Public NumAnelli As Integer = Integer.MaxValue
 
         Public Event ProgBar(ByVal BarValue As Short)
 
@@ -87,11 +89,13 @@ Namespace Global.TriVinc
             ' catene di PTC
             Dim catene As New List(Of Integer())
             Dim esclusioni As New List(Of Integer())
+            Dim anelli As New List(Of Integer())
             Dim pos As Integer = 1
             Dim contorno As Integer() = LeggeCatena(PTC, pos, N_pt_topo, mappa)
             If PuntiRemove IsNot Nothing Then
                 For k As Integer = 1 To PuntiRemove.GetUpperBound(0)
                     esclusioni.Add(LeggeCatena(PTC, pos, PuntiRemove(k), mappa))
+                    If k <= NumAnelli Then anelli.Add(esclusioni(k - 1))
                 Next
             End If
             If CorrectVxC IsNot Nothing Then
@@ -100,9 +104,9 @@ Namespace Global.TriVinc
                 Next
             End If
 
-            ' i punti dentro una catena di esclusione restano fuori dalla triangolazione
+            ' i punti dentro un anello di esclusione restano fuori dalla triangolazione
             For i As Integer = 1 To n
-                If mappa(i) = i AndAlso Not esclusioni.Exists(Function(e) Array.IndexOf(e, i) < 0 AndAlso DentroPoligono(e, px(i), py(i))) Then InseriscePunto(i)
+                If mappa(i) = i AndAlso Not anelli.Exists(Function(e) Array.IndexOf(e, i) < 0 AndAlso DentroPoligono(e, px(i), py(i))) Then InseriscePunto(i)
                 If i Mod 200 = 0 Then RaiseEvent ProgBar(CShort(60 * i \ n))
             Next
             RaiseEvent ProgBar(60)
