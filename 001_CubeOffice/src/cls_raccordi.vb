@@ -53,11 +53,11 @@ Public Class cls_raccordi
             Exit Sub
         End If
 
-        ' Values shown for confirmation. Example: Raggio 10, phi pi/2 and ntr 5 give 3.927, 3.902
-        ' and 0.192.
-        dx = Raggio * phi / (ntr - 1)
-        dy = 2 * Raggio * Math.Sin(phi / (2 * (ntr - 1)))
-        freccia = Raggio * (1 - Math.Cos(phi / (2 * (ntr - 1))))
+        ' Values shown for confirmation, for one segment of the arc, which sweeps pi - phi. Example:
+        ' Raggio 10, phi pi/2 and ntr 5 give 3.927, 3.902 and 0.192.
+        dx = Raggio * (Math.PI - phi) / (ntr - 1)
+        dy = 2 * Raggio * Math.Sin((Math.PI - phi) / (2 * (ntr - 1)))
+        freccia = Raggio * (1 - Math.Cos((Math.PI - phi) / (2 * (ntr - 1))))
         '++++++++++++++++RICHIESTA CONFERMA++++++++++++
         If MessageBox.Show(MsgLoader.GetMsg(2097) & " = " & MyOutFormat(dx, dec_mis, 0) & vbCrLf _
         & MsgLoader.GetMsg(2098) & " = " & MyOutFormat(dy, dec_mis, 0) & vbCrLf _

@@ -445,7 +445,7 @@ Loopentita:
             VarCmdOpDef = ""
         ElseIf VarCmdS = 4 Then
             ' The radius is saved before LocalVarDouble(0) is reused for the count typed in this
-            ' step.
+            ' step, and put back when the count is refused.
             r = LocalVarDouble(0)
             EstraiCoordinate(StriCmd, RCoord, RCotaInt, LocalVarDouble(0), "")
             ' The entered count must lie between 3 and 32000, and nline is one more than it, so it
@@ -453,6 +453,7 @@ Loopentita:
             ' yet gives nline 3.
             If Val(LocalVarDouble(0)) <= 2 Or Val(LocalVarDouble(0)) > 32000 Then
                 MessageBox.Show(MsgLoader.GetMsg(1839), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                LocalVarDouble(0) = r
                 Exit Sub
             End If
             nline = CShort(LocalVarDouble(0)) + 1
