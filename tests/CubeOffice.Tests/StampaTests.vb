@@ -101,8 +101,6 @@ Public Class StampaTests
     <Fact>
     Public Sub StileQuote_ArialSiSceglieESiSalva()
         Dim proposto As String = Nothing, salvato As String = Nothing
-        ' Annulla (var_global) è False all'avvio; un test precedente può averlo lasciato True
-        Globali.GetField("Annulla").SetValue(Nothing, False)
         ConRito(Sub(f)
                     DaManager(Sub() f.InviaComando(Messaggio(10), True))
                     salvato = CStr(GetType(CubeOffice.rito).GetField("DMFont", Privato).GetValue(f))
