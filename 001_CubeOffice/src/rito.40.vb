@@ -114,6 +114,7 @@ Partial Public Class rito
                 frm_trasf_coord.idPto = 0
                 frm_trasf_coord.TipoOp = 0 ' a default
                 frm_trasf_coord.GeorefFast = My.Settings.GeorefFast
+                Annulla = False
                 frm_trasf_coord.ShowDialog()
 
                 ' Annulla is reset so the next command does not see it; the step and the collected
@@ -389,7 +390,7 @@ Partial Public Class rito
                                     If Not FileImg.ToLower.EndsWith(".exif") Then FileImg += ".exif"
                                     .Bmp.Save(FileImg, Imaging.ImageFormat.Exif)
                                     '
-                                    ExtWorldFile = FileImg.Substring(0, FileImg.Length - 3) + "exw"
+                                    ExtWorldFile = FileImg.Substring(0, FileImg.Length - 4) + "exw"
 
                                 Case 4
                                     If Not FileImg.ToLower.EndsWith(".jpg") Then FileImg += ".jpg"
