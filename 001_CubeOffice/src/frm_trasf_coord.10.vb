@@ -56,7 +56,7 @@ Partial Public Class frm_trasf_coord
         Label51.Text = MsgLoader.GetMsg(2326)
         'OpPondBaric:
         OpPondBaric.Text = MsgLoader.GetMsg(2327)
-        'Tipo rapp:
+        'Coefficienti trasformazione:
         Label36.Text = MsgLoader.GetMsg(2305)
         'BtnRisolviGeoBaric
         BtnRisolviGeoBaric.Text = MsgLoader.GetMsg(2328)
@@ -76,7 +76,7 @@ Partial Public Class frm_trasf_coord
         BtnRappAffine.Text = MsgLoader.GetMsg(2324)
         'op_pond_affine:
         op_pond_affine.Text = MsgLoader.GetMsg(2327)
-        'Tipo rapp:
+        'Coefficienti trasformazione:
         Label13.Text = MsgLoader.GetMsg(2305)
         'BtnRisolviAffine
         BtnRisolviAffine.Text = MsgLoader.GetMsg(2328)
@@ -104,7 +104,7 @@ Partial Public Class frm_trasf_coord
         BtnRappPoli.Text = MsgLoader.GetMsg(2324)
         'OpPondPoli
         OpPondPoli.Text = MsgLoader.GetMsg(2327)
-        'Tipo rapp:
+        'Coefficienti trasformazione:
         Label59.Text = MsgLoader.GetMsg(2305)
         'BtnCalcPoli
         BtnCalcPoli.Text = MsgLoader.GetMsg(2328)

@@ -9,7 +9,7 @@ Imports Xunit
 ' rito è l'istanza predefinita, non mostrata; i comandi raster sono dell'edizione manager (DaManager).
 Public Class RasterSottoMonoTests
 
-    Private Shared Function Cartella(ByVal ParamArray sotto As String()) As String
+    Friend Shared Function Cartella(ByVal ParamArray sotto As String()) As String
         Dim c As String = Path.Combine({Path.GetTempPath(), "Raster_" & Guid.NewGuid.ToString("N")}.Concat(sotto).ToArray())
         Directory.CreateDirectory(c)
         Return c
@@ -17,7 +17,7 @@ Public Class RasterSottoMonoTests
 
     ' un'immagine a due metà (sinistra rossa, destra blu, l'angolo in basso a destra semitrasparente: il PNG
     ' ha il canale alfa) come raster del lavoro, in (x, y) a scala 1
-    Private Shared Function NuovoRaster(ByVal nomeFile As String, ByVal x As Double, ByVal y As Double) As CubeDoc.Types.RasterImage
+    Friend Shared Function NuovoRaster(ByVal nomeFile As String, ByVal x As Double, ByVal y As Double) As CubeDoc.Types.RasterImage
         Dim b As New Bitmap(40, 20)
         Using g As Graphics = Graphics.FromImage(b)
             g.Clear(Color.Blue)
@@ -37,7 +37,7 @@ Public Class RasterSottoMonoTests
     End Sub
 
     ' i comandi dati come dal ribbon e dalla riga di comando, con l'edizione manager
-    Private Shared Sub Comandi(ByVal f As CubeOffice.rito, ByVal comando As Integer, ByVal ParamArray righe As String())
+    Friend Shared Sub Comandi(ByVal f As CubeOffice.rito, ByVal comando As Integer, ByVal ParamArray righe As String())
         DaManager(Sub()
                       f.InviaComando(Messaggio(comando), True)
                       For Each r As String In righe
@@ -48,7 +48,7 @@ Public Class RasterSottoMonoTests
 
     ' Le finestre non attese: nei messaggi il primo pulsante (Sì) per usare il file di georeferenziazione,
     ' altrimenti l'ultimo (No: non salva la trasformazione; OK), le altre si chiudono; i testi si tengono.
-    Private Shared Function Rispondi(ByVal testi As List(Of String), ByVal d As Form) As Boolean?
+    Friend Shared Function Rispondi(ByVal testi As List(Of String), ByVal d As Form) As Boolean?
         testi.Add(d.GetType.Name & ": " & d.Text)
         Dim pulsanti As List(Of Button) = d.Controls.OfType(Of Button).ToList()
         If pulsanti.Count = 0 Then d.Close() : Return True

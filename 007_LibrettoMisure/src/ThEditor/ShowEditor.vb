@@ -3,10 +3,11 @@ Imports System.IO
 Namespace Global.ThEditor
 
     ''' <summary>
-    ''' Mostra un report del programma (file .prt: comandi PAGESIZE, PAGEMARGIN, ADDTABLE, ROWMERGE,
-    ''' ROWFORMAT e CELLTEXT, ognuno seguito dai suoi valori uno per riga) come tabella, o un altro
-    ''' file come testo, e permette di salvarlo e di stamparlo sulla stampante predefinita. Nomereport è
-    ''' il file salvato, vuoto se non si salva.
+    ''' Mostra un report del programma (file .prt o .rep: comandi PAGESIZE, PAGEMARGIN, ADDTABLE,
+    ''' ROWMERGE, ROWFORMAT, CELLTEXT e ADDTEXT, ognuno seguito dai suoi valori uno per riga) come
+    ''' tabella, ogni ADDTEXT una riga col suo testo nell'ordine scritto, o un altro file come testo, e
+    ''' permette di salvarlo e di stamparlo sulla stampante predefinita. Nomereport è il file salvato,
+    ''' vuoto se non si salva.
     ''' </summary>
     Public Class ShowEditor
         Inherits System.Windows.Forms.Form
@@ -70,7 +71,7 @@ Namespace Global.ThEditor
             FileAperto = NomeFile
             If Not File.Exists(NomeFile) Then Exit Sub
             Text = NomeFile
-            If LCase(Path.GetExtension(NomeFile)) = ".prt" Then
+            If LCase(Path.GetExtension(NomeFile)) = ".prt" Or LCase(Path.GetExtension(NomeFile)) = ".rep" Then
                 CaricaTabella(NomeFile)
                 Testo.Visible = False
             Else
@@ -118,6 +119,12 @@ Namespace Global.ThEditor
                             End If
                         End If
                         i += 4
+                    Case "ADDTEXT"
+                        If i + 1 < Righe.Length Then
+                            DimensionaGriglia(Griglia.RowCount + 1, 1)
+                            Griglia.Rows(Griglia.RowCount - 1).Cells(0).Value = Righe(i + 1)
+                        End If
+                        i += 10
                     Case Else : i += 1
                 End Select
             Loop

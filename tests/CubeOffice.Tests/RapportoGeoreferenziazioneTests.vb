@@ -1,0 +1,41 @@
+Imports System.IO
+Imports System.Linq
+Imports Xunit
+
+' Il rapporto della georeferenziazione affine (issue 40) nella finestra dei report: ogni record ADDTEXT
+' del file .rep è una riga col suo testo, nell'ordine scritto, e ogni intestazione sta sopra quello che
+' nomina. Quattro punti dell'immagine e i loro punti reali, come in RasterSottoMonoTests.
+Public Class RapportoGeoreferenziazioneTests
+
+    <Fact>
+    Public Sub RapportoAffine_RigheDiTestoSottoLeIntestazioni()
+        Dim righe As New List(Of String)
+        Dim testi As New List(Of String)
+        ' un annullamento lasciato da un test precedente fermerebbe il calcolo
+        Globali.GetField("Annulla").SetValue(Nothing, False)
+        ConRito(Sub(f)
+                    RasterSottoMonoTests.NuovoRaster(Path.Combine(RasterSottoMonoTests.Cartella(), "a.png"), 0, 0)
+                    RasterSottoMonoTests.Comandi(f, 1262, "10,10", "100", "0,0", "5000,6000", "40,0", "5080,6000", "40,20", "5080,6040", "0,20", "5000,6040", Messaggio(1733))
+                End Sub, Function(d)
+                             If d.GetType.Name = "ShowEditor" Then
+                                 righe.AddRange(d.Controls.OfType(Of DataGridView).First.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
+                                 Return False
+                             End If
+                             If d.GetType.Name <> "frm_trasf_coord" Then Return RasterSottoMonoTests.Rispondi(testi, d)
+                             If Not d.Visible Then Return Nothing
+                             CType(d.Controls.Find("TabTrasf", True)(0), TabControl).SelectedTab = CType(d.Controls.Find("TabAffine", True)(0), TabPage)
+                             Pulsante(d, "BtnRisolviAffine").PerformClick()
+                             Pulsante(d, "BtnRappAffine").PerformClick()
+                             Return False
+                         End Function)
+
+        Dim dopo = Function(id As Integer) righe(righe.IndexOf(Messaggio(id)) + 1)
+        Assert.Equal(Messaggio(2349), righe(0))
+        Assert.StartsWith(vbTab & "1)" & vbTab & "0", dopo(2302))
+        Assert.StartsWith(vbTab & "1)" & vbTab & "5000", dopo(2303))
+        Assert.StartsWith(vbTab & "a1 = ", dopo(2305))
+        Assert.StartsWith(vbTab & "s1 = ", dopo(2311))
+        Assert.DoesNotContain("ADDTEXT", righe)
+    End Sub
+
+End Class
