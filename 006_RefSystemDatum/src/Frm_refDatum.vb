@@ -26,6 +26,11 @@ Public Class Frm_refDatum
     End Sub
 
     Private Sub Frm_refDatum_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Text = AppShared.MsgLoader.GetMsg(2521)
+        LblPaese.Text = AppShared.MsgLoader.GetMsg(10113)
+        LblSistema.Text = AppShared.MsgLoader.GetMsg(10114)
+        LblGeoide.Text = AppShared.MsgLoader.GetMsg(10115)
+        BtnAnnulla.Text = AppShared.MsgLoader.GetMsg(1324)
         RefSysDatumDB.InitRefSysDatumDB()
         RefSysDatumDB.CountryList_LoadComboBox(ComboBoxPaese)
 

@@ -454,6 +454,7 @@ Partial Public Class frm_leggeFileLibretto
         btn_fuoriTolleranza.Text = MsgLoader.GetMsg(40329)
 
         'messaggi parti del form principale
+        ColonnaNumero.HeaderText = MsgLoader.GetMsg(10124)
         DataGridViewTextBoxColumn8.HeaderText = MsgLoader.GetMsg(40007)
         DataGridViewTextBoxColumn7.HeaderText = MsgLoader.GetMsg(40219)
         DataGridViewTextBoxColumn6.HeaderText = MsgLoader.GetMsg(40220)

@@ -145,6 +145,8 @@ Public Class RefSystemDatumTests
         Assert.Equal("UTM zone 30N", rs.Proiezione)
 
         Dim params As New Frm_refDatum.RefDatumDlgParams With {.SistemaRiferimento = rs}
+        ' la finestra prende i suoi testi dai messaggi del programma
+        AppShared.MsgLoader.setExternalGetMsg(Function(id) "msg" & id)
         Using f As New Frm_refDatum(params)
             f.Show()
             Dim paese = CType(f.Controls("ComboBoxPaese"), ComboBox)

@@ -24,6 +24,13 @@ Namespace Global.CaratteristichePuntiGPS
             Next
         End Sub
 
+        Private Sub frm_caratteristichePuntiGPS_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+            Text = MsgLoader.GetMsg(10116)
+            lbl_dim.Text = MsgLoader.GetMsg(2123) & " / " & MsgLoader.GetMsg(10325) & " / " & MsgLoader.GetMsg(1375)
+            lbl_intestazione.Text = MsgLoader.GetMsg(251).PadRight(42) & MsgLoader.GetMsg(1375).PadRight(11) & MsgLoader.GetMsg(2123)
+            chk_prevalenzaFieldBook.Text = MsgLoader.GetMsg(10117)
+        End Sub
+
         Public ReadOnly Property NomeFonteTXT As String
             Get
                 Return cmb_font.Text.Trim

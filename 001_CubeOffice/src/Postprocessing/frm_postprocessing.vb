@@ -89,6 +89,20 @@ Namespace Global.Postprocessing
 
         Private Sub frm_postprocessing_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
             lbl_esito.Text = MsgLoader.GetMsg(10112)
+            Text = MsgLoader.GetMsg(10118)
+            lbl_punti.Text = MsgLoader.GetMsg(10530)
+            chk_sostituire.Text = MsgLoader.GetMsg(10119)
+            lbl_nuovoLibretto.Text = MsgLoader.GetMsg(1591)
+            lbl_estensione.Text = MsgLoader.GetMsg(10120)
+            btn_annulla.Text = MsgLoader.GetMsg(1324)
+            colLibretto.HeaderText = MsgLoader.GetMsg(938)
+            colNome.HeaderText = MsgLoader.GetMsg(10530)
+            colHp.HeaderText = MsgLoader.GetMsg(10121)
+            colInizio.HeaderText = MsgLoader.GetMsg(10122)
+            colDurata.HeaderText = MsgLoader.GetMsg(10123)
+            colStato.HeaderText = MsgLoader.GetMsg(10162)
+            colR2.HeaderText = MsgLoader.GetMsg(10122)
+            colR3.HeaderText = MsgLoader.GetMsg(1870)
         End Sub
 
         Private Sub btn_ok_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn_ok.Click
