@@ -471,7 +471,7 @@ Partial Class frm_leggeFileLibretto
         '
         'ColonnaPagina
         '
-        Me.ColonnaPagina.HeaderText = "ColonnaPagina"
+        Me.ColonnaPagina.HeaderText = ""
         Me.ColonnaPagina.Name = "ColonnaPagina"
         Me.ColonnaPagina.Width = 30
         Me.ColonnaPagina.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable

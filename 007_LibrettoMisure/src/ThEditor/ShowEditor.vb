@@ -29,13 +29,13 @@ Namespace Global.ThEditor
             Dim Piede As New Panel
             Piede.Dock = DockStyle.Bottom
             Piede.Height = 44
-            btnSalva.Text = "Salva"
+            btnSalva.Text = AppShared.MsgLoader.GetMsg(3)
             btnSalva.Location = New Point(8, 8)
             btnSalva.Size = New Size(120, 28)
-            btnChiudi.Text = "Chiudi"
+            btnChiudi.Text = AppShared.MsgLoader.GetMsg(165)
             btnChiudi.Location = New Point(136, 8)
             btnChiudi.Size = New Size(120, 28)
-            btnStampa.Text = "Stampa"
+            btnStampa.Text = AppShared.MsgLoader.GetMsg(215)
             btnStampa.Location = New Point(264, 8)
             btnStampa.Size = New Size(120, 28)
             Piede.Controls.Add(btnSalva)
