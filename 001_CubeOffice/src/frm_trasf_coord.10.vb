@@ -33,7 +33,7 @@ Partial Public Class frm_trasf_coord
     Private Sub ApplicaMessaggi()
         'metto la text label
         LabelTit.Text = MsgLoader.GetMsg(2322)
-        '"modalità ed elaborazione di ..."
+        '"Lista dei punti omologhi utilizzati"
 
         'Baricentrica
         '-------------------
@@ -50,9 +50,9 @@ Partial Public Class frm_trasf_coord
         Label54.Text = MsgLoader.GetMsg(1429)
         'y:
         Label53.Text = MsgLoader.GetMsg(1428)
-        'Coefficiente di scala lungo:
+        'Delta Y =
         Label52.Text = MsgLoader.GetMsg(2325)
-        'Coefficiente di scala trasverso:
+        'Delta X =
         Label51.Text = MsgLoader.GetMsg(2326)
         'OpPondBaric:
         OpPondBaric.Text = MsgLoader.GetMsg(2327)
@@ -60,9 +60,9 @@ Partial Public Class frm_trasf_coord
         Label36.Text = MsgLoader.GetMsg(2305)
         'BtnRisolviGeoBaric
         BtnRisolviGeoBaric.Text = MsgLoader.GetMsg(2328)
-        'Risoluzione coefficenti
+        'Scarti trasformazione
         Label38.Text = MsgLoader.GetMsg(2329)
-        'Errore medio quadratico triangolo
+        'Rototraslazione (4 parametri)
         Label40.Text = MsgLoader.GetMsg(2330)
 
         'Affine
@@ -80,9 +80,9 @@ Partial Public Class frm_trasf_coord
         Label13.Text = MsgLoader.GetMsg(2305)
         'BtnRisolviAffine
         BtnRisolviAffine.Text = MsgLoader.GetMsg(2328)
-        'Risoluzione coefficenti
+        'Scarti trasformazione
         Label12.Text = MsgLoader.GetMsg(2329)
-        'Errore medio quadratico triangolo
+        'Trasformazione affine (6 parametri)
         Label11.Text = MsgLoader.GetMsg(2331)
 
         'Poligonale
@@ -108,9 +108,9 @@ Partial Public Class frm_trasf_coord
         Label59.Text = MsgLoader.GetMsg(2305)
         'BtnCalcPoli
         BtnCalcPoli.Text = MsgLoader.GetMsg(2328)
-        'Risoluzione coefficenti
+        'Scarti trasformazione
         Label60.Text = MsgLoader.GetMsg(2329)
-        'Scarti
+        'Trasformazione polinomiale
         Label61.Text = MsgLoader.GetMsg(2336)
 
         'Georeferenziazione

@@ -63,5 +63,6 @@ Partial Public Class frm_trasf_coord
     ''' </summary>
     Public Sub New()
         InitializeComponent()
+        ApplicaMessaggi()
     End Sub
 End Class

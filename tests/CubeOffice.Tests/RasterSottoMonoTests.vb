@@ -106,26 +106,25 @@ Public Class RasterSottoMonoTests
         Assert.Equal({40, 20}, {r.Bmp.Width, r.Bmp.Height})
     End Sub
 
-    ' quattro punti dell'immagine e i loro punti reali (scala 2, spostamento 5000, 6000)
+    ' quattro punti dell'immagine e i loro punti reali (scala 2, spostamento 5000, 6000), in italiano e in
+    ' inglese (la scheda Baricentrica col suo testo della lingua, issue 40)
     <Fact>
     Public Sub GeoreferenziaBaricentrica_PortaIPuntiDoveVanno()
-        Dim r As CubeDoc.Types.RasterImage = Nothing
         Dim testi As New List(Of String)
         ' un annullamento lasciato acceso da un altro dialogo non ferma il calcolo
         Globali.GetField("Annulla").SetValue(Nothing, True)
-        ConRito(Sub(f)
-                    r = NuovoRaster(Path.Combine(Cartella(), "a.png"), 0, 0)
-                    Comandi(f, 1262, "10,10", "100", "0,0", "5000,6000", "40,0", "5080,6000", "40,20", "5080,6040", "0,20", "5000,6040", Messaggio(1733))
-                End Sub, Function(d)
-                             If d.GetType.Name <> "frm_trasf_coord" Then Return Rispondi(testi, d)
-                             ' i pulsanti rispondono a finestra mostrata
-                             If Not d.Visible Then Return Nothing
-                             Pulsante(d, "BtnRisolviGeoBaric").PerformClick()
-                             Pulsante(d, "BtnGeoref").PerformClick()
-                             Return True
-                         End Function)
-
-        Assert.Equal({5000.0, 6000.0, 2.0}, {Math.Round(r.Origine.x, 6), Math.Round(r.Origine.y, 6), Math.Round(r.FattScalaX, 6)})
+        TestiLinguaTests.InDueLingue(Sub(f)
+                                         Dim r As CubeDoc.Types.RasterImage = NuovoRaster(Path.Combine(Cartella(), "a.png"), 0, 0)
+                                         Comandi(f, 1262, "10,10", "100", "0,0", "5000,6000", "40,0", "5080,6000", "40,20", "5080,6040", "0,20", "5000,6040", Messaggio(1733))
+                                         Assert.Equal({5000.0, 6000.0, 2.0}, {Math.Round(r.Origine.x, 6), Math.Round(r.Origine.y, 6), Math.Round(r.FattScalaX, 6)})
+                                     End Sub, Function(d)
+                                                  If d.GetType.Name <> "frm_trasf_coord" Then Return Rispondi(testi, d)
+                                                  ' i pulsanti rispondono a finestra mostrata
+                                                  If Not d.Visible Then Return Nothing
+                                                  Pulsante(d, "BtnRisolviGeoBaric").PerformClick()
+                                                  Pulsante(d, "BtnGeoref").PerformClick()
+                                                  Return True
+                                              End Function)
     End Sub
 
     <Fact>

@@ -7,7 +7,7 @@ Imports Xunit
 ' rifiuta i comandi del drone e lascia passare 923 e 1130. Alla fine torna la lingua installata.
 Public Class TestiLinguaTests
 
-    Private Shared Sub InDueLingue(ByVal azione As Action(Of CubeOffice.rito), ByVal risposta As Func(Of Form, Boolean?))
+    Friend Shared Sub InDueLingue(ByVal azione As Action(Of CubeOffice.rito), ByVal risposta As Func(Of Form, Boolean?))
         Dim lingua As MethodInfo = GetType(CubeOffice.rito).Assembly.GetType("CubeOffice.MsgLoader").GetMethod("SelectLanguage")
         For Each l As Integer In {0, 1}
             Try
