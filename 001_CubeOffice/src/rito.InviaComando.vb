@@ -79,7 +79,7 @@ Partial Public Class rito
                 If StriCmd = MsgLoader.GetMsg(401) Then
                     'NomePuntoProposto parte da LocalVarString(0), che ogni punto rinominato aggiorna
                     LocalVarString(0) = ""
-                    LblIstruz.Text = MsgLoader.GetMsg(652)
+                    LblIstruz.Text = MsgLoader.GetMsg(1342)
                 Else
                     LblIstruz.Text = MsgLoader.GetMsg(435)
                 End If

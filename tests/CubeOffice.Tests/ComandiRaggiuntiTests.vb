@@ -89,6 +89,7 @@ Public Class ComandiRaggiuntiTests
                     TrePunti(f, {"R19A", "R19B", "R19C"})
                     punti = Documento().GetPuntiTopo()
                     Clic(f, "RibbonButtonRinPti")
+                    Assert.Equal(Messaggio(1342), CType(Valore(f, "LblIstruz"), ToolStripLabel).Text)
                     f.InviaComando("5000,5000", False)
                     f.InviaComando("Q7", False)
                     f.InviaComando("5010,5000", False)
