@@ -96,20 +96,20 @@ Public Class frm_selezione
         ListEnt.Items.Add(MsgLoader.GetMsg(1489))
         ListEnt.Items.Add(MsgLoader.GetMsg(1490))
         ' 1477=  ---- Selezionare tipo di entità -----
-        ' 1478=Sezioni 
-        ' 1479=Viste
-        ' 1480=Retini 
-        ' 1481=Particellari 
-        ' 1482=Quote
-        ' 1483=Punti topografici
-        ' 854 =Testi
-        ' 1484=Archi Temporanei
-        ' 1485=Curve Temporanee
-        ' 1486=Testi del Libretto Misure
-        ' 1487=Rette Temporanee
-        ' 1488=Solaio-Copertura
-        ' 1489=Scale
-        ' 1490=Simboli
+        ' 1478=Linee
+        ' 1479=Polilinee
+        ' 1480=Cerchi
+        ' 1481=Archi
+        ' 1482=Punti
+        ' 1483=Facce 3D
+        ' 854 =Curve di livello
+        ' 1484=Sezioni
+        ' 1485=Sezioni multiple
+        ' 1486=Profili
+        ' 1487=Retini
+        ' 1488=Quote
+        ' 1489=Quote altimetriche
+        ' 1490=Testi
 
         CaricaLibretti()
     End Sub
@@ -483,87 +483,87 @@ Public Class frm_selezione
                             ' the others and from the 1477 placeholder, because the first Case
                             ' with equal text wins.
                             Case MsgLoader.GetMsg(1478)
-                                ' 1478=Sezioni 
+                                ' 1478=Linee
                                 If entcad.Tipo = 1 Then
-                                    ' E' una sezione
+                                    ' E' una linea
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1479)
-                                ' 1479=Viste
+                                ' 1479=Polilinee
                                 If entcad.Tipo = 8 Then
-                                    ' E' una vista
+                                    ' E' una polilinea
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1480)
-                                ' 1480=Retini 
+                                ' 1480=Cerchi
                                 If entcad.Tipo = 3 Then
-                                    ' E' una retino
+                                    ' E' un cerchio
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1481)
-                                ' 1481=Particellari 
+                                ' 1481=Archi
                                 If entcad.Tipo = 4 Then
-                                    ' E' un particellare
+                                    ' E' un arco
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1482)
-                                ' 1482=Quote
+                                ' 1482=Punti
                                 If entcad.Tipo = 5 Then
-                                    ' E' una quota
+                                    ' E' un punto
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1483)
-                                ' 1483=Punti topografici
-                                ' E' un punto topografico
+                                ' 1483=Facce 3D
+                                ' E' una faccia 3D
                                 If entcad.Tipo = 9 Then
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(854)
-                                ' 854=Testi
+                                ' 854=Curve di livello
                                 If entcad.Tipo = 6 Then
-                                    ' E' un testo
+                                    ' E' una curva di livello
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1484)
-                                ' 1484=Archi Temporanei
+                                ' 1484=Sezioni
                                 If entcad.Tipo = 11 Then
-                                    ' E' un arco
+                                    ' E' una sezione
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1485)
-                                ' 1485=Curve Temporanee
+                                ' 1485=Sezioni multiple
                                 If entcad.Tipo = 13 Then
-                                    ' E' una curva
+                                    ' E' una sezione multipla
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1486)
-                                ' 1486=Testi del Libretto Misure
+                                ' 1486=Profili
                                 If entcad.Tipo = 15 Then
-                                    ' E' un testo del libretto associato ad un punto topografico
+                                    ' E' un profilo
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1487)
-                                ' 1487=Rette Temporanee
+                                ' 1487=Retini
                                 If entcad.Tipo = 7 Then
-                                    ' E' una retta
+                                    ' E' un retino
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1488)
-                                ' 1488=Solaio-Copertura
+                                ' 1488=Quote
                                 If entcad.Tipo = 12 Then
-                                    ' E' un solaio o una copertura
+                                    ' E' una quota
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1489)
-                                ' 1489=Scale
+                                ' 1489=Quote altimetriche
                                 If entcad.Tipo = 14 Then
-                                    ' E' una scala
+                                    ' E' una quota altimetrica
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1490)
-                                ' 1490=Simboli
+                                ' 1490=Testi
                                 If entcad.Tipo = 10 Then
-                                    ' E' un simbolo
+                                    ' E' un testo
                                     entcad.Sel = True
                                 End If
 
