@@ -20,6 +20,8 @@ $SU cp 006_RefSystemDatum/src/bin/Debug/ReferenceSystemsData.db3 "$DATI/"
 [ -f "$COMUNI/ObsatoSrl/Obsato.ini" ] || $SU cp 001_CubeOffice/Data/ObsatoSrl/Obsato.ini "$COMUNI/ObsatoSrl/"
 # il convertitore conv (JPEG -> TIFF) che frmGeoTif chiama: il sostituto stubs/conv, sul PATH
 $SU ln -sf "$PWD/stubs/conv/conv" /usr/local/bin/conv
+# lo strumento GIS gis_exe.exe (importa shapefile e raster GIS) che InOutData chiama: il sostituto stubs/gis_exe, sul PATH
+$SU ln -sf "$PWD/stubs/gis_exe/gis_exe.exe" /usr/local/bin/gis_exe.exe
 # il programma scrive nella cartella dati (Photos, Data, Jobs, attivazione) e nel file ini
 [ -z "$SU" ] || $SU chown -R "$(id -u):$(id -g)" "$COMUNI/Obsato" "$COMUNI/ObsatoSrl"
 ARIAL=001_CubeOffice/Data/fontconfig/31-cubeoffice-arial.conf
