@@ -94,12 +94,12 @@ ProxScp:
         d.GetLayers()
         Dim CubeEntDisegni As CubeEntRaster = d.GetEntRaster
 
-        Dim NewName As String = var_global.ThpTempDir & "\" & "impgis.bmp"
+        Dim NewName As String = IO.Path.Combine(var_global.ThpTempDir, "impgis.bmp")
         Try
             Dim Process As New Process
             Process.StartInfo.FileName = "gis_exe.exe"
             Process.StartInfo.UseShellExecute = True
-            Process.StartInfo.Arguments = " 1~" & NewName & "~" & var_global.ThpTempDir & "\" & "propras.tmp"
+            Process.StartInfo.Arguments = """ 1~" & NewName & "~" & var_global.ThpTempDir & "\" & "propras.tmp"""
             Process.StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Normal
             Process.Start()
             ' Blocks the UI until the tool exits, so its output files are complete before they are
@@ -191,7 +191,7 @@ ProxScp:
                                 ' The copy is named by the temp folder, the length of the full
                                 ' path and the file name. "C:\img\mappa.png" (16 characters)
                                 ' becomes "16mappa.png".
-                                FFri = var_global.ThpTempDir & "\" & NomeFile.Length.ToString.Trim & NomeFile.Substring(NomeFile.LastIndexOf("\") + 1)
+                                FFri = IO.Path.Combine(var_global.ThpTempDir, NomeFile.Length.ToString.Trim & IO.Path.GetFileName(NomeFile))
 
                                 System.IO.File.Copy(NomeFile, FFri, True)
 
