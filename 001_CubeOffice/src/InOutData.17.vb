@@ -9,7 +9,8 @@ Partial Public Class InOutData
     ''' <summary>
     ''' Removes job Numero from LibrettiMisure, whose slots are 1-based. Returns annullato when the
     ''' user cancels or there are no jobs, in both cases with nothing changed; otherwise returns
-    ''' eseguito. With silezioso True no dialog is shown and point names are kept.
+    ''' eseguito. With silezioso True no dialog is shown and the job's points are removed, as a replaced
+    ''' job's points give way to the new job's.
     ''' </summary>
     Public Function CancellaLavoro(ByVal Numero As Short,
                               ByVal silezioso As Boolean) As RisultatoCancellaLavoro
@@ -26,7 +27,7 @@ Partial Public Class InOutData
         Dim RimuoviCoord As Boolean
         RimuoviCoord = False
 
-        ' In silent mode RimuoviCoord stays False, so names stay and no undo record is written.
+        ' In silent mode RimuoviCoord stays False, so no undo record is written; the names still go.
         If silezioso = False Then
             Dim ris As DialogResult
             ' Yes clears the names of the job's points and No keeps them; both delete the job.
@@ -73,13 +74,15 @@ Partial Public Class InOutData
         Dim ip As Integer
         ' Detaching runs before the shift so that only points of the deleted job end up with
         ' idLibretto 0. After the shift, points of job Numero + 1 would carry Numero and be
-        ' detached too. Points are kept and only unlinked; their names are blanked only when the
-        ' user chose Yes.
+        ' detached too. Points are unlinked, with job, station and point 0 as any point with no job;
+        ' their names are blanked when the user chose Yes or the deletion is silent.
         For ip = 1 To lPuntiTopo.GetCount
             pt = lPuntiTopo.PointByIndex(ip)
             If pt.idLibretto = Numero Then
                 pt.idLibretto = 0
-                If RimuoviCoord Then
+                pt.idStaz = 0
+                pt.idPoint = 0
+                If RimuoviCoord Or silezioso Then
                     pt.Nome = ""
                 End If
             End If

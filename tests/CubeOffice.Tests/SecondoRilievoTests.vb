@@ -23,6 +23,8 @@ Public Class SecondoRilievoTests
         "110002+000000P3 21.322+00000000 22.322+09900000 31..00+00050000 87..10+00001600"}
 
     Private Shared Function Si(ByVal d As Form) As Boolean
+        ' i pulsanti dei messaggi di Mono non portano il DialogResult: Sì al messaggio stesso
+        If d.GetType.Name = "MessageBoxForm" Then d.DialogResult = DialogResult.Yes : Return True
         Dim b As Button = d.Controls.OfType(Of Button).FirstOrDefault(Function(x) x.DialogResult = DialogResult.Yes Or x.DialogResult = DialogResult.OK)
         If b Is Nothing Then Return False
         b.PerformClick()
@@ -37,8 +39,12 @@ Public Class SecondoRilievoTests
         Return Documento().GetPuntiTopo().ListOfPoints.Where(Function(p) p.Nome <> "").ToArray()
     End Function
 
-    <Fact>
-    Public Sub SecondoLibretto_LaTabellaUnisceLaStazioneComune()
+    ' Con sostituito il primo libretto si carica due volte, Sì a "sostituire il libretto?": i suoi punti lasciano
+    ' il posto a quelli nuovi, e il secondo libretto trova la stazione comune come senza sostituzione.
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub SecondoLibretto_LaTabellaUnisceLaStazioneComune(ByVal sostituito As Boolean)
         Dim cartella As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "libretti_" & Guid.NewGuid.ToString("N"))).FullName
         Dim file1 As String = Path.Combine(cartella, "libro1.gsi"), file2 As String = Path.Combine(cartella, "libro2.gsi")
         File.WriteAllText(file1, String.Join(vbCrLf, Libretto1) & vbCrLf)
@@ -47,7 +53,7 @@ Public Class SecondoRilievoTests
         ' "Crea libretto da file" due volte: file, Avanti (lettura), Avanti (punti, con la domanda), Avanti
         ' (inserimento); alla tabella dei punti comuni "Media tutti i punti comuni", poi Avanti
         ConRito(Sub(f)
-                    For Each inCarico In {file1, file2}
+                    For Each inCarico In If(sostituito, {file1, file1, file2}, {file1, file2})
                         Clic(f, "RibbonButtonCaricaLibretto")
                     Next
                     punti = PuntiVivi()
