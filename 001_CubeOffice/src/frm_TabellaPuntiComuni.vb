@@ -555,11 +555,12 @@ Public Class frm_TabellaPuntiComuni
                     Case 0, 2
                         For m = 1 To LibrettiMisure(AttualeTotLib).PuntiGPS.GetUpperBound(0)
                             ' A base station match leaves only the m loop and still falls through
-                            ' to EstratteCoord.
+                            ' to EstratteCoord. The base takes the position of its drawing point:
+                            ' gpsBCoord holds geocentric values.
                             If NomePuntoSrc = LibrettiMisure(AttualeTotLib).PuntiGPS(m).gpsBase Then
-                                PuntiComuni(k - 1).coord.x = LibrettiMisure(AttualeTotLib).PuntiGPS(m).gpsBCoord.x
-                                PuntiComuni(k - 1).coord.y = LibrettiMisure(AttualeTotLib).PuntiGPS(m).gpsBCoord.y
-                                PuntiComuni(k - 1).coord.z = LibrettiMisure(AttualeTotLib).PuntiGPS(m).gpsBCoord.z
+                                PuntiComuni(k - 1).coord.x = PuntiTopo.PointByIndex(PuntiComuni(k - 1).IdTopo).Pos.x
+                                PuntiComuni(k - 1).coord.y = PuntiTopo.PointByIndex(PuntiComuni(k - 1).IdTopo).Pos.y
+                                PuntiComuni(k - 1).coord.z = PuntiTopo.PointByIndex(PuntiComuni(k - 1).IdTopo).Pos.z
                                 Exit For
                             End If
                             For n = 1 To LibrettiMisure(AttualeTotLib).PuntiGPS(m).gpsNomiP.GetUpperBound(0)

@@ -22,10 +22,10 @@ Public Class NomiCondivisiImportatoriTests
         End Using
     End Sub
 
-    ' Archivio di Pregeo (arch\arch2.db) con due lavori GPS che misurano entrambi G1 (2 cm più a est nel
-    ' secondo); importati uno dopo l'altro, alla tabella "Media tutti i punti comuni", poi Avanti.
-    <Fact>
-    Public Sub LavoroPregeo_IlPuntoComuneVaAllaTabellaEdEUnito()
+    ' Archivio di Pregeo (arch\arch2.db) con i lavori GPS LAV1, LAV2...: per ognuno i punti (nome, X, Y, Z), il primo
+    ' la base e gli altri misurati da essa; importati uno dopo l'altro, alla tabella "Media tutti i punti comuni",
+    ' poi Avanti. Restituisce i punti del lavoro; tabella dice se la tabella si è aperta.
+    Private Shared Function LavoriPregeo(ByVal lavori As Object()()(), ByRef tabella As Boolean) As CubeDoc.CubePuntoTopo()
         Dim cartella As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "pregeo_" & Guid.NewGuid.ToString("N"), "arch")).Parent.FullName
         Dim archivio As String = Path.Combine(cartella, "arch", "arch2.db")
         SQLiteConnection.CreateFile(archivio)
@@ -34,24 +34,23 @@ Public Class NomiCondivisiImportatoriTests
             Esegui(con, "CREATE TABLE Lavori (ID INTEGER PRIMARY KEY, Nome TEXT, Libretto TEXT);")
             Esegui(con, "CREATE TABLE Punti (IDLavoro INTEGER, Nome TEXT, X REAL, Y REAL, Z REAL, SqmX REAL, SqmY REAL, SqmZ REAL, Descrizione TEXT, Simbolo INTEGER);")
             Esegui(con, "CREATE TABLE Raster (IDLavoro INTEGER, NomeFile TEXT, ScalaX REAL, ScalaY REAL, OrigineX REAL, OrigineY REAL);")
-            For Each l As Object() In {New Object() {1, "LAV1", "BASE1", "G2"}, New Object() {2, "LAV2", "BASE2", "G3"}}
-                Esegui(con, "INSERT INTO Lavori VALUES (@p0, @p1, @p2);", l(0), l(1), String.Join(vbCrLf,
-                    "1|" & CStr(l(2)) & "|4462041.679,706717.974,4487419.12|0|",
-                    "2|G1|10,5,-3|0.0001,0.0000,0.0000,0.0001,0.0000,0.0001|PDOP=1|0|pt|",
-                    "2|" & CStr(l(3)) & "|-20,15,7|0.0001,0.0000,0.0000,0.0001,0.0000,0.0001|PDOP=1|0|pt|") & vbCrLf)
-                For Each p As Object() In {New Object() {l(2), 1000, 2000, 100}, New Object() {"G1", 1010 + 0.02 * (CInt(l(0)) - 1), 2005, 97}, New Object() {l(3), 980 + CInt(l(0)), 2015, 107}}
-                    Esegui(con, "INSERT INTO Punti VALUES (@p0, @p1, @p2, @p3, @p4, 0, 0, 0, 'pt', 1);", l(0), p(0), p(1), p(2), p(3))
+            For l As Integer = 1 To lavori.Length
+                Esegui(con, "INSERT INTO Lavori VALUES (@p0, @p1, @p2);", l, "LAV" & l, "1|" & CStr(lavori(l - 1)(0)(0)) & "|4462041.679,706717.974,4487419.12|0|" & vbCrLf &
+                    String.Concat(lavori(l - 1).Skip(1).Select(Function(p) "2|" & CStr(p(0)) & "|10,5,-3|0.0001,0.0000,0.0000,0.0001,0.0000,0.0001|PDOP=1|0|pt|" & vbCrLf)))
+                For Each p As Object() In lavori(l - 1)
+                    Esegui(con, "INSERT INTO Punti VALUES (@p0, @p1, @p2, @p3, @p4, 0, 0, 0, 'pt', 1);", l, p(0), p(1), p(2), p(3))
                 Next
             Next
         End Using
         SQLiteConnection.ClearAllPools()
 
         Dim chiave As String = Messaggio(657), prima As String = GetSetting(chiave, "pregeo", "dir", "")
-        Dim lavoro As String = "", tabella As Boolean, punti As CubeDoc.CubePuntoTopo() = Nothing
+        Dim lavoro As String = "", aperta As Boolean, punti As CubeDoc.CubePuntoTopo() = Nothing
         SaveSetting(chiave, "pregeo", "dir", cartella)
         Try
             ConRito(Sub(f)
-                        For Each lavoro In {"LAV1", "LAV2"}
+                        For l As Integer = 1 To lavori.Length
+                            lavoro = "LAV" & l
                             f.InviaComando(Messaggio(945), True)
                         Next
                         punti = PuntiVivi()
@@ -62,7 +61,7 @@ Public Class NomiCondivisiImportatoriTests
                             l.SelectedIndex = l.Items.IndexOf(lavoro)
                             Pulsante(d, "btn_ok").PerformClick()
                         ElseIf d.Name = "frm_TabellaPuntiComuni" Then
-                            tabella = True
+                            aperta = True
                             CType(d.GetType.GetProperty("MediaTuttoMenuItem", Privato).GetValue(d, Nothing), ToolStripMenuItem).PerformClick()
                             Pulsante(d, "btnAvanti").PerformClick()
                         End If
@@ -72,11 +71,36 @@ Public Class NomiCondivisiImportatoriTests
             If prima = "" Then DeleteSetting(chiave, "pregeo", "dir") Else SaveSetting(chiave, "pregeo", "dir", prima)
             Directory.Delete(cartella, True)
         End Try
+        tabella = aperta
+        Return punti
+    End Function
+
+    ' Due lavori che misurano entrambi G1 (2 cm più a est nel secondo).
+    <Fact>
+    Public Sub LavoroPregeo_IlPuntoComuneVaAllaTabellaEdEUnito()
+        Dim tabella As Boolean
+        Dim punti As CubeDoc.CubePuntoTopo() = LavoriPregeo({
+            New Object()() {New Object() {"BASE1", 1000, 2000, 100}, New Object() {"G1", 1010, 2005, 97}, New Object() {"G2", 981, 2015, 107}},
+            New Object()() {New Object() {"BASE2", 1000, 2000, 100}, New Object() {"G1", 1010.02, 2005, 97}, New Object() {"G3", 982, 2015, 107}}}, tabella)
 
         Assert.True(tabella)
         ' G1 una volta sola, con la media; gli altri punti del secondo lavoro restano col loro nome
         Assert.Equal({"BASE1", "G1", "G2", "BASE2", "G3"}, punti.Select(Function(p) p.Nome).ToArray())
         Assert.Equal({1010.01, 2005, 97}, {Math.Round(punti(1).Pos.x, 3), punti(1).Pos.y, punti(1).Pos.z})
+    End Sub
+
+    ' Due lavori con la stessa base B7, 4 cm più a est, 2 cm più a sud e 2 cm più in alto nel secondo: la
+    ' tabella unisce la base alla media delle due posizioni, non al valore geocentrico del libretto.
+    <Fact>
+    Public Sub LavoroPregeo_LaBaseComuneVaAllaMedia()
+        Dim tabella As Boolean
+        Dim punti As CubeDoc.CubePuntoTopo() = LavoriPregeo({
+            New Object()() {New Object() {"B7", 1500, 2500, 50}, New Object() {"G2", 1510, 2505, 51}},
+            New Object()() {New Object() {"B7", 1500.04, 2499.98, 50.02}, New Object() {"G3", 1490, 2515, 52}}}, tabella)
+
+        Assert.True(tabella)
+        Assert.Equal({"B7", "G2", "G3"}, punti.Select(Function(p) p.Nome).ToArray())
+        Assert.Equal({1500.02, 2499.99, 50.01}, {Math.Round(punti(0).Pos.x, 3), Math.Round(punti(0).Pos.y, 3), Math.Round(punti(0).Pos.z, 3)})
     End Sub
 
     ' La proposta di aggiornamento (libretto 2) porta il punto 12*, che il libretto 1 ha già.
