@@ -751,8 +751,9 @@ Partial Public Class rito
     End Sub
 
     ''' <summary>
-    ''' Returns the 1-based index of the first point whose name matches, ignoring case, and whose
-    ''' idLibretto is equal. Returns -1 when there is no match or the name is empty.
+    ''' Returns the 1-based index of the first point whose name matches, ignoring case and the
+    ''' duplicate number (A%2(2) counts as A%2), and whose idLibretto is equal. Returns -1 when there
+    ''' is no match or the name is empty.
     ''' </summary>
     Private Function idPuntoConNome(ByVal NomePunto As String, ByVal idLibretto As Short) As Integer
 
@@ -774,7 +775,7 @@ Partial Public Class rito
 
             vPto = PuntiTopo.PointByIndex(i)
             If Not IsNothing(vPto.Nome) And vPto.Nome <> "" Then
-                If String.Compare(vPto.Nome, NomePunto, True) = 0 And vPto.idLibretto = idLibretto Then
+                If String.Compare(New PointStdName(vPto.Nome).ResetDuplicateNumber().ToString(), New PointStdName(NomePunto).ResetDuplicateNumber().ToString(), True) = 0 And vPto.idLibretto = idLibretto Then
                     idPuntoConNome = i
                     Exit Function
                 End If

@@ -1,0 +1,29 @@
+Imports System.IO
+Imports System.Linq
+Imports Xunit
+
+' L'estratto di mappa (EMP) dopo un rilievo che ha già il punto A%2: il punto dell'estratto entra come A%2(2)
+' e la particella lo trova col nome senza il numero di doppione.
+Public Class EstrattoMappaTests
+
+    ' "empin" (comando dell'edizione Cubemanager), il file nel dialogo: la particella 101 chiusa su A%1, A%2,
+    ' A%3, A%4.
+    <Fact>
+    Public Sub EstrattoDopoRilievo_LaParticellaPrendeIlSuoPunto()
+        Dim estratto As String = Path.Combine(Path.GetTempPath(), "estratto_" & Guid.NewGuid.ToString("N") & ".emp")
+        File.WriteAllText(estratto, String.Join(vbCrLf, "8|A%1|4000|700|", "8|A%2|4000|730|", "8|A%3|4025|730|", "8|A%4|4025|700|",
+                                                "7|5|A%1|A%2|A%3|A%4|A%1|NC|0|101|S|") & vbCrLf)
+        Dim particella As CubeDoc.Contorno = Nothing
+        ConRito(Sub(f)
+                    Documento().GetPuntiTopo().AddNewPoint("A%2").idLibretto = 1
+                    DaManager(Sub() f.InviaComando("empin", True))
+                    particella = Documento().GetContorni().ContornoByIndex(1)
+                End Sub,
+                Function(d) ScegliFile(d, estratto))
+        File.Delete(estratto)
+
+        Assert.Equal("A%1|A%2(2)|A%3|A%4|A%1|", particella.StriPunti)
+        Assert.Equal({730.0, 4000}, {particella.vertex(2).x, particella.vertex(2).y})
+    End Sub
+
+End Class
