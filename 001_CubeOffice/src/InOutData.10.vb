@@ -893,6 +893,7 @@ Partial Public Class InOutData
             If idLibGPS Then '==============================================
                 FattoreScalaPixel()
 
+                Dim tot As Integer = cpTopo.GetCount()
                 importaGpsComePuntiTopo()
 
                 ' The common-points table is shown only when ContaPuntiComuni is above 0.
@@ -901,6 +902,8 @@ Partial Public Class InOutData
 
                     frm_TabellaPuntiComuni.ShowDialog()
                     If Annulla Then
+                        ' The table has dropped the book: its points go too.
+                        cpTopo.DeleteAllPointsAfterIndex(tot)
                         Return False
                     End If
 

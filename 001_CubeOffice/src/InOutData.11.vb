@@ -141,8 +141,9 @@ Partial Public Class InOutData
     End Sub
 
     ''' <summary>
-    ''' Matches case-insensitively and only among points with idLibretto = 0. A non-zero IdPto
-    ''' excludes that index, so a point being edited does not match itself.
+    ''' Matches case-insensitively, without the duplicate number (R11(2) counts as R11), and only
+    ''' among points with idLibretto = 0. A non-zero IdPto excludes that index, so a point being
+    ''' edited does not match itself.
     ''' </summary>
     Private Function PuntoEsistente(ByVal NomePunto As String, Optional ByVal IdPto As Integer = 0) As Boolean
 
@@ -155,7 +156,7 @@ Partial Public Class InOutData
         For i = 1 To myPtoTopo.GetCount()
             Dim myp As CubeDoc.CubePuntoTopo = myPtoTopo.PointByIndex(i)
             If IsNothing(myp.Nome) = False Then
-                If String.Compare(myp.Nome, NomePunto, True) = 0 And myp.idLibretto = 0 Then
+                If String.Compare(New PointStdName(myp.Nome).ResetDuplicateNumber().ToString(), New PointStdName(NomePunto).ResetDuplicateNumber().ToString(), True) = 0 And myp.idLibretto = 0 Then
                     If IdPto <> 0 Then
                         If i <> IdPto Then
                             Return True

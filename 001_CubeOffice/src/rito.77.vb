@@ -677,7 +677,11 @@ Partial Public Class rito
                     If IsSchedaOPE AndAlso ContaPuntiComuni > 0 Then
                         'Creo tabella con punti comuni
                         frm_TabellaPuntiComuni.ShowDialog()
-                        If Annulla Then Exit Sub
+                        If Annulla Then
+                            ' The table has dropped the book: its points go too.
+                            thePuntiTopo.DeleteAllPointsAfterIndex(ContaPuntiLib - 1)
+                            Exit Sub
+                        End If
                     End If
                 End If
 

@@ -117,7 +117,8 @@ Public Class NomiCondivisiImportatoriTests
         Assert.Equal({1000.25, 5000.5, 2}, {punti(1).Pos.x, punti(1).Pos.y, CDbl(punti(1).idLibretto)})
     End Sub
 
-    ' La tabella ASCII "Q100,600005,5000005,99" in un lavoro dove il libretto 1 ha già Q100.
+    ' La tabella ASCII "Q100,600005,5000005,99" due volte in un lavoro dove il libretto 1 ha già Q100: la
+    ' seconda trova Q100(2) della prima e lo salta.
     <Fact>
     Public Sub TabellaAscii_NomeDiUnLibretto()
         Dim tabella As String = Path.Combine(Path.GetTempPath(), "tabella_" & Guid.NewGuid.ToString("N") & ".csv")
@@ -125,6 +126,7 @@ Public Class NomiCondivisiImportatoriTests
         Dim punti As CubeDoc.CubePuntoTopo() = Nothing
         ConRito(Sub(f)
                     Documento().GetPuntiTopo().AddNewPoint("Q100").idLibretto = 1
+                    f.InviaComando(Messaggio(1083), True)
                     f.InviaComando(Messaggio(1083), True)
                     punti = PuntiVivi()
                 End Sub,
