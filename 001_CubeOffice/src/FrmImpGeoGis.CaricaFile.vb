@@ -33,6 +33,7 @@ Partial Public Class FrmImpGeoGis
         TotPHStart = TotPH
         ContaBasiGPS = 0
         ContaPuntiGPS = 0
+        ContaPuntiComuni = 0
 
         ' Le entità di disegno servono solo per linee e percorsi.
         Dim EntDis As CubeDoc.CubeEntDisPianta = Nothing
@@ -127,6 +128,8 @@ Partial Public Class FrmImpGeoGis
                      TipoStrumento, Tdop, DxL, DyL, DhL, Qualita, Satelliti, Epoche, TempoInizio, TempoFine)
         If IdBase = "" Then IdBase = "NoBase"
         If TempoInizio = "" Then TempoInizio = Tempo
+        ' un nome già nel lavoro va nella tabella dei punti comuni, come per i file RW5
+        If TotLib0 > 0 Then InOutData.CambiaNomePuntoEsistente(Nome)
 
         If TotLib = TotLib0 Then
             TotLib += 1

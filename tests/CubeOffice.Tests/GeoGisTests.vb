@@ -91,4 +91,35 @@ Public Class GeoGisTests
         TogliRito()
     End Sub
 
+    ' Lo stesso file importato due volte: i suoi nomi sono già nel lavoro e vanno nella tabella dei punti
+    ' comuni, come per i file RW5; dopo la media ogni punto resta una volta.
+    <Fact>
+    Public Sub SecondaImportazione_NomiGiaNelLavoro_TabellaDeiPuntiComuni()
+        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "geogis_" & Guid.NewGuid.ToString("N") & ".gps")
+        ScriveGps(nomeFile)
+        Dim tabella As Integer, nomi As String() = Nothing
+        ConRito(Sub(f)
+                    Clic(f, "RibbonButtonImportaGeoGis")
+                    Clic(f, "RibbonButtonImportaGeoGis")
+                    nomi = Documento().GetPuntiTopo().ListOfPoints.Where(Function(p) p.Nome <> "").Select(Function(p) p.Nome).ToArray()
+                End Sub, Function(d)
+                             If TypeOf d Is CubeOffice.FrmImpGeoGis Then
+                                 d.Controls.Find("txt_file", True).Cast(Of TextBox).First.Text = nomeFile
+                                 Pulsante(d, "btnAvanti").PerformClick()
+                             ElseIf TypeOf d Is CubeOffice.frm_TabellaPuntiComuni Then
+                                 tabella += 1
+                                 CType(d.GetType.GetProperty("MediaTuttoMenuItem", Privato).GetValue(d, Nothing), ToolStripMenuItem).PerformClick()
+                                 Pulsante(d, "btnAvanti").PerformClick()
+                             ElseIf d.AcceptButton IsNot Nothing Then
+                                 d.AcceptButton.PerformClick()
+                             Else
+                                 Return False
+                             End If
+                             Return True
+                         End Function)
+        File.Delete(nomeFile)
+        Assert.Equal(1, tabella)
+        Assert.Equal({"G1", "G2"}, nomi)
+    End Sub
+
 End Class
