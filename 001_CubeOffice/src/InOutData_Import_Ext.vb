@@ -457,10 +457,10 @@ Partial Public Class InOutData
             Dim xxp As CubeDoc.CubePuntoTopo = AllPuntiTopo.PointByIndex(I1)
 
             If Not IsNothing(xxp.Nome) Then
-                ' Names are compared case-insensitively and only within the same libretto. A
-                ' non-zero IdPto excludes that point index from the match, so a point does not
-                ' collide with itself. Points with no name are skipped.
-                If xxp.Nome.ToUpper = NomePunto.ToUpper And xxp.idLibretto = idLibretto Then
+                ' Names are compared case-insensitively, without their duplicate number, and only
+                ' within the same libretto. A non-zero IdPto excludes that point index from the match,
+                ' so a point does not collide with itself. Points with no name are skipped.
+                If String.Compare(New CubeDoc.PointStdName(xxp.Nome).ResetDuplicateNumber().ToString(), New CubeDoc.PointStdName(NomePunto).ResetDuplicateNumber().ToString(), True) = 0 And xxp.idLibretto = idLibretto Then
                     If IdPto <> 0 Then
                         If I1 <> IdPto Then
                             Return True

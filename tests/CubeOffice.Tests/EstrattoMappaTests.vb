@@ -26,4 +26,28 @@ Public Class EstrattoMappaTests
         Assert.Equal({730.0, 4000}, {particella.vertex(2).x, particella.vertex(2).y})
     End Sub
 
+    ' "empin" due volte, No a "Esistono già layer EDM. Sovrascriverli?": il vertice entrato come B%3(2) è già
+    ' nel lavoro e non entra di nuovo come B%3(3).
+    <Fact>
+    Public Sub EstrattoImportatoDueVolte_NonAggiungePunti()
+        Dim estratto As String = Path.Combine(Path.GetTempPath(), "estratto_" & Guid.NewGuid.ToString("N") & ".emp")
+        File.WriteAllText(estratto, String.Join(vbCrLf, "8|B%1|5100|820|", "8|B%3|5100|860|", "8|B%5|5140|860|") & vbCrLf)
+        Dim punti As Integer
+        ConRito(Sub(f)
+                    Documento().GetPuntiTopo().AddNewPoint("B%3").idLibretto = 1
+                    DaManager(Sub() f.InviaComando("empin", True))
+                    punti = Documento().GetPuntiTopo().GetCount()
+                    DaManager(Sub() f.InviaComando("empin", True))
+                End Sub,
+                Function(d)
+                    If d.GetType.Name <> "MessageBoxForm" Then Return ScegliFile(d, estratto)
+                    d.DialogResult = DialogResult.No
+                    Return True
+                End Function)
+        File.Delete(estratto)
+
+        Assert.Equal(4, punti)
+        Assert.Equal(punti, Documento().GetPuntiTopo().GetCount())
+    End Sub
+
 End Class
