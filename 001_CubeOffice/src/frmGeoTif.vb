@@ -44,7 +44,7 @@ Public Class frmGeoTif
         If ScalaGeoTif <= 0 Then
             ScalaGeoTif = 0.1
         End If
-        TextBoxScala.Text = MyOutFormat(ScalaGeoTif, "0.00", 0)
+        TextBoxScala.Text = MyOutFormat(ScalaGeoTif, "0.##########", 0)
         If CoordinateGeoTif = 0 Then
             RadioButtonC.Checked = True
         End If
@@ -230,6 +230,7 @@ Public Class frmGeoTif
             ' parse.
             Dim WorldFile As New IO.StreamWriter(NomeWorldFile, False, New System.Text.UTF8Encoding(False))
             Dim Scala As Double = ScalaGeoTif
+            Dim ScalaY As Double = ScalaGeoTif
             Dim Est1, Nord1 As Double
             If CoordinateGeoTif = 1 Then
                 Dim deltalat As Double = 1.0# / 60 / 60 / 1000
@@ -239,11 +240,11 @@ Public Class frmGeoTif
                 ' Latitudine, Longitudine, Est and Nord are 0-based and parallel to lst_listaFoto.
                 ' A missing entry throws and the photo counts as an error.
                 CalcolaArcoSecondo(Latitudine(i - 1), Longitudine(i - 1), deltalong, deltalat, DxLat, DxLong)
-                Dim Rad As Double = Math.Sqrt(DxLat * DxLat + DxLong * DxLong)
                 ' deltalat and deltalong are one thousandth of an arc second (1/3,600,000 degree).
-                ' Rad is the length CalcolaArcoSecondo gives for that step, and the scale is
-                ' divided by it.
-                Scala = Scala * 0.001# / Rad
+                ' DxLat is the east metres of deltalong and DxLong the north metres of deltalat, so
+                ' each axis gets its pixel size in degrees.
+                Scala = Scala * deltalong / DxLat
+                ScalaY = ScalaY * deltalat / DxLong
                 Est1 = Longitudine(i - 1)
                 Nord1 = Latitudine(i - 1)
             Else
@@ -256,10 +257,10 @@ Public Class frmGeoTif
             ' The tie point is the upper-left pixel, so other reference positions shift it.
             ' Northing grows upward and easting to the right. Example: centre, 4000x3000 px, scale
             ' 0.1 gives Est1 -= 200 and Nord1 += 150.
-            If PosizioneGeoTif = 3 Then Nord1 += Alt * Scala
+            If PosizioneGeoTif = 3 Then Nord1 += Alt * ScalaY
             If PosizioneGeoTif = 2 Then Est1 -= Larg * Scala
-            If PosizioneGeoTif = 4 Then Est1 -= Larg * Scala : Nord1 += Alt * Scala
-            If PosizioneGeoTif = 0 Then Est1 -= Larg / 2 * Scala : Nord1 += Alt / 2 * Scala
+            If PosizioneGeoTif = 4 Then Est1 -= Larg * Scala : Nord1 += Alt * ScalaY
+            If PosizioneGeoTif = 0 Then Est1 -= Larg / 2 * Scala : Nord1 += Alt / 2 * ScalaY
             '
             Dim Est2, Nord2, FormatoCoord As String
             If CoordinateGeoTif = 1 Then
@@ -275,7 +276,7 @@ Public Class frmGeoTif
                 WorldFile.WriteLine(MyOutFormat(Scala, FormatoCoord, 0))
                 WorldFile.WriteLine("0")
                 WorldFile.WriteLine("0")
-                WorldFile.WriteLine(MyOutFormat(-Scala, FormatoCoord, 0))
+                WorldFile.WriteLine(MyOutFormat(-ScalaY, FormatoCoord, 0))
                 WorldFile.WriteLine(Est2)
                 WorldFile.WriteLine(Nord2)
                 WorldFile.Close()
@@ -289,8 +290,8 @@ Public Class frmGeoTif
                 WorldFile.WriteLine("         0                0                0                ")
                 WorldFile.WriteLine(Est2.PadLeft(14, " "c) & Space(3) & Nord2.PadLeft(14, " "c) & "           0                ")
                 WorldFile.WriteLine("                ModelPixelScaleTag(1, 3)")
-                ' X and Y pixel sizes are equal, so pixels are square. Z scale is 0.
-                WorldFile.WriteLine(MyOutFormat(Scala, "0.0000", 0).PadLeft(14, " "c) & Space(2) & MyOutFormat(Scala, "0.0000", 0).PadLeft(14, " "c) & "           0                ")
+                ' X and Y pixel sizes, equal for cartesian coordinates. Z scale is 0.
+                WorldFile.WriteLine(MyOutFormat(Scala, FormatoCoord, 0).PadLeft(14, " "c) & Space(2) & MyOutFormat(ScalaY, FormatoCoord, 0).PadLeft(14, " "c) & "           0                ")
                 WorldFile.WriteLine("      End_Of_Tags.")
                 WorldFile.WriteLine("Keyed_Information:")
                 WorldFile.WriteLine("      GTModelTypeGeoKey (Short,1): ModelTypeProjected")
@@ -351,7 +352,7 @@ Public Class frmGeoTif
         Try
             Dim fstato As New IO.StreamWriter(nomefilestato, False, System.Text.Encoding.Default)
             Try
-                fstato.WriteLine(MyOutFormat(ScalaGeoTif, "0.00", 0))
+                fstato.WriteLine(MyOutFormat(ScalaGeoTif, "0.##########", 0))
                 fstato.WriteLine(CoordinateGeoTif.ToString)
                 fstato.WriteLine(PosizioneGeoTif.ToString)
                 fstato.WriteLine(CSGeotif)

@@ -200,4 +200,38 @@ Public Class RasterSottoMonoTests
         Assert.Matches("519480\.25\s+5039015\.5\s", uscita)
     End Sub
 
+    ' in coordinate geografiche ogni asse ha il suo pixel in gradi: a 45.5 N 0.1 m sono 1.28e-6 gradi di
+    ' longitudine e 9e-7 di latitudine, e l'angolo alto a sinistra sta a mezza foto dal punto
+    <Fact>
+    Public Sub FotoCubeAGeografica_PixelInGradiPerAsse()
+        Dim foto As String = Path.Combine(Cartella(), "G2.jpg")
+        Using b As New Bitmap(400, 300)
+            b.Save(foto, Imaging.ImageFormat.Jpeg)
+        End Using
+        ConRito(Sub(f)
+                    Using g As New CubeOffice.frmGeoTif
+                        g.lst_listaFoto.Items.Add(foto)
+                        g.Latitudine = {45.5} : g.Longitudine = {9.25}
+                        g.ShowDialog()
+                    End Using
+                End Sub, Function(d)
+                             If d.GetType.Name <> "frmGeoTif" Then Return False
+                             If Not d.Visible Then Return Nothing
+                             CType(d.Controls.Find("RadioButtonG", True)(0), RadioButton).Checked = True
+                             CType(d.Controls.Find("RadioButtonCentro", True)(0), RadioButton).Checked = True
+                             d.Controls.Find("ComboBoxCS", True)(0).Text = "None"
+                             d.Controls.Find("TextBoxScala", True)(0).Text = "0.1"
+                             Pulsante(d, "btnAvanti").PerformClick()
+                             Pulsante(d, "btnAnnulla").PerformClick()
+                             Return True
+                         End Function)
+
+        Dim p As New Process With {.StartInfo = New ProcessStartInfo("listgeo", """" & Path.ChangeExtension(foto, "tif") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}}
+        p.Start()
+        Dim uscita As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Assert.Matches("9\.24974411\s+45\.50013496\s", uscita)
+        Assert.Matches("1\.28e-06\s+9e-07\s", uscita)
+    End Sub
+
 End Class
