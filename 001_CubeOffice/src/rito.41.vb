@@ -591,6 +591,7 @@ Partial Public Class rito
 
                 Dim ClassVett As New ras_vect
                 'Memorizza i dati nel File di Undo
+                LastID = getActiveDocument.GetEntDisPianta.GetCount
                 ReindirFileUndo()
                 MemUndo.Write(Convert.ToInt16(129))
                 MemUndo.Write(ThpFinCAD)
