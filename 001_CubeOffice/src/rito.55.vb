@@ -202,6 +202,8 @@ Partial Public Class rito
         If Not DatIn.ImportaFileShape() Then Return
 
         RigeneraGrafica(False)
+        PopolaListaLayer()
+        AggiornaAutoGestioneProgetto()
         ResettaComandi()
 
     End Sub

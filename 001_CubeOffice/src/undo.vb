@@ -62,7 +62,7 @@ Public Class undo
                 ' Code 0 means there is no undo file or it could not be read. The stack shift
                 ' below still runs.
                 MessageBox.Show(GetMsg(1311), GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Case 1, 4, 8, 38, 40, 47, 52, 58, 104, 106, 129, 137, 163, 177
+            Case 1, 4, 8, 38, 40, 47, 52, 58, 104, 129, 137, 163, 177
                 '1=azione zoom
                 '4=azione sposta
                 '8=azione ruota
@@ -72,7 +72,6 @@ Public Class undo
                 '52=movimento disegno non georef
                 '58=modifica geometria disegno
                 '104=ricrea solidi
-                '106=substr daxd
                 '129=trasf lin proj
                 '137=spezzabis
                 '163=statmec
@@ -135,10 +134,11 @@ Public Class undo
             Case 21
                 'codice 21 elimina layer
                 undo_elimina_layer()
-            Case 6, 36, 57, 136
+            Case 6, 36, 57, 106, 136
                 'codici 6=copia CAD
                 '36=applica colore
                 '57=incolla su img
+                '106=importa shape
                 undo_incolla_appunti()
             Case 28
                 'codice 28=ordine disegni

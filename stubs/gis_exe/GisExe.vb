@@ -72,9 +72,11 @@ Module GisExe
         Using d As New OpenFileDialog With {.Filter = "Raster (*.tif;*.jpg;*.png;*.bmp;*.gif)|*.tif;*.tiff;*.jpg;*.jpeg;*.png;*.bmp;*.gif", .Title = "Raster GIS"}
             If d.ShowDialog() <> DialogResult.OK Then Return
             ' the world file: the extension's first and last letters and "w" (.tfw, .jgw, .pgw, .bpw, .gfw), or .wld
+            ' (its name matched ignoring case, as on Windows)
             Dim est As String = Path.GetExtension(d.FileName)
-            Dim mondo As String = Path.ChangeExtension(d.FileName, est.Substring(1, 1) & est.Substring(est.Length - 1) & "w")
-            If Not File.Exists(mondo) Then mondo = Path.ChangeExtension(d.FileName, "wld")
+            Dim trova = Function(n As String) If(Directory.GetFiles(Path.GetDirectoryName(n)).FirstOrDefault(Function(f) f.Equals(n, StringComparison.OrdinalIgnoreCase)), n)
+            Dim mondo As String = trova(Path.ChangeExtension(d.FileName, est.Substring(1, 1) & est.Substring(est.Length - 1) & "w"))
+            If Not File.Exists(mondo) Then mondo = trova(Path.ChangeExtension(d.FileName, "wld"))
             If Not File.Exists(mondo) Then
                 MessageBox.Show("No world file (.tfw, .jgw, .pgw, .bpw, .gfw, .wld) for " & d.FileName, "gis_exe", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return

@@ -45,6 +45,30 @@ Public Class GisExeTests
                     Dim nuovi = Enumerable.Range(prima(1) + 1, punti.GetCount() - prima(1)).Select(Function(i) punti.PointByIndex(i)).ToList()
                     Assert.Equal({New Double() {1.5, 2.5, 100.25}, New Double() {3, 4, 99.5}}, nuovi.Select(Function(p) New Double() {p.Pos.x, p.Pos.y, p.Pos.z}))
                     Assert.All(nuovi, Sub(p) Assert.Equal("picchetti", layer.LayerByIndex(p.Layer).Nome))
+                    ' i nuovi layer subito nell'elenco della barra dei layer
+                    Assert.Contains("lotto", CType(GetType(CubeOffice.rito).GetField("ListLayer", Privato).GetValue(f), ComboBox).Items.Cast(Of String)())
+                End Sub, Function(d) False)
+        Directory.Delete(c, True)
+    End Sub
+
+    ' l'annulla dell'import (codice 106) toglie polilinee, punti e layer che l'import ha aggiunto
+    <Fact>
+    Public Sub ImportaShape_Annulla_TogliePolilineePuntiELayer()
+        Dim c As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "GisExe_" & Guid.NewGuid.ToString("N"))).FullName
+        Dim g As New GeometryFactory()
+        Scrivi(Path.Combine(c, "strada.shp"), g.CreateLineString({New Coordinate(7, 1), New Coordinate(8, 3), New Coordinate(9, 2)}))
+        Scrivi(Path.Combine(c, "termini.shp"), g.CreatePoint(New CoordinateZ(6.5, 1.5, 12)))
+        ConRito(Sub(f)
+                    Dim d As CubeDoc.CubeDocument = Documento()
+                    Dim conta = Function() {d.GetEntDisPianta().GetCount(), d.GetPuntiTopo().GetCount(), d.GetLayers().GetCount()}
+                    Dim prima As Integer() = conta()
+                    Using xdotool As Process = Rispondi("^Importa? shapefile$", """" & Path.Combine(c, "strada.shp") & """ """ & Path.Combine(c, "termini.shp") & """")
+                        Clic(f, "RibbonButtonImpShape")
+                        xdotool.WaitForExit()
+                    End Using
+                    Assert.Equal({prima(0) + 1, prima(1) + 1, prima(2) + 2}, conta())
+                    Clic(f, "RibbonButtonUndo")
+                    Assert.Equal(prima, conta())
                 End Sub, Function(d) False)
         Directory.Delete(c, True)
     End Sub
