@@ -166,25 +166,23 @@ Public Class RasterSottoMonoTests
         Assert.Equal(1000.0, r.Origine.x)
     End Sub
 
-    ' la foto di un punto Cube-a (in una cartella con maiuscole) diventa un GeoTIFF che listgeo legge,
-    ' con l'angolo alto a sinistra a mezza foto dal punto (400x300 pixel a 0.1 m)
-    <Fact>
-    Public Sub FotoCubeA_DiventaGeoTiff()
-        Dim foto As String = Path.Combine(Cartella("Rilievo", "Photos"), "G1.jpg")
+    ' la foto 400x300 del punto a 45.5 N 9.25 E (Est, Nord dati solo in coordinate cartografiche, RadioButtonC)
+    ' passa per la finestra GeoTIFF a scala 0.1 col punto al centro: dà quel che listgeo legge del GeoTIFF
+    Private Shared Function ListgeoDellaFoto(ByVal foto As String, ByVal coordinate As String, ByVal est As Double(), ByVal nord As Double()) As String
         Using b As New Bitmap(400, 300)
             b.Save(foto, Imaging.ImageFormat.Jpeg)
         End Using
         ConRito(Sub(f)
                     Using g As New CubeOffice.frmGeoTif
                         g.lst_listaFoto.Items.Add(foto)
-                        g.Est = {519500.25} : g.Nord = {5039000.5}
+                        If est IsNot Nothing Then g.Est = est : g.Nord = nord
                         g.Latitudine = {45.5} : g.Longitudine = {9.25}
                         g.ShowDialog()
                     End Using
                 End Sub, Function(d)
                              If d.GetType.Name <> "frmGeoTif" Then Return False
                              If Not d.Visible Then Return Nothing
-                             CType(d.Controls.Find("RadioButtonC", True)(0), RadioButton).Checked = True
+                             CType(d.Controls.Find(coordinate, True)(0), RadioButton).Checked = True
                              CType(d.Controls.Find("RadioButtonCentro", True)(0), RadioButton).Checked = True
                              d.Controls.Find("ComboBoxCS", True)(0).Text = "None"
                              d.Controls.Find("TextBoxScala", True)(0).Text = "0.10"
@@ -197,6 +195,14 @@ Public Class RasterSottoMonoTests
         p.Start()
         Dim uscita As String = p.StandardOutput.ReadToEnd()
         p.WaitForExit()
+        Return uscita
+    End Function
+
+    ' la foto di un punto Cube-a (in una cartella con maiuscole) diventa un GeoTIFF che listgeo legge,
+    ' con l'angolo alto a sinistra a mezza foto dal punto (400x300 pixel a 0.1 m)
+    <Fact>
+    Public Sub FotoCubeA_DiventaGeoTiff()
+        Dim uscita As String = ListgeoDellaFoto(Path.Combine(Cartella("Rilievo", "Photos"), "G1.jpg"), "RadioButtonC", {519500.25}, {5039000.5})
         Assert.Matches("519480\.25\s+5039015\.5\s", uscita)
     End Sub
 
@@ -204,32 +210,7 @@ Public Class RasterSottoMonoTests
     ' longitudine e 9e-7 di latitudine, e l'angolo alto a sinistra sta a mezza foto dal punto
     <Fact>
     Public Sub FotoCubeAGeografica_PixelInGradiPerAsse()
-        Dim foto As String = Path.Combine(Cartella(), "G2.jpg")
-        Using b As New Bitmap(400, 300)
-            b.Save(foto, Imaging.ImageFormat.Jpeg)
-        End Using
-        ConRito(Sub(f)
-                    Using g As New CubeOffice.frmGeoTif
-                        g.lst_listaFoto.Items.Add(foto)
-                        g.Latitudine = {45.5} : g.Longitudine = {9.25}
-                        g.ShowDialog()
-                    End Using
-                End Sub, Function(d)
-                             If d.GetType.Name <> "frmGeoTif" Then Return False
-                             If Not d.Visible Then Return Nothing
-                             CType(d.Controls.Find("RadioButtonG", True)(0), RadioButton).Checked = True
-                             CType(d.Controls.Find("RadioButtonCentro", True)(0), RadioButton).Checked = True
-                             d.Controls.Find("ComboBoxCS", True)(0).Text = "None"
-                             d.Controls.Find("TextBoxScala", True)(0).Text = "0.1"
-                             Pulsante(d, "btnAvanti").PerformClick()
-                             Pulsante(d, "btnAnnulla").PerformClick()
-                             Return True
-                         End Function)
-
-        Dim p As New Process With {.StartInfo = New ProcessStartInfo("listgeo", """" & Path.ChangeExtension(foto, "tif") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}}
-        p.Start()
-        Dim uscita As String = p.StandardOutput.ReadToEnd()
-        p.WaitForExit()
+        Dim uscita As String = ListgeoDellaFoto(Path.Combine(Cartella(), "G2.jpg"), "RadioButtonG", Nothing, Nothing)
         Assert.Matches("9\.24974411\s+45\.50013496\s", uscita)
         Assert.Matches("1\.28e-06\s+9e-07\s", uscita)
     End Sub
