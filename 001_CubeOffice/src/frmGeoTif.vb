@@ -262,21 +262,24 @@ Public Class frmGeoTif
             If PosizioneGeoTif = 4 Then Est1 -= Larg * Scala : Nord1 += Alt * ScalaY
             If PosizioneGeoTif = 0 Then Est1 -= Larg / 2 * Scala : Nord1 += Alt / 2 * ScalaY
             '
-            Dim Est2, Nord2, FormatoCoord As String
+            Dim Est2, Nord2, FormatoCoord, FormatoPixel As String
             If CoordinateGeoTif = 1 Then
                 FormatoCoord = "0.00000000"
+                ' A pixel in degrees is a few tenths of a millionth: 12 decimals keep its digits.
+                FormatoPixel = "0.000000000000"
             Else
                 FormatoCoord = "0.0000"
+                FormatoPixel = FormatoCoord
             End If
             Est2 = MyOutFormat(Est1, FormatoCoord, 0)
             Nord2 = MyOutFormat(Nord1, FormatoCoord, 0)
             If CSGeotif = "None" Then
                 ' World file layout: pixel width, two rotation terms, then negative pixel height
                 ' because rows run downward, then the upper-left coordinates.
-                WorldFile.WriteLine(MyOutFormat(Scala, FormatoCoord, 0))
+                WorldFile.WriteLine(MyOutFormat(Scala, FormatoPixel, 0))
                 WorldFile.WriteLine("0")
                 WorldFile.WriteLine("0")
-                WorldFile.WriteLine(MyOutFormat(-ScalaY, FormatoCoord, 0))
+                WorldFile.WriteLine(MyOutFormat(-ScalaY, FormatoPixel, 0))
                 WorldFile.WriteLine(Est2)
                 WorldFile.WriteLine(Nord2)
                 WorldFile.Close()
@@ -291,7 +294,7 @@ Public Class frmGeoTif
                 WorldFile.WriteLine(Est2.PadLeft(14, " "c) & Space(3) & Nord2.PadLeft(14, " "c) & "           0                ")
                 WorldFile.WriteLine("                ModelPixelScaleTag(1, 3)")
                 ' X and Y pixel sizes, equal for cartesian coordinates. Z scale is 0.
-                WorldFile.WriteLine(MyOutFormat(Scala, FormatoCoord, 0).PadLeft(14, " "c) & Space(2) & MyOutFormat(ScalaY, FormatoCoord, 0).PadLeft(14, " "c) & "           0                ")
+                WorldFile.WriteLine(MyOutFormat(Scala, FormatoPixel, 0).PadLeft(14, " "c) & Space(2) & MyOutFormat(ScalaY, FormatoPixel, 0).PadLeft(14, " "c) & "           0                ")
                 WorldFile.WriteLine("      End_Of_Tags.")
                 WorldFile.WriteLine("Keyed_Information:")
                 WorldFile.WriteLine("      GTModelTypeGeoKey (Short,1): ModelTypeProjected")

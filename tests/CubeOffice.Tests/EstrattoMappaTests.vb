@@ -26,8 +26,8 @@ Public Class EstrattoMappaTests
         Assert.Equal({730.0, 4000}, {particella.vertex(2).x, particella.vertex(2).y})
     End Sub
 
-    ' "empin" due volte, No a "Esistono già layer EDM. Sovrascriverli?": il vertice entrato come B%3(2) è già
-    ' nel lavoro e non entra di nuovo come B%3(3).
+    ' "empin" due volte, No a "Esistono già layer EDM. Importare i punti con un nuovo prefisso?": il vertice
+    ' entrato come B%3(2) è già nel lavoro e non entra di nuovo come B%3(3).
     <Fact>
     Public Sub EstrattoImportatoDueVolte_NonAggiungePunti()
         Dim estratto As String = Path.Combine(Path.GetTempPath(), "estratto_" & Guid.NewGuid.ToString("N") & ".emp")

@@ -206,13 +206,14 @@ Public Class RasterSottoMonoTests
         Assert.Matches("519480\.25\s+5039015\.5\s", uscita)
     End Sub
 
-    ' in coordinate geografiche ogni asse ha il suo pixel in gradi: a 45.5 N 0.1 m sono 1.28e-6 gradi di
-    ' longitudine e 9e-7 di latitudine, e l'angolo alto a sinistra sta a mezza foto dal punto
+    ' in coordinate geografiche ogni asse ha il suo pixel in gradi: a 45.5 N 0.1 m sono (su WGS84, a mano)
+    ' 1.2794585e-6 gradi di longitudine e 8.9975352e-7 di latitudine, e l'angolo alto a sinistra sta a mezza
+    ' foto dal punto
     <Fact>
     Public Sub FotoCubeAGeografica_PixelInGradiPerAsse()
         Dim uscita As String = ListgeoDellaFoto(Path.Combine(Cartella(), "G2.jpg"), "RadioButtonG", Nothing, Nothing)
         Assert.Matches("9\.24974411\s+45\.50013496\s", uscita)
-        Assert.Matches("1\.28e-06\s+9e-07\s", uscita)
+        Assert.Matches("1\.279459e-06\s+8\.99754e-07\s", uscita)
     End Sub
 
 End Class
