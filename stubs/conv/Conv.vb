@@ -18,7 +18,11 @@ Module Conv
             Return 2
         End If
         Try
-            Using Bmp As New System.Drawing.Bitmap(FileIn)
+            ' Written as 24-bit RGB: libgdiplus can't write a grey (8-bit indexed) JPEG as TIFF.
+            Using Foto As New System.Drawing.Bitmap(FileIn), Bmp As New System.Drawing.Bitmap(Foto.Width, Foto.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(Bmp)
+                    g.DrawImage(Foto, 0, 0, Foto.Width, Foto.Height)
+                End Using
                 Bmp.Save(FileOut, System.Drawing.Imaging.ImageFormat.Tiff)
             End Using
         Catch ex As Exception
