@@ -142,7 +142,11 @@ Public Class CalcCurve
             '*  effettuare nella certca dei punti di   *
             '*  passsaggio delle grafiche della DEM    *
             '******************************************
-            num_curve = Math.Abs(Int((q_max_princ - p) / delta_q))
+            If delta_q = 0 Then
+                num_curve = 0
+            Else
+                num_curve = Math.Abs(Int((q_max_princ - p) / delta_q))
+            End If
             ' num_curve counts whole steps in the range; e.g. 100 to 105.3 with step 1 gives
             ' Int(5.3) = 5. It is zero when the range is smaller than one step.
             If num_curve = 0 Then
