@@ -346,6 +346,7 @@ Public Class CalcDTM
         ReDim appGrid(1200, 1200)
         ArrDigit = 0
         Dim valmax As Single = -9.0E+30, valmin As Single = 9.0E+30
+        Try
         For i = 0 To 1200
             For k = 0 To 1200
                 vetByte = BeReader.ReadBytes(2)
@@ -363,8 +364,10 @@ Public Class CalcDTM
             Next k
         Next i
 
+        Finally
         BeReader.Close()
         BeReader.Dispose()
+        End Try
 
         'rimenagio la griglia in versione "North first" e "East first"
         ReDim Grid(1201, 1201)
@@ -402,13 +405,13 @@ Public Class CalcDTM
         Dim AppC1 As Double
         ' Linear search over half-open cells [start, start + step), so a point exactly on a cell's
         ' upper edge belongs to the next cell.
-        For curlundtm = 1 To Grid.GetUpperBound(0)
+        For curlundtm = 1 To Grid.GetUpperBound(0) - 1
             If XGrid >= Origine.x + ((curlundtm - 1) * PassoMagliaX) And XGrid < Origine.x + (curlundtm * PassoMagliaX) Then
                 ColInizio = curlundtm
                 Exit For
             End If
         Next curlundtm
-        For curlundtm = 1 To Grid.GetUpperBound(1)
+        For curlundtm = 1 To Grid.GetUpperBound(1) - 1
             If YGrid >= Origine.y + ((curlundtm - 1) * PassoMagliaY) And YGrid < Origine.y + (curlundtm * PassoMagliaY) Then
                 RigaInizio = curlundtm
                 Exit For
