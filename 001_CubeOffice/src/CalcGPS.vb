@@ -356,14 +356,14 @@ Public Class CalcGPS
         End If
 
         'Corregge gradi, minuti e secondi
-        If MinAng >= 60 Then
-            GrAng = GrAng + 1
-            MinAng = MinAng - 60
-        End If
         ' Rounding can produce 60 seconds, which are carried into the minutes.
         If secAng >= 60 Then
             MinAng = MinAng + 1
             secAng = secAng - 60
+        End If
+        If MinAng >= 60 Then
+            GrAng = GrAng + 1
+            MinAng = MinAng - 60
         End If
         StringMin = MinAng.ToString.Trim
         StringSec = secAng.ToString.Trim
@@ -492,10 +492,10 @@ Public Class CalcGPS
         Dim Longi As Int16 = -1    'Longitudine del quadrato di spagio
 
         'Determina il quadrato in cui è contenuto punto(latitudine e longitudine)
-        For ILat = 1 To GridEGM96.GetUpperBound(0)
+        For ILat = 1 To GridEGM96.GetUpperBound(0) - 1
             If LatRad >= OrigLatEGM96 + (ILat - 1) * DistGridEGM96 And LatRad < OrigLatEGM96 + ILat * DistGridEGM96 Then Latit = ILat : Exit For
         Next
-        For ILong = 1 To GridEGM96.GetUpperBound(1)
+        For ILong = 1 To GridEGM96.GetUpperBound(1) - 1
             If LongRad >= OrigLongEGM96 + (ILong - 1) * DistGridEGM96 And LongRad < OrigLongEGM96 + ILong * DistGridEGM96 Then Longi = ILong : Exit For
         Next
 
@@ -581,10 +581,10 @@ Public Class CalcGPS
         Dim Longi As Int16 = -1    'Longitudine del quadrato di spagio
 
         'Determina il quadrato in cui è contenuto punto(latitudine e longitudine)
-        For ILat = 1 To GridEGM2008.GetUpperBound(0)
+        For ILat = 1 To GridEGM2008.GetUpperBound(0) - 1
             If LatRad >= OrigLatEGM2008 + (ILat - 1) * DistGridEGM2008 And LatRad < OrigLatEGM2008 + ILat * DistGridEGM2008 Then Latit = ILat : Exit For
         Next
-        For ILong = 1 To GridEGM2008.GetUpperBound(1)
+        For ILong = 1 To GridEGM2008.GetUpperBound(1) - 1
             If LongRad >= OrigLongEGM2008 + (ILong - 1) * DistGridEGM2008 And LongRad < OrigLongEGM2008 + ILong * DistGridEGM2008 Then Longi = ILong : Exit For
         Next
 
