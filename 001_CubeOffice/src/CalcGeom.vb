@@ -3,7 +3,7 @@ Public Class CalcGeom
 
 #Region "Comando divisione area"
 
-    Public Sub DivisioneArea(ByVal VettPtiX() As Double, ByVal VettPtiY() As Double, ByVal P1x As Double, ByVal P1y As Double, ByVal P2x As Double, ByVal P2y As Double, ByVal adel As Double, ByVal TipoDivArea As Short, ByVal Toll As Single, ByRef barx As Double, ByVal bary As Double, ByRef idNewEnt As Integer)
+    Public Sub DivisioneArea(ByVal VettPtiX() As Double, ByVal VettPtiY() As Double, ByVal P1x As Double, ByVal P1y As Double, ByVal P2x As Double, ByVal P2y As Double, ByVal adel As Double, ByVal TipoDivArea As Short, ByVal Toll As Single, ByRef barx As Double, ByRef bary As Double, ByRef idNewEnt As Integer)
         Dim CadDoc As CubeDoc.CubeDocument = var_global.getActiveDocument
         Dim SL As Disegno
         Dim EntList As CubeDoc.CubeEntDisPianta = CadDoc.GetEntDisPianta
