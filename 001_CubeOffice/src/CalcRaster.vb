@@ -475,6 +475,7 @@ Public Class CalcRaster
         Dim Orig0 As co2d
         Dim Posz1, Posz2 As PointF
         Dim LatRaster, AltRaster As Integer
+        Dim BmpRilasciata As Boolean = False
 
         EntRaster = getActiveDocument.GetEntRaster
         DtRaster1 = EntRaster.EntRasterByIndex(idBmp1)
@@ -538,6 +539,7 @@ Public Class CalcRaster
             grfx.Dispose()
 
             DtRaster1.Bmp.Dispose()
+            BmpRilasciata = True
             ' The result replaces raster 1 and takes the merged origin. Raster 2 and the scale
             ' factors of raster 1 are not changed here.
             DtRaster1.Bmp = CType(RasterMer.Clone, Bitmap)
@@ -545,7 +547,9 @@ Public Class CalcRaster
             RasterMer.Dispose()
         Catch ex As Exception
             MessageBox.Show(MsgLoader.GetMsg(2094) + vbCrLf + ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
-            DtRaster1.Bmp = New Bitmap(100, 100)
+            If BmpRilasciata Then
+                DtRaster1.Bmp = New Bitmap(100, 100)
+            End If
         End Try
     End Sub
 #End Region
@@ -763,8 +767,8 @@ Public Class CalcRaster
                 ' Each pixel is stored as its ARGB value negated, so an opaque pixel (negative
                 ' ToArgb) becomes a small positive number. BitmapFromByteArray negates it back.
                 ' Example: opaque white is -1 and is stored as bytes 00 00 00 01.
-                uiCast = CUInt(pixelColor.ToArgb() * -1)
-                i = CInt(uiCast)
+                uiCast = CUInt((-CLng(pixelColor.ToArgb())) And &HFFFFFFFFL)
+                i = BitConverter.ToInt32(BitConverter.GetBytes(uiCast), 0)
 
                 ' Big-endian:
                 byteArray(IntegerOrder) = uiCast \ &H1000000
@@ -813,7 +817,7 @@ Public Class CalcRaster
                 uiCast = CUInt((((CLng(byteArray(IntegerOrder)) * 256 + CLng(byteArray(IntegerOrder + 1))) * 256 + CLng(byteArray(IntegerOrder + 2))) * 256 + CLng(byteArray(IntegerOrder + 3))))
                 ' This undoes the negation applied when encoding, so bytes 00 00 00 01 give -1,
                 ' which is opaque white.
-                ARGB = CInt(uiCast * -1)
+                ARGB = BitConverter.ToInt32(BitConverter.GetBytes(CUInt((-CLng(uiCast)) And &HFFFFFFFFL)), 0)
                 bitmap.SetPixel(x, y, Color.FromArgb(ARGB))
                 IntegerOrder += 4
             Next x
