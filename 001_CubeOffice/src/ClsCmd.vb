@@ -1893,7 +1893,7 @@ Public Class ClsCmd
                 StriOutCmd = "ultimo comando"
         End Select
         If az > 0 Then
-            StriOutCmd = MsgLoader.GetMsg(1381)
+            StriOutCmd = MsgLoader.GetMsg(1381) & " " & StriOutCmd
         End If
         Return StriOutCmd
     End Function
@@ -1932,7 +1932,9 @@ Public Class ClsCmd
 
                     Return True
                 End If
-            ' Any ThpFinCAD other than 1 or 3, including 2, rejects every command and shows no
+            Case 2
+                Return True
+            ' Any ThpFinCAD other than 1, 2 or 3 rejects every command and shows no
             ' message.
             Case Else
                 Return False
