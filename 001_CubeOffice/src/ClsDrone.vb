@@ -225,7 +225,7 @@ Public Class ClsDrone
                     diffY = Pt0.Pos.y - Pt1.Pos.y
 
                     fCAD.Azimut(diffX, diffY, AzStr)
-                Else
+                ElseIf i > FotoInPoli + 1 Then
                     Pt0 = PT.PointByIndex(i - 1)
 
                     diffX = Pt1.Pos.x - Pt0.Pos.x
@@ -430,6 +430,10 @@ trovato:
 
         ' The first strip lies 0.9*ds/2 inside the start vertex. Each next strip is ds*FtOverload
         ' further. With ds = 160 and 0.8 the offsets are 72, 200, 328 and so on.
+        If ds * FtOverload <= 0 Then
+            Errore = True
+            Exit Sub
+        End If
         DistA = ds / 2 * 0.9
         Do
 
