@@ -8,7 +8,7 @@ Public Class ElabDEM
         Dim Documento As CubeDoc.CubeDocument
         Dim PianTrasf As CubeDoc.CubeEntDisPianta
         Dim i, j, NumElTipo As Integer
-        Dim ElementiAdded As Short
+        Dim ElementiAdded As Integer
         Dim vertic(3) As CubeDoc.Types.co3d
         Dim p2 As CubeDoc.Types.co2d
         Dim poli() As CubeDoc.Types.co2d

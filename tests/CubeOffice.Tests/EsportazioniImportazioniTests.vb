@@ -97,4 +97,30 @@ Public Class EsportazioniImportazioniTests
         End Try
     End Sub
 
+    ' DTM da DEM (ElabDEM.DTMdaDEM) su una griglia di 130 x 130 nodi tutta dentro il poligono: 2 x 129 x 129
+    ' triangoli, più di quanti ne conta uno Short
+    <Fact>
+    Public Sub DTMdaDEM_GrigliaGrande_TuttiITriangoli()
+        Dim campo As FieldInfo = Globali.GetField("ThpDEM", Privato)
+        Dim salvato As Object = campo.GetValue(Nothing)
+        Try
+            Dim dem(1) As CubeDoc.Types.DEM
+            dem(1).NColonne = 130 : dem(1).NRighe = 130 : dem(1).magliaX = 1 : dem(1).magliaY = 1
+            ReDim dem(1).quotaM(130, 130)
+            ConRito(Sub(f)
+                        campo.SetValue(Nothing, dem)
+                        Dim entita As CubeDoc.CubeEntDisPianta = Documento().GetEntDisPianta()
+                        Dim poligono As CubeDoc.Types.Disegno = entita.AddNewEntityOfType(CType(8, CubeDoc.Types.EntityTypeEnum))
+                        poligono.Num = 5 : poligono.Flag = 1
+                        ReDim poligono.Vertex(5)
+                        poligono.Vertex(2).x = 200 : poligono.Vertex(3).x = 200 : poligono.Vertex(3).y = 200 : poligono.Vertex(4).y = 200
+                        Dim prima As Integer = entita.GetCount()
+                        Call New CubeOffice.ElabDEM().DTMdaDEM(prima, 1)
+                        Assert.Equal(prima + 2 * 129 * 129, entita.GetCount())
+                    End Sub)
+        Finally
+            campo.SetValue(Nothing, salvato)
+        End Try
+    End Sub
+
 End Class
