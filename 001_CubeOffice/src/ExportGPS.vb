@@ -225,6 +225,7 @@ Public Class ExportGPS
         Dim Associazione As Double = 0.0
         Dim Propr1 As Short = 1
 
+        Try
         Select Case what
             Case "rw5out"
 
@@ -630,7 +631,7 @@ Public Class ExportGPS
 
                 Next
         End Select
-        For I = 1 To var_global.LibrettiMisure.GetUpperBound(0)
+        For I = 1 To If(var_global.LibrettiMisure Is Nothing, 0, var_global.LibrettiMisure.GetUpperBound(0))
 
             Try
                 With var_global.LibrettiMisure(I)
@@ -1011,7 +1012,7 @@ Public Class ExportGPS
                                         ' upper-triangular 3×3 matrix.
                                         header = "G2, VX" & var_global.MyOutFormat(Val(var_global.StrEstr(0)), "0.000000", 0) & ",VY" & var_global.MyOutFormat(Val(var_global.StrEstr(3)), "0.000000", 0) & ",VZ" & var_global.MyOutFormat(Val(var_global.StrEstr(5)), "0.000000", 0)
                                         F0.WriteLine(header)
-                                        header = "G3, XY" & var_global.MyOutFormat(Val(var_global.StrEstr(1)), "0.000000", 0) & ",XY" & var_global.MyOutFormat(Val(var_global.StrEstr(2)), "0.000000", 0) & ",YZ" & var_global.MyOutFormat(Val(var_global.StrEstr(4)), "0.000000", 0)
+                                        header = "G3, XY" & var_global.MyOutFormat(Val(var_global.StrEstr(1)), "0.000000", 0) & ",XZ" & var_global.MyOutFormat(Val(var_global.StrEstr(2)), "0.000000", 0) & ",YZ" & var_global.MyOutFormat(Val(var_global.StrEstr(4)), "0.000000", 0)
                                         F0.WriteLine(header)
                                     End If
                                 Catch ex As Exception
@@ -1072,6 +1073,7 @@ Public Class ExportGPS
                                     bw.Write(Longitude)
                                     bw.Write(ellipsHeight)
 
+                                    gpshant = var_global.LibrettiMisure(I).PuntiGPS(A).gpsHantenna(B)
                                     bw.Write(gpshant)
 
                                     bw.Write(var_global.LibrettiMisure(I).PuntiGPS(A).gpsCenterPhaseZ)
@@ -1325,7 +1327,7 @@ Public Class ExportGPS
                                 a6 = ((Math.PI / 2) + a3)
 
                                 If a6 > 2 * Math.PI Then
-                                    a6 = 2 * Math.PI - a6
+                                    a6 = a6 - 2 * Math.PI
                                 End If
                                 px(0) = ed.Vertex(1).x + a2 * Math.Sin(a6)
                                 py(0) = ed.Vertex(1).y + a2 * Math.Cos(a6)
@@ -1402,6 +1404,13 @@ Public Class ExportGPS
                 F0.Close()
                 F0.Dispose()
         End Select
+        Catch
+            If F0 IsNot Nothing Then F0.Dispose()
+            If bw IsNot Nothing Then bw.Dispose()
+            If Fso IsNot Nothing Then Fso.Dispose()
+            con.Dispose()
+            Throw
+        End Try
 
         frmExportGPS.Close()
         frmExportGPS.Dispose()

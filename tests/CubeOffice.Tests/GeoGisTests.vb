@@ -122,4 +122,39 @@ Public Class GeoGisTests
         Assert.Equal({"G1", "G2"}, nomi)
     End Sub
 
+    ' "Esporta GeoGIS" (ExportGPS "geogisout") dopo l'importazione: il primo punto porta nel file la
+    ' sua altezza dell'antenna (2 m).
+    <Fact>
+    Public Sub EsportazioneGeoGis_AltezzaAntennaNelFile()
+        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "geogis_" & Guid.NewGuid.ToString("N") & ".gps")
+        Dim uscita As String = Path.Combine(Path.GetTempPath(), "geogis_" & Guid.NewGuid.ToString("N") & ".gps")
+        ScriveGps(nomeFile)
+        ConRito(Sub(f)
+                    Clic(f, "RibbonButtonImportaGeoGis")
+                    f.EsportaFileGPS("geogisout")
+                End Sub, Function(d)
+                             If TypeOf d Is CubeOffice.FrmImpGeoGis OrElse TypeOf d Is CubeOffice.frmExportGPS Then
+                                 d.Controls.Find("txt_file", True).Cast(Of TextBox).First.Text = If(TypeOf d Is CubeOffice.FrmImpGeoGis, nomeFile, uscita)
+                                 Pulsante(d, "btnAvanti").PerformClick()
+                             ElseIf d.AcceptButton IsNot Nothing Then
+                                 d.AcceptButton.PerformClick()
+                             Else
+                                 Return False
+                             End If
+                             Return True
+                         End Function)
+        File.Delete(nomeFile)
+        ' intestazione, simboli e layer contati da un Int16, nessun disegno; poi il punto: tipo, x, y,
+        ' z, modo 4, blocco 10, latitudine, longitudine, altezza e l'altezza dell'antenna
+        Using r As New BinaryReader(File.OpenRead(uscita))
+            r.ReadBytes(56)
+            For n As Integer = 1 To 2
+                For k As Integer = 1 To r.ReadInt16() : r.ReadBytes(r.ReadInt16()) : Next
+            Next
+            r.ReadBytes(56)
+            Assert.Equal(2.0, r.ReadDouble())
+        End Using
+        File.Delete(uscita)
+    End Sub
+
 End Class
