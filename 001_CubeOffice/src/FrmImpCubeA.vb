@@ -389,6 +389,10 @@ Public Class FrmImpCubeA
                             End If
                         Catch ex As Exception
 
+                        Finally
+                            If Not (IsNothing(dataReader_SA)) Then
+                                dataReader_SA.Close()
+                            End If
                         End Try
                     End If
 
@@ -951,6 +955,8 @@ Public Class FrmImpCubeA
                             Dim Ent As CubeDoc.Types.Disegno = Nothing
                             Select Case EntType
                                 Case 1 'POINT
+                                    ContaRiserva += 1
+                                    ReDim Preserve RiseravaGeografiche(ContaRiserva)
                                     ReDim Preserve RiseravaGeografiche(ContaRiserva).iFase(2)
                                     ReDim Preserve RiseravaGeografiche(ContaRiserva).Week(2)
                                     ReDim Preserve RiseravaGeografiche(ContaRiserva).Seconds(2)
@@ -1082,8 +1088,8 @@ Public Class FrmImpCubeA
                                             Dim dhg As Double = 1 / 3600000
                                             Dim dvg As Double = 1 / 3600000
 
-                                            Dim dv As Double = Ent.Vertex(3).x - Ent.Vertex(1).x
-                                            Dim dz As Double = Ent.Vertex(3).y - Ent.Vertex(1).y
+                                            Dim dv As Double = Ent.Vertex(2).x - Ent.Vertex(1).x
+                                            Dim dz As Double = Ent.Vertex(2).y - Ent.Vertex(1).y
                                             Dim azimuth As Double
 
                                             Dim Arc As Double
@@ -1487,10 +1493,10 @@ Public Class FrmImpCubeA
                                             Ent.Vertex(1).z = EntZArray(0)
                                             Ent.Vertex(2).x = Raggio
 
-                                            If ((EntXArray(0) - Raggio) < MinX) Then MinX = EntXArray(0) - Raggio
-                                            If ((EntYArray(0) - Raggio) < MinY) Then MinY = EntYArray(0) - Raggio
-                                            If ((EntXArray(0) + Raggio) > MaxX) Then MaxX = EntXArray(0) + Raggio
-                                            If ((EntYArray(0) + Raggio) > MaxY) Then MaxY = EntYArray(0) + Raggio
+                                            If ((XcC - Raggio) < MinX) Then MinX = XcC - Raggio
+                                            If ((YcC - Raggio) < MinY) Then MinY = YcC - Raggio
+                                            If ((XcC + Raggio) > MaxX) Then MaxX = XcC + Raggio
+                                            If ((YcC + Raggio) > MaxY) Then MaxY = YcC + Raggio
 
                                             ReDim Preserve RiseravaGeografiche(ContaRiserva).CoordG(1)
                                             ReDim Preserve RiseravaGeografiche(ContaRiserva).iFase(1)
@@ -1694,7 +1700,7 @@ Public Class FrmImpCubeA
         ColoreFixed = Formfe.ColoreFixed
         ColoreFloat = Formfe.ColoreFloat
         ColoreSbas = Formfe.ColoreSbas
-        ColoreDgps = Formfe.ColoreSbas
+        ColoreDgps = Formfe.ColoreDgps
         ColoreSingle = Formfe.ColoreSingle
         ColorePPP = Formfe.ColorePPP
         NumeroSimboloFixed = Formfe.NumeroSimboloFixed
@@ -1872,11 +1878,11 @@ Public Class FrmImpCubeA
     ''' </summary>
     Private Sub FrmImpCubeA_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim BrZp As New SolidBrush(Color.White)
-        Me.CreateGraphics.FillRectangle(BrZp, 0, 0, Me.ClientRectangle.Width, 60)
+        e.Graphics.FillRectangle(BrZp, 0, 0, Me.ClientRectangle.Width, 60)
 
         lbl_istruz.BackColor = BrZp.Color
 
-        Me.CreateGraphics.DrawImage(My.Resources.GPS48, 10, 4, 47, 53)
+        e.Graphics.DrawImage(My.Resources.GPS48, 10, 4, 47, 53)
         BrZp.Dispose()
     End Sub
 
