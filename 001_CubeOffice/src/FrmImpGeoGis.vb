@@ -123,9 +123,9 @@ Public Class FrmImpGeoGis
 
     Private Sub FrmImpGeoGis_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Dim SFondo As New SolidBrush(Color.White)
-        Me.CreateGraphics.FillRectangle(SFondo, 0, 0, Me.ClientRectangle.Width, 60)
+        e.Graphics.FillRectangle(SFondo, 0, 0, Me.ClientRectangle.Width, 60)
         lbl_istruz.BackColor = SFondo.Color
-        Me.CreateGraphics.DrawImage(My.Resources.GPS48, 10, 4, 47, 53)
+        e.Graphics.DrawImage(My.Resources.GPS48, 10, 4, 47, 53)
         SFondo.Dispose()
     End Sub
     Private Sub btnAnnulla_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAnnulla.Click
@@ -162,7 +162,7 @@ Public Class FrmImpGeoGis
             If InStr(stringa, "**") Then stringa = "**Picture list**"
             If stringa = "**Picture list**" Then
                 ContaFotografie = binary_r.ReadInt16
-                ReDim Fotografie(ContaFotografie - 1)
+                ReDim Preserve Fotografie(ContaFotografie - 1)
                 LeggeStringa(titolo)
                 LeggeStringa(Nomefootografia)
                 Fotografie(ContaFotografie - 1) = Nomefootografia
@@ -573,7 +573,7 @@ Public Class FrmImpGeoGis
             ColoreFixed = CaratteristicaGps.ColoreFixed
             ColoreFloat = CaratteristicaGps.ColoreFloat
             ColoreSbas = CaratteristicaGps.ColoreSbas
-            ColoreDgps = CaratteristicaGps.ColoreSbas
+            ColoreDgps = CaratteristicaGps.ColoreDgps
             ColoreSingle = CaratteristicaGps.ColoreSingle
             ColorePPP = CaratteristicaGps.ColorePPP
             NumeroSimboloFixed = CaratteristicaGps.NumeroSimboloFixed
