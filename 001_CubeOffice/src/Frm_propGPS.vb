@@ -50,10 +50,10 @@ Public Class Frm_propGPS
                 'se è presente il segno ° allora le coordinate sono già in gms
                 If InStr(coordLat, "°") > 0 Then Exit Sub
                 coordLon = txt_Longitudine.Text
-                ' Val reads only the leading number, always with "." as decimal separator; text
-                ' with no number gives 0.
-                coordLatD = Val(txt_latitudine.Text)
-                coordLonD = Val(txt_Longitudine.Text)
+                ' Val reads only the leading number, always with "." as decimal separator, hence
+                ' the comma replacement; text with no number gives 0.
+                coordLatD = Val(txt_latitudine.Text.Replace(",", "."))
+                coordLonD = Val(txt_Longitudine.Text.Replace(",", "."))
 
                 Call RefSystemDatum.Geodesia.EstraeStringheLatLong(coordLatD, coordLat, coordLonD, coordLon)
                 txt_latitudine.Text = coordLat
@@ -73,7 +73,7 @@ Public Class Frm_propGPS
         End Try
     End Sub
     Private Sub lbl_DataBasetx_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbl_DataBasetx.Click
-        If lbl_DataBase.Text = MsgLoader.GetMsg(2214) Then Exit Sub
+        If lbl_DataBasetx.Text = MsgLoader.GetMsg(2214) Then Exit Sub
         Dim info As Integer
         Try
             ' GetUpperBound throws when the array is Nothing, which counts as 0. The dialog opens
