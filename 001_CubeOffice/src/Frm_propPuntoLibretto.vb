@@ -152,7 +152,8 @@ Public Class Frm_propPuntoLibretto
 
     ''' <summary>
     ''' Both branches write each checked value into the field book as soon as it passes its check.
-    ''' If a later check exits, the earlier writes stay, and ch is not applied.
+    ''' If a later check exits, the earlier writes stay; ch is applied only when the station
+    ''' height is refused.
     ''' </summary>
     Private Sub btn_sel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_sel.Click
         Dim ch As Boolean = False
@@ -198,11 +199,14 @@ Public Class Frm_propPuntoLibretto
             hstaz = Localized.Str2Double(Me.txt_hStazione.Text, -9999)
             If hstaz = -9999 Then
                 MessageBox.Show(MsgLoader.GetMsg(2357), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning) 'Il formato inserito non è valido!
+                If ch Then LibrettiMisure(param.idlib).daRielaborare = True
                 Exit Sub
             End If
-            If hstaz <> LibrettiMisure(param.idlib).FieldBook(param.j).HsStazione _
-            Then ch = True
-            LibrettiMisure(param.idlib).FieldBook(param.j).HsStazione = hstaz
+            If Me.txt_hStazione.Text <> MyOutFormat(LibrettiMisure(param.idlib).FieldBook(param.j).HsStazione, dec_mis, 0) Then
+                If hstaz <> LibrettiMisure(param.idlib).FieldBook(param.j).HsStazione _
+                Then ch = True
+                LibrettiMisure(param.idlib).FieldBook(param.j).HsStazione = hstaz
+            End If
 
             '3) Verifico l'informazione della stazione
             Dim infostaz As String
@@ -240,9 +244,11 @@ Public Class Frm_propPuntoLibretto
                 MessageBox.Show(MsgLoader.GetMsg(2357), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning) 'Il formato inserito non è valido!
                 Exit Sub
             End If
-            If hstrum <> LibrettiMisure(param.idlib).FieldBook(param.j).HpPunto(param.k) _
-            Then ch = True
-            LibrettiMisure(param.idlib).FieldBook(param.j).HpPunto(param.k) = hstrum
+            If Me.txt_altezzaStrumento.Text <> MyOutFormat(LibrettiMisure(param.idlib).FieldBook(param.j).HpPunto(param.k), dec_mis, 0) Then
+                If hstrum <> LibrettiMisure(param.idlib).FieldBook(param.j).HpPunto(param.k) _
+                Then ch = True
+                LibrettiMisure(param.idlib).FieldBook(param.j).HpPunto(param.k) = hstrum
+            End If
 
             '3) Verifico l'informazione del punto
             Dim infopto As String
