@@ -46,9 +46,11 @@ Public Class frm_selezionaTuttiLibretti
     End Sub
     Private Sub frm_selezionaTuttiLibretti_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Dim br As New SolidBrush(System.Drawing.Color.White)
-        CreateGraphics.FillRectangle(br, 0, 20, ClientRectangle.Width, 40)
+        e.Graphics.FillRectangle(br, 0, 20, ClientRectangle.Width, 40)
         lbl_istruz.BackColor = br.Color
-        CreateGraphics.DrawImage(My.Resources.opz_calcolo, 10, 25, 30, 30)
+        Using img = My.Resources.opz_calcolo
+            e.Graphics.DrawImage(img, 10, 25, 30, 30)
+        End Using
         br.Dispose()
     End Sub
     Private Sub btnAnnulla_Click(sender As System.Object, e As System.EventArgs) Handles btnAnnulla.Click
