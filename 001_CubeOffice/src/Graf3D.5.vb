@@ -405,8 +405,8 @@ Partial Public Class Graf3D
                         End If
                         ReDim Punto(200)
                         For j As Integer = 0 To 200
-                            Punto(j).X = RealToScreenX3D(From3Dto2DX(Pc.x - OrigVista3D.x + del.Vertex(2).x * Math.Sin(del.Vertex(2).y + del.Vertex(2).z / 200 * j + 1.5707963267948966), Pc.y - OrigVista3D.y + del.Vertex(2).x * Math.Cos(del.Vertex(2).y + del.Vertex(2).z / 200 * j + 1.5707963267948966), Pc.z - OrigVista3D.z))
-                            Punto(j).Y = RealToScreenY3D(From3Dto2DY(Pc.x - OrigVista3D.x + del.Vertex(2).x * Math.Sin(del.Vertex(2).y + del.Vertex(2).z / 200 * j + 1.5707963267948966), Pc.y - OrigVista3D.y + del.Vertex(2).x * Math.Cos(del.Vertex(2).y + del.Vertex(2).z / 200 * j + 1.5707963267948966), Pc.z - OrigVista3D.z))
+                            Punto(j).X = RealToScreenX3D(From3Dto2DX(Pc.x - OrigVista3D.x + del.Vertex(2).x * Math.Sin(ang + del.Vertex(2).z / 200 * j + 1.5707963267948966), Pc.y - OrigVista3D.y + del.Vertex(2).x * Math.Cos(ang + del.Vertex(2).z / 200 * j + 1.5707963267948966), Pc.z - OrigVista3D.z))
+                            Punto(j).Y = RealToScreenY3D(From3Dto2DY(Pc.x - OrigVista3D.x + del.Vertex(2).x * Math.Sin(ang + del.Vertex(2).z / 200 * j + 1.5707963267948966), Pc.y - OrigVista3D.y + del.Vertex(2).x * Math.Cos(ang + del.Vertex(2).z / 200 * j + 1.5707963267948966), Pc.z - OrigVista3D.z))
                         Next
                         If (del.Vertex(2).x * FattScreen3D > 1 And del.Vertex(2).x * FattScreen3D < 100000) Then
                             BufferGr.DrawLines(PenPuntoCAD, Punto)
