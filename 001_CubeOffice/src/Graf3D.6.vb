@@ -234,6 +234,7 @@ Partial Public Class Graf3D
                     If AngoloTotale < 0 Then AngoloTotale = 2 * Math.PI + AngoloTotale
                 Else
                     ThpCAD = Nothing
+                    DashPen.Dispose()
                     Exit Sub
                 End If
             ' The arc runs from the first click to the second click; the cursor only fixes the
@@ -254,6 +255,7 @@ Partial Public Class Graf3D
                     If AngoloTotale < 0 Then AngoloTotale = (2 * Math.PI + AngoloTotale)
                 Else
                     ThpCAD = Nothing
+                    DashPen.Dispose()
                     Exit Sub
                 End If
         End Select
