@@ -168,7 +168,7 @@ Partial Public Class Graf3D
                     Select Case de.Tipo
 
                         Case TipoElemento.LINEA, TipoElemento.LINEA_INFINITA
-                            If Not b.LineTypeByIndex(ndx).MultiCaps Then
+                            If ndx = 0 OrElse Not b.LineTypeByIndex(ndx).MultiCaps Then
                                 BufferGr.DrawLine(Pens, RealToScreenX3D(From3Dto2DX(de.Vertex(1).x - OrigVista3D.x, de.Vertex(1).y - OrigVista3D.y, de.Vertex(1).z - OrigVista3D.z)), RealToScreenY3D(From3Dto2DY(de.Vertex(1).x - OrigVista3D.x, de.Vertex(1).y - OrigVista3D.y, de.Vertex(1).z - OrigVista3D.z)), RealToScreenX3D(From3Dto2DX(de.Vertex(2).x - OrigVista3D.x, de.Vertex(2).y - OrigVista3D.y, de.Vertex(2).z - OrigVista3D.z)), RealToScreenY3D(From3Dto2DY(de.Vertex(2).x - OrigVista3D.x, de.Vertex(2).y - OrigVista3D.y, de.Vertex(2).z - OrigVista3D.z)))
                             Else
                                 Coseno = From3Dto2DX(de.Vertex(2).x - OrigVista3D.x, de.Vertex(2).y - OrigVista3D.y, de.Vertex(2).z - OrigVista3D.z) - From3Dto2DX(de.Vertex(1).x - OrigVista3D.x, de.Vertex(1).y - OrigVista3D.y, de.Vertex(1).z - OrigVista3D.z)
@@ -193,7 +193,7 @@ Partial Public Class Graf3D
                             '' Una circonferenza
                         Case TipoElemento.CIRCONFERENZA
                             ' MultiCaps line types draw circles and arcs as plain solid curves.
-                            If b.LineTypeByIndex(ndx).MultiCaps Then
+                            If ndx <> 0 AndAlso b.LineTypeByIndex(ndx).MultiCaps Then
                                 Pens.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
                                 Pens.EndCap = Drawing2D.LineCap.Flat
                                 Pens.StartCap = Drawing2D.LineCap.Flat
@@ -211,7 +211,7 @@ Partial Public Class Graf3D
 
                             ' Un arco di circonferenza 
                         Case TipoElemento.ARCO
-                            If b.LineTypeByIndex(CInt(ndx)).MultiCaps Then
+                            If ndx <> 0 AndAlso b.LineTypeByIndex(CInt(ndx)).MultiCaps Then
                                 Pens.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
                                 Pens.EndCap = Drawing2D.LineCap.Flat
                                 Pens.StartCap = Drawing2D.LineCap.Flat
@@ -332,7 +332,7 @@ Partial Public Class Graf3D
                                 PointsArr(Iter - 1).X = RealToScreenX3D(From3Dto2DX(de.Vertex(Iter).x - OrigVista3D.x, de.Vertex(Iter).y - OrigVista3D.y, de.Vertex(Iter).z - OrigVista3D.z))
                                 PointsArr(Iter - 1).Y = RealToScreenY3D(From3Dto2DY(de.Vertex(Iter).x - OrigVista3D.x, de.Vertex(Iter).y - OrigVista3D.y, de.Vertex(Iter).z - OrigVista3D.z))
                             Next
-                            If Not b.LineTypeByIndex(CInt(ndx)).MultiCaps Then
+                            If ndx = 0 OrElse Not b.LineTypeByIndex(CInt(ndx)).MultiCaps Then
                                 BufferGr.DrawLines(Pens, PointsArr)
                             Else
                                 ' With MultiCaps, each of the Num-1 segments gets its own motif
@@ -364,6 +364,7 @@ Partial Public Class Graf3D
                             If TriangleFill Then
                                 ' The optional fill uses the pen colour at alpha 64 of 255, which
                                 ' is about 25 %.
+                                BrushObjFill.Dispose()
                                 BrushObjFill = New SolidBrush(Color.FromArgb(64, Pens.Color))
                                 BufferGr.FillPolygon(BrushObjFill, PointsArr)
                             End If
@@ -395,6 +396,7 @@ Partial Public Class Graf3D
                             ElseIf de.TipoLin = 2 Then
                                 ' The terminator is a solid triangle on Vertex(2), Vertex(3) and
                                 ' Vertex(4) in the pen colour.
+                                BrushObjFill.Dispose()
                                 BrushObjFill = New SolidBrush(Pens.Color)
                                 ReDim PointsArr(2)
                                 PointsArr(0).X = RealToScreenX3D(From3Dto2DX(de.Vertex(2).x - OrigVista3D.x, de.Vertex(2).y - OrigVista3D.y, de.Vertex(2).z - OrigVista3D.z))
@@ -446,6 +448,10 @@ Partial Public Class Graf3D
                 BrushSfondo.Dispose()
 
 
+            Else
+                PathLineArr.Dispose()
+                BrushObjFill.Dispose()
+                BrushSfondo.Dispose()
             End If
         End With
 
