@@ -101,6 +101,7 @@ Partial Public Class Graf3D
                 'e non il fattore usato nello schermo 3D(4 dovrebbe essere anzichè 1000)
                 'perchè usare tale fattore avrebbe provocato l'invisibilità dei nomi perchè troppo piccoli
                 If hh > 2 Then 'Visulizo il nome solo se alto almeno 2 mm
+                    FontEtic.Dispose()
                     FontEtic = New Font(pt.NomeFont, hh, FontStyle.Regular)
 
                     etic = pt.Etichetta.Replace("[nome]", pt.Nome).Replace("[descrizione]", pt.Descrizione).Replace("[codice]", pt.Code) _
@@ -158,6 +159,7 @@ Partial Public Class Graf3D
         BrushTesto.Dispose()
         FontEtic.Dispose()
         BrushSfondo.Dispose()
+        p.Dispose()
 
     End Sub
 
@@ -241,6 +243,7 @@ Partial Public Class Graf3D
                 contorno(i1 - 1).X = CInt(RealToScreenX3D(From3Dto2DX(k.vertex(i1).x - OrigVista3D.x, k.vertex(i1).y - OrigVista3D.y, k.vertex(i1).z - OrigVista3D.z)))
                 contorno(i1 - 1).Y = CInt(RealToScreenY3D(From3Dto2DY(k.vertex(i1).x - OrigVista3D.x, k.vertex(i1).y - OrigVista3D.y, k.vertex(i1).z - OrigVista3D.z)))
             Next
+            br.Dispose()
             br = New SolidBrush(Color.FromArgb(128, Drawing.Color.Orange))
             BufferGraphic.FillPolygon(br, contorno)
         End If
@@ -252,6 +255,7 @@ Partial Public Class Graf3D
                 contorno(i1 - 1).X = CInt(RealToScreenX3D(From3Dto2DX(k.vertex(i1).x - OrigVista3D.x, k.vertex(i1).y - OrigVista3D.y, k.vertex(i1).z - OrigVista3D.z)))
                 contorno(i1 - 1).Y = CInt(RealToScreenY3D(From3Dto2DY(k.vertex(i1).x - OrigVista3D.x, k.vertex(i1).y - OrigVista3D.y, k.vertex(i1).z - OrigVista3D.z)))
             Next
+            br.Dispose()
             br = New SolidBrush(Color.FromArgb(128, Drawing.Color.White))
             BufferGraphic.FillPolygon(br, contorno)
         End If
@@ -263,6 +267,7 @@ Partial Public Class Graf3D
                 contorno(i1 - 1).X = CInt(RealToScreenX3D(From3Dto2DX(k.vertex(i1).x - OrigVista3D.x, k.vertex(i1).y - OrigVista3D.y, k.vertex(i1).z - OrigVista3D.z)))
                 contorno(i1 - 1).Y = CInt(RealToScreenY3D(From3Dto2DY(k.vertex(i1).x - OrigVista3D.x, k.vertex(i1).y - OrigVista3D.y, k.vertex(i1).z - OrigVista3D.z)))
             Next
+            br.Dispose()
             br = New SolidBrush(Color.FromArgb(128, Drawing.Color.Gray))
             BufferGraphic.FillPolygon(br, contorno)
         End If
@@ -274,6 +279,7 @@ Partial Public Class Graf3D
                 contorno(i1 - 1).X = CInt(RealToScreenX3D(From3Dto2DX(k.vertex(i1).x - OrigVista3D.x, k.vertex(i1).y - OrigVista3D.y, k.vertex(i1).z - OrigVista3D.z)))
                 contorno(i1 - 1).Y = CInt(RealToScreenY3D(From3Dto2DY(k.vertex(i1).x - OrigVista3D.x, k.vertex(i1).y - OrigVista3D.y, k.vertex(i1).z - OrigVista3D.z)))
             Next
+            br.Dispose()
             br = New SolidBrush(Color.FromArgb(128, Drawing.Color.Cyan))
             BufferGraphic.FillPolygon(br, contorno)
         End If
