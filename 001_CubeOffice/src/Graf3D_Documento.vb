@@ -89,10 +89,8 @@ Partial Public Class Graf3D
                                 ' The index runs from 256 at quotaMIN to 1279 at quotaMAX. For
                                 ' example, a height 40% of the way up the range gives
                                 ' 1023*0.4+256 = 665.2, rounded to 665. If quotaMAX equals
-                                ' quotaMIN the division gives NaN, Convert.ToInt16 throws
-                                ' OverflowException, and the handler below swallows it, so no
-                                ' further cells or grids are drawn.
-                                Record = CShort(System.Convert.ToInt16(1023 * (var_global.ThpDEM(jj).quotaM(StepX, StepY) - var_global.ThpDEM(jj).quotaMIN) / LunghezzaColore) + 256)
+                                ' quotaMIN the range is zero and index 256 is used.
+                                Record = CShort(If(LunghezzaColore = 0, 256, System.Convert.ToInt16(1023 * (var_global.ThpDEM(jj).quotaM(StepX, StepY) - var_global.ThpDEM(jj).quotaMIN) / LunghezzaColore) + 256))
                                 BrushGen.Color = SequenzaDegradeColor(Record)
                                 BufferGraphic.FillPolygon(BrushGen, PuntoProiettato)
                             End If
