@@ -161,7 +161,7 @@ Partial Public Class GrafPianta
             Select Case STESSA.Tipo
 
                 Case AppShared.TipoEntita.Linea
-                    If CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps = False Then
+                    If IndexLnType = 0 OrElse CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps = False Then
                         BufferGr.DrawLine(PennaDisegno, RealToScreenX(STESSA.Vertex(1).x), RealToScreenY(STESSA.Vertex(1).y),
                                                         RealToScreenX(STESSA.Vertex(2).x), RealToScreenY(STESSA.Vertex(2).y))
                     Else
@@ -169,7 +169,7 @@ Partial Public Class GrafPianta
                     End If
 
                 Case AppShared.TipoEntita.Cerchio
-                    If CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps Then
+                    If IndexLnType <> 0 AndAlso CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps Then
                         PennaDisegno.DashStyle = DashStyle.Solid
                         PennaDisegno.EndCap = LineCap.Flat
                         PennaDisegno.StartCap = LineCap.Flat
@@ -182,7 +182,7 @@ Partial Public Class GrafPianta
                                                        CSng(STESSA.Vertex(2).x * 2.0 * FattScreen), CSng(STESSA.Vertex(2).x * 2.0 * FattScreen))
 
                 Case AppShared.TipoEntita.Arco
-                    If CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps Then
+                    If IndexLnType <> 0 AndAlso CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps Then
                         PennaDisegno.DashStyle = DashStyle.Solid
                         PennaDisegno.EndCap = LineCap.Flat
                         PennaDisegno.StartCap = LineCap.Flat
@@ -205,7 +205,7 @@ Partial Public Class GrafPianta
                                                          2.0F, 2.0F)
 
                 Case AppShared.TipoEntita.Spline
-                    If CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps Then
+                    If IndexLnType <> 0 AndAlso CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps Then
                         PennaDisegno.DashStyle = DashStyle.Solid
                         PennaDisegno.EndCap = LineCap.Flat
                         PennaDisegno.StartCap = LineCap.Flat
@@ -304,14 +304,14 @@ Partial Public Class GrafPianta
                         Punti(GKCidx - 1).Y = RealToScreenY(STESSA.Vertex(GKCidx).y)
                     Next
 
-                    If CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps = False Then
+                    If IndexLnType = 0 OrElse CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps = False Then
                         BufferGr.DrawLines(PennaDisegno, Punti)
                     Else
                         Call DisegnaLineeConMotivo(BufferGr, STESSA, PennaDisegno, IndexLnType)
                     End If
 
                 Case AppShared.TipoEntita.Tetto
-                    If CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps Then
+                    If IndexLnType <> 0 AndAlso CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps Then
                         PennaDisegno.DashStyle = DashStyle.Solid
                         PennaDisegno.EndCap = LineCap.Flat
                         PennaDisegno.StartCap = LineCap.Flat
@@ -329,6 +329,7 @@ Partial Public Class GrafPianta
 
                     If TriangleFill Then
                         ' Alpha 64 fills at about a quarter of the opacity of the pen colour.
+                        BrushTriangolo.Dispose()
                         BrushTriangolo = New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(64, PennaDisegno.Color))
                         BufferGr.FillPolygon(BrushTriangolo, Punti)
                     End If
@@ -374,7 +375,7 @@ Partial Public Class GrafPianta
                     Font.Dispose()
 
                 Case AppShared.TipoEntita.Quota
-                    If CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps = False Then
+                    If IndexLnType = 0 OrElse CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps = False Then
                         BufferGr.DrawLine(PennaDisegno, RealToScreenX(STESSA.Vertex(1).x), RealToScreenY(STESSA.Vertex(1).y),
                                                         RealToScreenX(STESSA.Vertex(2).x), RealToScreenY(STESSA.Vertex(2).y))
                     Else
@@ -420,6 +421,7 @@ Partial Public Class GrafPianta
                     DeltaY = STESSA.Vertex(2).y - STESSA.Vertex(1).y
                     ThpCad.Azimut(DeltaX, DeltaY, Az)
 
+                    BrushTriangolo.Dispose()
                     BrushTriangolo = New System.Drawing.SolidBrush(PennaDisegno.Color)
 
                     ReDim Punti(3)
@@ -499,7 +501,7 @@ Partial Public Class GrafPianta
                         Punti(GKCidx - 1).Y = RealToScreenY(STESSA.Vertex(GKCidx).y)
                     Next
 
-                    If CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps = False Then
+                    If IndexLnType = 0 OrElse CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps = False Then
                         ' DrawLines leaves the polygon open. Only the Num stored vertices are
                         ' joined.
                         BufferGr.DrawLines(PennaDisegno, Punti)
@@ -547,6 +549,7 @@ Partial Public Class GrafPianta
                     DeltaY = STESSA.Vertex(2).y - STESSA.Vertex(1).y
                     ThpCad.Azimut(DeltaX, DeltaY, Az)
 
+                    BrushTriangolo.Dispose()
                     BrushTriangolo = New Solidbrush(PennaDisegno.Color)
 
                     ReDim Punti(3)
@@ -594,6 +597,7 @@ Partial Public Class GrafPianta
                         BufferGr.DrawLine(PennaDisegno, RealToScreenX(STESSA.Vertex(2).x), RealToScreenY(STESSA.Vertex(2).y),
                                                         RealToScreenX(STESSA.Vertex(4).x), RealToScreenY(STESSA.Vertex(4).y))
                     ElseIf STESSA.TipoLin = 2 Then
+                        BrushTriangolo.Dispose()
                         BrushTriangolo = New Solidbrush(PennaDisegno.Color)
 
                         ReDim Punti(2)
@@ -617,6 +621,7 @@ Partial Public Class GrafPianta
                                                            CSng(STESSA.Vertex(0).y * 1.5 * FattScreen),
                                                            CSng(STESSA.Vertex(0).y * 1.5 * FattScreen))
 
+                        BrushTriangolo.Dispose()
                         BrushTriangolo = New Solidbrush(PennaDisegno.Color)
 
                         ' GDI+ angles run clockwise from +X, so 0–90° and 180–270° fill opposite
@@ -648,7 +653,7 @@ Partial Public Class GrafPianta
                         Punti(GKCidx - 1).Y = RealToScreenY(STESSA.Vertex(GKCidx).y)
                     Next
 
-                    If CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps = False Then
+                    If IndexLnType = 0 OrElse CbLineTable.LineTypeByIndex(IndexLnType).MultiCaps = False Then
                         BufferGr.DrawLines(PennaDisegno, Punti)
                     Else
                         Call DisegnaLineeConMotivo(BufferGr, STESSA, PennaDisegno, IndexLnType)
@@ -680,6 +685,7 @@ Partial Public Class GrafPianta
                     DeltaY = STESSA.Vertex(2).y - STESSA.Vertex(1).y
                     ThpCad.Azimut(DeltaX, DeltaY, Az)
 
+                    BrushTriangolo.Dispose()
                     BrushTriangolo = New System.Drawing.SolidBrush(PennaDisegno.Color)
 
                     ReDim Punti(3)
@@ -701,10 +707,10 @@ Partial Public Class GrafPianta
             ' are released here.
             PennaDisegno.Dispose()
             BrushDisegno.Dispose()
-            Path.Dispose()
-            BrushTriangolo.Dispose()
-            BrushSfondo.Dispose()
         End If
+        Path.Dispose()
+        BrushTriangolo.Dispose()
+        BrushSfondo.Dispose()
     End Sub
 
 End Class
