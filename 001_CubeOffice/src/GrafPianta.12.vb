@@ -67,6 +67,7 @@ Partial Public Class GrafPianta
                 ' 2 gives 5. Labels of 2 or less are skipped as unreadable.
                 FontDim0 = pt.HFont / 1000 * CharFact * FattScreen
                 If FontDim0 > 2 Then
+                    FontNomi.Dispose()
                     FontNomi = New Font(pt.NomeFont, FontDim0, FontStyle.Regular)
                     TxtNome = pt.Etichetta.Replace("[nome]", pt.Nome) _
                                         .Replace("[descrizione]", pt.Descrizione) _
@@ -98,6 +99,7 @@ Partial Public Class GrafPianta
                         If FontDim0 <= 0 Then
                             FontDim0 = pt.HFont / 1000 * CharFact * FattScreen
                         End If
+                        FontNomi.Dispose()
                         FontNomi = New Font(pt.NomeFont, FontDim0, FontStyle.Regular)
                         For k = 2 To RC
                             If Not StrEstr(k - 1).Trim = "" Then
@@ -135,6 +137,7 @@ Partial Public Class GrafPianta
 
 
         FontNomi.Dispose()
+        PunnaAttributiPt.Dispose()
         BrushTesti.Dispose()
         PennelloFondino.Dispose()
 
@@ -213,7 +216,7 @@ Partial Public Class GrafPianta
                 GP1(Cont - 1).X = RealToScreenX(Cntr.vertex(Cont).x)
                 GP1(Cont - 1).Y = RealToScreenY(Cntr.vertex(Cont).y)
             Next
-            PennelloInterno = New SolidBrush(Color.FromArgb(128, Color.Orange))
+            PennelloInterno.Color = Color.FromArgb(128, Color.Orange)
             BufferGraphic.FillPolygon(PennelloInterno, GP1)
         End If
 
@@ -223,7 +226,7 @@ Partial Public Class GrafPianta
                 GP1(Cont - 1).X = RealToScreenX(Cntr.vertex(Cont).x)
                 GP1(Cont - 1).Y = RealToScreenY(Cntr.vertex(Cont).y)
             Next
-            PennelloInterno = New SolidBrush(Color.FromArgb(128, Color.White))
+            PennelloInterno.Color = Color.FromArgb(128, Color.White)
             BufferGraphic.FillPolygon(PennelloInterno, GP1)
         End If
 
@@ -234,7 +237,7 @@ Partial Public Class GrafPianta
                 GP1(Cont - 1).X = RealToScreenX(Cntr.vertex(Cont).x)
                 GP1(Cont - 1).Y = RealToScreenY(Cntr.vertex(Cont).y)
             Next
-            PennelloInterno = New SolidBrush(Color.FromArgb(128, Color.Gray))
+            PennelloInterno.Color = Color.FromArgb(128, Color.Gray)
             BufferGraphic.FillPolygon(PennelloInterno, GP1)
         End If
 
@@ -244,7 +247,7 @@ Partial Public Class GrafPianta
                 GP1(Cont - 1).X = RealToScreenX(Cntr.vertex(Cont).x)
                 GP1(Cont - 1).Y = RealToScreenY(Cntr.vertex(Cont).y)
             Next
-            PennelloInterno = New SolidBrush(Color.FromArgb(128, Color.Cyan))
+            PennelloInterno.Color = Color.FromArgb(128, Color.Cyan)
             BufferGraphic.FillPolygon(PennelloInterno, GP1)
         End If
 
