@@ -304,7 +304,7 @@ Partial Public Class GrafPianta
                 cds_y = RealToScreenY((myDis.Vertex(1).y + myDis.Vertex(2).y) / 2) - 4
                 BufferGr.FillRectangle(MyBrushRed, cds_x, cds_y, 8, 8)
                 BufferGr.DrawRectangle(MyPen, cds_x, cds_y, 8, 8)
-                thp.Azimut(myDis.Vertex(2).x - myDis.Vertex(1).x, myDis.Vertex(2).y - myDis.Vertex(2).y, val_d)
+                thp.Azimut(myDis.Vertex(2).x - myDis.Vertex(1).x, myDis.Vertex(2).y - myDis.Vertex(1).y, val_d)
                 'AGGIUNTA CERCHIO ORIENTAMENTO SEZIONE
                 If (val_d >= 0) And (val_d < Math.PI) Then
                     cds_x = RealToScreenX(myDis.Vertex(2).x + myDis.Vertex(0).x) - 4
@@ -316,8 +316,7 @@ Partial Public Class GrafPianta
                 BufferGr.FillRectangle(MyBrushRed, cds_x, cds_y, 8, 8)
                 BufferGr.DrawRectangle(MyPen, cds_x, cds_y, 8, 8)
                 ReDim pto(3)
-                ' val_d is recomputed from the full segment before the arrows, so they don't
-                ' depend on the value used in the orientation test.
+                ' val_d is recomputed from the full segment before the arrows.
                 thp.Azimut(myDis.Vertex(2).x - myDis.Vertex(1).x, myDis.Vertex(2).y - myDis.Vertex(1).y, val_d)
                 'Freccia Iniziale
                 pt.x = myDis.Vertex(1).x - (10 / FattScreen) * Math.Sin(val_d)
