@@ -64,6 +64,7 @@ Partial Public Class GrafPianta
                 If ShowPointSize <= 0 Then
                     ShowPointSize = pt.HFont / 1000.0F * CharFact * FattScreen
                 End If
+                FontPointChar.Dispose()
                 FontPointChar = New Font(pt.NomeFont, ShowPointSize, FontStyle.Regular)
                 For j = 2 To i
                     If StrEstr(j - 1).Trim <> "" Then
