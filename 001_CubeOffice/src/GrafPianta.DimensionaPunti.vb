@@ -107,9 +107,9 @@ Partial Public Class GrafPianta
                 ArrayPoint(1).Y = RealToScreenY(EntCAD.Vertex(1).y - (EntCAD.Vertex(0).z / 2) * Math.Cos(Alpha - Math.PI / 4))
                 BufferGraphic.DrawLine(Penna, ArrayPoint(0), ArrayPoint(1))
                 ArrayPoint(0).X = RealToScreenX(EntCAD.Vertex(2).x + (EntCAD.Vertex(0).z / 2) * Math.Sin(Alpha - Math.PI / 4))
-                ArrayPoint(0).Y = RealToScreenY(EntCAD.Vertex(2).y - (EntCAD.Vertex(0).z / 2) * Math.Cos(Alpha - Math.PI / 4))
+                ArrayPoint(0).Y = RealToScreenY(EntCAD.Vertex(2).y + (EntCAD.Vertex(0).z / 2) * Math.Cos(Alpha - Math.PI / 4))
                 ArrayPoint(1).X = RealToScreenX(EntCAD.Vertex(2).x - (EntCAD.Vertex(0).z / 2) * Math.Sin(Alpha - Math.PI / 4))
-                ArrayPoint(1).Y = RealToScreenY(EntCAD.Vertex(2).y + (EntCAD.Vertex(0).z / 2) * Math.Cos(Alpha - Math.PI / 4))
+                ArrayPoint(1).Y = RealToScreenY(EntCAD.Vertex(2).y - (EntCAD.Vertex(0).z / 2) * Math.Cos(Alpha - Math.PI / 4))
                 BufferGraphic.DrawLine(Penna, ArrayPoint(0), ArrayPoint(1))
         End Select
     End Sub
