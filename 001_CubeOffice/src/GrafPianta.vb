@@ -471,7 +471,7 @@ Partial Public Class GrafPianta
 
                             Call MemPunto3D(P1ClickX, P1ClickY, P1ClickZ, pt3d(1)) 'Identifica il punto di inserimento
                             Snap_i = i
-                            Snap_Sub_i = k
+                            Snap_Sub_i = 0
                             Exit Sub
                         End If
 
