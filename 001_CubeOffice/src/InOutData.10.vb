@@ -257,6 +257,7 @@ Partial Public Class InOutData
                                         ReDim Preserve LibrettiMisure(NuovoLib)
                                         theBussolaFRM.Close()
                                         theBussolaFRM.Dispose()
+                                        sr.Close()
 
                                         Return False
                                     End If
@@ -316,6 +317,7 @@ Partial Public Class InOutData
                                             ReDim Preserve LibrettiMisure(NuovoLib)
                                             theBussolaFRM.Close()
                                             theBussolaFRM.Dispose()
+                                            sr.Close()
                                             Return False
                                         End If
 
@@ -611,7 +613,7 @@ Partial Public Class InOutData
                                         LetturaVert = Val(StrEstr(3).Replace(",", "."))
                                         Distanza = Val(StrEstr(4).Replace(",", "."))
                                         AltezzaPrisma = Val(StrEstr(5).Replace(",", "."))
-                                        CodiceLetto = StrEstr(5).Trim
+                                        CodiceLetto = StrEstr(6).Trim
                                     Else
                                         LetturaOrizz = Val(StrEstr(2).Replace(",", "."))
                                         LetturaVert = 100
@@ -857,8 +859,8 @@ Partial Public Class InOutData
                                         LibrettiMisure(NuovoLib).PuntiGPS(AttualePunto).gpsScheda(ContaPuntiGps) = 0
                                         LibrettiMisure(NuovoLib).PuntiGPS(AttualePunto).gpsPhoto(ContaPuntiGps) = 0
                                         LibrettiMisure(NuovoLib).PuntiGPS(AttualePunto).gpsPdop(ContaPuntiGps) = 0
-                                        LibrettiMisure(NuovoLib).PuntiGPS(AttualePunto).gpsCoordg(ContaPuntiGps).Lat = theLat
-                                        LibrettiMisure(NuovoLib).PuntiGPS(AttualePunto).gpsCoordg(ContaPuntiGps).Lon = theLon
+                                        LibrettiMisure(NuovoLib).PuntiGPS(AttualePunto).gpsCoordg(ContaPuntiGps).Lat = LatPunto * 180 / Math.PI
+                                        LibrettiMisure(NuovoLib).PuntiGPS(AttualePunto).gpsCoordg(ContaPuntiGps).Lon = LonPunto * 180 / Math.PI
                                         LibrettiMisure(NuovoLib).PuntiGPS(AttualePunto).gpsCoordg(ContaPuntiGps).Alt = theAlt
                                     Else
                                         ' With either reference point missing, no point is added.

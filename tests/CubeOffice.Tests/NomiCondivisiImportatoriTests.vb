@@ -103,6 +103,25 @@ Public Class NomiCondivisiImportatoriTests
         Assert.Equal({1500.02, 2499.99, 50.01}, {Math.Round(punti(0).Pos.x, 3), Math.Round(punti(0).Pos.y, 3), Math.Round(punti(0).Pos.z, 3)})
     End Sub
 
+    ' Il libretto Pregeo da stazione totale: la lettura a P1 con altezza del prisma 1.60 e codice "spigolo".
+    <Fact>
+    Public Sub LibrettoPregeoStazioneTotale_CodiceEAltezzaPrisma()
+        Dim dat As String = Path.Combine(Path.GetTempPath(), "libretto_" & Guid.NewGuid.ToString("N") & ".dat")
+        File.WriteAllText(dat, "1|S1|1.50|st|" & vbCrLf & "2|P1|100.0000|95.0000|50.000|1.60|spigolo|" & vbCrLf)
+        Dim stazione As Object = Nothing
+        ConRito(Sub(f)
+                    Call New CubeOffice.InOutData().ImportaFileDat(dat, False, False)
+                    Dim libretti As Array = CType(Globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
+                    Dim libretto As Object = libretti.GetValue(libretti.GetUpperBound(0))
+                    stazione = CType(libretto.GetType.GetField("FieldBook").GetValue(libretto), Array).GetValue(1)
+                End Sub)
+        File.Delete(dat)
+
+        Dim campo = Function(nome As String) CType(stazione.GetType.GetField(nome).GetValue(stazione), Array).GetValue(1)
+        Assert.Equal("spigolo", CStr(campo("CodicePunto")))
+        Assert.Equal(1.6, CDbl(campo("HpPunto")), 5)
+    End Sub
+
     ' La proposta di aggiornamento (libretto 2) porta il punto 12*, che il libretto 1 ha già.
     <Fact>
     Public Sub PropostaAggiornamento_NomeDiUnAltroLibretto()
