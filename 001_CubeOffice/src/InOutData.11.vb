@@ -248,6 +248,7 @@ Partial Public Class InOutData
         Dim ouf As New StreamWriter(NomeFileBlocco, False, System.Text.Encoding.Default)
 
         Dim layrs(), lay As Types.Layer, totlayer As Short = 0, j As Integer, TotDis As Integer = 0, m As Integer, k As Integer
+        Try
 
         ' Distinct layers cannot outnumber the document's layers, so this size is enough. Index 0
         ' is unused.
@@ -394,8 +395,10 @@ SaltaPto:
 
         ouf.WriteLine("eob" & sep & "0")
 
-        ouf.Close()
-        ouf.Dispose()
+        Finally
+            ouf.Close()
+            ouf.Dispose()
+        End Try
         layrs = Nothing
 
     End Sub
