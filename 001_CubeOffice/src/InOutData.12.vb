@@ -28,7 +28,7 @@ Partial Public Class InOutData
         ' Entities are walked from index 1, so index 0 is never exported.
         For i = 1 To EntProgSez.GetUpperBound(0)
             If EntProgSez(i).TipoProg > 0 And EntProgSez(i).Sel = True Then
-                count2 = count2 + 1 'esporto queste entita nel file
+                If Not IsNothing(EntProgSez(i).Vertex2D) Then count2 = count2 + 1 'esporto queste entita nel file
                 ' Names are compared ignoring case, so each layer is written once. When the loop
                 ' runs out, ix1 ends at count1 + 1, which the test below uses to detect a new
                 ' name.
@@ -204,7 +204,7 @@ Partial Public Class InOutData
                                         NewLayer(count).bloccato = System.Convert.ToBoolean(StrEstr(0))
                                         NewLayer(count).colore = Val(StrEstr(1))
                                         NewLayer(count).LineTypeScale = Val(StrEstr(2))
-                                        NewLayer(count).no_print = Not (Val(StrEstr(3)) = 0)
+                                        NewLayer(count).no_print = System.Convert.ToBoolean(StrEstr(3))
                                         NewLayer(count).Nome = StrEstr(4)
                                         NewLayer(count).spessore = Val(StrEstr(5))
                                         NewLayer(count).tipo_linea = Val(StrEstr(6))
