@@ -327,7 +327,7 @@ Partial Public Class InOutData
                                     If cubelayer.LineTypeScale = 0 Then
                                         cubelayer.LineTypeScale = 1
                                     End If
-                                    cubelayer.no_print = Val(StrEstr(3))
+                                    cubelayer.no_print = Convert.ToBoolean(StrEstr(3))
                                     cubelayer.Nome = StrEstr(4)
                                     cubelayer.spessore = Convert.ToInt32(StrEstr(5))
                                     If cubelayer.spessore = 0 Then
@@ -1519,6 +1519,12 @@ Partial Public Class InOutData
                                                         EntProgSez(nAccCar).Vertex2D(i).x = Val(Riga)
                                                         Riga = strFdS.ReadLine
                                                         EntProgSez(nAccCar).Vertex2D(i).y = Val(Riga)
+                                                    Next
+                                                Else
+                                                    nVertex = Val(StrEstr(16))
+                                                    For i = 0 To nVertex
+                                                        Riga = strFdS.ReadLine
+                                                        Riga = strFdS.ReadLine
                                                     Next
                                                 End If
                                             Else

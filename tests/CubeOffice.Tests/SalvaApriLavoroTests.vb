@@ -117,6 +117,31 @@ Public Class SalvaApriLavoroTests
         End Sub)
     End Sub
 
+    ' il layer 1 "non stampare", salvato e riaperto, resta "non stampare"
+    <Fact>
+    Public Sub LayerNonStampabile_SiRiapreNonStampabile()
+        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "lavoro_" & Guid.NewGuid.ToString("N") & ".thp")
+        Dim valori As Dictionary(Of String, Object) = ValoriImpostazioni()
+        ConRito(Sub(f)
+            Documento().GetLayers().LayerByIndex(1).no_print = True
+            SenzaModali(Sub()
+                            Try
+                                GetType(CubeOffice.rito).GetMethod("SalvaLavoro", Privato).Invoke(f, {nomeFile, False, 1S})
+                                Documento().GetLayers().LayerByIndex(1).no_print = False
+                                GetType(CubeOffice.rito).GetMethod("ApriFileRecente", Privato).Invoke(f, {nomeFile})
+                            Finally
+                                File.Delete(nomeFile)
+                                File.Delete(Path.ChangeExtension(nomeFile, "tbk"))
+                                RipristinaImpostazioni(valori)
+                            End Try
+                        End Sub)
+
+            Dim nonStampare As Boolean = Documento().GetLayers().LayerByIndex(1).no_print
+            Documento().GetLayers().LayerByIndex(1).no_print = False
+            Assert.True(nonStampare)
+        End Sub)
+    End Sub
+
     <Fact>
     Public Sub LineaCancellata_AnnullaLaRiportaComEra()
         ConRito(Sub(f)
