@@ -45,6 +45,7 @@ Partial Public Class InOutData
             Exit Sub
         End Try
 
+        Try
         calcR = New CalcRaster
         LineStr = ""
 
@@ -68,7 +69,7 @@ Partial Public Class InOutData
         ' without this Replace keep the culture's separator.
         sw.WriteLine("UniMisDist" & ControlChars.SOH & UniMisDist.ToString.Trim.Replace(",", "."))    '12-nonused
         sw.WriteLine("UniMisAngle" & ControlChars.SOH & UniMisAngle.ToString.Trim.Replace(",", "."))  '13-DM
-        sw.WriteLine("ScalaPianta" & ControlChars.SOH & ScalaPianta.ToString.Trim)    '0-10
+        sw.WriteLine("ScalaPianta" & ControlChars.SOH & ScalaPianta.ToString.Trim.Replace(",", "."))    '0-10
         sw.WriteLine("SpessoriVideo" & ControlChars.SOH & SpessoriVideo.ToString.Trim)    '0-10
         sw.WriteLine("SistCat" & ControlChars.SOH & SistCat.ToString.Trim)
         ' The active layer is stored by name, not by index.
@@ -211,7 +212,7 @@ Partial Public Class InOutData
                                     ele.Bmp.Save(ele.FileRaster, System.Drawing.Imaging.ImageFormat.Bmp)    '10
                                 Case "gif"
                                     ele.Bmp.Save(ele.FileRaster, System.Drawing.Imaging.ImageFormat.Gif)
-                                Case "exif"
+                                Case "xif"
                                     ele.Bmp.Save(ele.FileRaster, System.Drawing.Imaging.ImageFormat.Exif)
                                 Case "jpg"
                                     ele.Bmp.Save(ele.FileRaster, System.Drawing.Imaging.ImageFormat.Jpeg)
@@ -674,7 +675,7 @@ Partial Public Class InOutData
                                 LibrettiMisure(j).FieldBook(i).ColoreTxtPunto(k).ToString() & ControlChars.SOH &
                                 LibrettiMisure(j).FieldBook(i).DimSimbPunto(k).ToString().Trim().Replace(",", ".") & ControlChars.SOH &
                                 LibrettiMisure(j).FieldBook(i).RotSimbPunto(k).ToString().Trim().Replace(",", ".") & ControlChars.SOH &
-                                LibrettiMisure(j).FieldBook(i).HFontPunto(k) & ControlChars.SOH &
+                                LibrettiMisure(j).FieldBook(i).HFontPunto(k).ToString().Trim().Replace(",", ".") & ControlChars.SOH &
                                 LibrettiMisure(j).FieldBook(i).NomeFontPunto(k) & ControlChars.SOH &
                                 LibrettiMisure(j).FieldBook(i).OffsetPunto(k).x.ToString().Trim().Replace(",", ".") & ControlChars.SOH &
                                 LibrettiMisure(j).FieldBook(i).OffsetPunto(k).y.ToString().Trim().Replace(",", ".") & ControlChars.SOH &
@@ -1206,8 +1207,8 @@ Partial Public Class InOutData
                                  GPSDataBase(j).IndLibretto.ToString().Trim() & ControlChars.SOH &
                                  GPSDataBase(j).IndBase.ToString().Trim() & ControlChars.SOH &
                                  GPSDataBase(j).IndPunto.ToString().Trim() & ControlChars.SOH &
-                                 GPSDataBase(j).NomeScheda.Trim() & ControlChars.SOH &
-                                 GPSDataBase(j).Titolo.Trim() & ControlChars.SOH &
+                                 ("" & GPSDataBase(j).NomeScheda).Trim() & ControlChars.SOH &
+                                 ("" & GPSDataBase(j).Titolo).Trim() & ControlChars.SOH &
                                  GPSDataBase(j).Risposta.Trim() & ControlChars.SOH &
                                  GPSDataBase(j).Delete.ToString())    '28
                 Next j
@@ -1267,9 +1268,11 @@ Partial Public Class InOutData
 
         End Try
 
+        Finally
         ' Close flushes the buffered text to disk, so the file is complete only after this line.
         sw.Close()
         sw.Dispose()
+        End Try
         ' Only a full save marks the project as saved. A Fast save leaves the unsaved state as it
         ' was.
         If Fast = False Then Salvato = True
