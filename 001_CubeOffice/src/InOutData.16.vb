@@ -36,7 +36,7 @@ Partial Public Class InOutData
             Exit Sub
         End Try
 
-
+        Try
         sdfOut.WriteLine("[variabili]")
 
 
@@ -49,7 +49,7 @@ Partial Public Class InOutData
         sdfOut.WriteLine("UniMisAngle" & sep & UniMisAngle.ToString.Trim.Replace(",", "."))
 
         'ScalaPianta--------------------------------------------------
-        sdfOut.WriteLine("ScalaPianta" & sep & ScalaPianta.ToString.Trim)
+        sdfOut.WriteLine("ScalaPianta" & sep & ScalaPianta.ToString.Trim.Replace(",", "."))
 
         'Spessori Video--------------------------------------------------
         sdfOut.WriteLine("SpessoriVideo" & sep & SpessoriVideo.ToString.Trim)
@@ -129,9 +129,11 @@ Partial Public Class InOutData
 
 
 
+        Finally
         ' Close flushes the buffered lines; the file is incomplete until this runs.
         sdfOut.Close()
         sdfOut.Dispose()
+        End Try
     End Sub
 
     Public Sub ApriModelloLavoro(ByVal FileModello As String, ByVal VersioneFile As Short, ByRef ScalaPianta As Single, ByRef SpessoriVideo As Boolean, ByRef DMOffSet1 As Single, ByRef DMOffSet2 As Single, ByRef DMTipoSimb As Short, ByRef DMPrec As Short, ByRef DMSopprimi As Short, ByRef DMSimb As Single, ByRef DMHText As Single, ByRef DMPosQt As Short, ByRef DMFont As String, ByRef DMPrefix As String, ByRef DMSuffix As String, ByRef DMTpSimbQt As Short, ByRef DMSimbQt As Single, ByRef Elevazione As Double, ByRef ModoQuota As Short, ByRef PosFincSez As Short())
@@ -279,7 +281,7 @@ Partial Public Class InOutData
                                         .bloccato = Convert.ToBoolean(StrEstr(0))
                                         .colore = Convert.ToInt16(StrEstr(1))
                                         .LineTypeScale = Val(StrEstr(2))
-                                        .no_print = Val(StrEstr(3))
+                                        .no_print = Convert.ToBoolean(StrEstr(3))
                                         .spessore = Convert.ToInt32(StrEstr(5))
                                         .tipo_linea = Convert.ToInt16(StrEstr(6))
                                         .visibile = Convert.ToBoolean(StrEstr(7))
