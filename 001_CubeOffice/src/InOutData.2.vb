@@ -182,7 +182,7 @@ Partial Public Class InOutData
                     ' survey point is created instead.
                     If Not NewPoint Then
 
-                        If memBLK(idx).Nvrt >= 1 Then
+                        If memBLK(idx).Nvrt >= 0 Then
 
                             ne += 1
                             ' Plain points get no block number, unlike lines, circles, arcs,
@@ -460,7 +460,7 @@ Partial Public Class InOutData
                 End If
             End If
 
-            If memBLK(idx).tipo = 16 And memBLK(idx).Nvrt >= 2 Then
+            If memBLK(idx).Block = nome_blocco And memBLK(idx).tipo = 16 And memBLK(idx).Nvrt >= 2 Then
                 CaricaRasterBlocco(UnLayer, idx, ori_x, ori_y)
             End If
         Next

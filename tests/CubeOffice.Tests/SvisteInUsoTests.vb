@@ -105,6 +105,26 @@ Public Class SvisteInUsoTests
         Assert.Equal(prima.Length + 1, NomiLayer().Length)
     End Sub
 
+    ' Il blocco PALO con un punto in (1,2), inserito in (100,200): il punto entra in (101,202).
+    <Fact>
+    Public Sub ImportaDxfBloccoConPunto_IlPuntoEntra()
+        Dim nomeFile As String = Path.Combine(Cartella(), "pali.dxf")
+        File.WriteAllText(nomeFile, String.Join(vbCrLf, {
+            "0", "SECTION", "2", "BLOCKS", "0", "BLOCK", "8", "0", "2", "PALO", "70", "0", "10", "0", "20", "0", "30", "0",
+            "0", "POINT", "8", "0", "10", "1", "20", "2", "30", "0", "0", "ENDBLK", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES", "0", "INSERT", "8", "0", "2", "PALO", "10", "100", "20", "200", "30", "0",
+            "0", "ENDSEC", "0", "EOF"}) & vbCrLf)
+        Dim ents As CubeDoc.CubeEntDisPianta = Nothing, prima As Integer
+        ConRito(Sub(f)
+                    ents = Documento().GetEntDisPianta()
+                    prima = ents.GetCount()
+                    f.InviaComando(Messaggio(1086), True)
+                End Sub, Function(d) SoloFile(d, nomeFile))
+
+        Dim punti = Enumerable.Range(prima + 1, ents.GetCount() - prima).Select(Function(i) ents.EntDisPiantaByIndex(i)).Where(Function(e) CInt(e.Tipo) = 5)
+        Assert.Equal({"101 202"}, punti.Select(Function(e) Math.Round(e.Vertex(1).x, 3) & " " & Math.Round(e.Vertex(1).y, 3)).ToArray())
+    End Sub
+
     <Fact>
     Public Sub InserisciBloccoRinominaConSuffisso_PuntiColSuffisso()
         Dim blocco As String = Path.Combine(Cartella(), "blocco.thp")
