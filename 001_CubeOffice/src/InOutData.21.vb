@@ -20,7 +20,8 @@ Partial Public Class InOutData
         Dim QuotaMin As Single
         Dim ixDEM As Short
         Dim Codifica As New UnicodeEncoding(True, True)
-        Dim LettoreHGT As New BinaryReader(File.Open(FileHGT, FileMode.Open), Codifica)
+        Dim LettoreHGT As New BinaryReader(File.Open(FileHGT, FileMode.Open, FileAccess.Read, FileShare.Read), Codifica)
+        Try
 
         ReDim QuoteHGT(1200, 1200)
         Dim Inizio As Integer = 0
@@ -40,8 +41,10 @@ Partial Public Class InOutData
                 End If
             Next
         Next
-        LettoreHGT.Close()
-        LettoreHGT.Dispose()
+        Finally
+            LettoreHGT.Close()
+            LettoreHGT.Dispose()
+        End Try
 
         ixDEM = CShort(ThpDEM.GetUpperBound(0))
         ixDEM = CShort(ixDEM + 1)
