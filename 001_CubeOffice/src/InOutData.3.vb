@@ -481,7 +481,7 @@ ContinuaControllo:
         Cursor.Current = Cursors.WaitCursor
         Try
             ' Encoding.Default reads the file in the system ANSI code page.
-            Dim objReader As New StreamReader(FileTHR, System.Text.Encoding.Default)
+            Using objReader As New StreamReader(FileTHR, System.Text.Encoding.Default)
 
             Dim oPe As Integer
             Do While objReader.EndOfStream = False
@@ -595,6 +595,8 @@ ContinuaControllo:
                                                 tlineavecchia = 4
                                             Case "RT"
                                                 tlineavecchia = 5
+                                            Case "VT"
+                                                tlineavecchia = 6
                                             Case "NP"
                                                 tlineavecchia = 7
                                             Case "RP"
@@ -619,6 +621,7 @@ ContinuaControllo:
 
             objReader.Close()
             objReader.Dispose()
+            End Using
             Return True
         Catch ex As Exception
             MessageBox.Show("Errore inaspettato nell'importazione " & vbCrLf & ex.Message, "Attenzione", MessageBoxButtons.OK, MessageBoxIcon.Warning)
