@@ -90,6 +90,7 @@ Partial Public Class InOutData
         Dim FileOutEDM As New System.IO.StreamWriter(FileEDM, False, System.Text.Encoding.Default)
         Dim FileOutREL As New System.IO.StreamWriter(FileREL, False, System.Text.Encoding.Default)
         Dim FileOutCENS As New System.IO.StreamWriter(FileCENS, False, System.Text.Encoding.Default)
+        Try
         Do While Not FileIn.EndOfStream
             [Lib] = FileIn.ReadLine
             ' Blank lines and lines without a "|" are skipped entirely.
@@ -222,9 +223,9 @@ Partial Public Class InOutData
                                         ' Both session dates and times are the time of import, not
                                         ' values read from the record.
                                         FileOutTHR.WriteLine(Format(Now(), "dd/MM/yyyy"))
-                                        FileOutTHR.WriteLine(Format(Now(), "hh") & ":" & Format(Now(), "mm"))
+                                        FileOutTHR.WriteLine(Format(Now(), "HH") & ":" & Format(Now(), "mm"))
                                         FileOutTHR.WriteLine(Format(Now(), "dd/MM/yyyy"))
-                                        FileOutTHR.WriteLine(Format(Now(), "hh") & ":" & Format(Now(), "mm"))
+                                        FileOutTHR.WriteLine(Format(Now(), "HH") & ":" & Format(Now(), "mm"))
                                     End If
                                 ElseIf StrEstr(0) = "2" Then
                                     'punto
@@ -324,7 +325,7 @@ Partial Public Class InOutData
                                         param1 = Val(StrEstr(2))
                                     End If
                                     If StrEstr(0) = "4" And Nstrinc = 5 Then
-                                        [Lib] = StrEstr(2).ToUpper & "|" & StrEstr(4) & "|" & StrEstr(2).ToUpper & "|" & StrEstr(3) & "|" & "nn|"
+                                        [Lib] = StrEstr(1).ToUpper & "|" & StrEstr(4) & "|" & StrEstr(2).ToUpper & "|" & StrEstr(3) & "|" & "nn|"
                                         FileOutTHR.WriteLine("#livello#")
                                         FileOutTHR.WriteLine([Lib])
                                     End If
@@ -437,11 +438,11 @@ Partial Public Class InOutData
                                         ReDim Preserve StrContorno(StrContorno.GetUpperBound(0) + 1)
                                         StrContorno(StrContorno.GetUpperBound(0)) = StrContIN
                                     Else
-                                        ' Drops the prefix "TestoCont|Tp|Ct|", which is the text
-                                        ' length plus 5 characters. Only the point list is left,
+                                        ' Drops the prefix "TestoCont|Tp|Ct|", which is everything
+                                        ' up to the third "|". Only the point list is left,
                                         ' and it is appended to the last outline after the
                                         ' previous code letters.
-                                        StrContIN = StrContIN.Substring(TestoCont.Length + 5)
+                                        StrContIN = StrContIN.Substring(StrContIN.IndexOf("|", StrContIN.IndexOf("|", StrContIN.IndexOf("|") + 1) + 1) + 1)
                                         StrContorno(StrContorno.GetUpperBound(0)) += Newparam1 & Newparam2 & "|" & StrContIN
                                     End If
                                 End If
@@ -451,7 +452,7 @@ Partial Public Class InOutData
                                     ' If field 2 repeats as the last field, the traverse is
                                     ' written as closed "#C|", otherwise as open "#V|". The
                                     ' Right(...) call drops "field0|field1|" from the line.
-                                    If StrEstr(2) & "|" = Right([Lib], Len(StrEstr(2)) + 1) Then
+                                    If "|" & StrEstr(2) & "|" = Right([Lib], Len(StrEstr(2)) + 2) Then
                                         [Lib] = "#C|" & UCase(Right([Lib], Len([Lib]) - Len(CStr(StrEstr(0))) - Len(StrEstr(1)) - 2))
                                     Else
                                         [Lib] = "#V|" & UCase(Right([Lib], Len([Lib]) - Len(CStr(StrEstr(0))) - Len(StrEstr(1)) - 2))
@@ -478,6 +479,8 @@ Partial Public Class InOutData
             FileOutTHR.WriteLine(StrContorno(i))
         Next
         StrContorno = Nothing
+        Finally
+        FileIn.Dispose()
         FileOutTHR.Close()
         FileOutTHR.Dispose()
         FileOutEDM.Close()
@@ -486,6 +489,7 @@ Partial Public Class InOutData
         FileOutREL.Dispose()
         FileOutCENS.Close()
         FileOutCENS.Dispose()
+        End Try
     End Sub
 
 End Class
