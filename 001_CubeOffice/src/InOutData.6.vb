@@ -235,8 +235,8 @@ SelectSezione:
                                             If superfici(n1).particella = Linea Then
                                                 Linea = superfici(n1).superficie.ToString.Trim
                                                 Linea = "(" & Linea & " mq)"
-                                                PuntoInse.x = PuntoInse.x - (2 * SizeChar * CharFact * Math.Cos((Rot * Math.PI) / 200))
-                                                PuntoInse.y = PuntoInse.y - (2 * SizeChar * CharFact * Math.Sin((Rot * Math.PI) / 200))
+                                                PuntoInse.x = PuntoInse.x - (2 * SizeChar * CharFact * Math.Cos((2 * Math.PI) - Rot))
+                                                PuntoInse.y = PuntoInse.y - (2 * SizeChar * CharFact * Math.Sin((2 * Math.PI) - Rot))
                                                 aggiungi_testo(Linea, PuntoInse, Rot, "AREE_PARTICELLE", SizeChar)
                                                 iPart = iPart + 1
                                                 Exit For
