@@ -58,6 +58,7 @@ Partial Public Class InOutData
         'Lettura del file EMP
         '******************************************************************************
         DatiReader = New StreamReader(FileEMP, System.Text.Encoding.Default)
+        Try
         ' The undo record is a Short code 46, then ThpFinCAD, then the point, drawing, contour,
         ' layer and raster counts taken before anything is added, and at the end one Integer flag
         ' for the reference file. Every path below writes exactly one flag before the record is
@@ -277,9 +278,8 @@ Partial Public Class InOutData
                                 If (ct.Tipo = 2 Or ct.Tipo = 4 Or ct.Tipo = 5 Or ct.Tipo = 6) AndAlso ct.Nome = StrEstr(2) Then
 
                                     ct.Qualita = StrEstr(4)
-                                    ' Convert.ToInt16 throws on an empty or non-numeric class
-                                    ' field, whereas Val returns 0.
-                                    ct.Classe = Convert.ToInt16(StrEstr(3))
+                                    ' Val returns 0 for an empty or non-numeric class field.
+                                    ct.Classe = Convert.ToInt16(Val(StrEstr(3)))
                                     ct.SupCens = Val(StrEstr(5))
                                     ct.RD = Val(StrEstr(7))
                                     ct.RA = Val(StrEstr(8))
@@ -415,8 +415,14 @@ Partial Public Class InOutData
                 Case Else
             End Select
         End While
-        DatiReader.Close()
-        DatiReader.Dispose()
+        Catch
+            MemUndo.Write(0I)
+            MemUndo.Close()
+            Throw
+        Finally
+            DatiReader.Close()
+            DatiReader.Dispose()
+        End Try
 
         ' The file becomes the reference extract only when no prefix is used and NoRifPregeo is
         ' False. fileemp.tdl stores its path, and an existing one is replaced only after the user

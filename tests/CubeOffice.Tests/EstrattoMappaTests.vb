@@ -50,4 +50,21 @@ Public Class EstrattoMappaTests
         Assert.Equal(punti, Documento().GetPuntiTopo().GetCount())
     End Sub
 
+    ' "empin", la particella 102 ENTE URBANO con la classe vuota: prende qualità e superficie, classe 0.
+    <Fact>
+    Public Sub ParticellaSenzaClasse_PrendeQualitaESuperficie()
+        Dim estratto As String = Path.Combine(Path.GetTempPath(), "estratto_" & Guid.NewGuid.ToString("N") & ".emp")
+        File.WriteAllText(estratto, String.Join(vbCrLf, "8|C%1|6000|900|", "8|C%2|6000|930|", "8|C%3|6025|930|",
+                                                "7|4|C%1|C%2|C%3|C%1|NC|0|102|S|", "6|PARTICELLA|102||ENTE URBANO|1500|0|0|0|0|") & vbCrLf)
+        Dim particella As CubeDoc.Contorno = Nothing
+        ConRito(Sub(f)
+                    DaManager(Sub() f.InviaComando("empin", True))
+                    particella = Documento().GetContorni().ContornoByIndex(1)
+                End Sub,
+                Function(d) ScegliFile(d, estratto))
+        File.Delete(estratto)
+
+        Assert.Equal({"102", "ENTE URBANO", "0", "1500"}, {particella.Nome, particella.Qualita, particella.Classe.ToString, particella.SupCens.ToString})
+    End Sub
+
 End Class
