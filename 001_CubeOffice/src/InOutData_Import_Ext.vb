@@ -40,6 +40,7 @@ Partial Public Class InOutData
         End Using
 
         Dim Filein = New IO.StreamReader(ThpTempDir & "\proagg.tmp", System.Text.Encoding.Default)
+        Try
 
         ' The undo record is written before any layer or entity is touched: code 46,
         ' ThpFinCAD, then the point, polyline, contour, layer and raster counts and a trailing
@@ -290,10 +291,12 @@ Partial Public Class InOutData
             End If
         Loop
 
+        Finally
         Filein.Close()
         Filein.Dispose()
 
         IO.File.Delete(ThpTempDir & "\proagg.tmp")
+        End Try
 
     End Sub
 
@@ -303,6 +306,7 @@ Partial Public Class InOutData
         If IO.File.Exists(ThpTempDir & "\dittaedm.tdl") Then IO.File.Delete(ThpTempDir & "\dittaedm.tdl")
         'inserisco lo stringone in un file di testo
         Dim wrt As New StreamWriter(ThpTempDir & "\dittaedm.tdl", False, System.Text.Encoding.Default)
+        Try
         Dim DataNascita As String = ""
         Dim luogonascita As String = ""
         'modifica 31/01/2014 prima di estrarre il codice fiscale devo verificare se il codice fiscale esiste
@@ -335,8 +339,10 @@ Partial Public Class InOutData
         Dim fr As String = StrEstr(2) & "|" & StrEstr(3) & "|" & StrEstr(4) & "|" & StrEstr(5) & "|" & DataNascita & "|" & luogonascita & "|"
 
         wrt.WriteLine(fr)
+        Finally
         wrt.Close()
         wrt.Dispose()
+        End Try
     End Sub
 
     Private Sub CodFisc_Comune(ByVal CodFisc As String, ByRef Comune As String, ByRef DataN As String)
@@ -387,9 +393,9 @@ Partial Public Class InOutData
         'ricerca dell'anno
         Dim AnnoN As Short = Val(CodFisc.Substring(6, 2))
 
-        ' Only years 01 to 04 are read as 2000s; every other two-digit value, including 00,
-        ' becomes 19xx, so 85 gives 1985 and 03 gives 2003.
-        If AnnoN = 1 Or AnnoN = 2 Or AnnoN = 3 Or AnnoN = 4 Then
+        ' Two-digit years up to the last two digits of the current year are read as 20xx;
+        ' higher values become 19xx, so 85 gives 1985 and 03 gives 2003.
+        If AnnoN <= Now.Year Mod 100 Then
             AnnoN = 2000 + AnnoN
         Else
             AnnoN = 1900 + AnnoN
@@ -484,7 +490,7 @@ Partial Public Class InOutData
             Dim xxl As CubeDoc.Types.Layer = AllLayers.LayerByIndex(xxp.Layer)
             ' A proposal counts as present when a point whose name ends with "*" sits on the
             ' "Punti PropAgg" layer, compared case-insensitively.
-            If xxp.Nome.EndsWith("*") And xxl.Nome.ToLower = "punti propagg" Then
+            If Not IsNothing(xxp.Nome) AndAlso xxp.Nome.EndsWith("*") And xxl.Nome.ToLower = "punti propagg" Then
                 Return True
             End If
         Next
