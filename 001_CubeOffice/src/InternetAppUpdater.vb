@@ -198,7 +198,7 @@ Module InternetAppUpdater
 
                 Try
                     If (Not DownloadSmallFileNoProgress(remoteVersionUrl, localXmlFileName)) Then
-                        rStatus = AppUpdaterResult.aprNoUpdateAvailable
+                        rStatus = AppUpdaterResult.aprNoInternet
 
                         'Lettura riuscita: ha senso processare
                         'il file scaricato per capire se 
