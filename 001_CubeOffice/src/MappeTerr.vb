@@ -159,10 +159,11 @@ Class DrawSimbManager
         ' A user symbol file in ThpResDir takes precedence over the localized catalogue.
         If File.Exists(ThpResDir & "\simbpto.user") Then
             FileSimboli = "\simbpto.user"
-        Else
-            File.Exists(ThpResDir & GetLocalizedFile("\simbpto.cat"))
+        ElseIf File.Exists(ThpResDir & GetLocalizedFile("\simbpto.cat")) Then
             ' legge file dei simboli
             FileSimboli = GetLocalizedFile("\simbpto.cat")
+        Else
+            Exit Sub
         End If
 
         Using SimbFile As New StreamReader(ThpResDir & FileSimboli, Encoding.Default)
@@ -262,7 +263,7 @@ Class DrawSimbManager
         rect.Inflate(-1, -1)    ' rettangolo da disegnare
 
         ' The background is cleared first so the previous icon and text do not show through.
-        e.Graphics.FillRectangle(New SolidBrush(System.Drawing.SystemColors.Window), New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
+        e.Graphics.FillRectangle(System.Drawing.SystemBrushes.Window, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
         Select Case ixSimb
             Case 0
                 e.Graphics.DrawImage(My.Resources.simb_vuoto, e.Bounds.Left, e.Bounds.Top)
@@ -339,7 +340,9 @@ Class DrawSimbManager
         ' The highlight is drawn last with alpha 32, so the icon and text beneath stay
         ' readable.
         If isitemselected = True And isreadonly = False Then
-            e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(32, 0, 125, 255)), rect)
+            Using HighlightBrush As New SolidBrush(Color.FromArgb(32, 0, 125, 255))
+                e.Graphics.FillRectangle(HighlightBrush, rect)
+            End Using
             e.Graphics.DrawRectangle(System.Drawing.Pens.Blue, rect)
         End If
     End Sub
