@@ -64,7 +64,7 @@ Module MsgLoader
             Try
                 Dim line As String
                 Dim id As Integer
-                Dim sr As New System.IO.StreamReader(path)
+                Using sr As New System.IO.StreamReader(path)
                 While Not sr.EndOfStream
                     line = sr.ReadLine()
                     Dim p As Integer = line.IndexOf("=")
@@ -81,9 +81,10 @@ Module MsgLoader
                             If line.Last() <> vbTab Then Exit Do
                             line = Trim(Mid(line, 1, line.Length - 1))
                         Loop
-                        msgStore.Add(id, line)
+                        msgStore(id) = line
                     End If
                 End While
+                End Using
             Catch ex As Exception
                 Return False
             End Try
