@@ -309,7 +309,7 @@ Public Class PtiTopo
                                     LayersBlocco(elemento3d).bloccato = Convert.ToBoolean(StrEstr(0))
                                     LayersBlocco(elemento3d).colore = Val(StrEstr(1))
                                     LayersBlocco(elemento3d).LineTypeScale = Val(StrEstr(2))
-                                    LayersBlocco(elemento3d).no_print = (Val(StrEstr(3)) <> 0)
+                                    LayersBlocco(elemento3d).no_print = Convert.ToBoolean(StrEstr(3))
                                     LayersBlocco(elemento3d).Nome = StrEstr(4)
                                     LayersBlocco(elemento3d).spessore = Val(StrEstr(5))
                                     LayersBlocco(elemento3d).tipo_linea = Val(StrEstr(6))
@@ -576,7 +576,7 @@ Public Class PtiTopo
                     End If
                 End If
             Loop
-            SimbLoaded = True
+            SimbLoaded = Not IsNothing(EntSimb)
         End Using
     End Sub
 #End Region
