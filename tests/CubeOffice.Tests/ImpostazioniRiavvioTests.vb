@@ -25,4 +25,35 @@ Public Class ImpostazioniRiavvioTests
         Assert.Equal(attesi, nomi.Select(Function(n) dopo(n)).ToArray())
     End Sub
 
+    ' Il dialogo delle impostazioni: l'unità degli angoli cambiata due volte (gradi, gon, radianti)
+    ' converte ogni volta dall'unità mostrata; annullato, l'unità del programma resta quella di prima.
+    <Fact>
+    Public Sub UnitaAngoli_DueCambi_PassoNellUnitaScelta()
+        Dim unita As System.Reflection.FieldInfo = Globali.GetField("UniMisAngle")
+        Dim salvata As Object = unita.GetValue(Nothing)
+        Dim passo As String = Nothing
+        Try
+            ConRito(Sub(f)
+                        unita.SetValue(Nothing, 1S)
+                        f.InviaComando(Messaggio(14), True)
+                    End Sub,
+                    Function(d)
+                        If d.GetType.Name <> "frmImpostazioni" Then Return False
+                        If Not d.Visible Then Return Nothing
+                        Dim lista As ComboBox = CType(d.Controls.Find("ListUniAng", True)(0), ComboBox)
+                        Dim testo As Control = d.Controls.Find("txtPassoPuntPolar", True)(0)
+                        testo.Text = "90"
+                        lista.SelectedIndex = 0
+                        lista.SelectedIndex = 2
+                        passo = testo.Text
+                        Pulsante(d, "btn_annulla").PerformClick()
+                        Return True
+                    End Function)
+            Assert.Equal(Math.PI / 2, Val(passo), 3)
+            Assert.Equal(1S, CShort(unita.GetValue(Nothing)))
+        Finally
+            unita.SetValue(Nothing, salvata)
+        End Try
+    End Sub
+
 End Class

@@ -3,18 +3,22 @@ Namespace Global.CubeOffice
 Partial Public Class frmImpostazioni
     Inherits System.Windows.Forms.Form
 
+    ' Unit the two boxes are shown in: -1 until the caller's first pick, which is UniMisAngle, the
+    ' unit it filled them in. UniMisAngle itself changes only on confirm.
+    Private UniAngMostrata As Short = -1
+
     ''' <summary>
-    ''' Rescales the polar tracking step and the axis rotation from the unit in UniMisAngle into the
-    ''' unit just picked. Index 0 is 200 per half turn (gon), 1 is degrees and 2 is radians. The
-    ''' handler reads UniMisAngle but never sets it.
+    ''' Rescales the polar tracking step and the axis rotation from the unit in UniAngMostrata into
+    ''' the unit just picked. Index 0 is 200 per half turn (gon), 1 is degrees and 2 is radians. The
+    ''' handler then stores the picked index in UniAngMostrata.
     ''' </summary>
     Private Sub ListUniAng_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListUniAng.SelectedIndexChanged
         Dim valore As Double
-        ' If the new index equals UniMisAngle, or nothing is selected (-1), no branch matches and
+        ' If the new index equals UniAngMostrata, or nothing is selected (-1), no branch matches and
         ' both boxes keep their text.
         Select Case Me.ListUniAng.SelectedIndex
             Case 0
-                If UniMisAngle = 1 Then                            ' gradi
+                If UniAngMostrata = 1 Then                         ' gradi
                     ' Val reads only a leading number with a period as decimal separator, whatever
                     ' the culture. It stops at the first other character and gives 0 for empty or
                     ' non-numeric text, so such input is written back as 0.
@@ -29,7 +33,7 @@ Partial Public Class frmImpostazioni
                     valore = Val(TxtRotazAssi.Text)
                     valore = valore * 200 / 180
                     TxtRotazAssi.Text = MyOutFormat(valore, dec_ang, 0)
-                ElseIf UniMisAngle = 2 Then
+                ElseIf UniAngMostrata = 2 Then
                     valore = Val(txtPassoPuntPolar.Text)
                     ' Radians to gon: (PI / 2) * 200 / PI = 100.
                     valore = valore * 200 / Math.PI
@@ -38,8 +42,9 @@ Partial Public Class frmImpostazioni
                     valore = valore * 200 / Math.PI
                     TxtRotazAssi.Text = MyOutFormat(valore, dec_ang, 0)
                 End If
+                UniAngMostrata = 0
             Case 1
-                If UniMisAngle = 0 Then
+                If UniAngMostrata = 0 Then
                     valore = Val(txtPassoPuntPolar.Text)
                     ' Gon to degrees: 100 * 180 / 200 = 90.
                     valore = valore * 180 / 200
@@ -47,7 +52,7 @@ Partial Public Class frmImpostazioni
                     valore = Val(TxtRotazAssi.Text)
                     valore = valore * 180 / 200
                     TxtRotazAssi.Text = MyOutFormat(valore, dec_ang, 0)
-                ElseIf UniMisAngle = 2 Then
+                ElseIf UniAngMostrata = 2 Then
                     valore = Val(txtPassoPuntPolar.Text)
                     ' Radians to degrees: (PI / 2) * 180 / PI = 90.
                     valore = valore * 180 / Math.PI
@@ -56,8 +61,9 @@ Partial Public Class frmImpostazioni
                     valore = valore * 180 / Math.PI
                     TxtRotazAssi.Text = MyOutFormat(valore, dec_ang, 0)
                 End If
+                UniAngMostrata = 1
             Case 2                                                 'Radianti
-                If UniMisAngle = 0 Then
+                If UniAngMostrata = 0 Then
                     valore = Val(txtPassoPuntPolar.Text)
                     ' Gon to radians: 100 * PI / 200 = PI / 2, about 1.5708.
                     valore = valore * Math.PI / 200
@@ -65,7 +71,7 @@ Partial Public Class frmImpostazioni
                     valore = Val(TxtRotazAssi.Text)
                     valore = valore * Math.PI / 200
                     TxtRotazAssi.Text = MyOutFormat(valore, dec_ang, 0)
-                ElseIf UniMisAngle = 1 Then                         'Gradi
+                ElseIf UniAngMostrata = 1 Then                      'Gradi
                     valore = Val(txtPassoPuntPolar.Text)
                     ' Degrees to radians: 90 * PI / 180 = PI / 2.
                     valore = valore * Math.PI / 180
@@ -74,6 +80,7 @@ Partial Public Class frmImpostazioni
                     valore = valore * Math.PI / 180
                     TxtRotazAssi.Text = MyOutFormat(valore, dec_ang, 0)
                 End If
+                UniAngMostrata = 2
         End Select
     End Sub
 
