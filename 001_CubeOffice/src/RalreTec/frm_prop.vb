@@ -121,8 +121,8 @@ Partial Public Class frm_prop
                     If Not IsNothing(entSel.StriNomi) Then
                         If StriNomi <> entSel.StriNomi Then StriNomi = "[nnn]"
                     End If
-                    If entSel.Tipo = 7 Or entSel.Tipo = 10 Or _
-                      entSel.Tipo = 12 Then SoloCAD = False
+                    If entSel.Tipo = 6 Or entSel.Tipo = 7 Or entSel.Tipo = 10 Or _
+                      entSel.Tipo = 12 Or entSel.Tipo = 14 Then SoloCAD = False
                     If entSel.Tipo = 12 Then
                         If DMSimbQt = -1 Then
                             DMSimbQt = Convert.ToSingle(entSel.Vertex(0).z)
@@ -509,7 +509,7 @@ Partial Public Class frm_prop
         ' The font size is scaled up by FattScreen and the measured size is scaled back down, so
         ' dxT1 and dyT1 are in drawing units.
         FontSizeM = EntCAD.Vertex(0).x * CharFact * FattScreen
-        mfont = New System.Drawing.Font(StriQt, FontSizeM, System.Drawing.FontStyle.Regular)
+        mfont = New System.Drawing.Font(EntCAD.StriNomi, FontSizeM, System.Drawing.FontStyle.Regular)
         StringSize = BufferGraphicTemp.MeasureString(StriQt, mfont)
         dxT1 = StringSize.Width / FattScreen
         dyT1 = StringSize.Height / FattScreen
