@@ -133,4 +133,30 @@ Public Class ModificheCADTests
         End Using
     End Sub
 
+    ' quota dal DEM (ModoQuota 3): il punto scritto prende la quota interpolata nella sua cella; qui un
+    ' DEM di 2 x 2 celle da 10 sul piano z = x
+    <Fact>
+    Public Sub Linea_QuotaDalDEM()
+        Dim dem As New CubeDoc.Types.DEM With {.Nome = "piano", .Layer = 1, .NColonne = 2, .NRighe = 2, .magliaX = 10, .magliaY = 10, .quotaMAX = 20, .Caricato = True}
+        ReDim dem.quotaM(3, 3)
+        For c As Integer = 1 To 3
+            For r As Integer = 1 To 3
+                dem.quotaM(c, r) = (c - 1) * 10
+            Next
+        Next
+        Dim campo As System.Reflection.FieldInfo = Globali.GetField("ThpDEM", Privato)
+        Dim salvato As Object = campo.GetValue(Nothing)
+        Try
+            Using f As CubeOffice.rito = NuovoRito()
+                campo.SetValue(Nothing, New CubeDoc.Types.DEM() {Nothing, dem})
+                GetType(CubeOffice.rito).GetField("ModoQuota", Privato).SetValue(f, 3S)
+                Dim linea As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(Disegna(f, 24, "7,2", "13,18"))
+                Assert.Equal(7.0, linea.Vertex(1).z, 3)
+                Assert.Equal(13.0, linea.Vertex(2).z, 3)
+            End Using
+        Finally
+            campo.SetValue(Nothing, salvato)
+        End Try
+    End Sub
+
 End Class

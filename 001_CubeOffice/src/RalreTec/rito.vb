@@ -156,9 +156,10 @@ Partial Public Class rito
                                 Vert(6) = 2
                             End If
                             ' This passes the shared edge (ent1 Vert(1) to Vert(3)) and the
-                            ' segment joining the two unshared vertices. On False nothing is
-                            ' changed and the command goes back to step 1.
-                            If fCAD.real_intersection(ent1.Vertex(Vert(1)).x, ent1.Vertex(Vert(1)).y, ent1.Vertex(Vert(3)).x, ent1.Vertex(Vert(3)).y, ent1.Vertex(Vert(5)).x, ent1.Vertex(Vert(5)).y, ent2.Vertex(Vert(6)).x, ent2.Vertex(Vert(6)).y, XP, YP) = False Then
+                            ' segment joining the two unshared vertices. On False, or when the
+                            ' faces do not share exactly two vertices, nothing is changed and the
+                            ' command goes back to step 1.
+                            If Q3 <> 4 OrElse fCAD.real_intersection(ent1.Vertex(Vert(1)).x, ent1.Vertex(Vert(1)).y, ent1.Vertex(Vert(3)).x, ent1.Vertex(Vert(3)).y, ent1.Vertex(Vert(5)).x, ent1.Vertex(Vert(5)).y, ent2.Vertex(Vert(6)).x, ent2.Vertex(Vert(6)).y, XP, YP) = False Then
                                 MessageBox.Show(MsgLoader.GetMsg(1966), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                 VarCmdS = 1
                                 ent2.Sel = False
@@ -277,6 +278,8 @@ Partial Public Class rito
                 ' The first visible, loaded DEM that contains the point sets z and TipoQt 3. If
                 ' none does, Pto3D and TipoQt are left as they came in.
                 If mLayer.LayerByIndex(ThpDEM(C1).Layer).visibile = True And ThpDEM(C1).Caricato = True Then
+                    PosX = -1
+                    PosY = -1
                     For C2 = 1 To ThpDEM(C1).NColonne
                         ' Cells are half-open, so a point exactly on the far edge of the grid is
                         ' not found. With magliaX or magliaY at 0 the interval is empty, no cell
@@ -300,7 +303,7 @@ Partial Public Class rito
                         RecY = (Pto3D.y - (ThpDEM(C1).Origine.y + ((PosY - 1) * ThpDEM(C1).magliaY))) / ThpDEM(C1).magliaY
                         ' quotaM is read at PosX + 1 and PosY + 1, so it must hold one node more
                         ' than NColonne and NRighe on each axis.
-                        Pto3D.z = (1 - RecX) * ((1 - RecY) * ThpDEM(C1).quotaM(PosX, PosY) + RecY * ThpDEM(C1).quotaM(PosX + 1, PosY)) + RecX * ((1 - RecY) * ThpDEM(C1).quotaM(PosX, PosY + 1) + RecY * ThpDEM(C1).quotaM(PosX + 1, PosY + 1))
+                        Pto3D.z = (1 - RecX) * ((1 - RecY) * ThpDEM(C1).quotaM(PosX, PosY) + RecY * ThpDEM(C1).quotaM(PosX, PosY + 1)) + RecX * ((1 - RecY) * ThpDEM(C1).quotaM(PosX + 1, PosY) + RecY * ThpDEM(C1).quotaM(PosX + 1, PosY + 1))
                         TipoQt = 3
                         Exit Sub
                     End If
@@ -377,7 +380,7 @@ Partial Public Class rito
                     ' x2 starts at X1 + 2, so adjacent segments, which always meet at their common
                     ' vertex, are never tested. The Exit For for the closed-contour case below
                     ' leaves only the x2 loop, so later X1 values are still scanned.
-                    If fCAD.real_intersection(PoliLine.Vertex(X1).X, PoliLine.Vertex(X1).Y, PoliLine.Vertex(X1 + 1).X, PoliLine.Vertex(X1 + 1).Y, PoliLine.Vertex(x2).X, PoliLine.Vertex(x2).Y, PoliLine.Vertex(x2 + 1).X, PoliLine.Vertex(x2 + 1).Y, XP, YP) = True Then
+                    If Not (VerticeEliminato(PoliLine, X1) Or VerticeEliminato(PoliLine, X1 + 1) Or VerticeEliminato(PoliLine, x2) Or VerticeEliminato(PoliLine, x2 + 1)) AndAlso fCAD.real_intersection(PoliLine.Vertex(X1).X, PoliLine.Vertex(X1).Y, PoliLine.Vertex(X1 + 1).X, PoliLine.Vertex(X1 + 1).Y, PoliLine.Vertex(x2).X, PoliLine.Vertex(x2).Y, PoliLine.Vertex(x2 + 1).X, PoliLine.Vertex(x2 + 1).Y, XP, YP) = True Then
                         'in questo caso esiste un fiocco
                         If PoliLine.Flag = 1 And X1 = 1 And x2 + 1 = PoliLine.Num Then
                             'contorno chiuso il fiocco sarebbe rappresentato dal contorno stesso
@@ -442,6 +445,10 @@ CalcolaDinuovo:
         End If
 
     End Sub
+
+    Private Function VerticeEliminato(ByVal PoliLine As Disegno, ByVal Idx As Integer) As Boolean
+        Return PoliLine.Vertex(Idx).X = 0 And PoliLine.Vertex(Idx).Y = 0 And PoliLine.Vertex(Idx).Z = 0
+    End Function
 
 #End Region
 
