@@ -116,7 +116,7 @@ Partial Public Class rito
         ' * C1.
         PPPunti.x = DistPtoVis * Seno : PPPunti.y = -DistPtoVis * Coseno : PPPunti.z = DistPtoVis * C1
         ReDim TriList(0), DotValues(0)
-        DotMin = 1.0E-30 : DotMax = 1.0E+30
+        DotMin = -1.0E+30 : DotMax = 1.0E+30
         LuceProd.x = 0 : LuceProd.y = 1 : LuceProd.z = 0
 
         ' With the view at or above 100 gradians the grid is drawn first, under everything.
@@ -160,6 +160,7 @@ Partial Public Class rito
                         BufferGraphic.DrawLine(PennelloLineaLibretto, X3D, Y3D, X32D, Y32D)
                     Next
                 End If
+                PennelloLineaLibretto.Dispose()
 
             End If
 
@@ -232,10 +233,10 @@ Partial Public Class rito
                             Else
                                 ' The cell colour comes from the elevation of corner 0 only,
                                 ' mapped onto indexes 256..1279 of ArrayColor. Example: quotaMIN
-                                ' gives 256, quotaMAX gives 1023 + 256 = 1279. quotaMAX must
-                                ' exceed quotaMIN, otherwise CofScDem is zero and no index can be
-                                ' computed. This loop has no Try around it.
-                                indC = System.Convert.ToInt16(1023 * (ThpDEM(I).quotaM(j, j1) - ThpDEM(I).quotaMIN) / CofScDem) + 256
+                                ' gives 256, quotaMAX gives 1023 + 256 = 1279. When quotaMAX
+                                ' equals quotaMIN, CofScDem is zero and index 256 is used.
+                                ' This loop has no Try around it.
+                                If CofScDem <> 0 Then indC = System.Convert.ToInt16(1023 * (ThpDEM(I).quotaM(j, j1) - ThpDEM(I).quotaMIN) / CofScDem) + 256 Else indC = 256
                                 ' SolidBrush keeps the last cell colour. DisegnaMappaDTM below
                                 ' receives it as it is.
                                 SolidBrush.Color = ArrayColor(indC)
@@ -336,7 +337,7 @@ Partial Public Class rito
                                     End If
                                     ' Line types with MultiCaps are drawn as a repeated motif
                                     ' along the segment instead of a dashed pen.
-                                    If LineTable.LineTypeByIndex(CaradrOrig).MultiCaps = False Then
+                                    If CaradrOrig = 0 OrElse LineTable.LineTypeByIndex(CaradrOrig).MultiCaps = False Then
                                         BufferGraphic.DrawLine(Penna1, X3D, Y3D, X32D, Y32D)
                                     Else
                                         ' The motif direction uses projected coordinates, not
@@ -596,19 +597,19 @@ Partial Public Class rito
                                         MakePenBrush(Penna1, SolidBrush, EntDisPianta.EntDisPiantaByIndex(I), NumVert, CaradrOrig, OldSpessore, OldColore, OldTipoLin)
                                     End If
                                     'possibile ottimizzazione
-                                    If LineTable.LineTypeByIndex(CaradrOrig).MultiCaps = False Or .Tipo = 6 Then
+                                    If CaradrOrig = 0 OrElse LineTable.LineTypeByIndex(CaradrOrig).MultiCaps = False Or .Tipo = 6 Then
                                         BufferGraphic.DrawLines(Penna1, App)
                                     Else
 
                                         For EpW = 1 To .Num - 1
-                                            Azim1 = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x, .Vertex(EpW + 1).y, .Vertex(EpW + 1).z) - From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z)
-                                            Azim2 = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x, .Vertex(EpW + 1).y, .Vertex(EpW + 1).z) - From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z)
+                                            Azim1 = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x - OrigineVista3D.x, .Vertex(EpW + 1).y - OrigineVista3D.y, .Vertex(EpW + 1).z - OrigineVista3D.z) - From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z)
+                                            Azim2 = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x - OrigineVista3D.x, .Vertex(EpW + 1).y - OrigineVista3D.y, .Vertex(EpW + 1).z - OrigineVista3D.z) - From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z)
                                             Azimut(Azim1, Azim2, PuntaX)
                                             LngLinea = System.Math.Sqrt(Azim1 * Azim1 + Azim2 * Azim2) - AppLay.LineTypeScale
                                             Dim tags1 As Double = AppLay.LineTypeScale
                                             For LngMotivo = 0 To LngLinea Step tags1
-                                                PuntoMotivo.x = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z) + LngMotivo * System.Math.Sin(PuntaX)
-                                                PuntoMotivo.y = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z) + LngMotivo * System.Math.Cos(PuntaX)
+                                                PuntoMotivo.x = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z) + LngMotivo * System.Math.Sin(PuntaX)
+                                                PuntoMotivo.y = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z) + LngMotivo * System.Math.Cos(PuntaX)
                                                 DisegnaMotivoLinea(PuntoMotivo, CaradrOrig, AppLay.LineTypeScale, PuntaX, BufferGraphic, Penna1, 3, 0)
                                             Next
                                         Next
@@ -663,8 +664,8 @@ Partial Public Class rito
                                     ' faces get 0, and faces tilted along Y get up to ±1.
                                     Dot = DotProduct(VectA, LuceProd)
                                     ' Running extremes despite the names: DotMin collects the
-                                    ' largest Dot and DotMax the smallest. DotMin never drops
-                                    ' below its 1e-30 start.
+                                    ' largest Dot and DotMax the smallest. Both start beyond
+                                    ' any possible Dot.
                                     If Dot > DotMin Then DotMin = Dot
                                     If Dot < DotMax Then DotMax = Dot
                                     TriList(TriNum).FillColor = Dot
@@ -722,7 +723,7 @@ Partial Public Class rito
                                     If OldSpessore <> Spessore Or OldColore <> Colore Or OldTipoLin <> TipoLin Then
                                         MakePenBrush(Penna1, SolidBrush, EntDisPianta.EntDisPiantaByIndex(I), NumVert, CaradrOrig, OldSpessore, OldColore, OldTipoLin)
                                     End If
-                                    If LineTable.LineTypeByIndex(CaradrOrig).MultiCaps = False Then
+                                    If CaradrOrig = 0 OrElse LineTable.LineTypeByIndex(CaradrOrig).MultiCaps = False Then
                                         BufferGraphic.DrawLine(Penna1, X3D, Y3D, X32D, Y32D)
                                     Else
                                         Azim1 = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z) - From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
@@ -823,18 +824,18 @@ Partial Public Class rito
                                     If OldSpessore <> Spessore Or OldColore <> Colore Or OldTipoLin <> TipoLin Then
                                         MakePenBrush(Penna1, SolidBrush, EntDisPianta.EntDisPiantaByIndex(I), NumVert, CaradrOrig, OldSpessore, OldColore, OldTipoLin)
                                     End If
-                                    If LineTable.LineTypeByIndex(CaradrOrig).MultiCaps = False Then
+                                    If CaradrOrig = 0 OrElse LineTable.LineTypeByIndex(CaradrOrig).MultiCaps = False Then
                                         BufferGraphic.DrawLines(Penna1, App)
                                     Else
                                         For EpW = 1 To .Num - 1
-                                            Azim1 = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x, .Vertex(EpW + 1).y, .Vertex(EpW + 1).z) - From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z)
-                                            Azim2 = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x, .Vertex(EpW + 1).y, .Vertex(EpW + 1).z) - From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z)
+                                            Azim1 = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x - OrigineVista3D.x, .Vertex(EpW + 1).y - OrigineVista3D.y, .Vertex(EpW + 1).z - OrigineVista3D.z) - From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z)
+                                            Azim2 = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x - OrigineVista3D.x, .Vertex(EpW + 1).y - OrigineVista3D.y, .Vertex(EpW + 1).z - OrigineVista3D.z) - From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z)
                                             Azimut(Azim1, Azim2, PuntaX)
                                             LngLinea = System.Math.Sqrt(Azim1 * Azim1 + Azim2 * Azim2) - AppLay.LineTypeScale
                                             Dim tags1 As Double = AppLay.LineTypeScale
                                             For LngMotivo = 0 To LngLinea Step tags1
-                                                PuntoMotivo.x = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z) + LngMotivo * System.Math.Sin(PuntaX)
-                                                PuntoMotivo.y = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z) + LngMotivo * System.Math.Cos(PuntaX)
+                                                PuntoMotivo.x = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z) + LngMotivo * System.Math.Sin(PuntaX)
+                                                PuntoMotivo.y = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z) + LngMotivo * System.Math.Cos(PuntaX)
                                                 DisegnaMotivoLinea(PuntoMotivo, CaradrOrig, AppLay.LineTypeScale, PuntaX, BufferGraphic, Penna1, 3, 0)
                                             Next
                                         Next
@@ -908,7 +909,7 @@ Partial Public Class rito
                                         BufferGraphic.DrawLine(Penna1, RealToScreenX3D(From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)), RealToScreenY3D(From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)), RealToScreenX3D(From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(4).x - OrigineVista3D.x, .Vertex(4).y - OrigineVista3D.y, .Vertex(4).z - OrigineVista3D.z)), RealToScreenY3D(From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(4).x - OrigineVista3D.x, .Vertex(4).y - OrigineVista3D.y, .Vertex(4).z - OrigineVista3D.z)))
                                     ElseIf .TipoLin = 2 Then
 
-                                        FilledBrush = New SolidBrush(Penna1.Color)
+                                        FilledBrush.Color = Penna1.Color
                                         ReDim App(2)
                                         App(0).X = RealToScreenX3D(From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z))
                                         App(0).Y = RealToScreenY3D(From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z))
@@ -975,18 +976,18 @@ Partial Public Class rito
                                     If OldSpessore <> Spessore Or OldColore <> Colore Or OldTipoLin <> TipoLin Then
                                         MakePenBrush(Penna1, SolidBrush, EntDisPianta.EntDisPiantaByIndex(I), NumVert, CaradrOrig, OldSpessore, OldColore, OldTipoLin)
                                     End If
-                                    If LineTable.LineTypeByIndex(CaradrOrig).MultiCaps = False Then
+                                    If CaradrOrig = 0 OrElse LineTable.LineTypeByIndex(CaradrOrig).MultiCaps = False Then
                                         BufferGraphic.DrawLines(Penna1, App)
                                     Else
                                         For EpW = 1 To .Num - 1
-                                            Azim1 = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x, .Vertex(EpW + 1).y, .Vertex(EpW + 1).z) - From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z)
-                                            Azim2 = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x, .Vertex(EpW + 1).y, .Vertex(EpW + 1).z) - From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z)
+                                            Azim1 = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x - OrigineVista3D.x, .Vertex(EpW + 1).y - OrigineVista3D.y, .Vertex(EpW + 1).z - OrigineVista3D.z) - From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z)
+                                            Azim2 = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW + 1).x - OrigineVista3D.x, .Vertex(EpW + 1).y - OrigineVista3D.y, .Vertex(EpW + 1).z - OrigineVista3D.z) - From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z)
                                             Azimut(Azim1, Azim2, PuntaX)
                                             LngLinea = System.Math.Sqrt(Azim1 * Azim1 + Azim2 * Azim2) - AppLay.LineTypeScale
                                             Dim tags1 As Double = AppLay.LineTypeScale
                                             For LngMotivo = 0 To LngLinea Step tags1
-                                                PuntoMotivo.x = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z) + LngMotivo * System.Math.Sin(PuntaX)
-                                                PuntoMotivo.y = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x, .Vertex(EpW).y, .Vertex(EpW).z) + LngMotivo * System.Math.Cos(PuntaX)
+                                                PuntoMotivo.x = From3Dto2DX(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z) + LngMotivo * System.Math.Sin(PuntaX)
+                                                PuntoMotivo.y = From3Dto2DY(DistPtoVis, Seno, S1, Coseno, C1, .Vertex(EpW).x - OrigineVista3D.x, .Vertex(EpW).y - OrigineVista3D.y, .Vertex(EpW).z - OrigineVista3D.z) + LngMotivo * System.Math.Cos(PuntaX)
                                                 DisegnaMotivoLinea(PuntoMotivo, CaradrOrig, AppLay.LineTypeScale, PuntaX, BufferGraphic, Penna1, 3, 0)
                                             Next
                                         Next
@@ -1155,7 +1156,7 @@ Partial Public Class rito
         Penna1.StartCap = Drawing2D.LineCap.Flat
         ' The shading pass may have left the width at 0. Points are drawn with at least 1 px.
         If Penna1.Width = 0 Then Penna1.Width = 1
-        Fontina = New Font("Arial", PtDimEtic, FontStyle.Regular)
+        Fontina.Dispose() : Fontina = New Font("Arial", PtDimEtic, FontStyle.Regular)
         Penna1.Color = Color.DarkBlue
         ReDim App(0)
         ' -2 sentinels again, so the first point's colours differ from any real index.
@@ -1193,7 +1194,7 @@ Partial Public Class rito
                                     ' or more, hide the label.
                                     Esponente = .HFont / 1000 * CharFact * FattScreen3D / 2
                                     If Esponente > 0.1 And Esponente < 3000 Then
-                                        Fontina = New Font(.NomeFont, Esponente, FontStyle.Regular)
+                                        Fontina.Dispose() : Fontina = New Font(.NomeFont, Esponente, FontStyle.Regular)
                                         ValTesto = .Etichetta.Replace("[nome]", .Nome).Replace("[descrizione]", .Descrizione).Replace("[codice]", .Code). _
                                         Replace("[coordx]", MyOutFormat(.Pos.x, dec_coordScreen, 0)).Replace("[coordy]", MyOutFormat(.Pos.y, dec_coordScreen, 0)). _
                                         Replace("[quota]", MyOutFormat(.Pos.z, dec_quotaScreen, 0)).Replace("[layer]", AppLay.Nome).Replace("[sqmx]", MyOutFormat(.sqmX, dec_scarti, 0)). _
@@ -1259,7 +1260,7 @@ Partial Public Class rito
         ' Outlines are drawn over the survey points.
         Grafica3D.DisegnaContorni(BufferGraphic, SolidBrush, FilledBrush, Penna1, Penna2)
         ' Penna2 goes back to a plain grey pen for the grid and icons that follow.
-        Penna2 = New Pen(Color.Gray)
+        Penna2.Dispose() : Penna2 = New Pen(Color.Gray)
         Penna2.Width = 1
         Penna2.DashStyle = Drawing2D.DashStyle.Solid
         If btnGrid3D.Checked And AngVert > 100 Then
@@ -1277,7 +1278,11 @@ Partial Public Class rito
         Grafica3D = Nothing
         If NoVideo = False Then
             ' Unless NoVideo is set, BufferBitmap3D is copied onto the control.
-            If BufferBitmap3D IsNot Nothing Then PicCAD3D.CreateGraphics().DrawImage(BufferBitmap3D, 0, 0)
+            If BufferBitmap3D IsNot Nothing Then
+                Using g As Graphics = PicCAD3D.CreateGraphics()
+                    g.DrawImage(BufferBitmap3D, 0, 0)
+                End Using
+            End If
         End If
 
 

@@ -123,4 +123,29 @@ Public Class EsportazioniImportazioniTests
         End Try
     End Sub
 
+    ' un DEM piatto (quota massima uguale alla minima), importato, si disegna nella vista 3D
+    <Fact>
+    Public Sub ImportazioneDEM_Piatto_Vista3D()
+        Dim nome As String = Path.Combine(Path.GetTempPath(), "dem_" & Guid.NewGuid.ToString("N") & ".asc")
+        File.WriteAllLines(nome, {"ncols 3", "nrows 3", "xllcorner 0", "yllcorner 0", "cellsize 10", "NODATA_value -9999",
+                                  "100 100 100", "100 100 100", "100 100 100"})
+        Dim campo As FieldInfo = Globali.GetField("ThpDEM", Privato)
+        Dim salvato As Object = campo.GetValue(Nothing)
+        Dim modale As String = Nothing
+        Try
+            ConRito(Sub(f)
+                        campo.SetValue(Nothing, New CubeDoc.Types.DEM(0) {})
+                        Call New CubeOffice.InOutData().ImportaDEMascPuglia(nome, "piano", 0S)
+                        f.InviaComando(Messaggio(1384), True)
+                    End Sub, Function(d)
+                                 modale = d.Text
+                                 Return False
+                             End Function)
+            Assert.True(modale Is Nothing, "messaggio inatteso: " & modale)
+        Finally
+            campo.SetValue(Nothing, salvato)
+            File.Delete(nome)
+        End Try
+    End Sub
+
 End Class
