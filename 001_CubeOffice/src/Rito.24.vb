@@ -803,8 +803,8 @@ Partial Public Class rito
                     Select Case .Tipo
                         Case 1, 11 'segmento
                             'scelta del punto estremo più vicino proiezione punto iniziale
-                            CoordSnapTmp(2).x = Math.Sqrt((CoordSnapTmp(1).x - .Vertex(1).x) ^ 2 + (CoordSnapTmp(1).y - .Vertex(1).y) ^ 2)
-                            CoordSnapTmp(3).x = Math.Sqrt((CoordSnapTmp(1).x - .Vertex(2).x) ^ 2 + (CoordSnapTmp(1).y - .Vertex(2).y) ^ 2)
+                            CoordSnapTmp(2).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)) ^ 2)
+                            CoordSnapTmp(3).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)) ^ 2)
 
                             If CoordSnapTmp(2).x >= CoordSnapTmp(3).x Then
                                 CoordSnapTmp(4).x = .Vertex(2).x
@@ -896,7 +896,7 @@ Partial Public Class rito
                             TCSIntersection(cbis).z = P1Click.z
                             PtoIntersection(cbis) = Snap_i
 
-                        Case 7, 8, 13, 15
+                        Case 7, 8, 12, 13, 15
                             Intersection(.Vertex(Snap_Sub_i).x, .Vertex(Snap_Sub_i).y, .Vertex(Snap_Sub_i + 1).x, .Vertex(Snap_Sub_i + 1).y, P1Click.x, P1Click.y, CoordSnapTmp(1).x, CoordSnapTmp(1).y, CoordSnapTmp(2).x, CoordSnapTmp(2).y)
                             cbis = cbis + 1
                             ReDim Preserve TCSIntersection(cbis)
