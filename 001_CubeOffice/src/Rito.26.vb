@@ -124,7 +124,9 @@ Partial Public Class rito
         DestZoomRect.Height = 200
 
         ' Drawing goes straight onto the control, so the next repaint of PicZoom erases it.
-        frm_ZoomFin.PicZoom.CreateGraphics.DrawImage(BufferBitmapTemp, DestZoomRect, SourceZoomRect, GraphicsUnit.Pixel)
+        Using GrZoom As Graphics = frm_ZoomFin.PicZoom.CreateGraphics()
+            GrZoom.DrawImage(BufferBitmapTemp, DestZoomRect, SourceZoomRect, GraphicsUnit.Pixel)
+        End Using
 
     End Sub
 
