@@ -500,7 +500,7 @@ Partial Public Class rito
                             startInfo.Arguments = " " + Convert.ToChar(34) + ThpTempDir + "\dwgtemp.dwg" + Convert.ToChar(34) + " " +
                                 Convert.ToChar(34) + ThpTempDir + "\dwgtemp.dxf" + Convert.ToChar(34) + " DXF R2000"
                             startInfo.WindowStyle = ProcessWindowStyle.Hidden
-                            Dim prc As Process = Process.Start(startInfo)
+                            Using prc As Process = Process.Start(startInfo)
                             ' Blocks the UI thread until the converter ends. Only the presence
                             ' of the output file is checked afterwards.
                             prc.WaitForExit()
@@ -512,6 +512,7 @@ Partial Public Class rito
                                     Exit Sub
                                 End If
                             End If
+                            End Using
                         Else
                             MessageBox.Show(MsgLoader.GetMsg(20075), MsgLoader.GetMsg(20051), MessageBoxButtons.OK, MessageBoxIcon.Hand)
                             OpenFileDialog1.Dispose()
@@ -680,6 +681,9 @@ Partial Public Class rito
 
                 RigeneraGrafica(False)
                 AggiornaAutoGestioneProgetto()
+            Else
+                frmCtrLib.Close()
+                frmCtrLib.Dispose()
             End If
         End If
 
