@@ -180,10 +180,16 @@ Partial Public Class rito
         ' The off-screen buffers are rebuilt at the new size. If this fails, the warning is shown
         ' and no redraw happens.
         Try
-            BufferBitmapPianta = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, PicCADPianta.CreateGraphics)
-            BufferBitmapTemp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, PicCADPianta.CreateGraphics)
+            Dim oldPianta As IDisposable = BufferBitmapPianta
+            Dim oldGraphic As IDisposable = BufferGraphicPianta
+            Using g As Graphics = PicCADPianta.CreateGraphics
+                BufferBitmapPianta = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, g)
+                BufferBitmapTemp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, g)
+            End Using
             BufferGraphicPianta = Graphics.FromImage(BufferBitmapPianta)
             Call SetGDIPerformance(BufferGraphicPianta, 0)
+            If oldGraphic IsNot Nothing Then oldGraphic.Dispose()
+            If oldPianta IsNot Nothing Then oldPianta.Dispose()
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & GetMsg(470), GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
@@ -300,14 +306,15 @@ Partial Public Class rito
         ttrect.X = 0
         ttrect.Y = 0
         lineGradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(ttrect, SystemColors.ControlDark, SystemColors.ControlDarkDark, 90, False)
-        PicCADPiantaCont.CreateGraphics.FillRectangle(lineGradientBrush, ttrect)
+        e.Graphics.FillRectangle(lineGradientBrush, ttrect)
+        lineGradientBrush.Dispose()
 
         ttrect.Height = 8
         ttrect.Width = PicCADPiantaCont.Width
         ttrect.X = 0
         ttrect.Y = 8
         lineGradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(ttrect, SystemColors.ControlDarkDark, SystemColors.ControlDark, 90, False)
-        PicCADPiantaCont.CreateGraphics.FillRectangle(lineGradientBrush, ttrect)
+        e.Graphics.FillRectangle(lineGradientBrush, ttrect)
 
         ttrect.Height = 16
         ttrect.Width = PicCADPiantaCont.Width
@@ -315,8 +322,10 @@ Partial Public Class rito
         ttrect.Y = 0
         ttpen = New Pen(SystemColors.ActiveBorder)
         ttpen.Width = 1
-        PicCADPiantaCont.CreateGraphics.DrawRectangle(ttpen, ttrect)
-        PicCADPiantaCont.CreateGraphics.DrawString(GetMsg(558), New Font("Microsoft Sans Serif", 9, FontStyle.Regular), New SolidBrush(SystemColors.ControlLightLight), 3, 0)
+        e.Graphics.DrawRectangle(ttpen, ttrect)
+        Using ttfont As New Font("Microsoft Sans Serif", 9, FontStyle.Regular), ttbrush As New SolidBrush(SystemColors.ControlLightLight)
+            e.Graphics.DrawString(GetMsg(558), ttfont, ttbrush, 3, 0)
+        End Using
 
         'Segnalo la possibilità del ridimensionamento se presente VIOLA(11) o BLU NAVY(12)
         Select Case LayoutFin
@@ -326,12 +335,12 @@ Partial Public Class rito
                 ttpen.Color = SystemColors.ControlDarkDark
                 ttpen.Width = 3
                 ttpen.DashStyle = Drawing2D.DashStyle.Dash
-                PicCADPiantaCont.CreateGraphics.DrawLine(ttpen, PicCADPiantaCont.Width - 1, CInt(PicCADPiantaCont.Height / 2 - 40), PicCADPiantaCont.Width - 1, CInt(PicCADPiantaCont.Height / 2 + 40))
+                e.Graphics.DrawLine(ttpen, PicCADPiantaCont.Width - 1, CInt(PicCADPiantaCont.Height / 2 - 40), PicCADPiantaCont.Width - 1, CInt(PicCADPiantaCont.Height / 2 + 40))
             Case 5, 12
                 ttpen.Color = SystemColors.ControlDarkDark
                 ttpen.Width = 3
                 ttpen.DashStyle = Drawing2D.DashStyle.Dash
-                PicCADPiantaCont.CreateGraphics.DrawLine(ttpen, CInt(PicCADPiantaCont.Width / 2 - 40), PicCADPiantaCont.Height - 1, CInt(PicCADPiantaCont.Width / 2 + 40), PicCADPiantaCont.Height - 1)
+                e.Graphics.DrawLine(ttpen, CInt(PicCADPiantaCont.Width / 2 - 40), PicCADPiantaCont.Height - 1, CInt(PicCADPiantaCont.Width / 2 + 40), PicCADPiantaCont.Height - 1)
         End Select
 
         ttpen.Dispose()
