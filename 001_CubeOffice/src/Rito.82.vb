@@ -23,7 +23,7 @@ Partial Public Class rito
     Private Sub AnalizzaSelezioneContorni(ByRef NumSel As Integer, ByRef idSel As Integer, ByRef TipoCont As Short, ByRef Layer As Short, ByRef NomeCont As String,
                                           ByRef Qualita As String, ByRef Classe As Short, ByRef SupCens As Single, ByRef RA As Single, ByRef RD As Single,
                                           ByRef Ditta As Int16, ByRef Madre As String, ByRef idLibretto As Short, ByRef areainclinata As Double, ByRef perimetro As Double, ByRef perimetroinclinato As Double,
-                                          ByRef proprietario As String, ByRef località As String, ByRef nota1 As String, ByVal nota2 As String)
+                                          ByRef proprietario As String, ByRef località As String, ByRef nota1 As String, ByRef nota2 As String)
         Dim Cont As Contorno
         Dim icont As Integer
         Dim FlagP As Integer
@@ -450,6 +450,7 @@ Partial Public Class rito
 
                 ElaboraContorno(Me.LocalVarInteger(1))
                 RigeneraGrafica(False)
+                AggiornaAutoGestioneProgetto()
                 LblIstruz.Text = "Seleziona punti da aggiungere ({conf}erma)"
                 VarCmdS = 1
                 NumVC = 0
