@@ -199,7 +199,7 @@ Public Class ThpCAD
         Call Azimut(Dx, Dy, AzPto)
         ' The point counts as on the segment when its azimuth seen from X1,Y1 matches the
         ' segment's within Teta radians and it is no farther from X1,Y1 than the segment is long.
-        If Math.Abs(AzRetta - AzPto) > Teta Then
+        If Math.Abs(AzRetta - AzPto) > Teta And 2 * Math.PI - Math.Abs(AzRetta - AzPto) > Teta Then
             'il punto non e sull'asse della retta
             PointOnSegment = False
             Exit Function
