@@ -99,6 +99,7 @@ Public Class UpdateDownloadForm
             If (mClient.IsBusy) Then 'download in process
                 'set flag to abort download
                 mAbortDownload = True
+                mClient.CancelAsync()
                 e.Cancel = True 'don't let form close
             End If
         End If
@@ -108,6 +109,7 @@ Public Class UpdateDownloadForm
         'handle cancelation of download
         'set flag indicating we're aborting the download
         mAbortDownload = True
+        If (Not mClient Is Nothing) Then mClient.CancelAsync()
     End Sub
 
     Public ReadOnly Property Cancelled() As Boolean
