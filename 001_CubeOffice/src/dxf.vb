@@ -76,6 +76,7 @@ Partial Public Class InOutData
         Dim Qu As Single = Nothing
 
         Dim text2 As String = Nothing
+        Dim MTextPre As String = ""
 
         Dim LineType As Short = Nothing
         Dim HatchCPline As Boolean = False
@@ -140,6 +141,7 @@ Partial Public Class InOutData
             frm_OpCalc.Dispose()
         Else
             frm_OpCalc.Dispose()
+            CADReader.Close()
             Exit Sub
         End If
 
@@ -210,6 +212,7 @@ Partial Public Class InOutData
         CADReader = New StreamReader(nomedxf, System.Text.Encoding.Default)
 
         Dim MinMax As Integer = MyTopo.GetCount()
+        If MinMax > 0 Then MinMax = 2
 
         While CADReader.EndOfStream = False
             Line = CADReader.ReadLine().Replace(".", ", ")
@@ -285,7 +288,7 @@ Partial Public Class InOutData
                     WriteObj(stato, np, Vert, layer, colore, r, angle, Alt, bloc, attri, ang2, tipo, LineType, text2, BBDim, _
                              NumMaxMemDXF, NumMaxMemBLK, AttName, AttValue, AttNum)
                     ' Every per-entity field is reset here, but bloc is not. Entities keep going
-                    ' to memBLK until ENDBLK or SEQEND clears the block name.
+                    ' to memBLK until ENDBLK clears the block name.
                     Vert(0).x = 0
                     Vert(0).y = 0
                     Vert(0).z = 0
@@ -347,6 +350,7 @@ Partial Public Class InOutData
                 ElseIf Line = "MTEXT" Then
                     np = -1
                     stato = 12
+                    MTextPre = ""
                 ElseIf Line = "CIRCLE" Then
                     stato = 5
                     np = -1
@@ -359,10 +363,10 @@ Partial Public Class InOutData
                 ElseIf Line = "BLOCK" Then
                     stato = 6
                 ElseIf Line = "SEQEND" Then
-                    bloc = ""
                     stato = 0
                 ElseIf Line = "INSERT" Then
                     stato = 7
+                    np = -1
                 ElseIf Line = "ENDBLK" Then
                     bloc = ""
                     stato = 0
@@ -395,6 +399,7 @@ Partial Public Class InOutData
                     If stato = 4 Then 'Value TEXT
                         r = Line
                     ElseIf stato = 12 Then
+                        Line = MTextPre & Line
                         bb = estrai(";", Line)
                         If bb >= 1 Then
                             ' The MTEXT value is StrEstr(bb - 1), with \P paragraph breaks turned
@@ -442,6 +447,8 @@ Partial Public Class InOutData
                         AttName(AttNum) = Line
                         ' nome attributo
                     End If
+                Case 3
+                    If stato = 12 Then MTextPre &= Line
                 Case 4
                 Case 5
                     If stato = 17 Then
@@ -451,7 +458,7 @@ Partial Public Class InOutData
                     LineType = ConvLType(Line)
                 Case 7 'LayoutA Entita` in Categorie
                 Case 8
-                    layer = Line
+                    If stato <> 14 Then layer = Line
                 ' Each 10..19 group starts a new vertex, so for IMAGE the codes 10, 11 and 12 fill
                 ' Vert(0), Vert(1) and Vert(2).
                 Case 10 To 19  'Inizio sottovettore 2D
@@ -550,7 +557,7 @@ Partial Public Class InOutData
                     End If
                 Case 30 To 39
                     If stato <> 15 Then
-                        If stato = 10 Then
+                        If stato = 10 And num = 38 Then
                             ' Group 38 is the LWPOLYLINE elevation. It is kept in Qu and becomes
                             ' the z of each following vertex.
                             Qu = Val(Line)

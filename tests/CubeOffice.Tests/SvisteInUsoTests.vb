@@ -126,6 +126,26 @@ Public Class SvisteInUsoTests
     End Sub
 
     <Fact>
+    Public Sub ImportaDxfBloccoConPolilineaNonInserito_NessunaEntitaDelBlocco()
+        Dim nomeFile As String = Path.Combine(Cartella(), "segno.dxf")
+        ' il blocco SEGNO (una polilinea col suo SEQEND, poi una linea) non è inserito: del DXF resta la sola linea
+        File.WriteAllText(nomeFile, String.Join(vbCrLf, {
+            "0", "SECTION", "2", "BLOCKS", "0", "BLOCK", "8", "0", "2", "SEGNO", "70", "0", "10", "0", "20", "0", "30", "0",
+            "0", "POLYLINE", "8", "0", "66", "1", "70", "0", "0", "VERTEX", "8", "0", "10", "0", "20", "0", "30", "0",
+            "0", "VERTEX", "8", "0", "10", "1", "20", "1", "30", "0", "0", "SEQEND",
+            "0", "LINE", "8", "0", "10", "0", "20", "0", "30", "0", "11", "1", "21", "0", "31", "0", "0", "ENDBLK", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES", "0", "LINE", "8", "0", "10", "5", "20", "5", "30", "0", "11", "6", "21", "6", "31", "0",
+            "0", "ENDSEC", "0", "EOF"}) & vbCrLf)
+        Dim prima As Integer
+        ConRito(Sub(f)
+                    prima = Documento().GetEntDisPianta().GetCount()
+                    f.InviaComando(Messaggio(1086), True)
+                End Sub, Function(d) SoloFile(d, nomeFile))
+
+        Assert.Equal(prima + 1, Documento().GetEntDisPianta().GetCount())
+    End Sub
+
+    <Fact>
     Public Sub InserisciBloccoRinominaConSuffisso_PuntiColSuffisso()
         Dim blocco As String = Path.Combine(Cartella(), "blocco.thp")
         ConRito(Sub(f)
