@@ -21,6 +21,7 @@ Public Class FastPixel : Implements IDisposable
     Private bitmapData As BitmapData = Nothing
 
     Private ColorPix As Color
+    Private OrigPix As Color
     ''' <summary>
     ''' Holds the index formula chosen by LockBits: 0 for unpadded rows, 1 for one padding byte per
     ''' row, 2 for stride-based.
@@ -69,13 +70,17 @@ Public Class FastPixel : Implements IDisposable
         Me.Width = source.Width
         Me.Height = source.Height
 
-        ' This writes a marker into the centre pixel of the caller's bitmap, and that pixel keeps
-        ' the colour. The colour is read back instead of being compared with Color.Gold, because a
+        ' This writes a marker into the centre pixel of the caller's bitmap, and LockBits writes
+        ' the original colour back. Indexed formats, which SetPixel rejects, are not marked.
+        ' The colour is read back instead of being compared with Color.Gold, because a
         ' named colour never equals an ARGB colour of the same value. CInt rounds half to even
         ' (width 5 gives 2, width 7 gives 4), and LockBits uses the same expression, so both refer
         ' to the same pixel.
-        source.SetPixel(CInt(Me.Width / 2), CInt(Me.Height / 2), Color.Gold)
-        Me.ColorPix = source.GetPixel(CInt(Me.Width / 2), CInt(Me.Height / 2))
+        If (source.PixelFormat And Imaging.PixelFormat.Indexed) = 0 Then
+            Me.OrigPix = source.GetPixel(CInt(Me.Width / 2), CInt(Me.Height / 2))
+            source.SetPixel(CInt(Me.Width / 2), CInt(Me.Height / 2), Color.Gold)
+            Me.ColorPix = source.GetPixel(CInt(Me.Width / 2), CInt(Me.Height / 2))
+        End If
 
     End Sub
 #End Region
@@ -103,7 +108,7 @@ Public Class FastPixel : Implements IDisposable
             Runtime.InteropServices.Marshal.Copy(scan0, Me.Pixels, 0, Me.Pixels.Length)
 
             Me.ByteSeq = 0
-            ' The centre pixel was written through Bitmap.SetPixel in New. Here it is read with
+            ' Unless the format is indexed, the centre pixel was written through Bitmap.SetPixel in New. Here it is read with
             ' each index formula in turn until the read matches. 0 assumes rows with no padding, 1
             ' assumes one padding byte per row, and 2 uses the stride. For example, at 24 bpp and
             ' width 5 a row holds 15 bytes, so a stride of 16 matches 1. At width 6 a row holds 18
@@ -113,6 +118,10 @@ Public Class FastPixel : Implements IDisposable
                 If Me.ColorPix <> Me.GetPixel(CInt(Me.Width / 2), CInt(Me.Height / 2)) Then
                     Me.ByteSeq = 2  'Y = W*2 + 1
                 End If
+            End If
+            If Me.ColorPix <> Color.Empty Then
+                Me.SetPixel(CInt(Me.Width / 2), CInt(Me.Height / 2), Me.OrigPix)
+                Me.ColorPix = Color.Empty
             End If
         Catch ex As Exception
             Throw ex
@@ -647,6 +656,7 @@ Public Class fillPolygon
         Dim i, j As Integer
         Dim dist() As Double
         Dim intermed As co2d
+        Dim dtemp As Double
         ReDim dist(num_int)
 
         For i = 1 To num_int
@@ -659,6 +669,9 @@ Public Class fillPolygon
                     intermed = inter(i)
                     inter(i) = inter(j)
                     inter(j) = intermed
+                    dtemp = dist(i)
+                    dist(i) = dist(j)
+                    dist(j) = dtemp
                 End If
             Next j
         Next i

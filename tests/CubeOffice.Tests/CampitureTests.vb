@@ -67,6 +67,23 @@ Public Class CampitureTests
         Assert.True(tratti(1) > 5 * tratti(3), String.Join(" ", tratti))
     End Sub
 
+    ' un pettine di tre denti larghi 0.15 a passo 0.3, percorso da metà: una linea orizzontale della
+    ' cella taglia sei lati, e i tratti restano sui denti, nessuno attraversa i vuoti tra un dente e l'altro
+    <Fact>
+    Public Sub Campitura_PettineDaSeiIntersezioni_TrattiSoloSuiDenti()
+        ConRito(Sub(f)
+                    Dim vx As Double() = {0, 0.45, 0.45, 0.6, 0.6, 0.75, 0.75, 0, 0, 0.15, 0.15, 0.3, 0.3}
+                    Dim vy As Double() = {0, 3, 1, 1, 3, 3, 0, 0, 3, 3, 1, 1, 3}
+                    Dim lx As Double() = Nothing, ly As Double() = Nothing, n As Integer
+                    Dim riempi As New CubeOffice.fillPolygon With {.scale_pattern = 1, .angle_pattern = 0}
+                    Assert.True(riempi.fill_polygon(3, vx, vy, 12, lx, ly, n))
+                    For i As Integer = 1 To n - 1 Step 2
+                        Dim mezzo As Double = (lx(i) + lx(i + 1)) / 2
+                        If ly(i) > 1 Then Assert.True(mezzo Mod 0.3 < 0.15, lx(i) & " - " & lx(i + 1) & " a y " & ly(i))
+                    Next
+                End Sub)
+    End Sub
+
     ' il disegno di una campitura col tratteggio 4 (Griglia), numero che non è un tipo di linea: la
     ' ricerca del tipo di linea si ferma all'ultimo della tabella e la penna resta continua
     <Fact>
