@@ -17,9 +17,9 @@ Public Class frmExpGoogle
 
         ' The white band is repainted on every Paint. The label's background is set to match so
         ' that it blends into the band.
-        Me.CreateGraphics.FillRectangle(w, 0, 0, Me.ClientRectangle.Width, 60)
+        e.Graphics.FillRectangle(w, 0, 0, Me.ClientRectangle.Width, 60)
         Me.lbl_istruz.BackColor = w.Color
-        Me.CreateGraphics.DrawImage(My.Resources.Google48, 10, 4, 47, 53)
+        e.Graphics.DrawImage(My.Resources.Google48, 10, 4, 47, 53)
         w.Dispose()
 
     End Sub
