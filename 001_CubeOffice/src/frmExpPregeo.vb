@@ -145,9 +145,9 @@ Public Class frmExpPregeo
         End If
         RadioButtonDoppia.Checked = True
         RadioButtonMono.Checked = False
-        If RicevitoreR = "1" Then
-            RadioButtonRTK.Checked = True
-            RadioButtonBase.Checked = False
+        If RicevitoreR = "2" Then
+            RadioButtonDoppia.Checked = False
+            RadioButtonMono.Checked = True
         End If
 
         TextBoxBase.Text = ""
@@ -241,14 +241,14 @@ Public Class frmExpPregeo
     End Sub
 
     ''' <summary>
-    ''' Returns the date part as dd/MM/yyyy. A full "dd/MM/yyyy hh:mm:ss" stamp is tried first, then
+    ''' Returns the date part as dd/MM/yyyy. A full "dd/MM/yyyy HH:mm:ss" stamp is tried first, then
     ''' a bare date. Any other input, including an empty string, returns today's date.
     ''' </summary>
     Public Function GetDataFromString(ByVal d As String) As String
         Try
             Dim a As Date
-            ' In these patterns "hh" is the 12-hour hour field.
-            If Date.TryParseExact(d, "dd/MM/yyyy hh:mm:ss", itIT, System.Globalization.DateTimeStyles.None, a) = False Then
+            ' In these patterns "HH" is the 24-hour hour field.
+            If Date.TryParseExact(d, "dd/MM/yyyy HH:mm:ss", itIT, System.Globalization.DateTimeStyles.None, a) = False Then
                 a = Date.ParseExact(d, "dd/MM/yyyy", Nothing)
             End If
             Return a.ToString("dd/MM/yyyy")
@@ -257,19 +257,19 @@ Public Class frmExpPregeo
         End Try
     End Function
     ''' <summary>
-    ''' Returns the time part as hh:mm:ss, accepting a full stamp or a bare time. Any other input,
+    ''' Returns the time part as HH:mm:ss, accepting a full stamp or a bare time. Any other input,
     ''' including an empty string, returns the current time.
     ''' </summary>
     Public Function GetTimeFromString(ByVal d As String) As String
         Try
             Dim a As Date
-            If Date.TryParseExact(d, "dd/MM/yyyy hh:mm:ss", itIT, System.Globalization.DateTimeStyles.None, a) = False Then
-                a = Date.ParseExact(d, "hh:mm:ss", Nothing)
+            If Date.TryParseExact(d, "dd/MM/yyyy HH:mm:ss", itIT, System.Globalization.DateTimeStyles.None, a) = False Then
+                a = Date.ParseExact(d, "HH:mm:ss", Nothing)
             End If
 
-            Return a.ToString("hh:mm:ss")
+            Return a.ToString("HH:mm:ss")
         Catch ex As Exception
-            Return Date.Now.ToString("hh:mm:ss")
+            Return Date.Now.ToString("HH:mm:ss")
         End Try
     End Function
 
@@ -291,6 +291,7 @@ Public Class frmExpPregeo
         Dim gpsOraInizio As String = ""
         Dim gpsDataFine As String = ""
         Dim gpsOraFine As String = ""
+        Dim InizioTrovato As Boolean = False
         Cursor = Cursors.WaitCursor
         If NumGPS > 0 Then
             ' Books are numbered from 1. Books missing from indGPS are skipped entirely.
@@ -311,11 +312,12 @@ Public Class frmExpPregeo
                     For k = 1 To NumLibretto
                         s = LibrettiMisure(i).PuntiGPS(k).gpsBase
                         ListBoxBasi.Items.Add(s)
-                        ' The start time comes only from the first record of book 1, so it stays
-                        ' empty, and later becomes today, when book 1 is not active.
-                        If i = 1 And k = 1 Then
+                        ' The start time comes only from the first record of the first active
+                        ' book.
+                        If Not InizioTrovato Then
                             gpsDataInizio = LibrettiMisure(i).PuntiGPS(k).gpsDataInizio
                             gpsOraInizio = LibrettiMisure(i).PuntiGPS(k).gpsOraInizio
+                            InizioTrovato = True
                         End If
                         ' Each record overwrites the end time, so the last record of the last
                         ' active book wins.
@@ -372,7 +374,7 @@ Public Class frmExpPregeo
             If ListBoxBasi.Items.Count > 0 Then
                 p = ListBoxBasi.Items(0)
                 trovaBase(p)
-            Else
+            ElseIf ListBoxPunti.Items.Count > 0 Then
                 p = ListBoxPunti.Items(0)
                 trovaPunto(p)
             End If
@@ -398,9 +400,9 @@ Public Class frmExpPregeo
     Private Sub frmExpPregeo_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         'Colorazione sfondo scritte
         Dim colorbrush As New SolidBrush(System.Drawing.Color.White)
-        Me.CreateGraphics().FillRectangle(colorbrush, 0, 0, Me.ClientRectangle.Width, 60)
+        e.Graphics.FillRectangle(colorbrush, 0, 0, Me.ClientRectangle.Width, 60)
         Me.lbl_istruz.BackColor = colorbrush.Color
-        Me.CreateGraphics().DrawImage(My.Resources.Pregeo32, 10, 4, 47, 53)
+        e.Graphics.DrawImage(My.Resources.Pregeo32, 10, 4, 47, 53)
         colorbrush.Dispose()        
     End Sub
 
@@ -769,6 +771,7 @@ Public Class frmExpPregeo
                 ' The writer is opened before the base check, so leaving early still creates the
                 ' file. It is closed on that path.
                 writer = New System.IO.StreamWriter(fileWrite)
+                Try
                 Dim EstCdr As String = "10.00-G"       ' per ora si assume costante
 
                 If NumGPS > 0 Then ' estrazione punti gps
@@ -1151,8 +1154,10 @@ Public Class frmExpPregeo
                     Next 'k
                 End If
 
-                writer.Close()
-                writer.Dispose()
+                Finally
+                    writer.Close()
+                    writer.Dispose()
+                End Try
                 ' Showing the preview makes the next Procede click close the form instead of
                 ' writing again.
                 ListBoxListaPregeo.Visible = True
@@ -1207,7 +1212,7 @@ Public Class frmExpPregeo
             Dim r As String = "2"
             If RadioButtonRTK.Checked Then r = "1"
             Dim b As String = "1"
-            If RadioButtonBase.Checked Then b = "2"
+            If RadioButtonMono.Checked Then b = "2"
             fileWriter.WriteLine(r)
             fileWriter.WriteLine(b)
             fileWriter.WriteLine(TextBoxNotaR.Text)

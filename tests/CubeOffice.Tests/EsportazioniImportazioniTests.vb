@@ -148,4 +148,13 @@ Public Class EsportazioniImportazioniTests
         End Try
     End Sub
 
+    ' Esportazione Pregeo (frmExpPregeo): l'ora di un rilievo del pomeriggio, come la dà il libretto GPS,
+    ' passa nel campo dell'ora d'inizio.
+    <Fact>
+    Public Sub EsportazionePregeo_OraDelPomeriggio()
+        Using frm As New CubeOffice.frmExpPregeo
+            Assert.Equal("14:30:05", frm.GetTimeFromString("14:30:05"))
+        End Using
+    End Sub
+
 End Class
