@@ -17,9 +17,9 @@ Public Class frmExportGPS
     Private Sub frmExportGPS_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim bru As New SolidBrush(Color.White)
         ' Paints the top 60 pixels white as a header band behind lbl_istruz.
-        Me.CreateGraphics().FillRectangle(bru, 0, 0, Me.ClientRectangle.Width, 60)
+        e.Graphics.FillRectangle(bru, 0, 0, Me.ClientRectangle.Width, 60)
         lbl_istruz.BackColor = bru.Color
-        Me.CreateGraphics().DrawImage(My.Resources.GPS48, 10, 4, 47, 53)
+        e.Graphics.DrawImage(My.Resources.GPS48, 10, 4, 47, 53)
         bru.Dispose()
     End Sub
 
@@ -57,7 +57,7 @@ Public Class frmExportGPS
 
     Private Sub btnSelRawData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelRawData.Click
         Dim sfile As New SaveFileDialog()
-        sfile.Filter = MsgLoader.GetMsg(14312) + " (*.pos)|" + MsgLoader.GetMsg(14313) + " *.pos|(*.*)|*.*"
+        sfile.Filter = MsgLoader.GetMsg(14312) + " (*.pos)|*.pos|" + MsgLoader.GetMsg(14313) + " (*.*)|*.*"
         sfile.FilterIndex = 1
 
         If sfile.ShowDialog = Windows.Forms.DialogResult.OK Then
