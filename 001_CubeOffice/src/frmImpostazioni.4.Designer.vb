@@ -463,6 +463,11 @@ Partial Class frmImpostazioni
         TxtProv.Text = var_global.StrEstr(3)
         TxtNumIscr.Text = var_global.StrEstr(4)
         TxtStrum.Text = var_global.StrEstr(5)
+        TxtCodFisc.Text = ""
+        TxtMailPEC.Text = ""
+        TxtUserSister.Text = ""
+        TxtPwdSister.Text = ""
+        TxtFirma.Text = ""
         If info > 7 Then
             TxtCodFisc.Text = var_global.StrEstr(6)
             TxtMailPEC.Text = var_global.StrEstr(7)
