@@ -206,6 +206,8 @@ Public Class frm_CodiciPto
         LtCol.Dispose()
         SbImc.Dispose()
 
+        GridCodici.ResumeLayout()
+
     End Sub
 
     Private Sub CaricaCodiciControllo()
@@ -368,6 +370,8 @@ Public Class frm_CodiciPto
 
         If GridCodici.CurrentRow Is Nothing Then Exit Sub
         GridCodici.Rows.Remove(GridCodici.CurrentRow)
+        RowSel = -1
+        ListSimboli.Visible = False
 
     End Sub
 
@@ -535,6 +539,7 @@ Public Class frm_CodiciPto
                 End If
                 LtCol.Dispose()
                 SbImc.Dispose()
+                GridCodici.ResumeLayout()
             End If
         End Using
 
@@ -812,11 +817,11 @@ Public Class frm_CodiciPto
         ' Gradient band from 6 pixels above btn_annulla to the bottom of the client area.
         Dim r As Rectangle = New Rectangle(0, btn_annulla.Top - 6, Me.ClientRectangle.Width, Me.ClientRectangle.Height - btn_annulla.Top + 6)
         Using b = New Drawing2D.LinearGradientBrush(r, Color.FromArgb(255, 255, 255, 255), Color.FromArgb(255, 180, 180, 180), 90.0F, False)
-            CreateGraphics().FillRectangle(b, r)
+            e.Graphics.FillRectangle(b, r)
         End Using
 
         Using p As Pen = New Pen(Color.DarkGray, 1)
-            CreateGraphics().DrawLine(p, 0, 0, Me.ClientRectangle.Width, 0)
+            e.Graphics.DrawLine(p, 0, 0, Me.ClientRectangle.Width, 0)
         End Using
 
     End Sub
