@@ -182,35 +182,35 @@ Public Class frm_NuovoPunto
 
         'CONTROLLO FONT
         Try
-            ' The comma is turned into a dot because Val only reads a dot as the decimal
-            ' separator. For example, "1,5" becomes 1.5, and text with no leading number gives 0.
-            Dim dimeFont As Double = Val(txt_dim_font.Text.Trim.Replace(",", "."))
+            ' The comma is turned into a dot because the invariant culture only reads a dot as the
+            ' decimal separator. For example, "1,5" becomes 1.5, and text that is not a number fails.
+            Dim dimeFont As Double = Double.Parse(txt_dim_font.Text.Trim.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
             statusControl = False
         End Try
 
         'CONTROLLO ALTEZZA SIMBOLO
         Try
-            Dim dimeSimbolo As Double = Val(txt_dim_simb.Text.Trim.Replace(",", "."))
+            Dim dimeSimbolo As Double = Double.Parse(txt_dim_simb.Text.Trim.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
             statusControl = False
         End Try
 
         'ROTAZIONE SIMBOLO
         Try
-            Dim rotsimb As Double = Val(txt_rotaz_simb.Text.Trim.Replace(",", "."))
+            Dim rotsimb As Double = Double.Parse(txt_rotaz_simb.Text.Trim.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
             statusControl = False
         End Try
         'OFFSET X
         Try
-            Dim offsetx As Double = Val(txt_offsetx.Text.Trim.Replace(",", "."))
+            Dim offsetx As Double = Double.Parse(txt_offsetx.Text.Trim.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
             statusControl = False
         End Try
         'OFFSET Y
         Try
-            Dim offsety As Double = Val(txt_offsety.Text.Trim.Replace(",", "."))
+            Dim offsety As Double = Double.Parse(txt_offsety.Text.Trim.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
             statusControl = False
         End Try
