@@ -61,10 +61,12 @@ Public Class frm_OpCalc
         Dim Sfondo As New SolidBrush(Color.White)
         ' This paints a 60-pixel white header band. The instruction label gets the same color so
         ' it blends into the band.
-        Me.CreateGraphics().FillRectangle(Sfondo, 0, 0, Me.ClientRectangle.Width, 60)
+        e.Graphics.FillRectangle(Sfondo, 0, 0, Me.ClientRectangle.Width, 60)
         lbl_istruz.BackColor = Sfondo.Color
         'disegna immagine per form
-        Me.CreateGraphics().DrawImage(My.Resources.opz_calcolo, 10, 4)
+        Using tmpImg As Image = My.Resources.opz_calcolo
+            e.Graphics.DrawImage(tmpImg, 10, 4)
+        End Using
         'cancello pennello
         Sfondo.Dispose()
     End Sub
@@ -121,6 +123,7 @@ Public Class frm_OpCalc
         ElseIf Pannello7.Visible Then
             Dim tmpb As Boolean
             tmpb = False
+            EstGeografiche = False
             ' tmpb records whether at least one item in the list is checked. Export is refused
             ' when none is.
             For tmpi = 1 To CheckedListBoxSelezione.Items.Count
@@ -130,7 +133,7 @@ Public Class frm_OpCalc
                     ' EstGeografiche. The loop can stop at that point because tmpb is already
                     ' True.
                     If tmpi > 4 Then
-                        ' This method only ever sets the flag to True. It never clears it.
+                        ' The flag is cleared before the loop and set here when needed.
                         EstGeografiche = True
                         Exit For
                     End If
@@ -356,13 +359,18 @@ Public Class frm_OpCalc
             Dim tmpName As String
             tmpName = dlgFile.FileName
             Cursor.Current = Cursors.WaitCursor
-            Dim tmpIO As New InOutData
-            ' The file is written before its path is recorded. If the save throws, FileTDE and the
-            ' label are not changed.
-            tmpIO.SalvaDEMbin(idEnt, tmpName)
-            ThpDEM(idEnt).FileTDE = tmpName
-            LblFileDEM.Text = tmpName
-            Cursor.Current = Cursors.Default
+            Try
+                Dim tmpIO As New InOutData
+                ' The file is written before its path is recorded. If the save throws, FileTDE and the
+                ' label are not changed.
+                tmpIO.SalvaDEMbin(idEnt, tmpName)
+                ThpDEM(idEnt).FileTDE = tmpName
+                LblFileDEM.Text = tmpName
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, MsgLoader.GetMsg(20051), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Finally
+                Cursor.Current = Cursors.Default
+            End Try
         End If
         dlgFile.Dispose()
 
