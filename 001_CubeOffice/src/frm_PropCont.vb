@@ -149,7 +149,7 @@ Public Class frm_PropCont
     End Sub
     ''' <summary>
     ''' The Case numbers must follow the order of the items added to cbTL in New, and the texts are
-    ''' repeated here, so both lists must be edited together. Each drawn item also recolours the
+    ''' repeated here, so both lists must be edited together. Drawing the edit box also recolours the
     ''' "tl" cell of the current row.
     ''' </summary>
     Private Sub ColLine_DrawItem(ByVal sender As Object, ByVal e As DrawItemEventArgs)
@@ -162,57 +162,59 @@ Public Class frm_PropCont
             Dim index As Short = e.Index
             Dim rect As Rectangle = e.Bounds
             rect.Inflate(-1, -1)
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
+            e.Graphics.FillRectangle(SystemBrushes.Window, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
             Select Case index
                 Case 0
                     e.Graphics.DrawString("NC ( ——————————————————— )", GridPunti.Font, Brushes.Black, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.Black
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.Black
                 Case 1
                     e.Graphics.DrawString("RC ( ——————————————————— )", GridPunti.Font, Brushes.Red, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.Red
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.Red
                 Case 2
                     e.Graphics.DrawString("VC ( ——————————————————— )", GridPunti.Font, Brushes.DarkGreen, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.DarkGreen
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.DarkGreen
                 Case 3
                     e.Graphics.DrawString("NT ( —    —    —    —    —    —    — )", GridPunti.Font, Brushes.Black, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.Black
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.Black
                 Case 4
                     e.Graphics.DrawString("RT ( —    —    —    —    —    —    — )", GridPunti.Font, Brushes.Red, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.Red
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.Red
                 Case 5
                     e.Graphics.DrawString("VT ( —    —    —    —    —    —    — )", GridPunti.Font, Brushes.DarkGreen, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.DarkGreen
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.DarkGreen
                 Case 6
                     e.Graphics.DrawString("NP ( ·   ·   ·   ·   ·   ·   ·   ·   ·   · )", GridPunti.Font, Brushes.Black, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.Black
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.Black
                 Case 7
                     e.Graphics.DrawString("RP ( ·   ·   ·   ·   ·   ·   ·   ·   ·   · )", GridPunti.Font, Brushes.Red, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.Red
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.Red
                 Case 8
                     e.Graphics.DrawString("VP ( ·   ·   ·   ·   ·   ·   ·   ·   ·   · )", GridPunti.Font, Brushes.DarkGreen, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.DarkGreen
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.DarkGreen
                 Case 9
                     e.Graphics.DrawString("VI ( Vincolo DTM )", GridPunti.Font, Brushes.Blue, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.Blue
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.Blue
                 Case 10
                     e.Graphics.DrawString("ES ( Esclusione DTM )", GridPunti.Font, Brushes.Magenta, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height))
                     e.DrawFocusRectangle()
-                    GridPunti.Item("tl", rig).Style.ForeColor = Color.Magenta
+                    If iscombo Then GridPunti.Item("tl", rig).Style.ForeColor = Color.Magenta
             End Select
             ' Adds a translucent overlay (alpha 32) only to highlighted rows of the open list, not
             ' to the edit box.
             If selected And Not iscombo Then
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(32, 0, 125, 255)), rect)
+                Using Velo As New SolidBrush(Color.FromArgb(32, 0, 125, 255))
+                    e.Graphics.FillRectangle(Velo, rect)
+                End Using
                 e.Graphics.DrawRectangle(Pens.Blue, rect)
             End If
         End If
