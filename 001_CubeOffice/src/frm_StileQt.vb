@@ -27,6 +27,7 @@ Public Class frm_StileQt
         Dim Point1() As Point
         Dim Text1 As String
         Dim DimStr As SizeF
+        Dim Grafica As Graphics
 
         Do While True
 
@@ -46,26 +47,27 @@ Public Class frm_StileQt
             With PicAnte
                 ' The preview is drawn straight onto the picture box outside any Paint handler, so
                 ' every Paint and every input change calls this again to redraw it.
-                .CreateGraphics.Clear(Color.Black)
+                Grafica = .CreateGraphics
+                Grafica.Clear(Color.Black)
                 'Rettangolo testo
-                .CreateGraphics.FillRectangle(Brush1, 40, 200, 170, 50)
-                .CreateGraphics.DrawRectangle(Penna1, 40, 200, 170, 50)
+                Grafica.FillRectangle(Brush1, 40, 200, 170, 50)
+                Grafica.DrawRectangle(Penna1, 40, 200, 170, 50)
                 'Linea 000               
                 Penna1.Color = Color.GreenYellow
                 ' The dimension line is fixed from x=40 to x=210 at y=100. Each unit of offset,
                 ' symbol size or font size is 20 px.
-                .CreateGraphics.DrawLine(Penna1, 40, 100, 210, 100) 'Linea 000
+                Grafica.DrawLine(Penna1, 40, 100, 210, 100) 'Linea 000
                 If ListSopprimi.Text = MsgLoader.GetMsg(2220) Or ListSopprimi.Text = MsgLoader.GetMsg(2221) Then
                     'Linea 001
-                    .CreateGraphics.DrawLine(Penna1, 40, 100, 40, 100 - CSng(Val(txt_offset2.Text) * 20)) 'Linea 001
+                    Grafica.DrawLine(Penna1, 40, 100, 40, 100 - CSng(Val(txt_offset2.Text) * 20)) 'Linea 001
                     'Linea 002
-                    .CreateGraphics.DrawLine(Penna1, 40, 100, 40, 200 - CSng(Val(txt_offset1.Text) * 20)) 'Linea 002
+                    Grafica.DrawLine(Penna1, 40, 100, 40, 200 - CSng(Val(txt_offset1.Text) * 20)) 'Linea 002
                 End If
                 If ListSopprimi.Text = MsgLoader.GetMsg(2220) Or ListSopprimi.Text = MsgLoader.GetMsg(2222) Then
                     'Linea 003
-                    .CreateGraphics.DrawLine(Penna1, 210, 100, 210, 100 - CSng(Val(txt_offset2.Text) * 20)) 'Linea 003
+                    Grafica.DrawLine(Penna1, 210, 100, 210, 100 - CSng(Val(txt_offset2.Text) * 20)) 'Linea 003
                     'Linea 004
-                    .CreateGraphics.DrawLine(Penna1, 210, 100, 210, 200 - CSng(Val(txt_offset1.Text) * 20)) 'Linea 004
+                    Grafica.DrawLine(Penna1, 210, 100, 210, 200 - CSng(Val(txt_offset1.Text) * 20)) 'Linea 004
                 End If
 
                 'Simbolo
@@ -81,32 +83,32 @@ Public Class frm_StileQt
                         ' right end mirrors the left one in x.
                         Point1(1).X = 40 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(1).Y = 100 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
                         Point1(2).X = 40 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(2).Y = 100 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
-                        .CreateGraphics.FillPolygon(Brush2, Point1)
+                        Grafica.FillPolygon(Brush2, Point1)
                         Point1(0).X = 210 : Point1(0).Y = 100
                         Point1(1).X = 210 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(1).Y = 100 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
                         Point1(2).X = 210 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(2).Y = 100 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
-                        .CreateGraphics.FillPolygon(Brush2, Point1)
+                        Grafica.FillPolygon(Brush2, Point1)
                     Case MsgLoader.GetMsg(2224)  'Cerchio con campitura
                         ' The circle is centred on the line end with a diameter of DimSimb*20.
                         ' Example: a size of 2 gives a 40 px circle spanning x=20..60 on the left.
-                        .CreateGraphics.FillEllipse(Brush2, 40 - CSng((Val(txt_DimSimb.Text) * 20) / 2), 100 - CSng((Val(txt_DimSimb.Text) * 20) / 2), _
+                        Grafica.FillEllipse(Brush2, 40 - CSng((Val(txt_DimSimb.Text) * 20) / 2), 100 - CSng((Val(txt_DimSimb.Text) * 20) / 2), _
                          CSng(Val(txt_DimSimb.Text) * 20), CSng(Val(txt_DimSimb.Text) * 20))
-                        .CreateGraphics.FillEllipse(Brush2, 210 - CSng((Val(txt_DimSimb.Text) * 20) / 2), 100 - CSng((Val(txt_DimSimb.Text) * 20) / 2), _
+                        Grafica.FillEllipse(Brush2, 210 - CSng((Val(txt_DimSimb.Text) * 20) / 2), 100 - CSng((Val(txt_DimSimb.Text) * 20) / 2), _
                           CSng(Val(txt_DimSimb.Text) * 20), CSng(Val(txt_DimSimb.Text) * 20))
                     Case MsgLoader.GetMsg(2225)  'Freccia semplice
                         ReDim Point1(0 To 2)
                         Point1(0).X = 40 : Point1(0).Y = 100
                         Point1(1).X = 40 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(1).Y = 100 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
                         Point1(2).X = 40 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(2).Y = 100 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
-                        .CreateGraphics.DrawPolygon(Penna1, Point1)
+                        Grafica.DrawPolygon(Penna1, Point1)
                         Point1(0).X = 210 : Point1(0).Y = 100
                         Point1(1).X = 210 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(1).Y = 100 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
                         Point1(2).X = 210 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(2).Y = 100 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
-                        .CreateGraphics.DrawPolygon(Penna1, Point1)
+                        Grafica.DrawPolygon(Penna1, Point1)
                     Case MsgLoader.GetMsg(2226)  'Cerchio semplice
-                        .CreateGraphics.DrawEllipse(Penna1, 40 - CSng((Val(txt_DimSimb.Text) * 20) / 2), 100 - CSng((Val(txt_DimSimb.Text) * 20) / 2), _
+                        Grafica.DrawEllipse(Penna1, 40 - CSng((Val(txt_DimSimb.Text) * 20) / 2), 100 - CSng((Val(txt_DimSimb.Text) * 20) / 2), _
                          CSng(Val(txt_DimSimb.Text) * 20), CSng(Val(txt_DimSimb.Text) * 20))
-                        .CreateGraphics.DrawEllipse(Penna1, 210 - CSng((Val(txt_DimSimb.Text) * 20) / 2), 100 - CSng((Val(txt_DimSimb.Text) * 20) / 2), _
+                        Grafica.DrawEllipse(Penna1, 210 - CSng((Val(txt_DimSimb.Text) * 20) / 2), 100 - CSng((Val(txt_DimSimb.Text) * 20) / 2), _
                           CSng(Val(txt_DimSimb.Text) * 20), CSng(Val(txt_DimSimb.Text) * 20))
 
                     Case MsgLoader.GetMsg(2227)  'Barrette 45° verticale
@@ -114,41 +116,41 @@ Public Class frm_StileQt
                         Point1(0).X = 40 : Point1(0).Y = 100
                         Point1(1).X = 40 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(1).Y = 100 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
                         Point1(2).X = 40 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(2).Y = 100 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
-                        .CreateGraphics.DrawLine(Penna1, Point1(0), Point1(1))
-                        .CreateGraphics.DrawLine(Penna1, Point1(0), Point1(2))
+                        Grafica.DrawLine(Penna1, Point1(0), Point1(1))
+                        Grafica.DrawLine(Penna1, Point1(0), Point1(2))
                         Point1(0).X = 210 : Point1(0).Y = 100
                         Point1(1).X = 210 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(1).Y = 100 + CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
                         Point1(2).X = 210 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Cos(0.26166701316833496)) : Point1(2).Y = 100 - CSng(Val(txt_DimSimb.Text) * 20 * Math.Sin(0.26166701316833496))
-                        .CreateGraphics.DrawLine(Penna1, Point1(0), Point1(1))
-                        .CreateGraphics.DrawLine(Penna1, Point1(0), Point1(2))
+                        Grafica.DrawLine(Penna1, Point1(0), Point1(1))
+                        Grafica.DrawLine(Penna1, Point1(0), Point1(2))
                     Case MsgLoader.GetMsg(2228)  'Barrette 45° orizzontale
                         ReDim Point1(0 To 1)
                         'Linea 1 sinistra
                         Point1(0).X = 40 - CSng(Val(txt_DimSimb.Text) * 20 / 2 * Math.Sin(Math.PI / 4)) : Point1(0).Y = 100 + CSng(Val(txt_DimSimb.Text) * 20 / 2 * Math.Cos(Math.PI / 4))
                         Point1(1).X = 40 + CSng(Val(txt_DimSimb.Text) * 20 / 2 * Math.Sin(Math.PI / 4)) : Point1(1).Y = 100 - CSng(Val(txt_DimSimb.Text) * 20 / 2 * Math.Cos(Math.PI / 4))
-                        .CreateGraphics.DrawLine(Penna1, Point1(0), Point1(1))
+                        Grafica.DrawLine(Penna1, Point1(0), Point1(1))
                         'Linea 2 destra
                         Point1(0).X = 210 - CSng(Val(txt_DimSimb.Text) * 20 / 2 * Math.Sin(Math.PI / 4)) : Point1(0).Y = 100 + CSng(Val(txt_DimSimb.Text) * 20 / 2 * Math.Cos(Math.PI / 4))
                         Point1(1).X = 210 + CSng(Val(txt_DimSimb.Text) * 20 / 2 * Math.Sin(Math.PI / 4)) : Point1(1).Y = 100 - CSng(Val(txt_DimSimb.Text) * 20 / 2 * Math.Cos(Math.PI / 4))
-                        .CreateGraphics.DrawLine(Penna1, Point1(0), Point1(1))
+                        Grafica.DrawLine(Penna1, Point1(0), Point1(1))
                 End Select
 
                 ' A fixed sample value shows the effect of the chosen decimal pattern, prefix and
                 ' suffix.
                 Text1 = txt_Prefix.Text & MyOutFormat(1.23456789, ListPrecDec.Text, 0) & txt_Suffix.Text
-                DimStr = .CreateGraphics.MeasureString(Text1, Font1)
+                DimStr = Grafica.MeasureString(Text1, Font1)
                 ' The text is centred on x=125, the midpoint of 40 and 210. In the Allineato case
                 ' its bottom rests on the line.
                 Select Case ListPosiz.Text
                     Case MsgLoader.GetMsg(2229)  'Allineato
-                        .CreateGraphics.DrawString(Text1, Font1, Brush2, 125 - (DimStr.Width / 2), 100 - (DimStr.Height))
+                        Grafica.DrawString(Text1, Font1, Brush2, 125 - (DimStr.Width / 2), 100 - (DimStr.Height))
                     Case MsgLoader.GetMsg(2230)  'Centrato
                         ' The black fill has to come before DrawString, so the dimension line is
                         ' hidden only behind the text.
-                        .CreateGraphics.FillRectangle(Brushes.Black, 125 - (DimStr.Width / 2), 100 - (DimStr.Height / 2), DimStr.Width, DimStr.Height)
-                        .CreateGraphics.DrawString(Text1, Font1, Brush2, 125 - (DimStr.Width / 2), 100 - (DimStr.Height / 2))
+                        Grafica.FillRectangle(Brushes.Black, 125 - (DimStr.Width / 2), 100 - (DimStr.Height / 2), DimStr.Width, DimStr.Height)
+                        Grafica.DrawString(Text1, Font1, Brush2, 125 - (DimStr.Width / 2), 100 - (DimStr.Height / 2))
                     Case MsgLoader.GetMsg(2231)  'Centrato sotto
-                        .CreateGraphics.DrawString(Text1, Font1, Brush2, 125 - (DimStr.Width / 2), 100)
+                        Grafica.DrawString(Text1, Font1, Brush2, 125 - (DimStr.Width / 2), 100)
                 End Select
 
             End With
@@ -158,6 +160,7 @@ Public Class frm_StileQt
             Brush1.Dispose()
             Brush2.Dispose()
             Font1.Dispose()
+            Grafica.Dispose()
             Exit Do
         Loop
     End Sub
@@ -172,11 +175,15 @@ Public Class frm_StileQt
     Private Sub txt_offset1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_offset1.TextChanged
         ' Val reads only '.' as the decimal separator whatever the culture, and text it cannot
         ' read counts as 0. The comma is therefore turned into a dot before parsing.
+        Dim Pos As Integer = txt_offset1.SelectionStart
         txt_offset1.Text = txt_offset1.Text.Replace(",", ".")
+        txt_offset1.SelectionStart = Pos
         Call AggiornaAnteprima()
     End Sub
     Private Sub txt_offset2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_offset2.TextChanged
+        Dim Pos As Integer = txt_offset2.SelectionStart
         txt_offset2.Text = txt_offset2.Text.Replace(",", ".")
+        txt_offset2.SelectionStart = Pos
         Call AggiornaAnteprima()
     End Sub
     Private Sub btn_annulla_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn_annulla.Click
@@ -242,7 +249,9 @@ Public Class frm_StileQt
     End Sub
 
     Private Sub txt_DimSimb_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_DimSimb.TextChanged
+        Dim Pos As Integer = txt_DimSimb.SelectionStart
         txt_DimSimb.Text = txt_DimSimb.Text.Replace(",", ".")
+        txt_DimSimb.SelectionStart = Pos
         Call AggiornaAnteprima()
     End Sub
 
@@ -263,7 +272,9 @@ Public Class frm_StileQt
     End Sub
 
     Private Sub txt_DimFont_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_DimFont.TextChanged
+        Dim Pos As Integer = txt_DimFont.SelectionStart
         txt_DimFont.Text = txt_DimFont.Text.Replace(",", ".")
+        txt_DimFont.SelectionStart = Pos
         Call AggiornaAnteprima()
     End Sub
 
