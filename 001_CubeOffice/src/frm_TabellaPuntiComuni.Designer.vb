@@ -198,7 +198,7 @@ Partial Class frm_TabellaPuntiComuni
         '
         'Dy
         '
-        Me.Dy.HeaderText = "dQuota"
+        Me.Dy.HeaderText = "dNord"
         Me.Dy.Name = "Dy"
         Me.Dy.Width = 60
         '
