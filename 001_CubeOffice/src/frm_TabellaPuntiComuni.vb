@@ -93,6 +93,7 @@ Public Class frm_TabellaPuntiComuni
                 CambiaNomeMenuItem.Enabled = False
             Else
                 CambiaNomeMenuItem.Enabled = True
+                UndoCambiato = 0
             End If
         Else
             CambiaNomeMenuItem.Enabled = True
@@ -109,13 +110,13 @@ Public Class frm_TabellaPuntiComuni
         Dim Evidenziato As New SolidBrush(Color.White)
 
         'creo sfondo opaco al testo
-        Me.CreateGraphics.FillRectangle(Evidenziato, 0, 20, Me.ClientRectangle.Width, 40)
+        e.Graphics.FillRectangle(Evidenziato, 0, 20, Me.ClientRectangle.Width, 40)
 
         lbl_istruz.BackColor = Evidenziato.Color
 
         Lbl_messaggio.BackColor = Evidenziato.Color
 
-        Me.CreateGraphics.DrawImage(My.Resources.opz_calcolo, 10, 25, 30, 30)
+        e.Graphics.DrawImage(My.Resources.opz_calcolo, 10, 25, 30, 30)
 
         Evidenziato.Dispose()
 
@@ -535,7 +536,7 @@ Public Class frm_TabellaPuntiComuni
             If PuntiComuni(k - 1).Attivo > -10 Then
                 NomePuntoSrc = PuntiComuni(k - 1).Nome
                 IndicePuntoSrc = k
-                Ultimo = 0
+                Ultimo = k
                 ' Searched from the last drawing point down, leaving out the duplicate number that
                 ' the import gave the new point (S1(2) counts as S1), so the newest point wins. If
                 ' no name matches, IdTopo keeps the value it already had.
@@ -598,13 +599,13 @@ EstratteCoord:
                 ' FA MEDIA PER RIPORTO TUTTI I PUNTI IN OTTICA DI CONTROLLO ENTRO TOLLERANZA
                 For i = (k + 1) To ContaPuntiComuni
                     ' Ultimo becomes the last index before the first later active entry with a
-                    ' different name, or ContaPuntiComuni when the scan reaches the last index.
+                    ' different name, or ContaPuntiComuni when the last index has the same name.
                     If (PuntiComuni(i - 1).Attivo > -10 And (NomePuntoSrc <> PuntiComuni(i - 1).Nome Or i = ContaPuntiComuni)) Then ' scelto un punto comune: da rifare con controllo dist orizz se mette estr inserisce in elenco
                         Ultimo = i - 1
                         If i <> ContaPuntiComuni Then
                             Exit For
                         Else
-                            Ultimo = ContaPuntiComuni
+                            If NomePuntoSrc = PuntiComuni(i - 1).Nome Then Ultimo = ContaPuntiComuni
                             Exit For
                         End If
                     End If
@@ -641,7 +642,7 @@ EstratteCoord:
                         SqmEst = 0
                         SqmNord = 0
                         SqmQuota = 0
-                        For i = (IndicePuntoSrc + 1) To Ultimo
+                        For i = IndicePuntoSrc To Ultimo
                             If PuntiComuni(i - 1).Attivo > -10 Then
                                 DetaEst = PuntiComuni(i - 1).coord.x - MediaEst
                                 DetaNord = PuntiComuni(i - 1).coord.y - MediaNord
@@ -1255,6 +1256,7 @@ UltimoPunto:
 
         Ind = e.RowIndex
         m = e.ColumnIndex
+        If Ind < 0 Then Exit Sub
 
 
         NomePunto = DataGridViewPunti.Rows(Ind).Cells(2).Value
@@ -1291,9 +1293,9 @@ UltimoPunto:
                 ' after trimming.
                 If ModCoord.txt_nome_punto.Text.Trim = DataGridViewPunti.Rows(Ind).Cells(2).Value And ModCoord.txt_coord_x.Text.Trim = DataGridViewPunti.Rows(Ind).Cells(3).Value And ModCoord.txt_coord_y.Text.Trim = DataGridViewPunti.Rows(Ind).Cells(4).Value And ModCoord.txt_coord_z.Text.Trim = DataGridViewPunti.Rows(Ind).Cells(5).Value Then
                 Else
-                    ' A name already used by any drawing point is refused.
+                    ' A new name already used by any drawing point is refused.
                     For m = 1 To PuntiTopo.GetCount
-                        If String.Compare(PuntiTopo.PointByIndex(m).Nome, ModCoord.txt_nome_punto.Text.Trim, True) = 0 Then
+                        If String.Compare(PuntiTopo.PointByIndex(m).Nome, ModCoord.txt_nome_punto.Text.Trim, True) = 0 And String.Compare(ModCoord.txt_nome_punto.Text.Trim, NomePunto, True) <> 0 Then
                             MessageBox.Show(NomePunto & ": " & MsgLoader.GetMsg(1344), MsgLoader.GetMsg(464), MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
                             ModCoord.Close()
