@@ -49,7 +49,7 @@ Public Class frm_anteTHP
     Private Sub frm_anteTHP_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' Sfondo must be set before the form is first painted; it is drawn at its own size from
         ' x=1, y=LblAnte.Height+1 (16), just below the title.
-        Me.CreateGraphics.DrawImage(Sfondo, 1, LblAnte.Height + 1, Sfondo.Width, Sfondo.Height)
+        e.Graphics.DrawImage(Sfondo, 1, LblAnte.Height + 1, Sfondo.Width, Sfondo.Height)
     End Sub
 
     Public Sub New()
