@@ -69,7 +69,9 @@ Public Class frm_campit
 
         Dim FPoly As New fillPolygon
         Dim mypen As New Pen(Color.White)
-        Dim myBM As New Bitmap(PicAnte.Size.Width, PicAnte.Size.Height, PicAnte.CreateGraphics())
+        Dim picGraph As Graphics = PicAnte.CreateGraphics()
+        Dim myBM As New Bitmap(PicAnte.Size.Width, PicAnte.Size.Height, picGraph)
+        picGraph.Dispose()
         Dim myGraph As Graphics = Graphics.FromImage(myBM)
 
         myGraph.Clear(PicAnte.BackColor)
@@ -112,7 +114,9 @@ Public Class frm_campit
         End If
 
         ' A copy is given to the PictureBox because myBM is disposed right after.
+        Dim oldImage As Image = Me.PicAnte.Image
         Me.PicAnte.Image = myBM.Clone
+        If oldImage IsNot Nothing Then oldImage.Dispose()
         myBM.Dispose()
         myGraph.Dispose()
         mypen.Dispose()
@@ -130,7 +134,9 @@ Public Class frm_campit
         Dim T_colore As Types.Layer
 
 
-        Dim myBM As New Bitmap(PicAnteGrad.Size.Width, PicAnteGrad.Size.Height, PicAnteGrad.CreateGraphics())
+        Dim picGraph As Graphics = PicAnteGrad.CreateGraphics()
+        Dim myBM As New Bitmap(PicAnteGrad.Size.Width, PicAnteGrad.Size.Height, picGraph)
+        picGraph.Dispose()
         Dim myGraph As Graphics = Graphics.FromImage(myBM)
 
         myGraph.Clear(PicAnteGrad.BackColor)
@@ -197,7 +203,7 @@ Public Class frm_campit
                 End If
 
 
-                Dim myLinearGradientBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(rectangle, Myfill.Color, cl, angrot, False)
+                Dim myLinearGradientBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(rectangle, Myfill.Color, cl, angrot * 180 / 200, False)
 
                 myGraph.FillPolygon(myLinearGradientBrush, myPoint)
 
@@ -231,7 +237,9 @@ Public Class frm_campit
 
         End If
 
+        Dim oldImage As Image = Me.PicAnteGrad.Image
         Me.PicAnteGrad.Image = myBM.Clone
+        If oldImage IsNot Nothing Then oldImage.Dispose()
         myBM.Dispose()
         myGraph.Dispose()
         mypen.Dispose()
@@ -269,10 +277,10 @@ Public Class frm_campit
         ListTrasp.SelectedIndex = 254
 
         If CaricaTratteggi() = True Then
-            ListPattern.SelectedIndex = 0
             ' TabSel starts at 1 because the pattern tab is selected first.
             TabSel = 1
             If ListPattern.Items.Count = 0 Then Exit Sub
+            ListPattern.SelectedIndex = 0
             ' The pattern number is the text before ")" in the entry built by CaricaTratteggi.
             estrai(")", ListPattern.SelectedItem)
             Dim NumeroTratt As Int16 = Val(StrEstr(0))
@@ -365,7 +373,9 @@ Public Class frm_campit
                     PubInteger(0) = -1 ' gradiente radiale dal centro
                 End If
             End If
-            PubPoint.x = Convert.ToSingle(TxtRotazGrad.Text) ' angolo rotazione gradiente
+            Dim rotGrad As Single
+            If Not Single.TryParse(TxtRotazGrad.Text, rotGrad) Then rotGrad = -1
+            PubPoint.x = rotGrad ' angolo rotazione gradiente
             If PubPoint.x < 0 Or PubPoint.x > 400 Then
                 MessageBox.Show(GetMsg(2120), GetMsg(458), MessageBoxButtons.OK, _
                     MessageBoxIcon.Exclamation)
@@ -474,7 +484,9 @@ Public Class frm_campit
                     PubInteger(0) = -1 ' gradiente radiale dal centro
                 End If
             End If
-            PubPoint.x = Convert.ToSingle(TxtRotazGrad.Text) ' angolo rotazione gradiente
+            Dim rotGrad As Single
+            If Not Single.TryParse(TxtRotazGrad.Text, rotGrad) Then rotGrad = -1
+            PubPoint.x = rotGrad ' angolo rotazione gradiente
             If PubPoint.x < 0 Or PubPoint.x > 400 Then
                 MessageBox.Show(GetMsg(2120), GetMsg(458), MessageBoxButtons.OK, _
                     MessageBoxIcon.Exclamation)

@@ -84,6 +84,27 @@ Public Class CampitureTests
                 End Sub)
     End Sub
 
+    ' la rotazione del gradiente lasciata vuota: "seleziona punti" mostra il messaggio dei limiti e la scelta resta aperta
+    <Fact>
+    Public Sub Gradiente_RotazioneVuota_MessaggioDeiLimiti()
+        Dim finestre As New List(Of String)
+        Programma.ConRito(Sub(f)
+                              Using scelta As New CubeOffice.frm_campit
+                                  scelta.Show()
+                                  CType(scelta.Controls.Find("TabCampit", True).First, TabControl).SelectedIndex = 1
+                                  CType(scelta.Controls.Find("op_campit_grad", True).First, RadioButton).PerformClick()
+                                  scelta.Controls.Find("TxtRotazGrad", True).First.Text = ""
+                                  Pulsante(scelta, "btn_sel_pti").PerformClick()
+                                  Assert.True(scelta.Visible)
+                              End Using
+                          End Sub,
+                          Function(d)
+                              finestre.Add(d.GetType.Name)
+                              Return False
+                          End Function)
+        Assert.Equal({"MessageBoxForm"}, finestre.ToArray())
+    End Sub
+
     ' il disegno di una campitura col tratteggio 4 (Griglia), numero che non è un tipo di linea: la
     ' ricerca del tipo di linea si ferma all'ultimo della tabella e la penna resta continua
     <Fact>
