@@ -35,9 +35,9 @@ Public Class frm_controlloLavori
 
             Else
 
-                ' Type 0 books are walked by GPS point, and any other type by FieldBook station
+                ' Type 0 and 2 books are walked by GPS point, and any other type by FieldBook station
                 ' using the station's active flag.
-                If LibrettiMisure(i).TipoTrasfGPS = 0 Then
+                If LibrettiMisure(i).TipoTrasfGPS = 0 Or LibrettiMisure(i).TipoTrasfGPS = 2 Then
 
                     For j = 1 To LibrettiMisure(i).PuntiGPS.GetUpperBound(0)
 
@@ -146,7 +146,7 @@ Public Class frm_controlloLavori
 
             ' Grid rows are 0-based and books are 1-based. The 10 padding rows have no book behind
             ' them, so clicks on them are ignored here.
-            If RigaSelezionata + 1 <= UltimoLibretto Then
+            If RigaSelezionata >= 0 AndAlso RigaSelezionata + 1 <= UltimoLibretto Then
 
                 Attivo = LibrettiMisure(RigaSelezionata + 1).Param1
 
