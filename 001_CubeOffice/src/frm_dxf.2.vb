@@ -234,10 +234,12 @@ Partial Public Class frm_dxf
         DxfHandleHEX = Ris
     End Function
     Private Sub CreaFileDXF(ByVal FileDxf As String)
+        Dim FileCreato As Boolean = False
         Try
             ' creazione file dxf
             Dim stFile As CubeEntDisPianta = getActiveDocument.GetEntDisPianta
-            Dim MyFile As New IO.StreamWriter(FileDxf)
+            Using MyFile As New IO.StreamWriter(FileDxf)
+            FileCreato = True
 
             ' The group counter starts from zero for each file written.
             NumGroupCampit = 0
@@ -281,9 +283,13 @@ Partial Public Class frm_dxf
 
             MyFile.Close()
             MyFile.Dispose()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, MsgLoader.GetMsg(11904), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            If FileCreato AndAlso IO.File.Exists(FileDxf) Then
+                IO.File.Delete(FileDxf)
+            End If
         End Try
 
     End Sub
