@@ -331,7 +331,7 @@ Partial Public Class frm_dxf
                 MyFile.WriteLine(MyOutFormat(Lunghezza, prec_dec, 0))
                 For IndexLT = 0 To MyLineType.Pattern.GetUpperBound(0)
                     MyFile.WriteLine("49")
-                    If IEEERemainder(IndexLT, 2) > 0 Then
+                    If IndexLT Mod 2 = 1 Then
                         MyFile.WriteLine(MyOutFormat(-MyLineType.Pattern(IndexLT), prec_dec, 0))
                     Else
                         MyFile.WriteLine(MyOutFormat(MyLineType.Pattern(IndexLT), prec_dec, 0))
