@@ -53,8 +53,8 @@ Partial Public Class frm_dxf
         End Select
         Dim MyLine As String
         ' Everything below runs for every symbol code, 0 included. The POINT entity depends on
-        ' op_point being enabled.
-        If op_point.Enabled Then
+        ' op_point being checked.
+        If op_point.Checked Then
             Dim LayerPunto As Types.Layer = L.LayerByIndex(Punto.Layer)
 
             ' Each entity is a sequence of group-code/value line pairs. The AcDbEntity fields
