@@ -570,7 +570,7 @@ Public Class frm_layer
                     Exit Sub
                 End If
                 '*****************************
-                Dim NewNome As String = GridLayer("nome", e.RowIndex).Value
+                Dim NewNome As String = Convert.ToString(GridLayer("nome", e.RowIndex).Value)
                 'verifico esistenza dell'elemento
                 NewNome = NewNome.ToUpper()
                 ' The check runs on the upper-case form, which is the form that gets stored.
