@@ -2010,7 +2010,7 @@ Partial Public Class frm_prop
                         lbl_colore.Text = MsgLoader.GetMsg(10253)
                     ElseIf Colore = -1 Then
                         If Layer = -10 Then
-                            lbl_colore.Text = MsgLoader.GetMsg(10258)
+                            lbl_colore.Text = MsgLoader.GetMsg(10253)
                         Else
                             lbl_colore.BackColor = AppShared.GlobalColorTable.GlobalColorTable.ColorTable(myLayerSel.colore)
                             lbl_colore.Text = MsgLoader.GetMsg(10327)

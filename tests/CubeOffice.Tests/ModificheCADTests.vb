@@ -159,4 +159,23 @@ Public Class ModificheCADTests
         End Try
     End Sub
 
+    ' le proprietà di due sezioni su layer diversi, col colore del layer: OK le lascia col colore del layer
+    <Fact>
+    Public Sub Proprieta_SezioniSuLayerDiversiColoreDaLayer()
+        Using f As CubeOffice.rito = NuovoRito()
+            Dim sezioni As New List(Of CubeDoc.Types.Disegno)
+            For Each layer As Integer In {1, Documento().GetLayers().AddNewLayerAndGetIndex("Strade")}
+                Dim sezione As CubeDoc.Types.Disegno = Entita().AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.CrossSection)
+                ReDim sezione.Vertex(3)
+                sezione.Layer = CShort(layer) : sezione.Colore = -1 : sezione.Sel = True
+                sezioni.Add(sezione)
+            Next
+            Using proprieta As New CubeOffice.frm_prop
+                proprieta.Show()
+                Pulsante(proprieta, "btn_sel").PerformClick()
+            End Using
+            Assert.Equal({-1, -1}, sezioni.Select(Function(s) CInt(s.Colore)).ToArray())
+        End Using
+    End Sub
+
 End Class
