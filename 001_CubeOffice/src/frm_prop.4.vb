@@ -874,7 +874,7 @@ Partial Public Class frm_prop
                             If txt_decimali_qt.Text <> MsgLoader.GetMsg(10253) Then Ent.Vertex(10).y = Val(txt_decimali_qt.Text.Replace(",", "."))
                         End If
                         If txt_rotaz_qt.Enabled Then
-                            If txt_rotaz_qt.Text <> MsgLoader.GetMsg(10253) Then Ent.Vertex(11).x = RadToUAng(Val(txt_rotaz_qt.Text.Replace(",", ".")))
+                            If txt_rotaz_qt.Text <> MsgLoader.GetMsg(10253) Then Ent.Vertex(11).x = UAngToRad(Val(txt_rotaz_qt.Text.Replace(",", ".")))
                         End If
                         If list_pos_txt.Enabled Then
                             If list_pos_txt.Text <> MsgLoader.GetMsg(10253) Then
