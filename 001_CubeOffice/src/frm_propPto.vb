@@ -335,8 +335,8 @@ Partial Public Class frm_propPto
         If lbl_risorsa.Text <> "" Then
             ' The path is built under var_global.CartellaFoto, and the file opens with its
             ' associated program. Nothing happens when the text is empty or no such file exists.
-            If IO.File.Exists(var_global.CartellaFoto & "\" & lbl_risorsa.Text) = True Then
-                System.Diagnostics.Process.Start(var_global.CartellaFoto & "\" & lbl_risorsa.Text)
+            If IO.File.Exists(IO.Path.Combine(var_global.CartellaFoto, lbl_risorsa.Text)) = True Then
+                System.Diagnostics.Process.Start(IO.Path.Combine(var_global.CartellaFoto, lbl_risorsa.Text))
             End If
         End If
 
@@ -610,7 +610,7 @@ Partial Public Class frm_propPto
                                         StrbDist = "---"
                                         StrbDist = "---"
                                     Else
-                                        StrBasex = MyOutFormat(var_global.LibrettiMisure(pt.idLibretto).PuntiGPS(idstaz).gpsBCoord.x, dec_coordScreen, 0)
+                                        StrBasex = MyOutFormat(var_global.LibrettiMisure(pt.idLibretto).PuntiGPS(idstaz).gpsBCoord.x, dec_coord, 0)
                                         StrBasey = MyOutFormat(var_global.LibrettiMisure(pt.idLibretto).PuntiGPS(idstaz).gpsBCoord.y, dec_coord, 0)
                                         StrBasez = MyOutFormat(var_global.LibrettiMisure(pt.idLibretto).PuntiGPS(idstaz).gpsBCoord.z, dec_quota, 0)
 
