@@ -99,11 +99,12 @@ Public Class frm_selezionaLibretto
         Dim sw As StreamWriter = Nothing
 
         Try
-            ' If the file cannot be created, sw stays Nothing. The first WriteLine below then
-            ' raises into the outer Catch, nothing is written and the dialog stays open.
+            ' If the file cannot be created, the error is shown, nothing is written and the
+            ' dialog stays open.
             sw = New StreamWriter(filetemp, False, System.Text.Encoding.Default)
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         Me.Cursor = Cursors.WaitCursor
@@ -242,7 +243,10 @@ Public Class frm_selezionaLibretto
             ' stays False on this path.
             Me.Hide()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If sw IsNot Nothing Then sw.Dispose()
+            Me.Cursor = Cursors.Default
         End Try
 
     End Sub
