@@ -69,8 +69,7 @@ Partial Public Class frm_stampa
                 ' that model.
                 Dim Rossi() As Color = mappett.TabellaColori(1280, ThpDEM(i).Trasp)
                 If layers.LayerByIndex(CType(ThpDEM(i).Layer, Integer)).visibile And ThpDEM(i).Caricato Then
-                    ' This requires quotaMAX > quotaMIN and every quotaM between them. With dq = 0
-                    ' the index division is not finite and Convert.ToInt16 throws. A height
+                    ' With dq = 0 (quotaMAX equal to quotaMIN) index 256 is used. A height
                     ' outside the range gives an index outside the 1280-entry table.
                     Dim dq As Single = ThpDEM(i).quotaMAX - ThpDEM(i).quotaMIN
                     For j = 1 To ThpDEM(i).NColonne
@@ -85,7 +84,7 @@ Partial Public Class frm_stampa
                             Punti(1).Y = RealToPrinterY(ThpDEM(i).Origine.y + k * ThpDEM(i).magliaY, Orig.Y)
 
                             '1280 è il numero di colori della rosa, 255 dal 256
-                            Dim inds As Int16 = Convert.ToInt16(1023 * (ThpDEM(i).quotaM(j, k) - ThpDEM(i).quotaMIN) / dq) + 256
+                            Dim inds As Int16 = CShort(If(dq = 0, 256, Convert.ToInt16(1023 * (ThpDEM(i).quotaM(j, k) - ThpDEM(i).quotaMIN) / dq) + 256))
                             ' The index spans 256 to 1279, so the first 256 table entries are
                             ' never used. Example: quotaMIN 100, quotaMAX 200 and height 150 give
                             ' 1023 × 0.5 = 511.5, which Convert.ToInt16 rounds to even as 512;
@@ -94,7 +93,7 @@ Partial Public Class frm_stampa
 
                             ' The height is Punti(0).Y - Punti(1).Y, which is positive only when
                             ' RealToPrinterY decreases as real Y grows.
-                            e.Graphics.FillRectangle(riempimento, Punti(0).X, Punti(0).Y, Punti(1).X - Punti(0).X, Punti(0).Y - Punti(1).Y)
+                            e.Graphics.FillRectangle(riempimento, Punti(0).X, Punti(1).Y, Punti(1).X - Punti(0).X, Punti(0).Y - Punti(1).Y)
                         Next
                     Next
                 End If
@@ -265,7 +264,7 @@ Partial Public Class frm_stampa
                     Case 1
                         'line
                         Dim ta As TipoLinea = linetable.LineTypeByIndex(tl)
-                        If ta.MultiCaps = False Then
+                        If tl = 0 OrElse ta.MultiCaps = False Then
                             e.Graphics.DrawLine(penna, RealToPrinterX(entd.Vertex(1).x, Orig.X), RealToPrinterY(entd.Vertex(1).y, Orig.Y), _
                                             RealToPrinterX(entd.Vertex(2).x, Orig.X), RealToPrinterY(entd.Vertex(2).y, Orig.Y))
                         Else
@@ -431,7 +430,7 @@ Partial Public Class frm_stampa
                         Next j
 
                         Dim ta As TipoLinea = linetable.LineTypeByIndex(tl)
-                        If ta.MultiCaps = False Then
+                        If tl = 0 OrElse ta.MultiCaps = False Then
                             e.Graphics.DrawLines(penna, Punti)
                         Else
                             For j = 1 To entd.Num - 1
@@ -482,6 +481,7 @@ Partial Public Class frm_stampa
                         e.Graphics.DrawLines(penna, Punti)    'disegna primitiva
                         ' The face is filled at alpha 64, about a quarter opacity, over its
                         ' outline.
+                        campitura.Dispose()
                         campitura = New SolidBrush(Color.FromArgb(64, penna.Color))
                         e.Graphics.FillPolygon(campitura, Punti)    'disegna primitiva
 
@@ -518,7 +518,7 @@ Partial Public Class frm_stampa
                     Case 11
                         'leader
                         Dim ta As TipoLinea = linetable.LineTypeByIndex(tl)
-                        If ta.MultiCaps = False Then
+                        If tl = 0 OrElse ta.MultiCaps = False Then
                             e.Graphics.DrawLine(penna, RealToPrinterX(entd.Vertex(1).x, Orig.X), RealToPrinterY(entd.Vertex(1).y, Orig.Y), _
                                                                           RealToPrinterX(entd.Vertex(2).x, Orig.X), RealToPrinterY(entd.Vertex(2).y, Orig.Y))
                         Else
@@ -581,6 +581,7 @@ Partial Public Class frm_stampa
                         ' The azimuth is recomputed because the text step may have turned it by π.
                         thp.Azimut(dx, dy, Azi)
 
+                        campitura.Dispose()
                         campitura = New SolidBrush(penna.Color)
                         ReDim Punti(3)
                         ' The start marker is an equilateral triangle of side s = 1.5 ×
@@ -646,7 +647,7 @@ Partial Public Class frm_stampa
                         Next j
 
                         Dim ta As TipoLinea = linetable.LineTypeByIndex(tl)
-                        If ta.MultiCaps = False Then
+                        If tl = 0 OrElse ta.MultiCaps = False Then
                             e.Graphics.DrawLines(penna, Punti)
                         Else
                             For j = 1 To entd.Num - 1
@@ -711,6 +712,7 @@ Partial Public Class frm_stampa
                         dx = entd.Vertex(2).x - entd.Vertex(1).x
                         dy = entd.Vertex(2).y - entd.Vertex(1).y
                         thp.Azimut(dx, dy, Azi)
+                        campitura.Dispose()
                         campitura = New SolidBrush(penna.Color)
                         ReDim Punti(3)
                         Punti(0).X = RealToPrinterX(entd.Vertex(1).x + entd.Vertex(0).z * CharFact * 1.5 * Sin(Azi), Orig.X)
@@ -755,6 +757,7 @@ Partial Public Class frm_stampa
                                                                           RealToPrinterX(entd.Vertex(4).x, Orig.X), RealToPrinterY(entd.Vertex(4).y, Orig.Y))
                         ElseIf entd.TipoLin = 2 Then
                             'Triangolino
+                            campitura.Dispose()
                             campitura = New SolidBrush(penna.Color)
                             ReDim Punti(2)
                             Punti(0).X = RealToPrinterX(entd.Vertex(2).x, Orig.X)
@@ -777,6 +780,7 @@ Partial Public Class frm_stampa
                             If entd.Vertex(0).y * FattScreen > 3 Then
                                 e.Graphics.DrawEllipse(penna, RealToPrinterX(entd.Vertex(2).x - entd.Vertex(0).y * 0.75, Orig.X), RealToPrinterY(entd.Vertex(2).y + entd.Vertex(0).y * 0.75, Orig.Y), _
                                                                               Convert.ToSingle(entd.Vertex(0).y * 1.5 / ScalaStampa * FattUniMis), Convert.ToSingle(entd.Vertex(0).y * 1.5 / ScalaStampa * FattUniMis))
+                                campitura.Dispose()
                                 campitura = New SolidBrush(penna.Color)
                                 ' Quarters 0-90° and 180-270° are filled, and the other two stay
                                 ' empty.
@@ -803,7 +807,7 @@ Partial Public Class frm_stampa
                         Next j
 
                         Dim ta As TipoLinea = linetable.LineTypeByIndex(tl)
-                        If ta.MultiCaps = False Then
+                        If tl = 0 OrElse ta.MultiCaps = False Then
                             e.Graphics.DrawLines(penna, Punti)
                         Else
                             For j = 1 To entd.Num - 1
@@ -858,6 +862,7 @@ Partial Public Class frm_stampa
                         dx = entd.Vertex(2).x - entd.Vertex(1).x
                         dy = entd.Vertex(2).y - entd.Vertex(1).y
                         thp.Azimut(dx, dy, Azi)
+                        campitura.Dispose()
                         campitura = New SolidBrush(penna.Color)
                         ReDim Punti(3)
                         ' The marker is a triangle whose base extends 0.75 × Vertex(0).z ×
@@ -1005,6 +1010,7 @@ Partial Public Class frm_stampa
                     ' positive, the full height is kept.
                     H = (punto.HFont - 1) / 1000 * FattUniMis * 4 * UniMisDist
                     If H <= 0 Then H = punto.HFont / 1000 * FattUniMis * 4 * UniMisDist
+                    Font.Dispose()
                     Font = New Font(punto.NomeFont, H, FontStyle.Regular)
                     For j = 2 To nlinee
                         If StrEstr(j - 1).Trim <> "" Then

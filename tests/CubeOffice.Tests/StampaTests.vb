@@ -58,6 +58,51 @@ Public Class StampaTests
         Assert.NotEmpty(PdfNuovi(prima))
     End Sub
 
+    ' l'anteprima di stampa di un DEM piatto (quota massima uguale alla minima) fa le sue pagine senza errori
+    <Fact>
+    Public Sub Anteprima_DEMPiatto()
+        Dim nome As String = Path.Combine(Path.GetTempPath(), "dem_" & Guid.NewGuid.ToString("N") & ".asc")
+        File.WriteAllLines(nome, {"ncols 3", "nrows 3", "xllcorner 0", "yllcorner 0", "cellsize 10", "NODATA_value -9999",
+                                  "100 100 100", "100 100 100", "100 100 100"})
+        Dim campo As Reflection.FieldInfo = Globali.GetField("ThpDEM", Privato)
+        Dim salvato As Object = campo.GetValue(Nothing)
+        Dim anteprima As Boolean = False
+        Dim avvisi As New List(Of String)
+        Try
+            ConRito(Sub(f)
+                        campo.SetValue(Nothing, New CubeDoc.Types.DEM(0) {})
+                        Call New CubeOffice.InOutData().ImportaDEMascPuglia(nome, "piano", 0S)
+                        f.InviaComando(Messaggio(9), True)
+                    End Sub,
+                    Function(d)
+                        If TypeOf d Is CubeOffice.frm_stampa Then
+                            Pulsante(d, "BtnStampa").PerformClick()
+                            Pulsante(d, "BtnClose").PerformClick()
+                        ElseIf TypeOf d Is PrintPreviewDialog Then
+                            ' le pagine dell'anteprima, fatte qui perché un errore arrivi al test
+                            Try
+                                Dim documento As Printing.PrintDocument = CType(d, PrintPreviewDialog).Document
+                                documento.PrintController = New Printing.PreviewPrintController
+                                documento.Print()
+                            Catch ex As Exception
+                                avvisi.Add(ex.Message)
+                            End Try
+                            anteprima = True
+                            d.Close()
+                        Else
+                            avvisi.Add(d.Text)
+                            Return False
+                        End If
+                        Return True
+                    End Function)
+        Finally
+            campo.SetValue(Nothing, salvato)
+            File.Delete(nome)
+        End Try
+        Assert.Empty(avvisi)
+        Assert.True(anteprima)
+    End Sub
+
     ' un report (.prt, come lo scrive il libretto) nella finestra dei report: le colonne larghe quanto il
     ' loro testo, e Stampa lo manda alla stampante PDF
     <Fact>
