@@ -278,10 +278,10 @@ Partial Public Class frm_stampa
             End Using
             If File.Exists(ThpTempDir + "\tavprint.tdl") Then System.IO.File.Delete(ThpTempDir + "\tavprint.tdl")
             File.Move(ThpTempDir + "\tavprint.tmp", ThpTempDir + "\tavprint.tdl")
+            CaricaTavoleStampa()
             If ListTavole.Items.Count = 0 Then
                 File.Delete(ThpTempDir + "\tavprint.tdl")
             End If
-            CaricaTavoleStampa()
         End If
     End Sub
     Private Sub CaricaTavoleStampa()
