@@ -188,8 +188,8 @@ Partial Public Class frm_stampa
 
         Dim pn As New Pen(Brushes.Black)
         pn.Width = 2
-        TabPage1.CreateGraphics.DrawImage(My.Resources.printer, 550, 310)
-        TabPage1.CreateGraphics.DrawRectangle(pn, 514, 106, 148, 138)
+        e.Graphics.DrawImage(My.Resources.printer, 550, 310)
+        e.Graphics.DrawRectangle(pn, 514, 106, 148, 138)
         pn.Dispose()
     End Sub
 
@@ -224,11 +224,11 @@ Partial Public Class frm_stampa
         Dim rect As New Rectangle(0, BtnClose.Top - 6, Me.ClientRectangle.Width, Me.ClientRectangle.Height - BtnClose.Top + 6)
         ' At 90 degrees the gradient runs top to bottom, from white down to grey.
         Using LGB As New Drawing2D.LinearGradientBrush(rect, Color.FromArgb(255, 255, 255, 255), Color.FromArgb(255, 180, 180, 180), 90, False)
-            CreateGraphics.FillRectangle(LGB, rect)
+            e.Graphics.FillRectangle(LGB, rect)
         End Using
 
         Using pe As New Pen(Color.DarkGray, 1)
-            CreateGraphics.DrawLine(pe, 0, 0, Me.ClientRectangle.Width, 0)
+            e.Graphics.DrawLine(pe, 0, 0, Me.ClientRectangle.Width, 0)
         End Using
 
 
