@@ -20,8 +20,8 @@ Public Class frm_tabCoord
         Dim PT As CubeDoc.CubePuntiTopo
         Dim PuntoTopo As CubeDoc.CubePuntoTopo
         Dim Layer As CubeDoc.Types.Layer
-        ' i and j are Short, so the loop covers at most 32767 points.
-        Dim i As Short, j As Short
+        ' i and j are Integer, so the loop covers every point in the document.
+        Dim i As Integer, j As Integer
         Dim n As Integer
 
         CdDoc = getActiveDocument()

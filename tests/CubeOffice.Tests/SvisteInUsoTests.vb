@@ -204,4 +204,23 @@ Public Class SvisteInUsoTests
         Assert.Equal(nomi, righe)
     End Sub
 
+    ' un lavoro con più di 32767 punti: la tabella si costruisce fino all'ultimo punto
+    <Fact>
+    Public Sub TabellaPunti_OltreI32767Punti()
+        Dim righe As String() = Nothing
+        ConRito(Sub(f)
+                    Documento().GetPuntiTopo().DeleteAll()
+                    For i As Integer = 1 To 32768
+                        Documento().GetPuntiTopo().AddNewPoint().Layer = 1
+                    Next
+                    NuovoPunto("ULTIMO", 1, 2)
+                    f.InviaComando(Messaggio(1385), True)
+                    Using tabella As Form = Application.OpenForms.OfType(Of CubeOffice.frm_tabCoord).Single()
+                        righe = CType(tabella.Controls.Find("ListPunti", True)(0), ListView).Items.Cast(Of ListViewItem).Select(Function(r) r.Text).ToArray()
+                    End Using
+                End Sub)
+
+        Assert.Equal({"ULTIMO"}, righe)
+    End Sub
+
 End Class
