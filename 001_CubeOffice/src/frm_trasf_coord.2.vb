@@ -229,12 +229,14 @@ Partial Public Class frm_trasf_coord
 
         ' vtna goes in as the right-hand side and is read afterwards as a1..a6. FormuleAffine uses
         ' it, so it must only be changed by a solve that succeeds.
+        Dim vtnaPrec() As Double = vtna
         ReDim vtna(6)
         For i = 1 To 6
             vtna(i) = Dtx(i, 1)
         Next
         If MyCalcMatrix.LinEqu(D, vtna) = False Then
             MessageBox.Show(MsgLoader.GetMsg(2304), MsgLoader.GetMsg(458), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
+            vtna = vtnaPrec
             MyCalcMatrix = Nothing
             file_Report.Dispose()
             Exit Sub
@@ -249,14 +251,14 @@ Partial Public Class frm_trasf_coord
 
         ' Rotation from the Y row. When a6 is 0 the arctangent is undefined, so 90° is used.
         If vtna(6) <> 0 Then
-            alfa = Math.Atan(-vtna(5) / vtna(6))
+            alfa = Math.Atan2(-vtna(5), vtna(6))
         Else
             alfa = Math.PI / 2
         End If
         ' Skew angle, measured from alfa. If a2 and a3 are both 0 the norm is zero and the skew is
         ' taken as 0.
         If vtna(2) ^ 2 + vtna(3) ^ 2 <> 0 Then
-            beta = Math.Asin(vtna(3) / Math.Sqrt(vtna(2) ^ 2 + vtna(3) ^ 2)) - alfa
+            beta = Math.IEEERemainder(Math.Atan2(vtna(3), vtna(2)) - alfa, 2 * Math.PI)
         Else
             beta = 0
         End If
@@ -274,6 +276,7 @@ Partial Public Class frm_trasf_coord
         ' applied. This check runs after the parameters have already been written to the report.
         If Math.Sqrt(vtna(2) ^ 2 + vtna(3) ^ 2) * Math.Cos(beta) = 0 Or Math.Sqrt(vtna(5) ^ 2 + vtna(6) ^ 2) = 0 Then
             MessageBox.Show(MsgLoader.GetMsg(2310), MsgLoader.GetMsg(458), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
+            vtna = vtnaPrec
             MyCalcMatrix = Nothing
             file_Report.Dispose()
             Exit Sub

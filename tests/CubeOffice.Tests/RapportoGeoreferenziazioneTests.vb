@@ -38,4 +38,31 @@ Public Class RapportoGeoreferenziazioneTests
         Assert.DoesNotContain("ADDTEXT", righe)
     End Sub
 
+    ' i punti reali girati di mezzo giro rispetto a quelli dell'immagine: il rapporto dà la rotazione di
+    ' mezzo giro
+    <Fact>
+    Public Sub RapportoAffine_MezzoGiro()
+        Dim righe As New List(Of String)
+        Dim testi As New List(Of String)
+        Globali.GetField("Annulla").SetValue(Nothing, False)
+        ConRito(Sub(f)
+                    RasterSottoMonoTests.NuovoRaster(Path.Combine(RasterSottoMonoTests.Cartella(), "a.png"), 0, 0)
+                    RasterSottoMonoTests.Comandi(f, 1262, "10,10", "100", "0,0", "5040,6020", "40,0", "5000,6020", "40,20", "5000,6000", "0,20", "5040,6000", Messaggio(1733))
+                End Sub, Function(d)
+                             If d.GetType.Name = "ShowEditor" Then
+                                 righe.AddRange(d.Controls.OfType(Of DataGridView).First.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
+                                 Return False
+                             End If
+                             If d.GetType.Name <> "frm_trasf_coord" Then Return RasterSottoMonoTests.Rispondi(testi, d)
+                             If Not d.Visible Then Return Nothing
+                             CType(d.Controls.Find("TabTrasf", True)(0), TabControl).SelectedTab = CType(d.Controls.Find("TabAffine", True)(0), TabPage)
+                             Pulsante(d, "BtnRisolviAffine").PerformClick()
+                             Pulsante(d, "BtnRappAffine").PerformClick()
+                             Return False
+                         End Function)
+
+        Dim rotazione As String = righe.First(Function(r) r.StartsWith(vbTab & Messaggio(1428) & " ")).Substring(Messaggio(1428).Length + 2)
+        Assert.Equal(CDbl(Globali.GetMethod("RadToUAng").Invoke(Nothing, {Math.PI})), Math.Abs(Val(rotazione)), 3)
+    End Sub
+
 End Class
