@@ -345,6 +345,11 @@ Partial Public Class frm_trasf_coord
                         ' this name is read.
                         If StrEle = NomeTrasf Then
                             Errore = False
+                            Dim VecchiAss() As co3d = CoordAss
+                            Dim VecchiRel() As co3d = CoordRel
+                            Dim VecchiPesi() As Single = PesiCoord
+                            Dim VecchiNomi() As String = NomiPti
+                            Dim VecchiCeck() As Boolean = PtiCeck
 
                             Try
 
@@ -381,8 +386,13 @@ Partial Public Class frm_trasf_coord
 
                             Catch ex As Exception
                                 MessageBox.Show(MsgLoader.GetMsg(2272) & Chr(13) & Chr(10) & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                                ' By now the arrays may already be resized and partly filled, but
-                                ' the list is not repopulated.
+                                ' The previous arrays are put back so that they still match the
+                                ' list, which is not repopulated.
+                                CoordAss = VecchiAss
+                                CoordRel = VecchiRel
+                                PesiCoord = VecchiPesi
+                                NomiPti = VecchiNomi
+                                PtiCeck = VecchiCeck
                                 Errore = True
                                 Exit Do
                             End Try
@@ -443,6 +453,11 @@ Partial Public Class frm_trasf_coord
         If MessageBox.Show(MsgLoader.GetMsg(2274) & " " & NomeTrasf & "? " & MsgLoader.GetMsg(2275), MsgLoader.GetMsg(2276), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then Exit Sub
 
         Dim Errore As Boolean
+
+        If Not IO.File.Exists(var_global.ThpTempDir & "\listtrasf.tdl") Then
+            MessageBox.Show(MsgLoader.GetMsg(2271), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
 
         ' The other sets are rebuilt in listtrasf.tmp, which then replaces the file. The point
         ' lines of the skipped set are passed over because they never start with "[". The file
@@ -507,7 +522,12 @@ Partial Public Class frm_trasf_coord
         ' This runs only after the reader is closed, because listtrasf.tdl is overwritten or
         ' deleted here. If no set was kept, the tmp file was never created and the whole file is
         ' deleted.
-        If IO.File.Exists(var_global.ThpTempDir & "\listtrasf.tmp") Then
+        If Errore Then
+            If IO.File.Exists(var_global.ThpTempDir & "\listtrasf.tmp") Then
+                IO.File.Delete(var_global.ThpTempDir & "\listtrasf.tmp")
+            End If
+
+        ElseIf IO.File.Exists(var_global.ThpTempDir & "\listtrasf.tmp") Then
             IO.File.Copy(var_global.ThpTempDir & "\listtrasf.tmp", var_global.ThpTempDir & "\listtrasf.tdl", True)
             IO.File.Delete(var_global.ThpTempDir & "\listtrasf.tmp")
 

@@ -127,6 +127,27 @@ Public Class RasterSottoMonoTests
                                               End Function)
     End Sub
 
+    ' cancellare una trasformazione salvata quando nessuna è stata salvata: un avviso, il dialogo resta
+    <Fact>
+    Public Sub CancellaTrasformazione_SenzaSalvate_Avvisa()
+        Dim testi As New List(Of String)
+        Dim cancellato As Boolean
+        ConRito(Sub(f)
+                    NuovoRaster(Path.Combine(Cartella(), "a.png"), 0, 0)
+                    Comandi(f, 1262, "10,10", "100", "0,0", "5000,6000", "40,0", "5080,6000", Messaggio(1733))
+                End Sub, Function(d)
+                             ' Sì alla domanda se cancellare
+                             If d.Text = Messaggio(2276) Then d.Controls.OfType(Of Button).First().PerformClick() : Return True
+                             If d.GetType.Name <> "frm_trasf_coord" Then Return Rispondi(testi, d)
+                             If Not d.Visible Then Return Nothing
+                             CType(d.GetType.GetProperty("BtnCancTrasf", Privato).GetValue(d, Nothing), ToolStripButton).PerformClick()
+                             cancellato = True
+                             Return False
+                         End Function)
+
+        Assert.True(cancellato)
+    End Sub
+
     <Fact>
     Public Sub RasterEsportato_SiRiapreAgliStessiAngoli()
         Dim esportato As String = Path.Combine(Cartella(), "esportato.bmp")
