@@ -205,6 +205,7 @@ Partial Public Class frm_trasf_coord
 
         Cursor.Current = Cursors.WaitCursor
         ProgBar.Visible = True
+        ProgBar.Value = 0
 
         imgR = entR.EntRasterByIndex(idImg)
         'vertice A:
@@ -261,17 +262,17 @@ Partial Public Class frm_trasf_coord
         'dalla coppia di angoli di avanzamento dei lati
         Dim BetaXY As Double
         ' When vtna(6) is zero, the angle is set to PI / 2 so that Atan is never fed a division by
-        ' zero. Otherwise Atan returns a value strictly between -PI/2 and PI/2.
+        ' zero. Otherwise Atan2 returns the angle in its own quadrant.
         If vtna(6) <> 0.0# Then
-            BetaXY = Atan(-vtna(5) / vtna(6))
+            BetaXY = Atan2(-vtna(5), vtna(6))
         Else
             BetaXY = PI / 2
         End If
         Dim BetaX As Double
-        ' The guard keeps Asin from getting a division by a zero norm. BetaX then falls back to 0,
+        ' With a zero norm BetaX falls back to 0,
         ' so Cos(BetaX) is 1 below.
         If (vtna(2) ^ 2 + vtna(3) ^ 2) <> 0.0# Then
-            BetaX = Asin(vtna(3) / Sqrt(vtna(2) ^ 2 + vtna(3) ^ 2)) - BetaXY
+            BetaX = Atan2(vtna(3), vtna(2)) - BetaXY
         Else
             BetaX = 0.0#
         End If
@@ -305,6 +306,10 @@ Partial Public Class frm_trasf_coord
             mBitmapOut.LockBits()
         Catch ex As Exception
             MessageBox.Show(MsgLoader.GetMsg(2288) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Try
+                mBitmapIn.UnlockBits()
+            Catch
+            End Try
             bmpOut.Dispose()
             Cursor.Current = Cursors.Default
             Return False
@@ -329,7 +334,6 @@ Partial Public Class frm_trasf_coord
                     Select Case MessageBox.Show(MsgLoader.GetMsg(2289), MsgLoader.GetMsg(2290), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                         Case Windows.Forms.DialogResult.Yes
                             Interrompi = False
-                            bmpOut.Dispose()
                             ProgBar.Visible = False
                             ProgBar.Value = 0
                             'metto a false le risorse della pianta e le riporto a true,
@@ -337,9 +341,11 @@ Partial Public Class frm_trasf_coord
                             RiattivaControlli()
                             Try
                                 mBitmapIn.UnlockBits()
+                                mBitmapOut.UnlockBits()
                             Catch ex As Exception
                                 MessageBox.Show(MsgLoader.GetMsg(2291) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             End Try
+                            bmpOut.Dispose()
                             Cursor.Current = Cursors.Default
                             Return False
                         Case Windows.Forms.DialogResult.No
@@ -373,10 +379,20 @@ Partial Public Class frm_trasf_coord
                     ' plan background.
                     mBitmapOut.SetPixel(xnew, ynew, mBitmapIn.GetPixel(i, j))
                 Catch ex As System.IndexOutOfRangeException
-                    i = bsbmp
+                    Continue For
                 Catch ex As Exception
                     MessageBox.Show(MsgLoader.GetMsg(2288) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    Exit For
+                    Try
+                        mBitmapIn.UnlockBits()
+                        mBitmapOut.UnlockBits()
+                    Catch
+                    End Try
+                    bmpOut.Dispose()
+                    ProgBar.Visible = False
+                    ProgBar.Value = 0
+                    RiattivaControlli()
+                    Cursor.Current = Cursors.Default
+                    Return False
                 End Try
             Next
         Next
@@ -443,6 +459,7 @@ Partial Public Class frm_trasf_coord
 
         Cursor.Current = Cursors.WaitCursor
         ProgBar.Visible = True
+        ProgBar.Value = 0
 
         imgR = entR.EntRasterByIndex(idImg)
         'vertice A:
@@ -496,13 +513,13 @@ Partial Public Class frm_trasf_coord
         'dalla coppia di angoli di avanzamento dei lati
         Dim BetaXY As Double
         If vtna(6) <> 0.0# Then
-            BetaXY = Atan(-vtna(5) / vtna(6))
+            BetaXY = Atan2(-vtna(5), vtna(6))
         Else
             BetaXY = PI / 2
         End If
         Dim BetaX As Double
         If (vtna(2) ^ 2 + vtna(3) ^ 2) <> 0.0# Then
-            BetaX = Asin(vtna(3) / Sqrt(vtna(2) ^ 2 + vtna(3) ^ 2)) - BetaXY
+            BetaX = Atan2(vtna(3), vtna(2)) - BetaXY
         Else
             BetaX = 0.0#
         End If
@@ -521,6 +538,7 @@ Partial Public Class frm_trasf_coord
         If Altezza = 1 Or Base = 1 Then
             MessageBox.Show(MsgLoader.GetMsg(2287), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Cursor.Current = Cursors.Default
+            Campi.Dispose()
             Return False
         End If
 
