@@ -20,8 +20,8 @@ Partial Public Class frm_trasf_coord
 #Region "-----(Baricentrica)-----"
     ''' <summary>
     ''' Fits the four-parameter plane transformation by least squares, writes the report, and fills
-    ''' the residual list, the coefficient list and the labels. Any early exit leaves Risolta(8) as
-    ''' it was.
+    ''' the residual list, the coefficient list and the labels. An early exit before the report is
+    ''' opened leaves Risolta(8) as it was; a later one leaves it False.
     ''' </summary>
     Private Sub CalcoloCoefBaric()
         '--------------------------------------------------------------
@@ -105,6 +105,7 @@ Partial Public Class frm_trasf_coord
             matrT(i * 2, 1) = PuntiDest(i).y * vtest(i)
         Next
 
+        Risolta(8) = False
         ' The report is rewritten on each run (append is False) in the system ANSI code page.
         Dim WrtRep As New IO.StreamWriter(ThpTempDir & "\georefbaric.rep", False, System.Text.Encoding.Default)
 
@@ -184,13 +185,9 @@ Partial Public Class frm_trasf_coord
         FormattedText(WrtRep, MsgLoader.GetMsg(2306), "Courier New", 12, "&HFF0000FF", "&HFFFFFFFF", 1, 0, 0, 1)
         FormattedText(WrtRep, vbTab & MsgLoader.GetMsg(2307) & " " & MyOutFormat(vtnbar(1), dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", 1, 0, 0, 1)
         FormattedText(WrtRep, vbTab & MsgLoader.GetMsg(2308) & " " & MyOutFormat(vtnbar(2), dec_mis, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", 1, 0, 0, 1)
-        If vtnbar(3) <> 0 Then
-            ' Rotation is atan(a4/a3). When a3 = 0 the quotient is undefined, so a quarter turn
-            ' (π/2) is reported instead. Example: a3 = 0.6 and a4 = 0.8 give θ = 0.9273 rad.
-            FormattedText(WrtRep, vbTab & MsgLoader.GetMsg(1428) & " " & MyOutFormat(RadToUAng(Math.Atan(vtnbar(4) / vtnbar(3))), dec_ang, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", 1, 0, 0, 1)
-        Else
-            FormattedText(WrtRep, vbTab & MsgLoader.GetMsg(1428) & " " & MyOutFormat(RadToUAng(Math.PI / 2.0), dec_ang, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", 1, 0, 0, 1)
-        End If
+        ' Rotation is atan2(a4, a3), which keeps the quadrant. When a3 = 0 a quarter turn with the
+        ' sign of a4 is reported. Example: a3 = 0.6 and a4 = 0.8 give θ = 0.9273 rad.
+        FormattedText(WrtRep, vbTab & MsgLoader.GetMsg(1428) & " " & MyOutFormat(RadToUAng(Math.Atan2(vtnbar(4), vtnbar(3))), dec_ang, 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", 1, 0, 0, 1)
         ' Scale k = √(a3² + a4²). For a3 = 0.6 and a4 = 0.8 this is exactly 1.
         FormattedText(WrtRep, vbTab & MsgLoader.GetMsg(2309) & " " & MyOutFormat(Math.Sqrt(vtnbar(3) ^ 2 + vtnbar(4) ^ 2), "0.0000000", 0), "Courier New", 10, "&HFF000000", "&HFFFFFFFF", 1, 0, 0, 1)
 
@@ -244,11 +241,7 @@ Partial Public Class frm_trasf_coord
         LblDX.Text = MyOutFormat(vtnbar(1), dec_mis, 0)
         LblDY.Text = MyOutFormat(vtnbar(2), dec_mis, 0)
 
-        If vtnbar(3) <> 0 Then
-            LblRotaz.Text = MyOutFormat(RadToUAng(Math.Atan(vtnbar(4) / vtnbar(3))), dec_ang, 0)
-        Else
-            LblRotaz.Text = MyOutFormat(RadToUAng(Math.PI / 2.0), dec_ang, 0)
-        End If
+        LblRotaz.Text = MyOutFormat(RadToUAng(Math.Atan2(vtnbar(4), vtnbar(3))), dec_ang, 0)
 
         LblScala.Text = MyOutFormat(Math.Sqrt(vtnbar(3) ^ 2 + vtnbar(4) ^ 2), "0.000000", 0)
 
@@ -307,6 +300,7 @@ Partial Public Class frm_trasf_coord
 
         Cursor.Current = Cursors.WaitCursor
         ProgBar.Visible = True
+        ProgBar.Value = 0
 
         Dim imgRaster As RasterImage = newEntRaster.EntRasterByIndex(CInt(idImg))
 
@@ -458,6 +452,7 @@ Partial Public Class frm_trasf_coord
         Dim x_nw, y_nw As Single
         Cursor.Current = Cursors.WaitCursor
         ProgBar.Visible = True
+        ProgBar.Value = 0
 
         Dim imgRaster As RasterImage = newEntRaster.EntRasterByIndex(CInt(idImg))
 
@@ -521,6 +516,10 @@ Partial Public Class frm_trasf_coord
             FastP2.LockBits()
         Catch ex As Exception
             MessageBox.Show(MsgLoader.GetMsg(2288) & Chr(13) & Chr(10) & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Try
+                FastP1.UnlockBits()
+            Catch
+            End Try
             outBmp.Dispose()
             Cursor.Current = Cursors.Default
             Return False
@@ -541,15 +540,17 @@ Partial Public Class frm_trasf_coord
                 If Interrompi Then
                     If MessageBox.Show(MsgLoader.GetMsg(2289), MsgLoader.GetMsg(2290), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                         Interrompi = False
-                        outBmp.Dispose()
                         ProgBar.Visible = False
                         ProgBar.Value = 0
                         RiattivaControlli()
                         Try
                             FastP1.UnlockBits()
+                            FastP2.UnlockBits()
                         Catch exU As Exception
                             MessageBox.Show(MsgLoader.GetMsg(2291) & Chr(13) & Chr(10) & exU.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         End Try
+                        FastP2.Dispose()
+                        outBmp.Dispose()
                         Cursor.Current = Cursors.Default
                         Return False
                     Else
@@ -571,13 +572,22 @@ Partial Public Class frm_trasf_coord
                     ' path. Both bitmaps must stay locked until the loops end.
                     FastP2.SetPixel(CInt(x_nw), CInt(y_nw), FastP1.GetPixel(xcr, yrw))
                 Catch ex1 As IndexOutOfRangeException
-                    ' A target falling outside outBmp ends the current row, and the remaining
-                    ' pixels of that row are skipped.
-                    xcr = NewBmpICr
+                    ' A target falling outside outBmp is skipped and the rest of the row goes on.
+                    Continue For
                 Catch ex3 As Exception
                     MessageBox.Show(MsgLoader.GetMsg(2288) & Chr(13) & Chr(10) & ex3.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    ' Exit For leaves only the row loop, so the next row is still processed.
-                    Exit For
+                    ' Any other error abandons the run and leaves the caller's bitmap untouched.
+                    Try
+                        FastP1.UnlockBits()
+                        FastP2.UnlockBits()
+                    Catch
+                    End Try
+                    outBmp.Dispose()
+                    ProgBar.Visible = False
+                    ProgBar.Value = 0
+                    RiattivaControlli()
+                    Cursor.Current = Cursors.Default
+                    Return False
                 End Try
             Next
 

@@ -127,6 +127,51 @@ Public Class RasterSottoMonoTests
                                               End Function)
     End Sub
 
+    ' la georeferenziazione veloce fermata (Sì alla domanda) lascia al raster la sua immagine
+    <Fact>
+    Public Sub GeoreferenziaVeloceFermata_IlRasterTieneLImmagine()
+        Dim testi As New List(Of String)
+        Dim r As CubeDoc.Types.RasterImage = Nothing
+        Dim larghezza As Integer
+        ConRito(Sub(f)
+                    r = NuovoRaster(Path.Combine(Cartella(), "a.png"), 0, 0)
+                    Comandi(f, 1262, "10,10", "100", "0,0", "5000,6000", "40,0", "5080,6000", "40,20", "5080,6040", "0,20", "5000,6040", Messaggio(1733))
+                End Sub, Function(d)
+                             If d.Text = Messaggio(2290) Then d.Controls.OfType(Of Button).First().PerformClick() : Return True
+                             If d.GetType.Name <> "frm_trasf_coord" Then Return Rispondi(testi, d)
+                             If Not d.Visible Then Return Nothing
+                             d.GetType.GetProperty("GeorefFast").SetValue(d, True, Nothing)
+                             Pulsante(d, "BtnRisolviGeoBaric").PerformClick()
+                             ' nessuna domanda di salvare; lo stop arriva alla prima riga che fa avanzare la barra
+                             d.GetType.GetField("TrasfSalvata", Privato).SetValue(d, True)
+                             d.BeginInvoke(Sub() Pulsante(d, "BtnInterrompi").PerformClick())
+                             Pulsante(d, "BtnGeoref").PerformClick()
+                             larghezza = r.Bmp.Width
+                             Return False
+                         End Function)
+
+        Assert.Equal(40, larghezza)
+    End Sub
+
+    ' la baricentrica dei punti reali girati di mezzo giro: la rotazione mostrata è mezzo giro
+    <Fact>
+    Public Sub BaricentricaMezzoGiro_RotazioneDiMezzoGiro()
+        Dim testi As New List(Of String)
+        Dim rotazione As String = ""
+        ConRito(Sub(f)
+                    NuovoRaster(Path.Combine(Cartella(), "a.png"), 0, 0)
+                    Comandi(f, 1262, "10,10", "100", "0,0", "5040,6020", "40,0", "5000,6020", "40,20", "5000,6000", "0,20", "5040,6000", Messaggio(1733))
+                End Sub, Function(d)
+                             If d.GetType.Name <> "frm_trasf_coord" Then Return Rispondi(testi, d)
+                             If Not d.Visible Then Return Nothing
+                             Pulsante(d, "BtnRisolviGeoBaric").PerformClick()
+                             rotazione = d.Controls.Find("LblRotaz", True)(0).Text
+                             Return False
+                         End Function)
+
+        Assert.Equal(CDbl(Globali.GetMethod("RadToUAng").Invoke(Nothing, {Math.PI})), Math.Abs(Val(rotazione)), 3)
+    End Sub
+
     ' cancellare una trasformazione salvata quando nessuna è stata salvata: un avviso, il dialogo resta
     <Fact>
     Public Sub CancellaTrasformazione_SenzaSalvate_Avvisa()
