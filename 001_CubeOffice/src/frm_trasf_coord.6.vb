@@ -64,14 +64,14 @@ Partial Public Class frm_trasf_coord
 
         'EQUAZIONI IN X
         For k = 1 To NumPt
-            A((k * 2) - 1, 1) = 1
+            A((k * 2) - 1, 1) = PonderOss(k)
             A((k * 2) - 1, 2) = PtiDOC(k).x * PonderOss(k)
             A((k * 2) - 1, 3) = PtiDOC(k).y * PonderOss(k)
             A((k * 2) - 1, 4) = (PtiDOC(k).x) ^ 2 * PonderOss(k)
             A((k * 2) - 1, 5) = (PtiDOC(k).y) ^ 2 * PonderOss(k)
             A((k * 2) - 1, 6) = PtiDOC(k).x * PtiDOC(k).y * PonderOss(k)
             'EQUAZIONI IN Y
-            A((k * 2), 7) = 1
+            A((k * 2), 7) = PonderOss(k)
             A((k * 2), 8) = PtiDOC(k).x * PonderOss(k)
             A((k * 2), 9) = PtiDOC(k).y * PonderOss(k)
             A((k * 2), 10) = (PtiDOC(k).x) ^ 2 * PonderOss(k)
@@ -119,6 +119,7 @@ Partial Public Class frm_trasf_coord
             Exit Sub
         End If
 
+        Risolta(10) = False
         ' This is 1-based like the equations. After LinEqu succeeds it is read as a1..a12: a1-a6
         ' for X and a7-a12 for Y.
         ReDim vtnpol2g(12)
@@ -213,6 +214,7 @@ Partial Public Class frm_trasf_coord
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Me.ProgBar.Visible = True
+        Me.ProgBar.Value = 0
 
         'CALCOLO COORDINATE ESTREMI
         Dim vtxY(0 To 4) As co2d
@@ -279,6 +281,10 @@ Partial Public Class frm_trasf_coord
             FastBmp2.LockBits()
         Catch ex As Exception
             MessageBox.Show(MsgLoader.GetMsg(2288) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Try
+                fastBmp.UnlockBits()
+            Catch
+            End Try
             bmp2.Dispose()
             System.Windows.Forms.Cursor.Current = Cursors.Default
             Return False
@@ -308,15 +314,17 @@ Partial Public Class frm_trasf_coord
 
                     If MessageBox.Show(MsgLoader.GetMsg(2289), MsgLoader.GetMsg(2290), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                         Interrompi = False
-                        bmp2.Dispose()
                         Me.ProgBar.Visible = False
                         Me.ProgBar.Value = 0
                         Call RiattivaControlli()
                         Try
                             fastBmp.UnlockBits()
+                            FastBmp2.UnlockBits()
                         Catch ex As Exception
                             MessageBox.Show(MsgLoader.GetMsg(2291) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         End Try
+                        FastBmp2.Dispose()
+                        bmp2.Dispose()
 
                         System.Windows.Forms.Cursor.Current = Cursors.Default
                         Return False
@@ -344,11 +352,21 @@ Partial Public Class frm_trasf_coord
                     FastBmp2.SetPixel(CInt(XSC + 1), CInt(YSC + 1), fastBmp.GetPixel(J, K))
                     FastBmp2.SetPixel(CInt(XSC), CInt(YSC), fastBmp.GetPixel(J, K))
                 Catch ex As System.IndexOutOfRangeException
-                    ' The first out-of-range pixel ends the rest of the current row.
-                    J = UltCol
+                    ' An out-of-range pixel is skipped and the rest of the row goes on.
+                    Continue For
                 Catch ex As System.Exception
                     MessageBox.Show(MsgLoader.GetMsg(2288) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    Exit For
+                    Try
+                        fastBmp.UnlockBits()
+                        FastBmp2.UnlockBits()
+                    Catch
+                    End Try
+                    bmp2.Dispose()
+                    Me.ProgBar.Visible = False
+                    Me.ProgBar.Value = 0
+                    Call RiattivaControlli()
+                    System.Windows.Forms.Cursor.Current = Cursors.Default
+                    Return False
                 End Try
 
             Next J
@@ -405,6 +423,7 @@ Partial Public Class frm_trasf_coord
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Me.ProgBar.Visible = True
+        Me.ProgBar.Value = 0
 
         'CALCOLO COORDINATE ESTREMI
         Dim vtxY(0 To 4) As co2d

@@ -172,6 +172,30 @@ Public Class RasterSottoMonoTests
         Assert.Equal(CDbl(Globali.GetMethod("RadToUAng").Invoke(Nothing, {Math.PI})), Math.Abs(Val(rotazione)), 3)
     End Sub
 
+    ' la polinomiale di 2° grado ponderata: sei punti spostati di 5000, 6000, il primo di peso 2; il termine
+    ' noto a1 resta lo spostamento
+    <Fact>
+    Public Sub PolinomialePonderata_TermineNotoDelloSpostamento()
+        Dim testi As New List(Of String)
+        Dim a1 As String = ""
+        ConRito(Sub(f)
+                    NuovoRaster(Path.Combine(Cartella(), "a.png"), 0, 0)
+                    Comandi(f, 1262, "10,10", "100", "0,0", "5000,6000", "40,0", "5040,6000", "40,20", "5040,6020", "0,20", "5000,6020", "20,10", "5020,6010", "10,2", "5010,6002")
+                    CType(GetType(CubeOffice.rito).GetField("PesiPti", Privato).GetValue(f), Single())(1) = 2
+                    DaManager(Sub() f.InviaComando(Messaggio(1733), False))
+                End Sub, Function(d)
+                             If d.GetType.Name <> "frm_trasf_coord" Then Return Rispondi(testi, d)
+                             If Not d.Visible Then Return Nothing
+                             CType(d.Controls.Find("OpPondBaric", True)(0), CheckBox).Checked = True
+                             CType(d.Controls.Find("TabTrasf", True)(0), TabControl).SelectedTab = CType(d.Controls.Find("TabPoli", True)(0), TabPage)
+                             Pulsante(d, "BtnCalcPoli").PerformClick()
+                             a1 = CStr(CType(d.Controls.Find("ListCoefPoli", True)(0), ListBox).Items(0))
+                             Return False
+                         End Function)
+
+        Assert.Equal(5000.0, Math.Round(Val(a1.Split("="c)(1)), 3))
+    End Sub
+
     ' cancellare una trasformazione salvata quando nessuna è stata salvata: un avviso, il dialogo resta
     <Fact>
     Public Sub CancellaTrasformazione_SenzaSalvate_Avvisa()
