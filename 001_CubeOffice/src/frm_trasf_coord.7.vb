@@ -10,8 +10,8 @@ Partial Public Class frm_trasf_coord
 
     ''' <summary>
     ''' Fits 20 coefficients by least squares through the normal equations (A^T A)x = A^T b, writes
-    ''' the report and fills both lists. Any early exit leaves Risolta(11) and the list boxes as
-    ''' they were.
+    ''' the report and fills both lists. Any early exit leaves the list boxes as they were, and
+    ''' Risolta(11) too unless the solve fails.
     ''' </summary>
     Private Sub CalcoloCoefPoli3G()
 
@@ -56,7 +56,7 @@ Partial Public Class frm_trasf_coord
         ' Row 2ic-1 is the X equation of point ic in columns 1-10, row 2ic the Y equation in
         ' columns 11-20. Unset cells and row and column 0 stay zero, so X and Y decouple in A^T A.
         For ic = 1 To nr
-            matrice1(ic * 2 - 1, 1) = 1
+            matrice1(ic * 2 - 1, 1) = FactCoeff(ic)
             matrice1(ic * 2 - 1, 2) = CoordAr(ic).x * FactCoeff(ic)
             matrice1(ic * 2 - 1, 3) = CoordAr(ic).y * FactCoeff(ic)
             matrice1(ic * 2 - 1, 4) = CoordAr(ic).x ^ 2 * FactCoeff(ic)
@@ -67,7 +67,7 @@ Partial Public Class frm_trasf_coord
             matrice1(ic * 2 - 1, 9) = CoordAr(ic).x * CoordAr(ic).y ^ 2 * FactCoeff(ic)
             matrice1(ic * 2 - 1, 10) = CoordAr(ic).x * CoordAr(ic).y * FactCoeff(ic)
 
-            matrice1(ic * 2, 11) = 1
+            matrice1(ic * 2, 11) = FactCoeff(ic)
             matrice1(ic * 2, 12) = CoordAr(ic).x * FactCoeff(ic)
             matrice1(ic * 2, 13) = CoordAr(ic).y * FactCoeff(ic)
             matrice1(ic * 2, 14) = CoordAr(ic).x ^ 2 * FactCoeff(ic)
@@ -130,14 +130,14 @@ Partial Public Class frm_trasf_coord
 
         ' vtnpol3g is loaded with A^T b and, once LinEqu returns True, read as the solved
         ' coefficients.
+        Risolta(11) = False
         ReDim vtnpol3g(20)
         For ic = 1 To 20
             vtnpol3g(ic) = matrice2(ic, 1)
         Next
 
 
-        ' vtnpol3g already holds A^T b here, so after a failed solve FormulePolin3G no longer
-        ' gives the previous transformation.
+        ' vtnpol3g already holds A^T b here, so a failed solve leaves Risolta(11) False.
         If MioCalcMatr.LinEqu(matrice1, vtnpol3g) = False Then
             MessageBox.Show(MsgLoader.GetMsg(2304), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             MioCalcMatr = Nothing
@@ -246,6 +246,7 @@ Partial Public Class frm_trasf_coord
 
         Cursor.Current = Cursors.WaitCursor
 
+        ProgBar.Value = 0
         ProgBar.Visible = True
 
         Dim ry, rx As Int32
@@ -307,6 +308,10 @@ Partial Public Class frm_trasf_coord
                 PBmpDst.LockBits()
             Catch ex As Exception
                 MessageBox.Show(MsgLoader.GetMsg(2288) & vbNewLine & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Try
+                    PBmp.UnlockBits()
+                Catch
+                End Try
                 bmpDst.Dispose()
                 Cursor.Current = Cursors.Default
                 Return False
@@ -329,16 +334,18 @@ Partial Public Class frm_trasf_coord
                     If Interrompi Then
                         If MessageBox.Show(MsgLoader.GetMsg(2289), MsgLoader.GetMsg(2290), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                             Interrompi = False
-                            bmpDst.Dispose()
                             ProgBar.Visible = False
                             ProgBar.Value = 0
                             RiattivaControlli()
 
                             Try
                                 PBmp.UnlockBits()
+                                PBmpDst.UnlockBits()
                             Catch ex As Exception
                                 MessageBox.Show(MsgLoader.GetMsg(2291) & vbNewLine & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             End Try
+                            PBmpDst.Dispose()
+                            bmpDst.Dispose()
 
                             Cursor.Current = Cursors.Default
                             Return False
@@ -366,13 +373,23 @@ Partial Public Class frm_trasf_coord
                         PBmpDst.SetPixel(CInt(xDestRed), CInt(yDestRed), PBmp.GetPixel(rx, ry))
 
                     Catch ex As IndexOutOfRangeException
-                        ' A destination outside the bitmap ends this row only; later rows still
-                        ' run.
-                        rx = imageW
+                        ' A destination outside the bitmap is skipped; the rest of the row still
+                        ' runs.
+                        Continue For
                     Catch ex As Exception
                         MessageBox.Show(MsgLoader.GetMsg(2288) & vbNewLine & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                        ' Exit For leaves only the rx loop, so the next row still runs.
-                        Exit For
+                        ' Any other error abandons the run and leaves the caller's bitmap untouched.
+                        Try
+                            PBmp.UnlockBits()
+                            PBmpDst.UnlockBits()
+                        Catch
+                        End Try
+                        bmpDst.Dispose()
+                        ProgBar.Visible = False
+                        ProgBar.Value = 0
+                        RiattivaControlli()
+                        Cursor.Current = Cursors.Default
+                        Return False
                     End Try
 
                 Next
@@ -434,6 +451,7 @@ Partial Public Class frm_trasf_coord
 
         Dim sb As System.Drawing.SolidBrush = New System.Drawing.SolidBrush(Color.White)
         Cursor.Current = Cursors.WaitCursor
+        ProgBar.Value = 0
         ProgBar.Visible = True
 
         Dim ry, rx As Int32
