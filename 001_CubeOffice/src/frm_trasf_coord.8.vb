@@ -56,7 +56,7 @@ Partial Public Class frm_trasf_coord
         For i = 1 To s
             'coefficienti rig.morfismo
             'Ox
-            A(i * 2 - 1, 1) = 1
+            A(i * 2 - 1, 1) = pesi_raw(i)
             A(i * 2 - 1, 2) = CoordFisse(i).x * pesi_raw(i)
             A(i * 2 - 1, 3) = CoordFisse(i).y * pesi_raw(i)
             A(i * 2 - 1, 4) = CoordFisse(i).x ^ 2 * pesi_raw(i)
@@ -76,7 +76,7 @@ Partial Public Class frm_trasf_coord
             A(i * 2 - 1, 18) = (CoordFisse(i).x ^ 3 * CoordFisse(i).y ^ 3) * pesi_raw(i)
 
             'Oy
-            A(i * 2, 19) = 1
+            A(i * 2, 19) = pesi_raw(i)
             A(i * 2, 20) = CoordFisse(i).x * pesi_raw(i)
             A(i * 2, 21) = CoordFisse(i).y * pesi_raw(i)
             A(i * 2, 22) = CoordFisse(i).x ^ 2 * pesi_raw(i)
@@ -146,6 +146,7 @@ Partial Public Class frm_trasf_coord
             Exit Sub
         End If
 
+        Risolta(12) = False
         ' At this point A holds AᵀA and l holds Aᵀl, despite the name ATA. Index 0 of both is
         ' unused, so coefficients 1..36 are copied from l(1..36, 1).
         ReDim vtnpol4g(36)
@@ -324,6 +325,10 @@ Partial Public Class frm_trasf_coord
             PNuovo.LockBits()
         Catch ExLock As Exception
             MessageBox.Show(MsgLoader.GetMsg(2288) & vbCrLf & ExLock.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Try
+                Pvecchio.UnlockBits()
+            Catch
+            End Try
             NuovoBmp.Dispose()
             Cursor.Current = Cursors.Default
             Return False
@@ -350,16 +355,18 @@ Partial Public Class frm_trasf_coord
                 If Interrompi Then
                     If MessageBox.Show(MsgLoader.GetMsg(2289), MsgLoader.GetMsg(2290), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                         Interrompi = False
-                        'dealloco il nuovo bmp
-                        NuovoBmp.Dispose()
                         ProgBar.Visible = False : ProgBar.Value = 0
                         RiattivaControlli()
                         'sblocco readLock e writeLock
                         Try
                             Pvecchio.UnlockBits()
+                            PNuovo.UnlockBits()
                         Catch ExUnlock As Exception
                             MessageBox.Show(MsgLoader.GetMsg(2291) & vbCrLf & ExUnlock.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         End Try
+                        'dealloco il nuovo bmp
+                        PNuovo.Dispose()
+                        NuovoBmp.Dispose()
 
                         Cursor.Current = Cursors.Default
                         Return False
@@ -390,12 +397,22 @@ Partial Public Class frm_trasf_coord
                     PNuovo.SetPixel(x1 + 1, y1 + 1, Pvecchio.GetPixel(h, k))
                     PNuovo.SetPixel(x1, y1, Pvecchio.GetPixel(h, k))
                 Catch ExIndex As IndexOutOfRangeException
-                    ' Setting h to the bound ends the current row after Next. The rest of that row
-                    ' is skipped, and the next row still runs.
-                    h = dimYrast
+                    ' A pixel outside the new bitmap is skipped, and the rest of the row still runs.
+                    Continue For
                 Catch ExSet As Exception
                     MessageBox.Show(MsgLoader.GetMsg(2288) & vbCrLf & ExSet.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    Exit For
+                    Try
+                        Pvecchio.UnlockBits()
+                        PNuovo.UnlockBits()
+                    Catch ExUnlock As Exception
+                        MessageBox.Show(MsgLoader.GetMsg(2291) & vbCrLf & ExUnlock.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    End Try
+                    PNuovo.Dispose()
+                    NuovoBmp.Dispose()
+                    ProgBar.Visible = False : ProgBar.Value = 0
+                    RiattivaControlli()
+                    Cursor.Current = Cursors.Default
+                    Return False
                 End Try
 
             Next
@@ -434,7 +451,7 @@ Partial Public Class frm_trasf_coord
         Pvecchio.Dispose()
         PNuovo.Dispose()
         NuovoBmp.Dispose()
-        ProgBar.Visible = False
+        ProgBar.Visible = False : ProgBar.Value = 0
         RiattivaControlli()
         Cursor.Current = Cursors.Default
         Return True
@@ -576,7 +593,7 @@ Partial Public Class frm_trasf_coord
         NuovaImmagine.Dispose()
         g.Dispose()
         BrushBianco.Dispose()
-        ProgBar.Visible = False
+        ProgBar.Visible = False : ProgBar.Value = 0
         RiattivaControlli()
         Cursor.Current = Cursors.Default
         Return True
