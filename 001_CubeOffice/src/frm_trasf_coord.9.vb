@@ -74,7 +74,7 @@ Partial Public Class frm_trasf_coord
             C_Est(i * 2 - 1, 24) = (pto(i).x) * ((pto(i).y ^ 2)) * peso(i)
             C_Est(i * 2 - 1, 25) = ((pto(i).x ^ 2)) * ((pto(i).y ^ 2)) * peso(i)
             C_Est(i * 2 - 1, 26) = (pto(i).x) * (pto(i).y) * peso(i)
-            C_Est(i * 2 - 1, 27) = 1
+            C_Est(i * 2 - 1, 27) = peso(i)
 
             C_Est(i * 2, 28) = ((pto(i).x ^ 5)) * peso(i)
             C_Est(i * 2, 29) = ((pto(i).y ^ 5)) * peso(i)
@@ -102,7 +102,7 @@ Partial Public Class frm_trasf_coord
             C_Est(i * 2, 51) = (pto(i).x) * ((pto(i).y ^ 2)) * peso(i)
             C_Est(i * 2, 52) = ((pto(i).x ^ 2)) * ((pto(i).y ^ 2)) * peso(i)
             C_Est(i * 2, 53) = (pto(i).x) * (pto(i).y) * peso(i)
-            C_Est(i * 2, 54) = 1
+            C_Est(i * 2, 54) = peso(i)
         Next i
 
         For i = 1 To h
@@ -150,6 +150,7 @@ Partial Public Class frm_trasf_coord
             Exit Sub
         End If
 
+        Risolta(15) = False
         ' vtnpol5g goes into LinEqu as the right-hand side copied from C_Int. After a True return
         ' the same array holds the coefficients that FormulePolin5G reads.
         ReDim vtnpol5g(54)
@@ -209,8 +210,8 @@ Partial Public Class frm_trasf_coord
         objStreamWriter.Close()
         objStreamWriter.Dispose()
 
-        ' Reached only after a successful solve and a complete report; the early exits leave the
-        ' flag unchanged.
+        ' Reached only after a successful solve and a complete report; a failed solve leaves the
+        ' flag False, the other early exits leave it unchanged.
         Risolta(15) = True
 
         If ListScartiPoli.Items.Count > 0 Then ListScartiPoli.SelectedIndex = 0
@@ -357,6 +358,10 @@ Partial Public Class frm_trasf_coord
             fpNew.LockBits()
         Catch ex As Exception
             MessageBox.Show(MsgLoader.GetMsg(2288) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Try
+                fpImg.UnlockBits()
+            Catch
+            End Try
             Newbmp.Dispose()
             System.Windows.Forms.Cursor.Current = Cursors.Default
             Return False
@@ -390,15 +395,17 @@ Partial Public Class frm_trasf_coord
                     If Interrompi Then
                         If MessageBox.Show(MsgLoader.GetMsg(2289), MsgLoader.GetMsg(2290), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                             Interrompi = False
-                            Newbmp.Dispose()
                             Me.ProgBar.Visible = False
                             Me.ProgBar.Value = 0
                             Call RiattivaControlli()
                             Try
                                 fpImg.UnlockBits()
+                                fpNew.UnlockBits()
                             Catch ex As Exception
                                 MessageBox.Show(MsgLoader.GetMsg(2291) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             End Try
+                            fpNew.Dispose()
+                            Newbmp.Dispose()
                             System.Windows.Forms.Cursor.Current = Cursors.Default
                             Return False
                         End If
@@ -420,16 +427,26 @@ Partial Public Class frm_trasf_coord
                     Y = (yCL - ptoRef.y) * fattConv
                     ' Each source pixel is also written at X+1, Y+1, filling the diagonal
                     ' neighbour where adjacent source pixels land more than one pixel apart. An
-                    ' IndexOutOfRangeException ends the current row by moving c to its last value,
-                    ' and any other error leaves the row with Exit For.
+                    ' IndexOutOfRangeException skips the pixel and the row goes on, and any other
+                    ' error abandons the run, leaving the caller's bitmap untouched.
                     Try
                         fpNew.SetPixel(X + 1, Y + 1, fpImg.GetPixel(c, r))
                         fpNew.SetPixel(X, Y, fpImg.GetPixel(c, r))
                     Catch ex As IndexOutOfRangeException
-                        c = imgnewWidth
+                        Continue For
                     Catch ex As Exception
                         MessageBox.Show(MsgLoader.GetMsg(2288) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                        Exit For
+                        Try
+                            fpImg.UnlockBits()
+                            fpNew.UnlockBits()
+                        Catch
+                        End Try
+                        Newbmp.Dispose()
+                        Me.ProgBar.Visible = False
+                        Me.ProgBar.Value = 0
+                        Call RiattivaControlli()
+                        System.Windows.Forms.Cursor.Current = Cursors.Default
+                        Return False
                     End Try
                 Next
             Next r
@@ -465,6 +482,7 @@ Partial Public Class frm_trasf_coord
         Newbmp.Dispose()
 
         Me.ProgBar.Visible = False
+        Me.ProgBar.Value = 0
 
         Call RiattivaControlli()
 
@@ -608,6 +626,7 @@ Partial Public Class frm_trasf_coord
         sb.Dispose()
 
         Me.ProgBar.Visible = False
+        Me.ProgBar.Value = 0
 
         Call RiattivaControlli()
         System.Windows.Forms.Cursor.Current = Cursors.Default
