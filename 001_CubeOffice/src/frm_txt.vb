@@ -59,7 +59,9 @@ Public Class frm_txt
             Dim FontGen As New Font("Arial", tDim1, FontStyle.Regular)
             ' ImpostaFont replaces FontGen through ByRef. Its branches cover all eight
             ' bold/italic/underline combinations, so the Arial font is only a starting value.
+            Dim FontIniz As Font = FontGen
             ImpostaFont(FontGen, tDim1)
+            If Not FontIniz Is FontGen Then FontIniz.Dispose()
 
             ' Gon to radians: 100 gon gives π/2.
             txtA = txtA * Math.PI / 200
@@ -96,7 +98,11 @@ Public Class frm_txt
                 BufferGraphicTemp.DrawString(StrEstr(i - 1), FontGen, coloreTesto, 0, 0)
                 BufferGraphicTemp.ResetTransform()
             Next
-            If Not BufferBitmapTemp Is Nothing Then rito.PicCADPianta.CreateGraphics.DrawImage(BufferBitmapTemp, 0, 0)
+            If Not BufferBitmapTemp Is Nothing Then
+                Using gPianta As Graphics = rito.PicCADPianta.CreateGraphics
+                    gPianta.DrawImage(BufferBitmapTemp, 0, 0)
+                End Using
+            End If
             FontGen.Dispose()
             coloreTesto.Dispose()
         End If
@@ -242,6 +248,7 @@ Public Class frm_txt
                 ReDim mydisegno.Vertex(2)
                 mydisegno.Vertex(2).x = tDim
                 mydisegno.Vertex(2).y = txtA
+                If btn_sfondo.Checked = True Then mydisegno.Vertex(2).z = 1
                 mydisegno.Vertex(0).x = txt_FontExt.Width / FattScreen
                 mydisegno.Vertex(0).y = txt_FontExt.Height / FattScreen
                 If btn_selvabex_sx.Checked Then
@@ -289,6 +296,7 @@ Public Class frm_txt
             MyStream = New IO.StreamReader(MyFile, System.Text.Encoding.Default)
         Catch ex As Exception
             MessageBox.Show(GetMsg(1550), GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            txt_ins.Visible = True
             Exit Sub
         End Try
         Do While Not MyStream.EndOfStream
