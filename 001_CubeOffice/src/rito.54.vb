@@ -304,8 +304,7 @@ Partial Public Class rito
                                             MyLayer.bloccato = Convert.ToBoolean(StrEstr(0))
                                             MyLayer.colore = Val(StrEstr(1))
                                             MyLayer.LineTypeScale = Val(StrEstr(2))
-                                            ' Any nonzero value means the layer is not printed.
-                                            MyLayer.no_print = Not (Val(StrEstr(3)) = 0)
+                                            MyLayer.no_print = Convert.ToBoolean(StrEstr(3))
                                             MyLayer.Nome = StrEstr(4)
                                             MyLayer.spessore = Val(StrEstr(5))
                                             MyLayer.tipo_linea = Val(StrEstr(6))
