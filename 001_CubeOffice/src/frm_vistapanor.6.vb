@@ -198,9 +198,7 @@ Partial Public Class frm_vistapanor
                     Else
                         Fat3D = 1
                     End If
-                    ' DeltaQuota must be non-zero. With quotaMAX equal to quotaMIN the tint
-                    ' division gives a non-finite value that Convert.ToInt16 cannot convert, and
-                    ' nothing in this method catches that exception.
+                    ' With quotaMAX equal to quotaMIN, DeltaQuota is zero and tint index 256 is used.
                     DeltaQuota = ThpDEM(icc).quotaMAX - ThpDEM(icc).quotaMIN
                     ' The loops stop one short of NColonne and NRighe because each quad also reads
                     ' quotaM at ic1 + 1 and ic2 + 1. The grid is indexed from 1, and column ic1
@@ -219,7 +217,7 @@ Partial Public Class frm_vistapanor
                             PuntiF(3).X = RealToScreenX(From3Dto2DX(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, ThpDEM(icc).Origine.x + (ic1 - 1) * ThpDEM(icc).magliaX - OrigineVista3DX, ThpDEM(icc).Origine.y + ic2 * ThpDEM(icc).magliaY - OrigineVista3DY, ThpDEM(icc).quotaM(ic1, ic2 + 1) - OrigineVista3DZ))
                             PuntiF(3).Y = RealToScreenY(From3Dto2DY(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, ThpDEM(icc).Origine.x + (ic1 - 1) * ThpDEM(icc).magliaX - OrigineVista3DX, ThpDEM(icc).Origine.y + ic2 * ThpDEM(icc).magliaY - OrigineVista3DY, ThpDEM(icc).quotaM(ic1, ic2 + 1) - OrigineVista3DZ))
                             'inserisco un tint di colore
-                            FillCol = Convert.ToInt16(1023 * (ThpDEM(icc).quotaM(ic1, ic2) - ThpDEM(icc).quotaMIN) / DeltaQuota) + 256
+                            If DeltaQuota <> 0 Then FillCol = Convert.ToInt16(1023 * (ThpDEM(icc).quotaM(ic1, ic2) - ThpDEM(icc).quotaMIN) / DeltaQuota) + 256 Else FillCol = 256
                             ' FillCol runs from 256 at quotaMIN to 1279 at quotaMAX, so the table
                             ' asked for with 1280 must hold indices up to 1279. Example: a cell
                             ' halfway up gives 1023 × 0.5 = 511.5, which Convert.ToInt16 rounds to
