@@ -259,10 +259,15 @@ Partial Public Class rito
                     If mySFD.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         NomeFileDEM = mySFD.FileName
                         Cursor.Current = Cursors.WaitCursor
-                        Dim myInOutData As New InOutData
-                        myInOutData.SalvaDEMbin(ind, NomeFileDEM)
-                        ThpDEM(ind).FileTDE = NomeFileDEM
-                        Cursor.Current = Cursors.Default
+                        Try
+                            Dim myInOutData As New InOutData
+                            myInOutData.SalvaDEMbin(ind, NomeFileDEM)
+                            ThpDEM(ind).FileTDE = NomeFileDEM
+                        Catch ex As Exception
+                            MessageBox.Show(ex.Message, MsgLoader.GetMsg(20051), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        Finally
+                            Cursor.Current = Cursors.Default
+                        End Try
                     End If
                     mySFD.Dispose()
                     ' The command state is reset whether the save went ahead or the dialog was

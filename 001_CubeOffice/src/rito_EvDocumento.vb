@@ -453,9 +453,14 @@ Partial Public Class rito
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 Dim StrFileOut As String
                 StrFileOut = frd.FileName
-                Dim ObjInOut As New InOutData
-                ObjInOut.SalvaDEMbin(idD, StrFileOut)
-                System.Windows.Forms.Cursor.Current = Cursors.Default
+                Try
+                    Dim ObjInOut As New InOutData
+                    ObjInOut.SalvaDEMbin(idD, StrFileOut)
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, MsgLoader.GetMsg(20051), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Finally
+                    System.Windows.Forms.Cursor.Current = Cursors.Default
+                End Try
 
             End If
 
