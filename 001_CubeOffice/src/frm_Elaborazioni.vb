@@ -131,7 +131,7 @@ Partial Public Class frm_Elaborazioni
 
         Dim CodiceLav(1000) As String
         Dim NumCodici As Short
-        Dim i, j As Short
+        Dim i As Integer, j As Short
 
         Dim Ptp As CubeDoc.CubePuntoTopo
 
