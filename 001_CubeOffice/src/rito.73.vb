@@ -546,9 +546,9 @@ Partial Public Class rito
                     End If
 
                     If frm_propPto.lbl_risorsa.Text <> "" Then
-                        ' The label holds only the file name, so the full path is rebuilt under
-                        ' CartellaFoto.
-                        punto_topo.Risorsa = CartellaFoto & "\" & frm_propPto.lbl_risorsa.Text
+                        ' The label holds the file name, rebuilt under CartellaFoto, or the full path
+                        ' picked with the browse button, which Path.Combine keeps as it is.
+                        punto_topo.Risorsa = IO.Path.Combine(CartellaFoto, frm_propPto.lbl_risorsa.Text)
                     End If
 
                     ' Each processed point is deselected, so it is not handled again by a later
