@@ -207,9 +207,9 @@ Public Class FrmImpRW5
     Private Sub FrmImpRW5_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Dim BrushW As New SolidBrush(Color.White)
         ' White band 60 pixels high behind the title label, with the icon.
-        Me.CreateGraphics.FillRectangle(BrushW, 0, 0, Me.ClientRectangle.Width, 60)
+        e.Graphics.FillRectangle(BrushW, 0, 0, Me.ClientRectangle.Width, 60)
         lbl_istruz.BackColor = BrushW.Color
-        Me.CreateGraphics.DrawImage(My.Resources.GPS48, 10, 4, 47, 53)
+        e.Graphics.DrawImage(My.Resources.GPS48, 10, 4, 47, 53)
         BrushW.Dispose()
     End Sub
 

@@ -64,11 +64,11 @@ Friend Class Frm_EsportaCoordinateLibretto
                     ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
 
         Dim mybrush As New SolidBrush(Color.White)
-        Me.CreateGraphics.FillRectangle(mybrush, 0, 0, _
+        e.Graphics.FillRectangle(mybrush, 0, 0, _
                     Me.ClientRectangle.Width, 60)
         lbl_istruz.BackColor = mybrush.Color
 
-        Me.CreateGraphics.DrawImage(My.Resources.r2w, 10, 4, 47, 53)
+        e.Graphics.DrawImage(My.Resources.r2w, 10, 4, 47, 53)
 
         mybrush.Dispose()
         mybrush = Nothing

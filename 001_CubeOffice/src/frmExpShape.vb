@@ -2836,9 +2836,9 @@ Public Class frmExpShape
     Private Sub frmExpShape_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim newBrush As New SolidBrush(Color.White)
         ' Fill rectangle to screen.
-        Me.CreateGraphics().FillRectangle(newBrush, 0, 0, Me.ClientRectangle.Width, 60)
+        e.Graphics.FillRectangle(newBrush, 0, 0, Me.ClientRectangle.Width, 60)
         lbl_istruz.BackColor = newBrush.Color
-        Me.CreateGraphics().DrawImage(My.Resources.Esri32, 10, 4, 40, 40)
+        e.Graphics.DrawImage(My.Resources.Esri32, 10, 4, 40, 40)
         ' Dispose of objects.
         newBrush.Dispose()
     End Sub

@@ -115,9 +115,9 @@ Public Class frmGeoTif
 
         Dim whitebrush As New SolidBrush(Color.White)
 
-        Me.CreateGraphics.FillRectangle(whitebrush, 0, 0, Me.ClientRectangle.Width, 60)
+        e.Graphics.FillRectangle(whitebrush, 0, 0, Me.ClientRectangle.Width, 60)
         lbl_istruz.BackColor = whitebrush.Color
-        Me.CreateGraphics.DrawImage(My.Resources.rasteron32, 10, 4, 40, 40)
+        e.Graphics.DrawImage(My.Resources.rasteron32, 10, 4, 40, 40)
         whitebrush.Dispose()
 
     End Sub

@@ -1261,7 +1261,7 @@ ProssimoPunto:
         Using b As New SolidBrush(Color.FromArgb(CInt((CType(255, Integer))), CInt((CType(240, Integer))), CInt((CType(240, Integer))), CInt((CType(240, Integer)))))
             ' The 60-pixel band lies above the panels, which start at Y 65. The label takes the
             ' band's colour so it blends in.
-            CreateGraphics.FillRectangle(b, 0, 0, Me.ClientRectangle.Width, 60)
+            e.Graphics.FillRectangle(b, 0, 0, Me.ClientRectangle.Width, 60)
             lbl_istruz.BackColor = b.Color
         End Using
 
@@ -1269,15 +1269,15 @@ ProssimoPunto:
         RectArea = New Rectangle(0, btn_annulla.Top - 6, Me.ClientRectangle.Width, Me.ClientRectangle.Height - btn_annulla.Top + 6)
         ' Vertical gradient, white to grey, from 6 pixels above the buttons to the bottom edge.
         Using lb As New LinearGradientBrush(RectArea, Color.FromArgb(CInt((CType(255, Integer))), CInt((CType(255, Integer))), CInt((CType(255, Integer))), CInt((CType(255, Integer)))), Color.FromArgb(CInt((CType(255, Integer))), CInt((CType(180, Integer))), CInt((CType(180, Integer))), CInt((CType(180, Integer)))), 90.0!, False)
-            CreateGraphics.FillRectangle(lb, RectArea)
+            e.Graphics.FillRectangle(lb, RectArea)
         End Using
 
         ' Disegna le icone
-        CreateGraphics.DrawImage(My.Resources.calculator_icon, 10, 4, 48, 48)
+        e.Graphics.DrawImage(My.Resources.calculator_icon, 10, 4, 48, 48)
 
         'Bordo della finestra
         Using bp As New Pen(Color.DarkGray, 1)
-            CreateGraphics.DrawLine(bp, 0, 0, Me.ClientRectangle.Width, 0)
+            e.Graphics.DrawLine(bp, 0, 0, Me.ClientRectangle.Width, 0)
         End Using
     End Sub
 

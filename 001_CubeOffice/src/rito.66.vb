@@ -169,26 +169,26 @@ Partial Public Class rito
         azzeramentoRettangle.X = 0
         azzeramentoRettangle.Y = 0
         Dim myLGBrush As New LinearGradientBrush(azzeramentoRettangle, SystemColors.ControlDark, SystemColors.ControlDarkDark, 90, False)
-        PicCAD3DCont.CreateGraphics().FillRectangle(myLGBrush, azzeramentoRettangle)
+        e.Graphics.FillRectangle(myLGBrush, azzeramentoRettangle)
         azzeramentoRettangle.Height = 8
         azzeramentoRettangle.Width = PicCAD3DCont.Width
         azzeramentoRettangle.X = 0
         azzeramentoRettangle.Y = 8
         myLGBrush = New LinearGradientBrush(azzeramentoRettangle, SystemColors.ControlDarkDark, SystemColors.ControlDark, 90, False)
-        PicCAD3DCont.CreateGraphics().FillRectangle(myLGBrush, azzeramentoRettangle)
+        e.Graphics.FillRectangle(myLGBrush, azzeramentoRettangle)
         azzeramentoRettangle.Height = 16
         azzeramentoRettangle.Width = PicCADPiantaCont.Width
         azzeramentoRettangle.X = 0
         azzeramentoRettangle.Y = 0
         Dim myPen As New Pen(SystemColors.ActiveBorder)
         myPen.Width = 1
-        PicCAD3DCont.CreateGraphics().DrawRectangle(myPen, azzeramentoRettangle)
-        PicCAD3DCont.CreateGraphics().DrawString(MsgLoader.GetMsg(561), New Font("Microsoft Sans Serif", 9, FontStyle.Regular), New SolidBrush(SystemColors.ControlLightLight), 3, 0)
+        e.Graphics.DrawRectangle(myPen, azzeramentoRettangle)
+        e.Graphics.DrawString(MsgLoader.GetMsg(561), New Font("Microsoft Sans Serif", 9, FontStyle.Regular), New SolidBrush(SystemColors.ControlLightLight), 3, 0)
         Dim myBrush As New SolidBrush(SystemColors.Control)
-        PicCAD3DCont.CreateGraphics().FillRectangle(myBrush, 1, 39, 23, 20)
-        PicCAD3DCont.CreateGraphics().FillRectangle(myBrush, 1, BarraProsp.Top + BarraProsp.Height, BarraProsp.Top + BarraProsp.Height + 23, 20)
-        PicCAD3DCont.CreateGraphics().DrawImage(My.Resources.assonometria, 5, 41, 16, 16)
-        PicCAD3DCont.CreateGraphics().DrawImage(My.Resources.prospettiva, 5, BarraProsp.Top + BarraProsp.Height + 1, 16, 16)
+        e.Graphics.FillRectangle(myBrush, 1, 39, 23, 20)
+        e.Graphics.FillRectangle(myBrush, 1, BarraProsp.Top + BarraProsp.Height, BarraProsp.Top + BarraProsp.Height + 23, 20)
+        e.Graphics.DrawImage(My.Resources.assonometria, 5, 41, 16, 16)
+        e.Graphics.DrawImage(My.Resources.prospettiva, 5, BarraProsp.Top + BarraProsp.Height + 1, 16, 16)
         myBrush.Dispose()
         myPen.Dispose()
         myLGBrush.Dispose()

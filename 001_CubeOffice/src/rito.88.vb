@@ -566,22 +566,22 @@ Partial Public Class rito
         RectDraw.X = 0 'origine
         RectDraw.Y = 0 'origine
         Dim myBrush As New Drawing2D.LinearGradientBrush(RectDraw, SystemColors.ControlDark, SystemColors.ControlDarkDark, 90, False)
-        TabStrumenti.CreateGraphics.FillRectangle(myBrush, RectDraw)
+        e.Graphics.FillRectangle(myBrush, RectDraw)
         RectDraw.Height = 8 'altezza
         RectDraw.Width = TabStrumenti.Width 'larghezza
         RectDraw.X = 0 'origine
         RectDraw.Y = 8 'origine
         myBrush = New Drawing2D.LinearGradientBrush(RectDraw, SystemColors.ControlDarkDark, SystemColors.ControlDark, 90, False)
-        TabStrumenti.CreateGraphics.FillRectangle(myBrush, RectDraw)
+        e.Graphics.FillRectangle(myBrush, RectDraw)
         RectDraw.Height = 16  'altezza
         RectDraw.Width = TabStrumenti.Width  'larghezza
         RectDraw.X = 0
         RectDraw.Y = 0
         mypen = New Pen(SystemColors.ActiveBorder)
         mypen.Width = 1
-        TabStrumenti.CreateGraphics.DrawRectangle(mypen, RectDraw)
+        e.Graphics.DrawRectangle(mypen, RectDraw)
         ' The text is drawn last so it sits on top of the gradient bands and the border.
-        TabStrumenti.CreateGraphics.DrawString(MsgLoader.GetMsg(588), New Font("Microsoft Sans Serif", 9, FontStyle.Regular), New SolidBrush(SystemColors.ControlLightLight), 3, 0)
+        e.Graphics.DrawString(MsgLoader.GetMsg(588), New Font("Microsoft Sans Serif", 9, FontStyle.Regular), New SolidBrush(SystemColors.ControlLightLight), 3, 0)
         mypen.Dispose()
         myBrush.Dispose()
     End Sub

@@ -752,7 +752,7 @@ Public Class frm_colori
         Dim ClientRect As Rectangle
 
         Using penGrey As Pen = New Pen(Color.DarkGray, 1)
-            Me.CreateGraphics.DrawLine(penGrey, 0, 0, Me.ClientRectangle.Width, 0)
+            e.Graphics.DrawLine(penGrey, 0, 0, Me.ClientRectangle.Width, 0)
         End Using
 
         ' The band starts 6 px above BtnAnnulla (338-6=332 with the designer layout) and runs to
@@ -765,7 +765,7 @@ Public Class frm_colori
                 Color.FromArgb(255, 255, 255, 255), _
                 Color.FromArgb(255, 180, 180, 180), _
                 90, False)
-            Me.CreateGraphics.FillRectangle(brush, ClientRect)
+            e.Graphics.FillRectangle(brush, ClientRect)
         End Using
 
     End Sub

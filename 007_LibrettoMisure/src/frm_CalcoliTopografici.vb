@@ -277,10 +277,10 @@ Public Class frm_CalcoliTopografici
         Dim myPenBlue As New SolidBrush(Color.White)
         ' Paints a white band 40 pixels high across the top, behind lbl_istruz and the icon. The
         ' label takes the same colour so it blends into the band.
-        CreateGraphics.FillRectangle(myPenBlue, 0, 20, ClientRectangle.Width, 40)
+        e.Graphics.FillRectangle(myPenBlue, 0, 20, ClientRectangle.Width, 40)
         lbl_istruz.BackColor = myPenBlue.Color
 
-        CreateGraphics.DrawImage(My.Resources.LibrettoEsistente32, 10, 25, 30, 30)
+        e.Graphics.DrawImage(My.Resources.LibrettoEsistente32, 10, 25, 30, 30)
 
         myPenBlue.Dispose()
 

@@ -515,10 +515,10 @@ Partial Public Class frm_leggeFileLibretto
 		Dim mypen As New SolidBrush(Color.White)
 		' Paints a white band 40 pixels high starting at y = 20. The two labels take the same
 		' colour so they blend into it.
-		CreateGraphics.FillRectangle(mypen, 0, 20, ClientRectangle.Width, 40)
+		e.Graphics.FillRectangle(mypen, 0, 20, ClientRectangle.Width, 40)
 		lbl_istruz.BackColor = mypen.Color
 		LabelMessaggio.BackColor = mypen.Color
-		CreateGraphics.DrawImage(My.Resources.LibrettoEsistente32, 10, 25, 30, 30)
+		e.Graphics.DrawImage(My.Resources.LibrettoEsistente32, 10, 25, 30, 30)
 		mypen.Dispose()
 	End Sub
 
