@@ -2020,7 +2020,7 @@ Public Class FrmImpRW5
         ColoreFixed = varsys.ColoreFixed
         ColoreFloat = varsys.ColoreFloat
         ColoreSbas = varsys.ColoreSbas
-        ColoreDgps = varsys.ColoreSbas
+        ColoreDgps = varsys.ColoreDgps
         ColoreSingle = varsys.ColoreSingle
         ColorePPP = varsys.ColorePPP
 
