@@ -105,6 +105,46 @@ Public Class SvisteInUsoTests
         Assert.Equal(prima.Length + 1, NomiLayer().Length)
     End Sub
 
+    ' Il blocco PALO con un punto in (1,2), inserito in (100,200): il punto entra in (101,202).
+    <Fact>
+    Public Sub ImportaDxfBloccoConPunto_IlPuntoEntra()
+        Dim nomeFile As String = Path.Combine(Cartella(), "pali.dxf")
+        File.WriteAllText(nomeFile, String.Join(vbCrLf, {
+            "0", "SECTION", "2", "BLOCKS", "0", "BLOCK", "8", "0", "2", "PALO", "70", "0", "10", "0", "20", "0", "30", "0",
+            "0", "POINT", "8", "0", "10", "1", "20", "2", "30", "0", "0", "ENDBLK", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES", "0", "INSERT", "8", "0", "2", "PALO", "10", "100", "20", "200", "30", "0",
+            "0", "ENDSEC", "0", "EOF"}) & vbCrLf)
+        Dim ents As CubeDoc.CubeEntDisPianta = Nothing, prima As Integer
+        ConRito(Sub(f)
+                    ents = Documento().GetEntDisPianta()
+                    prima = ents.GetCount()
+                    f.InviaComando(Messaggio(1086), True)
+                End Sub, Function(d) SoloFile(d, nomeFile))
+
+        Dim punti = Enumerable.Range(prima + 1, ents.GetCount() - prima).Select(Function(i) ents.EntDisPiantaByIndex(i)).Where(Function(e) CInt(e.Tipo) = 5)
+        Assert.Equal({"101 202"}, punti.Select(Function(e) Math.Round(e.Vertex(1).x, 3) & " " & Math.Round(e.Vertex(1).y, 3)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ImportaDxfBloccoConPolilineaNonInserito_NessunaEntitaDelBlocco()
+        Dim nomeFile As String = Path.Combine(Cartella(), "segno.dxf")
+        ' il blocco SEGNO (una polilinea col suo SEQEND, poi una linea) non è inserito: del DXF resta la sola linea
+        File.WriteAllText(nomeFile, String.Join(vbCrLf, {
+            "0", "SECTION", "2", "BLOCKS", "0", "BLOCK", "8", "0", "2", "SEGNO", "70", "0", "10", "0", "20", "0", "30", "0",
+            "0", "POLYLINE", "8", "0", "66", "1", "70", "0", "0", "VERTEX", "8", "0", "10", "0", "20", "0", "30", "0",
+            "0", "VERTEX", "8", "0", "10", "1", "20", "1", "30", "0", "0", "SEQEND",
+            "0", "LINE", "8", "0", "10", "0", "20", "0", "30", "0", "11", "1", "21", "0", "31", "0", "0", "ENDBLK", "0", "ENDSEC",
+            "0", "SECTION", "2", "ENTITIES", "0", "LINE", "8", "0", "10", "5", "20", "5", "30", "0", "11", "6", "21", "6", "31", "0",
+            "0", "ENDSEC", "0", "EOF"}) & vbCrLf)
+        Dim prima As Integer
+        ConRito(Sub(f)
+                    prima = Documento().GetEntDisPianta().GetCount()
+                    f.InviaComando(Messaggio(1086), True)
+                End Sub, Function(d) SoloFile(d, nomeFile))
+
+        Assert.Equal(prima + 1, Documento().GetEntDisPianta().GetCount())
+    End Sub
+
     <Fact>
     Public Sub InserisciBloccoRinominaConSuffisso_PuntiColSuffisso()
         Dim blocco As String = Path.Combine(Cartella(), "blocco.thp")
@@ -162,6 +202,25 @@ Public Class SvisteInUsoTests
                 End Sub)
 
         Assert.Equal(nomi, righe)
+    End Sub
+
+    ' un lavoro con più di 32767 punti: la tabella si costruisce fino all'ultimo punto
+    <Fact>
+    Public Sub TabellaPunti_OltreI32767Punti()
+        Dim righe As String() = Nothing
+        ConRito(Sub(f)
+                    Documento().GetPuntiTopo().DeleteAll()
+                    For i As Integer = 1 To 32768
+                        Documento().GetPuntiTopo().AddNewPoint().Layer = 1
+                    Next
+                    NuovoPunto("ULTIMO", 1, 2)
+                    f.InviaComando(Messaggio(1385), True)
+                    Using tabella As Form = Application.OpenForms.OfType(Of CubeOffice.frm_tabCoord).Single()
+                        righe = CType(tabella.Controls.Find("ListPunti", True)(0), ListView).Items.Cast(Of ListViewItem).Select(Function(r) r.Text).ToArray()
+                    End Using
+                End Sub)
+
+        Assert.Equal({"ULTIMO"}, righe)
     End Sub
 
 End Class
