@@ -150,7 +150,7 @@ Partial Class frm_vistapanor
                                 QRilievo = CShort(1023 * (ThpDEM(J).quotaM(I, Y) - ThpDEM(J).quotaMIN) / Delta) + 256
 
                                 MyBrush.Color = TabColb(QRilievo)
-                                BufferGraphic.FillRectangle(MyBrush, ax, ay, axp - ax, ay - ayp)
+                                BufferGraphic.FillRectangle(MyBrush, ax, ayp, axp - ax, ay - ayp)
 
                             Next Y
                         Next I
@@ -580,6 +580,7 @@ Partial Class frm_vistapanor
                                 ' Type 2 fills the triangle Vertex(2), (3), (4) in the pen colour.
                                 ElseIf .TipoLin = 2 Then
 
+                                    Velo.Dispose()
                                     Velo = New SolidBrush(MyPen.Color)
                                     ReDim Vertici(2)
                                     Vertici(0).X = RealToScreenX(.Vertex(2).x)
@@ -604,6 +605,7 @@ Partial Class frm_vistapanor
                                         BufferGraphic.DrawEllipse(MyPen, RealToScreenX(.Vertex(2).x - (.Vertex(0).y * 0.75)),
                                                                          RealToScreenY(.Vertex(2).y + (.Vertex(0).y * 0.75)),
                                                                          CSng(.Vertex(0).y * 1.5 * FattScreenVP), CSng(.Vertex(0).y * 1.5 * FattScreenVP))
+                                        Velo.Dispose()
                                         Velo = New SolidBrush(MyPen.Color)
                                         ' GDI+ pie angles run clockwise from +X, so 0-90 and
                                         ' 180-270 fill two opposite quarters.
@@ -771,6 +773,7 @@ Partial Class frm_vistapanor
                             Vertici(I - 1).Y = RealToScreenY(.vertex(I).y)
                         Next I
                         ' Pennello con trasparenza (primo parametro, che va da 0 a 255)
+                        Velo.Dispose()
                         Velo = New SolidBrush(Color.FromArgb(128, Color.Orange))
                         ' Disegno del riempimento
                         BufferGraphic.FillPolygon(Velo, Vertici)
@@ -784,6 +787,7 @@ Partial Class frm_vistapanor
                             Vertici(I - 1).Y = RealToScreenY(.vertex(I).y)
                         Next I
                         ' Pennello con trasparenza (primo parametro, che va da 0 a 255)
+                        Velo.Dispose()
                         Velo = New SolidBrush(Color.FromArgb(128, Color.White))
                         ' Disegno del riempimento
                         BufferGraphic.FillPolygon(Velo, Vertici)
@@ -797,6 +801,7 @@ Partial Class frm_vistapanor
                             Vertici(I - 1).Y = RealToScreenY(.vertex(I).y)
                         Next I
                         ' Pennello con trasparenza (primo parametro, che va da 0 a 255)
+                        Velo.Dispose()
                         Velo = New SolidBrush(Color.FromArgb(128, Color.Gray))
                         ' Disegno del riempimento
                         BufferGraphic.FillPolygon(Velo, Vertici)
@@ -810,6 +815,7 @@ Partial Class frm_vistapanor
                             Vertici(I - 1).Y = RealToScreenY(.vertex(I).y)
                         Next I
                         ' Pennello con trasparenza (primo parametro, che va da 0 a 255)
+                        Velo.Dispose()
                         Velo = New SolidBrush(Color.FromArgb(128, Color.Cyan))
                         ' Disegno del riempimento
                         BufferGraphic.FillPolygon(Velo, Vertici)
@@ -835,7 +841,9 @@ Partial Class frm_vistapanor
 
         ' The finished buffer is copied to the view at its origin.
         If Not (BufferBitmapVP Is Nothing) Then
-            PicView.CreateGraphics.DrawImage(BufferBitmapVP, 0, 0)
+            Using g As Graphics = PicView.CreateGraphics
+                g.DrawImage(BufferBitmapVP, 0, 0)
+            End Using
 
         End If
 
