@@ -159,7 +159,11 @@ Partial Public Class frm_vistapanor
 
                     ' The top edge is MaxRiqY because the Y axis is flipped.
                     BufferGraphicVPTemp.FillRectangle(BrushPic, RealToScreenX(MinRiqX), RealToScreenY(MaxRiqY), Convert.ToSingle((MaxRiqX - MinRiqX) * FattScreenVP), Convert.ToSingle((MaxRiqY - MinRiqY) * FattScreenVP))
-                    If BufferBitmapVPTemp IsNot Nothing Then PicView.CreateGraphics.DrawImage(BufferBitmapVPTemp, 0, 0)
+                    If BufferBitmapVPTemp IsNot Nothing Then
+                        Using gPic As Graphics = PicView.CreateGraphics()
+                            gPic.DrawImage(BufferBitmapVPTemp, 0, 0)
+                        End Using
+                    End If
                     BrushPic.Dispose()
                 End If
             End If
@@ -171,7 +175,11 @@ Partial Public Class frm_vistapanor
                     ' The rectangle uses screen pixels directly, so a drag in any direction gives
                     ' a positive size.
                     BufferGraphicVPTemp.FillRectangle(BrushPic, Math.Min(PosPrec.X, e.X), Math.Min(PosPrec.Y, e.Y), Math.Abs(e.X - PosPrec.X), Math.Abs(e.Y - PosPrec.Y))
-                    If BufferBitmapVPTemp IsNot Nothing Then PicView.CreateGraphics.DrawImage(BufferBitmapVPTemp, 0, 0)
+                    If BufferBitmapVPTemp IsNot Nothing Then
+                        Using gPic As Graphics = PicView.CreateGraphics()
+                            gPic.DrawImage(BufferBitmapVPTemp, 0, 0)
+                        End Using
+                    End If
                     BrushPic.Dispose()
                 End If
             End If
