@@ -343,16 +343,28 @@ Partial Public Class frm_vistapanor
     ''' </summary>
     Private Sub InizializzaVista(ByVal GdiQual As Short)
         Try
-            BufferBitmapVP = New Bitmap(PicView.Size.Width, PicView.Size.Height, PicView.CreateGraphics())
-            BufferGraphicVP = Graphics.FromImage(BufferBitmapVP)
+            If BufferGraphicVP IsNot Nothing Then BufferGraphicVP.Dispose()
+            If BufferBitmapVP IsNot Nothing Then BufferBitmapVP.Dispose()
+            If BufferGraphicVPTemp IsNot Nothing Then BufferGraphicVPTemp.Dispose()
+            If BufferBitmapVPTemp IsNot Nothing Then BufferBitmapVPTemp.Dispose()
+            BufferGraphicVP = Nothing
+            BufferBitmapVP = Nothing
+            BufferGraphicVPTemp = Nothing
+            BufferBitmapVPTemp = Nothing
 
-            SetGDIPerformance(BufferGraphicVP, GdiQual)
+            Using gScreen As Graphics = PicView.CreateGraphics()
+                BufferBitmapVP = New Bitmap(PicView.Size.Width, PicView.Size.Height, gScreen)
+                BufferGraphicVP = Graphics.FromImage(BufferBitmapVP)
 
-            BufferGraphicVP.Clear(PicView.BackColor)
+                SetGDIPerformance(BufferGraphicVP, GdiQual)
 
-            ' A second buffer of the same size, kept for pan drawing.
-            BufferBitmapVPTemp = New Bitmap(PicView.Size.Width, PicView.Size.Height, PicView.CreateGraphics())
-            If Not (BufferBitmapVP Is Nothing) Then BufferGraphicVP.DrawImage(BufferBitmapVP, 0, 0)
+                BufferGraphicVP.Clear(PicView.BackColor)
+
+                ' A second buffer of the same size, kept for pan drawing.
+                BufferBitmapVPTemp = New Bitmap(PicView.Size.Width, PicView.Size.Height, gScreen)
+                BufferGraphicVPTemp = Graphics.FromImage(BufferBitmapVPTemp)
+                If Not (BufferBitmapVP Is Nothing) Then BufferGraphicVPTemp.DrawImage(BufferBitmapVP, 0, 0)
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(MsgLoader.GetMsg(470) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
