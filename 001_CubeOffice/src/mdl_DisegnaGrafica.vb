@@ -1299,6 +1299,7 @@ Module mdl_DisegnaGrafica
                             Visibile = False
                             ' stampo tutti i vertici della linea di simbol block
                             PenWork.DashStyle = Drawing2D.DashStyle.Solid
+                            TLiLay = 0
 
                             ' Vertex(1) to Vertex(6) form five outline segments, drawn only when
                             ' TipoLin is above 0. For other values Visibile stays False and
@@ -1541,6 +1542,7 @@ Module mdl_DisegnaGrafica
                     PenWork.DashStyle = Drawing2D.DashStyle.Solid
                     myGrPath.Reset()
                     myGrPath1.Reset()
+                    params.BufferGraphic.ResetTransform()
                     ' vettP is cut back to a single element.
                     ReDim vettP(0)
 
@@ -1556,6 +1558,16 @@ Module mdl_DisegnaGrafica
 
             End If
         Next
+
+        BackBrush.Dispose()
+        whiteSemiBrush.Dispose()
+        myGrPath.Dispose()
+        myGrPath1.Dispose()
+        penSel.Dispose()
+        penRaster.Dispose()
+        PenWork.Dispose()
+        BrushWork.Dispose()
+        myPen.Dispose()
 
     End Sub
 
