@@ -21,7 +21,7 @@ Public Class ras_vect
         End If
 
         If File.Exists(ThpResDir & "\vect\ras2vec.exe") Then
-            Dim proc As Process
+            Dim proc As Process = Nothing
 
             Dim ProcessStartInfo As New ProcessStartInfo
 
@@ -62,6 +62,7 @@ Public Class ras_vect
 
             Catch ex As Exception
                 MessageBox.Show(MsgLoader.GetMsg(1578) + vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                If proc IsNot Nothing Then proc.Dispose()
                 Exit Sub
             End Try
         Else
@@ -118,6 +119,7 @@ Public Class ras_vect
                 Else
                     If svLine = "END" Then
                         ftmp = False
+                        If npti > 2000 Then npti = 2000
                         For ix = 1 To npti - 1
                             ntot += 1
                             Dim tmpent As CubeDoc.Types.Disegno = EntCad.AddNewEntityOfType(1)
@@ -205,6 +207,7 @@ Public Class ras_vect
                 Else
                     If svLine = "END" Then
                         ftmp = False
+                        If npti > 2000 Then npti = 2000
 
 
                         ntot += 1
