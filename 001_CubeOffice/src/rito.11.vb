@@ -172,6 +172,7 @@ Partial Public Class rito
                     ElseIf .TipoLin = 2 Then  'porta b o freccia
                         ' This replaces the translucent brush, so the label below is also drawn
                         ' opaque for this type.
+                        PenOrange.Dispose()
                         PenOrange = New SolidBrush(FContorno.Color)
                         ReDim Appoggio(2)
                         Appoggio(0).X = CInt(RealToScreenX(.Vertex(2).x + CambX))
@@ -185,6 +186,7 @@ Partial Public Class rito
                         gr.DrawEllipse(FContorno, RealToScreenX(.Vertex(2).x + CambX - .Vertex(0).y * 0.75), RealToScreenY(.Vertex(2).y + CambY + .Vertex(0).y * 0.75), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen))
                     ElseIf .TipoLin = 4 Then  'porta d  pieno
                         gr.DrawEllipse(FContorno, RealToScreenX(.Vertex(2).x + CambX - .Vertex(0).y * 0.75), RealToScreenY(.Vertex(2).y + CambY + .Vertex(0).y * 0.75), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen))
+                        PenOrange.Dispose()
                         PenOrange = New SolidBrush(FContorno.Color)
                         ' Opposite quarters (0–90° and 180–270°) of the circle are filled. Its
                         ' diameter is 1.5 × Vertex(0).y, centred on Vertex(2).
@@ -221,6 +223,7 @@ Partial Public Class rito
             End Select
         End With
         FContorno.Dispose()
+        PenOrange.Dispose()
     End Sub
 
 
