@@ -37,7 +37,7 @@ Partial Public Class rito
         Param.rito = Me
 
         ' All later drawing is clipped to the FinX by FinY area.
-        Param.BufferGraphic.Clip = New Region(New Rectangle(0, 0, FinX, FinY))
+        Param.BufferGraphic.SetClip(New Rectangle(0, 0, FinX, FinY))
         Param.BufferGraphic.Clear(Param.surface.BackColor)
 
         If schemaLibrettoOn Then
@@ -81,7 +81,7 @@ Partial Public Class rito
         ' And binds tighter than Or, so flags show at step 2 of either vernorm or adattalib.
         ' CoordRelX and CoordRelY are read from index 1 and must share the same upper bound.
         If VarCmdP = "vernorm" And VarCmdS = 2 Or VarCmdP = "adattalib" And VarCmdS = 2 Then
-            Dim bandiera As Bitmap = New Bitmap(My.Resources.bandiera) 'bitmap dell'immagine da caricare
+            Dim bandiera As Bitmap = My.Resources.bandiera 'bitmap dell'immagine da caricare
             ' Magenta pixels become transparent.
             bandiera.MakeTransparent(Color.Magenta)
             For i As Integer = 1 To CoordRelX.GetUpperBound(0)
@@ -215,6 +215,7 @@ Partial Public Class rito
                         ' constructor throw.
                         Dim hh As Single = ((ptTopo.HFont) / 1000) * CharFact * FattScreen
                         If hh > 0.1 And hh < 3000 Then
+                            f.Dispose()
                             f = New Font(ptTopo.NomeFont, hh, FontStyle.Regular)
 
                             ' Placeholders are replaced in this order. Text inserted by an earlier
@@ -235,6 +236,7 @@ Partial Public Class rito
                                 ' If that is not positive, the first-line height is used again.
                                 hh = (((ptTopo.HFont) - 0.5) / 1000) * CharFact * FattScreen
                                 If hh <= 0 Then hh = ((ptTopo.HFont) / 1000) * CharFact * FattScreen
+                                f.Dispose()
                                 f = New Font(ptTopo.NomeFont, hh, FontStyle.Regular)
                                 For ii = 2 To NrEstr
                                     If StrEstr(ii - 1).Trim <> "" Then
@@ -307,6 +309,7 @@ Partial Public Class rito
             PenRedPt.Width = 2
             PenRedPt.DashStyle = Drawing2D.DashStyle.Solid
             BrushPt.Color = Color.Green
+            f.Dispose()
             f = New Font("Arial", 10)
 
             Dim TrianglePts(2) As PointF
@@ -356,6 +359,7 @@ Partial Public Class rito
             f.Dispose()
         End If
 
+        f.Dispose()
         PenPt.Dispose()
         PenRedPt.Dispose()
         BrushPt.Dispose()
@@ -369,7 +373,9 @@ Partial Public Class rito
         ' Nothing, nothing is shown.
         If NoVideo = False Then
             If BufferBitmapPianta IsNot Nothing Then
-                PicCADPianta.CreateGraphics.DrawImage(BufferBitmapPianta, 0, 0)
+                Using gPic As Graphics = PicCADPianta.CreateGraphics
+                    gPic.DrawImage(BufferBitmapPianta, 0, 0)
+                End Using
             End If
         End If
 
