@@ -116,9 +116,9 @@ Partial Public Class rito
                 Pto(1).Y = CInt(RealToScreenY(EntCAD.Vertex(1).y - EntCAD.Vertex(0).z / 2 * Cos(Az - PI / 4)))
                 BufferGraphic.DrawLine(Penna, Pto(0), Pto(1))
                 Pto(0).X = CInt(RealToScreenX(EntCAD.Vertex(2).x + EntCAD.Vertex(0).z / 2 * Sin(Az - PI / 4)))
-                Pto(0).Y = CInt(RealToScreenY(EntCAD.Vertex(2).y - EntCAD.Vertex(0).z / 2 * Cos(Az - PI / 4)))
+                Pto(0).Y = CInt(RealToScreenY(EntCAD.Vertex(2).y + EntCAD.Vertex(0).z / 2 * Cos(Az - PI / 4)))
                 Pto(1).X = CInt(RealToScreenX(EntCAD.Vertex(2).x - EntCAD.Vertex(0).z / 2 * Sin(Az - PI / 4)))
-                Pto(1).Y = CInt(RealToScreenY(EntCAD.Vertex(2).y + EntCAD.Vertex(0).z / 2 * Cos(Az - PI / 4)))
+                Pto(1).Y = CInt(RealToScreenY(EntCAD.Vertex(2).y - EntCAD.Vertex(0).z / 2 * Cos(Az - PI / 4)))
                 BufferGraphic.DrawLine(Penna, Pto(0), Pto(1))
         End Select
     End Sub
@@ -398,7 +398,9 @@ Partial Public Class rito
         ' In these layouts the buffer is copied straight onto the picture box here.
         If LayoutFin = 4 Or (LayoutFin = 5 And ThpFinCAD = 3) Then
             If Not (BufferBitmapPianta Is Nothing) Then
-                PicCADPianta.CreateGraphics.DrawImage(BufferBitmapPianta, 0, 0)
+                Using grPic As Graphics = PicCADPianta.CreateGraphics
+                    grPic.DrawImage(BufferBitmapPianta, 0, 0)
+                End Using
             End If
         End If
     End Sub
