@@ -156,6 +156,7 @@ Partial Public Class rito
                 BufferGr.DrawString(MsgLoader.GetMsg(488), SnapFont, Brushes.Gray, RealToScreenX(CurPosX) + DimSimbOsnap, CSng(RealToScreenY(CurPosY) - DimSimbOsnap * 1.5))
         End Select
         SnapFont.Dispose()
+        SnapPen.Dispose()
     End Sub
 
     Private Function ScreenIntersection(ByVal xp1 As Single, ByVal yp1 As Single, ByVal xp2 As Single, ByVal yp2 As Single, _
