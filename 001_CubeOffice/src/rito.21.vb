@@ -103,7 +103,7 @@ Partial Public Class rito
                                 PolylinePoints(j).X = CType(RealToScreenX3D(From3Dto2DX(DistPtoVis, SinOf, SinBe, CosOf, CosBe, sel.Vertex(1).x - OrigineVista3D.x + (sel.Vertex(2).x * Math.Sin(sel.Vertex(2).y + ((sel.Vertex(2).z / 400) * j) + (Math.PI / 2))), sel.Vertex(1).y - OrigineVista3D.y + (sel.Vertex(2).x * Math.Cos(sel.Vertex(2).y + ((sel.Vertex(2).z / 400) * j) + (Math.PI / 2))), sel.Vertex(1).z - OrigineVista3D.z)), Int32)
                                 PolylinePoints(j).Y = CType(RealToScreenY3D(From3Dto2DY(DistPtoVis, SinOf, SinBe, CosOf, CosBe, sel.Vertex(1).x - OrigineVista3D.x + (sel.Vertex(2).x * Math.Sin(sel.Vertex(2).y + ((sel.Vertex(2).z / 400) * j) + (Math.PI / 2))), sel.Vertex(1).y - OrigineVista3D.y + (sel.Vertex(2).x * Math.Cos(sel.Vertex(2).y + ((sel.Vertex(2).z / 400) * j) + (Math.PI / 2))), sel.Vertex(1).z - OrigineVista3D.z)), Int32)
                             Next
-                            BufferGr.DrawPolygon(penn, PolylinePoints)
+                            BufferGr.DrawLines(penn, PolylinePoints)
 
                         Case 7 'polilinea 3D...
 
@@ -206,7 +206,11 @@ Partial Public Class rito
             ' The bitmap is redrawn only for LayoutFin 4, or for 5 when ThpFinCAD is 1. It goes
             ' straight onto the control through CreateGraphics, outside a Paint event, so the next
             ' repaint of PicCAD3D replaces it.
-            If Not (BufferBitmap3D Is Nothing) Then PicCAD3D.CreateGraphics.DrawImage(BufferBitmap3D, 0, 0)
+            If Not (BufferBitmap3D Is Nothing) Then
+                Using g As System.Drawing.Graphics = PicCAD3D.CreateGraphics()
+                    g.DrawImage(BufferBitmap3D, 0, 0)
+                End Using
+            End If
         End If
 
     End Sub
@@ -289,7 +293,7 @@ Partial Public Class rito
                             PolylinePoints(j).X = CType(RealToScreenX3D(From3Dto2DX(DistPtoVis, SinOf, SinBe, CosOf, CosBe, snap_ent.Vertex(1).x - OrigineVista3D.x + (snap_ent.Vertex(2).x * Math.Sin(snap_ent.Vertex(2).y + ((snap_ent.Vertex(2).z / 400) * j) + (Math.PI / 2))), snap_ent.Vertex(1).y - OrigineVista3D.y + (snap_ent.Vertex(2).x * Math.Cos(snap_ent.Vertex(2).y + ((snap_ent.Vertex(2).z / 400) * j) + (Math.PI / 2))), snap_ent.Vertex(1).z - OrigineVista3D.z)), Int32)
                             PolylinePoints(j).Y = CType(RealToScreenY3D(From3Dto2DY(DistPtoVis, SinOf, SinBe, CosOf, CosBe, snap_ent.Vertex(1).x - OrigineVista3D.x + (snap_ent.Vertex(2).x * Math.Sin(snap_ent.Vertex(2).y + ((snap_ent.Vertex(2).z / 400) * j) + (Math.PI / 2))), snap_ent.Vertex(1).y - OrigineVista3D.y + (snap_ent.Vertex(2).x * Math.Cos(snap_ent.Vertex(2).y + ((snap_ent.Vertex(2).z / 400) * j) + (Math.PI / 2))), snap_ent.Vertex(1).z - OrigineVista3D.z)), Int32)
                         Next
-                        var_global.BufferGraphicTemp.DrawPolygon(penn, PolylinePoints)
+                        var_global.BufferGraphicTemp.DrawLines(penn, PolylinePoints)
 
                     ' Here types 6, 7, 8, 13, 14 and 15 all become one open DrawLines, with no
                     ' OutOfScreen3D test and no hatch fill for type 7, unlike in
@@ -334,12 +338,13 @@ Partial Public Class rito
     ''' <summary>
     ''' This draws the marker for snap type TipoSnap, centred on the projected screen position of
     ''' PtoCur, with a gray label beside it. Types with no Case, such as 6, 7, 9, 10, 11 and 13,
-    ''' draw nothing. There is no Try here, so drawing errors reach the caller.
+    ''' draw nothing. There is no Catch here, so drawing errors reach the caller.
     ''' </summary>
     Private Sub DisegnaSimboloSnap3D(ByVal TipoSnap As Short, ByVal PtoCur As co3d, ByVal BufferGr As System.Drawing.Graphics)
 
-        Dim pen_snap As System.Drawing.Pen
+        Dim pen_snap As System.Drawing.Pen = Nothing
         Dim font As New System.Drawing.Font("Arial", 9)
+        Try
 
         '---PREPARO I DATI DELL'ASSONOMETRIA
         'calcolo dati per "rotazioni" in 3D...
@@ -471,7 +476,10 @@ Partial Public Class rito
 
         End Select
 
-        font.Dispose()
+        Finally
+            font.Dispose()
+            If pen_snap IsNot Nothing Then pen_snap.Dispose()
+        End Try
 
     End Sub
 
