@@ -220,6 +220,7 @@ Partial Public Class rito
 
 
                 End If                'ricerca endPoint RASTER
+                Snap_i = 0
             End If
 
 
