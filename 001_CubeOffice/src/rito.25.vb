@@ -272,6 +272,7 @@ Partial Public Class rito
 
 
         myPen.Dispose()
+        HBrushDisk.Dispose()
 
     End Sub
     ''' <summary>
