@@ -71,8 +71,7 @@ Partial Public Class rito
         NGpsTot = 0
 
         Me.DialogResult = MessageBox.Show(MsgLoader.GetMsg(2512), MsgLoader.GetMsg(458), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-        ToFix = True
-        ToFix = False
+        ToFix = (Me.DialogResult = DialogResult.Yes)
 
         For LibTot = 1 To NTotLibretti
 
@@ -250,7 +249,7 @@ Partial Public Class rito
         ' The summary start is the start of the first listed point. The summary end is computed
         ' from WeekMax and SecMax.
         fPostCalc.DataGridViewRiepilogo.Rows(0).Cells(2).Value = fPostCalc.DataGridViewPunti.Rows(0).Cells(4).Value
-        RefSystemDatum.Geodesia.CalcolaData(fPostCalc.WeekMax, fPostCalc.SecMax, yearfine, monthfine, dayfine, houfine, minfine, secfine)
+        RefSystemDatum.Geodesia.CalcolaData(fPostCalc.WeekMax, fPostCalc.SecMax - EpochGPS * (fPostCalc.WeekMax - fPostCalc.WeekMin), yearfine, monthfine, dayfine, houfine, minfine, secfine)
         datatinizio = dayfine.ToString.PadLeft(2, "0") + "-" + monthfine.ToString.PadLeft(2, "0") + "-" + yearfine.ToString + "/" + houfine.ToString.PadLeft(2, "0") + ":" + minfine.ToString.PadLeft(2, "0") + ":" + MyOutFormat(secfine, "0.0000000", 0).PadLeft(10, "0")
         fPostCalc.DataGridViewRiepilogo.Rows(0).Cells(3).Value = datatinizio
         fPostCalc.DataGridViewPunti.FirstDisplayedScrollingRowIndex = 0
@@ -512,9 +511,9 @@ Partial Public Class rito
             LibrettiMisure(NTotLibretti).PuntiGPS(ptosta).gpsMountPoint = ""
 
             ' The new field book's start and end dates come from the dStartWeek and dEndWeek left
-            ' by the last gathered point. They are shifted back by the span between WeekMax and
+            ' by the last gathered point. The end is shifted back by the span between WeekMax and
             ' WeekMin; with a single week the shift is zero.
-            RefSystemDatum.Geodesia.CalcolaData(fPostCalc.WeekMin, dStartWeek - EpochGPS * (fPostCalc.WeekMax - fPostCalc.WeekMin), yearfine, monthfine, dayfine, houfine, minfine, secfine)
+            RefSystemDatum.Geodesia.CalcolaData(fPostCalc.WeekMin, dStartWeek, yearfine, monthfine, dayfine, houfine, minfine, secfine)
             LibrettiMisure(NTotLibretti).PuntiGPS(ptosta).gpsDataInizio = dayfine.ToString.PadLeft(2, "0") + "-" + monthfine.ToString.PadLeft(2, "0") + "-" + yearfine.ToString
             LibrettiMisure(NTotLibretti).PuntiGPS(ptosta).gpsOraInizio = houfine.ToString.PadLeft(2, "0") + ":" + minfine.ToString.PadLeft(2, "0") + ":" + MyOutFormat(secfine, "0.0000000", 0).PadLeft(10, "0")
 
