@@ -24,9 +24,9 @@ Partial Public Class rito
         ' loaded message set. The first label equal to VarCmdP wins.
         Select Case VarCmdP
             Case "var" & MsgLoader.GetMsg(1448) '"Ortho"
-                ' Ortho matches the literal texts "On" and "off". Any other text leaves it
+                ' Ortho matches the literal texts "On", "on" and "off". Any other text leaves it
                 ' unchanged.
-                If StriCmd = "On" Then 'Inizializzo variabile ortho
+                If StriCmd = "On" OrElse StriCmd = "on" Then 'Inizializzo variabile ortho
                     Ortho = True
                     LblOrto.BackColor = SystemColors.ControlDarkDark
                     LblOrto.ForeColor = SystemColors.ControlLightLight
@@ -39,7 +39,7 @@ Partial Public Class rito
                 ' Val reads only a leading number with "." as the decimal mark and returns 0 for
                 ' non-numeric text. Accepted values run from 0 up to, but not including, 400, and
                 ' are stored negated after conversion to radians.
-                ValVar = Val(StriCmd.Replace(", ", "."))
+                ValVar = Val(StriCmd.Replace(",", "."))
                 If ValVar < 0 Or ValVar >= 400 Then 'Check The Value
                     MessageBox.Show(MsgLoader.GetMsg(2370), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning) 'Attenzione
                 Else
@@ -58,7 +58,7 @@ Partial Public Class rito
                     Exit Sub
                 End If
             Case "var" & MsgLoader.GetMsg(1444) '"Dimens.Cursore"
-                ValVar = Val(StriCmd.Replace(", ", "."))
+                ValVar = Val(StriCmd.Replace(",", "."))
                 If ValVar < 1 Or ValVar > 100 Then 'Check The Value
                     MessageBox.Show(MsgLoader.GetMsg(2372), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation) 'Errore
                 Else 'Se valido lo imposto
@@ -227,8 +227,12 @@ Partial Public Class rito
                 My.Settings.Save()
             Case "var" & MsgLoader.GetMsg(2384) '"Pt.PerDimEtich"
                 ' Unlike the other numeric cases, this one parses with Convert.ToInt16. Text that
-                ' is not a whole number raises an exception instead of reading as 0.
-                ValVar = Convert.ToInt16(StriCmd.Replace(",", "."))
+                ' is not a whole number is read as 0 and rejected by the range check.
+                Try
+                    ValVar = Convert.ToInt16(StriCmd.Replace(",", "."))
+                Catch ex As FormatException
+                    ValVar = 0
+                End Try
                 If ValVar < 2 Or ValVar > 60 Then
                     MessageBox.Show(MsgLoader.GetMsg(1627), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning) 'Attenzione
                 Else
