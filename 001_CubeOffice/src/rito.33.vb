@@ -431,9 +431,9 @@ Partial Class rito
             InviaComando(MsgLoader.GetMsg(1104), False)
         Else
             Dim txt As String
-            ' The whole current line plus the new key name goes through the replacements, not only
-            ' the new key, so text already on the line is rewritten again on every key press.
-            txt = RigaComando.Text & e.KeyCode.ToString.ToLower
+            ' Only the new key name goes through the replacements, so text already on the line is
+            ' kept as typed.
+            txt = e.KeyCode.ToString.ToLower
             If txt.Length > 1 Then
                 ' Key names are appended in lower case and then rewritten into the character they
                 ' stand for. The order of the replacements matters. Every "d" is removed early, so
@@ -441,13 +441,13 @@ Partial Class rito
                 ' "divide", then "ivie", then "/". Keys.Decimal gives "ecimal", then ".".
                 ' Keys.OemPeriod gives "oemperio", then ".". Keys.D7 gives "d7", then "7".
                 ' "oemopenbrackets" must be removed before "en", or it would be left as
-                ' "oemopbrackets". Keys.NumPad5 typed after "12" gives "12numpad5", then "125".
+                ' "oemopbrackets". Keys.NumPad5 typed after "12" gives "numpad5", then "5", so "125".
                 txt = txt.Replace("numpad", "").Replace("d", "").Replace("shiftkey", "").Replace("controlkey", "").Replace("return", "").Replace("subtract", "-").Replace("oemminus", "-").Replace("multiply", "*").Replace("ivie", "/").Replace("capital", "").Replace(", control", "").Replace("oem5", "").Replace("back", "").Replace("oemcomma", ",").Replace("oemperio", ".").Replace("oemquestion", "ù").Replace("oem7", "à").Replace("oemtile", "ò").Replace("oem1", "è").Replace("insert", "").Replace("oem6", "").Replace("oemopenbrackets", "").Replace("en", "").Replace("home", "").Replace("ecimal", ".")
             End If
-            RigaComando.Text = txt
-            ' The caret goes after the first character. Focus then moves to the command line, so
+            RigaComando.Text &= txt
+            ' The caret goes after the last character. Focus then moves to the command line, so
             ' the next keys are typed there directly.
-            RigaComando.SelectionStart = 1
+            RigaComando.SelectionStart = RigaComando.Text.Length
             RigaComando.Focus()
         End If
     End Sub
@@ -463,15 +463,15 @@ Partial Class rito
             InviaComando(MsgLoader.GetMsg(1104), False)
         Else
             Dim txt As String
-            txt = RigaComando.Text & e.KeyCode.ToString.ToLower
+            txt = e.KeyCode.ToString.ToLower
             If txt.Length > 1 Then
                 ' This is the same chain as in EventiTastiera3D and EventiTastieraSez. The three
                 ' must stay identical, or the command line would read keys differently in plan, 3D
                 ' and section views.
                 txt = txt.Replace("numpad", "").Replace("d", "").Replace("shiftkey", "").Replace("controlkey", "").Replace("return", "").Replace("subtract", "-").Replace("oemminus", "-").Replace("multiply", "*").Replace("ivie", "/").Replace("capital", "").Replace(", control", "").Replace("oem5", "").Replace("back", "").Replace("oemcomma", ",").Replace("oemperio", ".").Replace("oemquestion", "ù").Replace("oem7", "à").Replace("oemtile", "ò").Replace("oem1", "è").Replace("insert", "").Replace("oem6", "").Replace("oemopenbrackets", "").Replace("en", "").Replace("home", "").Replace("ecimal", ".")
             End If
-            RigaComando.Text = txt
-            RigaComando.SelectionStart = 1
+            RigaComando.Text &= txt
+            RigaComando.SelectionStart = RigaComando.Text.Length
             RigaComando.Focus()
         End If
     End Sub
@@ -487,14 +487,14 @@ Partial Class rito
             InviaComando(MsgLoader.GetMsg(1104), False)
         Else
             Dim txt As String
-            txt = RigaComando.Text & e.KeyCode.ToString.ToLower
+            txt = e.KeyCode.ToString.ToLower
             If txt.Length > 1 Then
                 ' This is the same chain as in the other two keyboard handlers. Any change to the
                 ' replacements or their order must be made in all three.
                 txt = txt.Replace("numpad", "").Replace("d", "").Replace("shiftkey", "").Replace("controlkey", "").Replace("return", "").Replace("subtract", "-").Replace("oemminus", "-").Replace("multiply", "*").Replace("ivie", "/").Replace("capital", "").Replace(", control", "").Replace("oem5", "").Replace("back", "").Replace("oemcomma", ",").Replace("oemperio", ".").Replace("oemquestion", "ù").Replace("oem7", "à").Replace("oemtile", "ò").Replace("oem1", "è").Replace("insert", "").Replace("oem6", "").Replace("oemopenbrackets", "").Replace("en", "").Replace("home", "").Replace("ecimal", ".")
             End If
-            RigaComando.Text = txt
-            RigaComando.SelectionStart = 1
+            RigaComando.Text &= txt
+            RigaComando.SelectionStart = RigaComando.Text.Length
             RigaComando.Focus()
         End If
     End Sub
@@ -537,11 +537,17 @@ Partial Class rito
             ' nothing is copied to the screen.
             Select Case ThpFinCAD
                 Case 1
-                    mbmp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, PicCADPianta.CreateGraphics())
+                    Using gRis As Graphics = PicCADPianta.CreateGraphics()
+                        mbmp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, gRis)
+                    End Using
                 Case 3
-                    mbmp = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, PicCAD3D.CreateGraphics())
+                    Using gRis As Graphics = PicCAD3D.CreateGraphics()
+                        mbmp = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, gRis)
+                    End Using
                 Case Else
-                    mbmp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, PicCADPianta.CreateGraphics())
+                    Using gRis As Graphics = PicCADPianta.CreateGraphics()
+                        mbmp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, gRis)
+                    End Using
             End Select
             graf = Graphics.FromImage(mbmp)
             ' The prompt is drawn on a copy of BufferBitmapTemp, and the whole copy is then drawn
@@ -574,9 +580,17 @@ Partial Class rito
             graf.DrawString(Me.RigaComando.Text, Font, Brushes.White, RealPointLoc)
             Select Case ThpFinCAD
                 Case 1
-                    If Not mbmp Is Nothing Then PicCADPianta.CreateGraphics().DrawImage(mbmp, 0, 0)
+                    If Not mbmp Is Nothing Then
+                        Using gVis As Graphics = PicCADPianta.CreateGraphics()
+                            gVis.DrawImage(mbmp, 0, 0)
+                        End Using
+                    End If
                 Case 3
-                    If Not mbmp Is Nothing Then PicCAD3D.CreateGraphics().DrawImage(mbmp, 0, 0)
+                    If Not mbmp Is Nothing Then
+                        Using gVis As Graphics = PicCAD3D.CreateGraphics()
+                            gVis.DrawImage(mbmp, 0, 0)
+                        End Using
+                    End If
             End Select
             Font.Dispose()
             splg.Dispose()
