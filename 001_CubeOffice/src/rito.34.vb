@@ -4,7 +4,7 @@ Partial Public Class rito
     Inherits System.Windows.Forms.RibbonForm
 
 #Region "Procedure per impostare selezione"
-    Private Sub AnnullaSelezioneToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AnnullaSelezioneToolStripMenuItem.Click
+    Private Sub AnnullaSelezioneToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles InvertiSelezioneToolStripMenuItem.Click
         Dim ActiveDoc As CubeDoc.CubeDocument = getActiveDocument()
         Dim myCubeLayers As CubeDoc.CubeLayers = ActiveDoc.GetLayers()
         Dim myCubePunti As CubeDoc.CubePuntiTopo = ActiveDoc.GetPuntiTopo()
@@ -98,7 +98,7 @@ Partial Public Class rito
         RigeneraGrafica(False)
     End Sub
 
-    Private Sub InvertiSelezioneToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles InvertiSelezioneToolStripMenuItem.Click
+    Private Sub InvertiSelezioneToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AnnullaSelezioneToolStripMenuItem.Click
         ResetSelezione()
     End Sub
 
