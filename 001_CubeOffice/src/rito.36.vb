@@ -563,7 +563,7 @@ Partial Public Class rito
             End If
             Exit Sub
         ElseIf VarCmdS = 2 Then
-            EstraiCoordinate(StriCmd, CoordP, TipoCoord, TmpDou, "")
+            If Not EstraiCoordinate(StriCmd, CoordP, TipoCoord, TmpDou, "") Then Exit Sub
             ' A second point that coincides in plan with the first is ignored and the step stays
             ' at 2, so the two measured points never coincide in plan.
             If fCAD.PuntiCoincidenti(P1Click.x, P1Click.y, CoordP.x, CoordP.y) = False Then
@@ -572,7 +572,7 @@ Partial Public Class rito
                 LblIstruz.Text = MsgLoader.GetMsg(1690)
             End If
         ElseIf VarCmdS = 3 Then
-            EstraiCoordinate(StriCmd, CoordP, TipoCoord, TmpDou, "")
+            If Not EstraiCoordinate(StriCmd, CoordP, TipoCoord, TmpDou, "") Then Exit Sub
             If TipoCoord = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, CoordP.x, CoordP.y, CoordP.z, 0)
             Last = entGrafiche.GetCount
             'Salvataggio del file undo
@@ -622,14 +622,14 @@ Partial Public Class rito
             End If
             Exit Sub
         ElseIf VarCmdS = 2 Then
-            EstraiCoordinate(StriCmd, CoordP, TipoCoord, TmpDou, "")
+            If Not EstraiCoordinate(StriCmd, CoordP, TipoCoord, TmpDou, "") Then Exit Sub
             If fCAD.PuntiCoincidenti(P1Click.x, P1Click.y, CoordP.x, CoordP.y) = False Then
                 P2Click = CoordP
                 VarCmdS = 3
                 LblIstruz.Text = MsgLoader.GetMsg(1690)
             End If
         ElseIf VarCmdS = 3 Then
-            EstraiCoordinate(StriCmd, CoordP, TipoCoord, TmpDou, "")
+            If Not EstraiCoordinate(StriCmd, CoordP, TipoCoord, TmpDou, "") Then Exit Sub
             If TipoCoord = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, CoordP.x, CoordP.y, CoordP.z, 0)
             Last = entGrafiche.GetCount
             'Salvataggio del file undo
