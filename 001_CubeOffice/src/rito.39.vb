@@ -85,19 +85,16 @@ Partial Public Class rito
                             End If
                     End Select
                     Cursor.Current = Cursors.WaitCursor
-                    ' The entity and its paste undo record (code 12, with the new index) are
-                    ' created before the image is saved. The Catch below has to remove the entity
-                    ' again if the save or load fails.
+                    ' The entity is created before the image is saved, and its paste undo record
+                    ' (code 12, with the new index) only after the bitmap has loaded. The Catch
+                    ' below has to remove the entity again if the save or load fails.
                     Oggetto = objCollRaster.AddNewEntRaster
                     ' The new raster is taken to be the last one in the collection.
                     IndexR = objCollRaster.GetCount - 1
-                    ReindirFileUndo()
-                    MemUndo.Write(Convert.ToInt16(12))
-                    MemUndo.Write(ThpFinCAD)
-                    MemUndo.Write(IndexR)
-                    MemUndo.Close()
                     Try
-                        Bmp = New Drawing.Bitmap(Clipboard.GetImage)
+                        Using ImgAppunti As Drawing.Image = Clipboard.GetImage
+                            Bmp = New Drawing.Bitmap(ImgAppunti)
+                        End Using
                         Select Case Idx
                             Case 1
                                 Bmp.Save(NomeFileRaster, System.Drawing.Imaging.ImageFormat.Bmp)
@@ -132,6 +129,11 @@ Partial Public Class rito
                         Oggetto.PaletteByLayer = False
                         Oggetto.TraspON = False
                         Oggetto.TraspColor = Drawing.Color.White
+                        ReindirFileUndo()
+                        MemUndo.Write(Convert.ToInt16(12))
+                        MemUndo.Write(ThpFinCAD)
+                        MemUndo.Write(IndexR)
+                        MemUndo.Close()
                         Bmp.Dispose()
                         SaveFileDialogG23.Dispose()
                         AggiornaAutoGestioneProgetto()
@@ -139,6 +141,7 @@ Partial Public Class rito
                         Cursor.Current = Cursors.Default
                     Catch ex As Exception
                         MessageBox.Show(MsgLoader.GetMsg(1716) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        If Bmp IsNot Nothing Then Bmp.Dispose()
                         ' IndexR is stepped back to the last raster that existed before the add,
                         ' so the call removes only the entity added above.
                         IndexR -= 1
@@ -157,6 +160,11 @@ Partial Public Class rito
                 If IndexR <> -1 Then
                     EvidenziaRaster(IndexR, BufferGraphicPianta)
                     Oggetto = objCollRaster.EntRasterByIndex(IndexR)
+                    If Not Clipboard.ContainsImage Then
+                        MessageBox.Show(MsgLoader.GetMsg(1710), MsgLoader.GetMsg(458), _
+                            MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        Exit Sub
+                    End If
                     Cursor.Current = Cursors.WaitCursor
                     ReindirFileUndo()
                     MemUndo.Write(Convert.ToInt16(49))
@@ -316,6 +324,7 @@ Partial Public Class rito
                 P2Click = Origine
                 DisegnaCrocetta(P2Click.x, P2Click.y, BufferGraphicPianta)
                 LocalVarDouble(0) = Math.Sqrt(((P2Click.x - P1Click.x) ^ 2) + ((P2Click.y - P1Click.y) ^ 2))
+                If LocalVarDouble(0) = 0 Then Exit Sub
                 LblIstruz.Text = MsgLoader.GetMsg(1720) & " " & MyOutFormat(LocalVarDouble(0), dec_mis, 0) & _
                     ", " & MsgLoader.GetMsg(1721) & " {" & MyOutFormat(LocalVarDouble(0), dec_mis, 0) & "}"
                 VarCmdS = 4
