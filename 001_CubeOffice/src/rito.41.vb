@@ -227,7 +227,7 @@ Partial Public Class rito
             End If
         ElseIf VarCmdS = 3 Then
             'Operazione ruota immagine
-            EstraiCoordinate(StriCmd, P3D, Cmd, AnglImg)
+            If Not EstraiCoordinate(StriCmd, P3D, Cmd, AnglImg) Then Exit Sub
             ' ControlloDirezione is applied only when Cmd is 0, before the point is used.
             If Cmd = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, P3D.x, P3D.y, P3D.z, 0)
             ' An angle of exactly 0 is read as "a point was given", so a typed zero angle is
@@ -545,8 +545,8 @@ Partial Public Class rito
             ' The image saved is taken from LocalVarInteger(0), not from idImg. Every caller must
             ' set LocalVarInteger(0) to the same index before asking to save the bitmap.
             Dim ImgShort As RasterImage = MemRaster.EntRasterByIndex(LocalVarInteger(0))
-            ' If all 2000 names already exist, or the save throws, no path is written after the
-            ' flag of 1.
+            ' If all 2000 names already exist, no path is written after the flag of 1. If the save
+            ' throws, the flag is set back to 0.
             For viswork = 1 To 2000
                 ' The index and counter are joined with no separator, so image 1 with counter 12
                 ' and image 11 with counter 2 both give "pngtemp112.png". The existence check
@@ -558,6 +558,9 @@ Partial Public Class rito
                 End If
             Next viswork
         Catch ex As Exception
+            'Nessun percorso scritto: riporta a 0 il flag appena scritto
+            MemUndo.Seek(-2, SeekOrigin.Current)
+            MemUndo.Write(Convert.ToInt16(0))
             MessageBox.Show(MsgLoader.GetMsg(1752) & vbCrLf & ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation) 'Errore durante il salvataggio dell'immagine
         End Try
     End Sub
