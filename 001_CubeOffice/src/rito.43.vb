@@ -712,10 +712,10 @@ Partial Public Class rito
                                             CurrEntJ.Colore = CurrEnt.Colore
                                             CurrEntJ.Spessore = CurrEnt.Spessore
                                             CurrEntJ.TipoLin = CurrEnt.TipoLin
-                                            ' Both sides are indexed by the destination's Num, so
-                                            ' the source's Vertex array must also reach that
-                                            ' index.
-                                            CurrEntJ.Vertex(CurrEntJ.Num + 1).x = CurrEnt.Vertex(CurrEntJ.Num + 1).x
+                                            ' Each side is indexed by its own Num, so the slot
+                                            ' just past the source's last vertex goes to the slot
+                                            ' just past the destination's last vertex.
+                                            CurrEntJ.Vertex(CurrEntJ.Num + 1).x = CurrEnt.Vertex(CurrEnt.Num + 1).x
                                             CurrEntJ.Vertex(0) = CurrEnt.Vertex(0)
                                             CurrEntJ.StriNomi = CurrEnt.StriNomi
                                     End Select
