@@ -361,7 +361,9 @@ Partial Public Class rito
             Dim ArrMatPunti() As Short
             Dim ArrMatDiscr() As Short
 
-            EstraiCoordinate(StriCmd, P2Punto, Codice, SpostAn, "")
+            If EstraiCoordinate(StriCmd, P2Punto, Codice, SpostAn, "") = False Then
+                Exit Sub
+            End If
 
             If Codice = 0 Then
                 ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, P2Punto.x, P2Punto.y, P2Punto.z, 0)
