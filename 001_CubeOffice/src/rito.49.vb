@@ -649,10 +649,6 @@ Partial Public Class rito
                         pend = co_3d.y - ents.Vertex(LocalVarInteger(1)).y
                         fCAD.Azimut(num, pend, az)
 
-                        ' The same wrap correction as for a line, but here it is applied before
-                        ' the side test and only to the picked segment's azimuth.
-                        If DistSt < 0.7853981633974483 And co_3d.x < ents.Vertex(LocalVarInteger(1)).x And co_3d.x < ents.Vertex(LocalVarInteger(1) + 1).x Then DistSt = DistSt - Math.PI
-                        If DistSt > 5.497787143782138 And co_3d.x > ents.Vertex(LocalVarInteger(1)).x And co_3d.x > ents.Vertex(LocalVarInteger(1) + 1).x Then DistSt = DistSt + Math.PI
                         ' Flag_dir is reused as the side sign, +1 or -1, applied to every quarter
                         ' turn below. The side is judged only on the picked segment j.
                         If DistSt >= az Then
@@ -660,6 +656,10 @@ Partial Public Class rito
                         Else
                             Flag_dir = -1
                         End If
+                        ' The same wrap correction as for a line, applied after the side test
+                        ' to the picked segment only, by flipping the side sign.
+                        If DistSt < 0.7853981633974483 And co_3d.x < ents.Vertex(LocalVarInteger(1)).x And co_3d.x < ents.Vertex(LocalVarInteger(1) + 1).x Then Flag_dir = -Flag_dir
+                        If DistSt > 5.497787143782138 And co_3d.x > ents.Vertex(LocalVarInteger(1)).x And co_3d.x > ents.Vertex(LocalVarInteger(1) + 1).x Then Flag_dir = -Flag_dir
 
                         Nent = entGrafiche.GetCount
 
