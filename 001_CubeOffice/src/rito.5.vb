@@ -226,13 +226,15 @@ Partial Public Class rito
         PicCAD3D.BackColor = AppShared.GlobalColorTable.GlobalColorTable.ColorTable(SfondoGrafica)
 
         'crea il buffer grafico per la visualizzazione in pianta
-        BufferBitmapPianta = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, PicCADPianta.CreateGraphics)
+        Dim gPianta As Graphics = PicCADPianta.CreateGraphics
+        BufferBitmapPianta = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, gPianta)
         BufferGraphicPianta = Graphics.FromImage(BufferBitmapPianta)
         SetGDIPerformance(BufferGraphicPianta, 0)
 
         'cancella il buffer grafico in pianta
         BufferGraphicPianta.Clear(PicCADPianta.BackColor)
-        BufferBitmapTemp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, PicCADPianta.CreateGraphics)
+        BufferBitmapTemp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, gPianta)
+        gPianta.Dispose()
         If BufferBitmapPianta IsNot Nothing Then BufferGraphicPianta.DrawImage(BufferBitmapPianta, 0, 0)
 
         ' FattScreen takes the smaller of the two ratios so the whole extent fits both ways, with
