@@ -139,7 +139,7 @@ Partial Public Class rito
                             ReDim Preserve ent.Vertex(ent.Num - 1)
                         End If
                         'se la polilinea deve essere aperta e il numero dei suoi vertici è inferiore a 3 devo cambiarle il flag "aperta/chiusa"
-                        If ent.Flag = 1 AndAlso (i = 1 Or i = ent.Num) Then ent.Flag = 0
+                        If ent.Flag = 1 AndAlso (i = 1 Or i = ent.Num + 1) Then ent.Flag = 0
                         ent.Sel = False
                         RigeneraGrafica(False)
                         'ora attendo il click sul vertice da cancellare
@@ -555,7 +555,7 @@ Loopentita:
             If ok AndAlso IndexP > 0 Then
                 Dim ent As CubeDoc.Types.Disegno = entGrafiche.EntDisPiantaByIndex(IndexP)
                 If ent.Tipo <> 8 Then
-                    MessageBox.Show(MsgLoader.GetMsg(1193), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show(MsgLoader.GetMsg(1677), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Exit Sub
                 ElseIf ent.Flag = 1 Then
                     MessageBox.Show(MsgLoader.GetMsg(1843), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
