@@ -52,6 +52,7 @@ Partial Public Class rito
             frmSel.InputCosa = "pregeo"
             frmSel.ShowDialog()
             If var_global.Annulla Then
+                frmSel.Dispose()
                 Exit Sub
             End If
             ' The dialog's choice replaces the counts. The arrays are refilled from index 0, and
@@ -82,6 +83,7 @@ Partial Public Class rito
             frm.indTopo(I - 1) = IndTopo(I - 1)
         Next
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub CreaBloccoTHP(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
