@@ -263,14 +263,14 @@ Partial Public Class rito
                                                             stringa &= MsgLoader.GetMsg(10157) & txtSepasc & MsgLoader.GetMsg(10158) & txtSepasc
                                                         Case 5
                                                             stringa &= MsgLoader.GetMsg(10155) & txtSepasc & MsgLoader.GetMsg(10182) & txtSepasc
-                                                        Case 19
+                                                        Case 20
                                                             stringa &= "xx" & txtSepasc & "xy" & txtSepasc _
                                                                     & "xz" & txtSepasc & "yy" & txtSepasc _
                                                                     & "yz" & txtSepasc & "zz" & txtSepasc
-                                                        Case 25
+                                                        Case 26
                                                             stringa &= MsgLoader.GetMsg(10172) & txtSepasc & MsgLoader.GetMsg(10173) & txtSepasc _
                                                                     & MsgLoader.GetMsg(10174) & txtSepasc
-                                                        Case 29
+                                                        Case 30
                                                             stringa &= MsgLoader.GetMsg(10176) & txtSepasc & MsgLoader.GetMsg(10177) & txtSepasc _
                                                                     & MsgLoader.GetMsg(10178) & txtSepasc
                                                         Case Else
@@ -278,9 +278,9 @@ Partial Public Class rito
                                                     End Select
                                                 End If
                                             Next
-                                            ' Substring drops a single character, which matches a
-                                            ' one-character separator such as the tab.
-                                            If stringa.EndsWith(txtSepasc) Then stringa = stringa.Substring(0, stringa.Length - 1)
+                                            ' Substring drops as many characters as the separator
+                                            ' has, so separators of any length are removed.
+                                            If stringa.EndsWith(txtSepasc) Then stringa = stringa.Substring(0, stringa.Length - txtSepasc.Length)
                                             stringa &= frm_OpCalc.TxtSuffASCII.Text
                                             sw.WriteLine(stringa)
                                         End If
@@ -444,11 +444,11 @@ Partial Public Class rito
 
                                                         End If
 
-                                                        ' This trim sits inside the GPS branch, so it runs
-                                                        ' only for points that passed the check above.
-                                                        If stringa.EndsWith(txtSepasc) Then stringa = stringa.Substring(0, stringa.Length - 1)
-
                                                     End If
+
+                                                    ' This trim runs for every point, with or without
+                                                    ' GPS data.
+                                                    If stringa.EndsWith(txtSepasc) Then stringa = stringa.Substring(0, stringa.Length - txtSepasc.Length)
 
                                                     stringa &= frm_OpCalc.TxtSuffASCII.Text
                                                     PuntoTopo.Sel = False
@@ -475,6 +475,7 @@ Partial Public Class rito
                                         Exit Sub
                                     End Using
                                 Catch ex As Exception
+                                    MessageBox.Show(ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                                 End Try
                             End If
                         End With
