@@ -185,7 +185,7 @@ Partial Public Class rito
                                     x1 = entity.Vertex(entity.Num).x + 15 / var_global.FattScreen * Math.Sin(Ang)
                                     y1 = entity.Vertex(entity.Num).y + 15 / var_global.FattScreen * Math.Cos(Ang)
                                     If SiPuntoSel(x1, y1, cdsx, cdsy) Then
-                                        Snap_i = Num : Snap_Sub_i = 1 : Exit Sub
+                                        Snap_i = Num : Snap_Sub_i = entity.Num - 1 : Exit Sub
                                     End If
                                 End If
                             End If
