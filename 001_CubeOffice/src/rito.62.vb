@@ -542,7 +542,11 @@ Partial Public Class rito
                             If LayoutFin = 4 Or LayoutFin = 5 Then
                                 If VarCmdP = "" Then
                                     PuntiNotevoliPuntoTopo(EntTrovata, BufferGraphicPianta)
-                                    If BufferBitmapPianta Is Nothing = False Then PicCADPianta.CreateGraphics.DrawImage(BufferBitmapPianta, 0, 0)
+                                    If BufferBitmapPianta Is Nothing = False Then
+                                        Using gPianta As System.Drawing.Graphics = PicCADPianta.CreateGraphics()
+                                            gPianta.DrawImage(BufferBitmapPianta, 0, 0)
+                                        End Using
+                                    End If
                                 End If
                             End If
                         End If
@@ -677,7 +681,11 @@ Partial Public Class rito
                             If LayoutFin = 4 Or LayoutFin = 5 Then
                                 If VarCmdP = "" Then
                                     PuntiNotevoliPuntoTopo3D(EntTrovata, BufferGraphic3D)
-                                    If BufferBitmap3D Is Nothing = False Then PicCAD3D.CreateGraphics.DrawImage(BufferBitmap3D, 0, 0)
+                                    If BufferBitmap3D Is Nothing = False Then
+                                        Using g3D As System.Drawing.Graphics = PicCAD3D.CreateGraphics()
+                                            g3D.DrawImage(BufferBitmap3D, 0, 0)
+                                        End Using
+                                    End If
                                 End If
                             End If
                         End If
