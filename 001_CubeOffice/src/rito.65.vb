@@ -46,10 +46,14 @@ Partial Public Class rito
         If Orbita3D = False And PanDin = False Then
             If IconaAssi = True And e.X > FinX3D - 100 And e.Y < 100 Then
                 'Icona per l'orbita
-                PicCAD3D.Cursor = New Cursor(New System.IO.MemoryStream(My.Resources.Resources.orbita))
+                Static CurOrbita As Cursor
+                If CurOrbita Is Nothing Then CurOrbita = New Cursor(New System.IO.MemoryStream(My.Resources.Resources.orbita))
+                PicCAD3D.Cursor = CurOrbita
             Else
-                ' The cursor is rebuilt from the resource bytes on every move.
-                PicCAD3D.Cursor = New Cursor(New System.IO.MemoryStream(My.Resources.Resources.sel_norm))
+                ' The cursor is built once from the resource bytes and reused on later moves.
+                Static CurSelNorm As Cursor
+                If CurSelNorm Is Nothing Then CurSelNorm = New Cursor(New System.IO.MemoryStream(My.Resources.Resources.sel_norm))
+                PicCAD3D.Cursor = CurSelNorm
             End If
         End If
 
@@ -283,7 +287,9 @@ Partial Public Class rito
                 ' The buffer is copied to the control here because this path returns before the
                 ' blit at 975.
                 If Not BufferBitmapTemp Is Nothing Then
-                    PicCAD3D.CreateGraphics.DrawImage(BufferBitmapTemp, 0, 0)
+                    Using GrPic As Graphics = PicCAD3D.CreateGraphics()
+                        GrPic.DrawImage(BufferBitmapTemp, 0, 0)
+                    End Using
                 End If
 
                 myfont.Dispose()
@@ -374,14 +380,14 @@ Partial Public Class rito
                     Dim Ent As CubeDoc.Types.Disegno = MyEntDisPianta.EntDisPiantaByIndex(PuntoTrovato)
                     ' For entity type 9 with ModoQuota 1, the shown height is taken from the plane
                     ' through its first three vertices, z = az * x + bd * y + be. Example: az =
-                    ' 0.1, bd = 0, be = 100 at x = 50 gives 105. The x and y come from the 2D
-                    ' screen mapping, not the 3D one. Only the height text changes.
+                    ' 0.1, bd = 0, be = 100 at x = 50 gives 105. The x and y are those of Pc,
+                    ' the pointer position in the 3D view. Only the height text changes.
                     If Ent.Tipo = 9 And ModoQuota = 1 Then
                         Piano3Pti(Ent.Vertex(1), Ent.Vertex(2), Ent.Vertex(3), az, bd, be)
                         If SistCat Then
-                            quota = " ; " & MsgLoader.GetMsg(1883) & " " & MyOutFormat((ScreenToRealX(e.X) * az + ScreenToRealY(e.Y) * bd + be), dec_coord, 0)
+                            quota = " ; " & MsgLoader.GetMsg(1883) & " " & MyOutFormat((Pc.x * az + Pc.y * bd + be), dec_coord, 0)
                         Else
-                            quota = " ; " & MsgLoader.GetMsg(1886) & " " & MyOutFormat((ScreenToRealX(e.X) * az + ScreenToRealY(e.Y) * bd + be), dec_coord, 0)
+                            quota = " ; " & MsgLoader.GetMsg(1886) & " " & MyOutFormat((Pc.x * az + Pc.y * bd + be), dec_coord, 0)
                         End If
                     End If
                     ' The highlighting rule is the same as for survey points: highlight an
@@ -1058,6 +1064,7 @@ Partial Public Class rito
                     ' pairs.
                     Case "nuvgeoref" '#2222 2015.03.12
                         If NumVC > 0 Then
+                            Using ImgTarghet As Bitmap = My.Resources.targhet
                             myPen.Color = Color.Red
                             myPen.DashStyle = Drawing2D.DashStyle.Custom
                             myPen.DashPattern = New Single() {8, 8}
@@ -1067,7 +1074,7 @@ Partial Public Class rito
                                                  RealToScreenX3D(From3Dto2DX(DistPtoVis, seno, vsen, coseno, vcos, CoordAssX(contapunti) - OrigineVista3D.x, CoordAssY(contapunti) - OrigineVista3D.y, CoordAssZ(contapunti) - OrigineVista3D.z)), RealToScreenY3D(From3Dto2DY(DistPtoVis, seno, vsen, coseno, vcos, CoordAssX(contapunti) - OrigineVista3D.x, CoordAssY(contapunti) - OrigineVista3D.y, CoordAssZ(contapunti) - OrigineVista3D.z)))
                                     BufferGraphicTemp.DrawString(contapunti.ToString.Trim, myfont, Brushes.Red, RealToScreenX3D(From3Dto2DX(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) + 5, RealToScreenY3D(From3Dto2DY(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) + 2)
                                     BufferGraphicTemp.FillEllipse(Brushes.Orange, RealToScreenX3D(From3Dto2DX(DistPtoVis, seno, vsen, coseno, vcos, CoordAssX(contapunti) - OrigineVista3D.x, CoordAssY(contapunti) - OrigineVista3D.y, CoordAssZ(contapunti) - OrigineVista3D.z)) - 3, RealToScreenY3D(From3Dto2DY(DistPtoVis, seno, vsen, coseno, vcos, CoordAssX(contapunti) - OrigineVista3D.x, CoordAssY(contapunti) - OrigineVista3D.y, CoordAssZ(contapunti) - OrigineVista3D.z)) - 3, 6, 6)
-                                    BufferGraphicTemp.DrawImage(My.Resources.targhet, RealToScreenX3D(From3Dto2DX(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) - 8, RealToScreenY3D(From3Dto2DY(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) - 8)
+                                    BufferGraphicTemp.DrawImage(ImgTarghet, RealToScreenX3D(From3Dto2DX(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) - 8, RealToScreenY3D(From3Dto2DY(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) - 8)
                                 Next
                             ElseIf VarCmdS = 2 Then
                                 For contapunti = 1 To NumVC
@@ -1075,9 +1082,10 @@ Partial Public Class rito
                                                  RealToScreenX3D(From3Dto2DX(DistPtoVis, seno, vsen, coseno, vcos, CoordAssX(contapunti) - OrigineVista3D.x, CoordAssY(contapunti) - OrigineVista3D.y, CoordAssZ(contapunti) - OrigineVista3D.z)), RealToScreenY3D(From3Dto2DY(DistPtoVis, seno, vsen, coseno, vcos, CoordAssX(contapunti) - OrigineVista3D.x, CoordAssY(contapunti) - OrigineVista3D.y, CoordAssZ(contapunti) - OrigineVista3D.z)))
                                     BufferGraphicTemp.DrawString(contapunti.ToString.Trim, myfont, Brushes.Red, RealToScreenX3D(From3Dto2DX(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) + 5, RealToScreenY3D(From3Dto2DY(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) + 2)
                                     BufferGraphicTemp.FillEllipse(Brushes.Orange, RealToScreenX3D(From3Dto2DX(DistPtoVis, seno, vsen, coseno, vcos, CoordAssX(contapunti) - OrigineVista3D.x, CoordAssY(contapunti) - OrigineVista3D.y, CoordAssZ(contapunti) - OrigineVista3D.z)) - 3, RealToScreenY3D(From3Dto2DY(DistPtoVis, seno, vsen, coseno, vcos, CoordAssX(contapunti) - OrigineVista3D.x, CoordAssY(contapunti) - OrigineVista3D.y, CoordAssZ(contapunti) - OrigineVista3D.z)) - 3, 6, 6)
-                                    BufferGraphicTemp.DrawImage(My.Resources.targhet, RealToScreenX3D(From3Dto2DX(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) - 8, RealToScreenY3D(From3Dto2DY(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) - 8)
+                                    BufferGraphicTemp.DrawImage(ImgTarghet, RealToScreenX3D(From3Dto2DX(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) - 8, RealToScreenY3D(From3Dto2DY(DistPtoVis, seno, vsen, coseno, vcos, CoordRelX(contapunti) - OrigineVista3D.x, CoordRelY(contapunti) - OrigineVista3D.y, CoordRelZ(contapunti) - OrigineVista3D.z)) - 8)
                                 Next
                             End If
+                            End Using
                         End If
                         ' The rubberband appears only at step 3 here.
                         If VarCmdS = 3 Then
@@ -1168,7 +1176,9 @@ Partial Public Class rito
         ' The buffer is copied to the control on every non-orbit, non-pan move, including when
         ' selection mode is off.
         If Not BufferBitmapTemp Is Nothing Then
-            PicCAD3D.CreateGraphics.DrawImage(BufferBitmapTemp, 0, 0)
+            Using GrPic As Graphics = PicCAD3D.CreateGraphics()
+                GrPic.DrawImage(BufferBitmapTemp, 0, 0)
+            End Using
         End If
 
         ' The zoom window is drawn after the blit, so it appears on top of the overlays.
