@@ -218,7 +218,9 @@ Partial Public Class rito
                 If Not (BufferBitmapTemp Is Nothing) Then
                     ' A window selection draws nothing else. It copies the buffer to the screen
                     ' and disposes its resources itself before leaving.
-                    PicCADPianta.CreateGraphics().DrawImage(BufferBitmapTemp, 0, 0)
+                    Using gSel As System.Drawing.Graphics = PicCADPianta.CreateGraphics()
+                        gSel.DrawImage(BufferBitmapTemp, 0, 0)
+                    End Using
                 End If
 
                 Dimensioni.Dispose()
@@ -2570,6 +2572,7 @@ Partial Public Class rito
                                 Azimut(xx, yy, ApL)
                                 ApL = ApL - ApA
                                 If ApL < 0 Then ApL = 2 * PI + ApL
+                                Ang = ApA + ApL / 2
                                 ' Only ApA is converted by AzimutToDirez, because it becomes the
                                 ' GDI+ start angle. ApL stays a sweep.
                                 AzimutToDirez(ApA)
@@ -2588,13 +2591,13 @@ Partial Public Class rito
                                     , RealToScreenY(P2Click.y + CoordC), CType(CoordR, Single), CType(CoordR, Single), CType(ApA * 180 / PI, Single), CType(ApL * 180 / PI, Single))
 
                                     'Testo Angolo
-                                    If RealToScreenY(P2Click.y + CoordC * Cos(ApL / 2)) > _
+                                    If RealToScreenY(P2Click.y + CoordC * Cos(Ang)) > _
                                      FinY - 18 Then
                                         BufferGraphicTemp.DrawString(MsgLoader.GetMsg(1890) & " " & MyOutFormat(RadToUAng(ApL), dec_ang, 0), _
-                                        Dimensioni, Brushes.Gray, RealToScreenX(P2Click.x + CoordC * Sin(ApL / 2)), FinY - 18)
+                                        Dimensioni, Brushes.Gray, RealToScreenX(P2Click.x + CoordC * Sin(Ang)), FinY - 18)
                                     Else
                                         BufferGraphicTemp.DrawString(MsgLoader.GetMsg(1890) & " " & MyOutFormat(RadToUAng(ApL), dec_ang, 0), Dimensioni _
-                                        , Brushes.Gray, RealToScreenX(P2Click.x + CoordC * Sin(ApL / 2)), RealToScreenY(P2Click.y + CoordC * Cos(ApL / 2)))
+                                        , Brushes.Gray, RealToScreenX(P2Click.x + CoordC * Sin(Ang)), RealToScreenY(P2Click.y + CoordC * Cos(Ang)))
                                     End If
                                 End If
 
@@ -2783,7 +2786,9 @@ Partial Public Class rito
                                     End If
                                     ' The target image is drawn for every pair, even when
                                     ' DrawClipLine rejects the line.
-                                    BufferGraphicTemp.DrawImage(My.Resources.targhet, ax - 8, ay - 8)
+                                    Using tgt As System.Drawing.Image = My.Resources.targhet
+                                        BufferGraphicTemp.DrawImage(tgt, ax - 8, ay - 8)
+                                    End Using
                                 Next
                             ElseIf VarCmdS = 2 Then
                                 For hi = 1 To NumVC
@@ -2796,7 +2801,9 @@ Partial Public Class rito
                                         BufferGraphicTemp.DrawString(hi.ToString.Trim, Dimensioni, Brushes.Red, ax + 5, ay + 2)
                                         BufferGraphicTemp.FillEllipse(Brushes.Orange, xv - 3, yv - 3, 6, 6)
                                     End If
-                                    BufferGraphicTemp.DrawImage(My.Resources.targhet, ax - 8, ay - 8)
+                                    Using tgt As System.Drawing.Image = My.Resources.targhet
+                                        BufferGraphicTemp.DrawImage(tgt, ax - 8, ay - 8)
+                                    End Using
                                 Next
                             End If
                         End If
@@ -2962,9 +2969,8 @@ Partial Public Class rito
                 End Select
 
             Catch ex1 As OverflowException
-                ' An OverflowException ends the handler quietly. The buffer is not copied to the
-                ' screen and no message is shown.
-                Exit Sub
+                ' An OverflowException is ignored quietly with no message. The code after the Try
+                ' still copies the buffer and disposes the pens.
             Catch ex As Exception
                 ' Any other error is reported. The code after the Try still copies the buffer and
                 ' disposes the pens.
@@ -2977,7 +2983,9 @@ Partial Public Class rito
             If Not (BufferBitmapTemp Is Nothing) Then
                 ' The buffer holds the base drawing plus this frame's previews, so copying it
                 ' replaces the previous frame on screen.
-                PicCADPianta.CreateGraphics().DrawImage(BufferBitmapTemp, 0, 0)
+                Using gScr As System.Drawing.Graphics = PicCADPianta.CreateGraphics()
+                    gScr.DrawImage(BufferBitmapTemp, 0, 0)
+                End Using
             End If
 
             'Stampa la finestra di zoom"
