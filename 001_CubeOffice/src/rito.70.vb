@@ -136,9 +136,11 @@ Partial Public Class rito
 
             Next
 
-            var_global.ImpostDis(2) = -1
+            If ListLine.SelectedIndex = -1 Then
+                var_global.ImpostDis(2) = -1
 
-            ListLine.SelectedIndex = 0
+                ListLine.SelectedIndex = 0
+            End If
         End If
 
     End Sub
@@ -254,7 +256,7 @@ Partial Public Class rito
                 RectColor = e.Bounds
                 RectColor.Inflate(-1, -1)
 
-                e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), _
+                e.Graphics.FillRectangle(SystemBrushes.Window, _
                                          New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, _
                                                          e.Bounds.Height))
 
@@ -303,7 +305,9 @@ Partial Public Class rito
 
                 ' The highlight is drawn only in the drop-down list, not in the combo's edit area.
                 If (IsSelected <> False) And (IsComboDraw = False) Then
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(32, 0, 125, 255)), RectColor)
+                    Using BrushSel As New SolidBrush(Color.FromArgb(32, 0, 125, 255))
+                        e.Graphics.FillRectangle(BrushSel, RectColor)
+                    End Using
                     e.Graphics.DrawRectangle(Pens.Blue, RectColor)
                 End If
 
@@ -342,7 +346,7 @@ Partial Public Class rito
             RectColor = e.Bounds
             RectColor.Inflate(-1, -1)
 
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), _
+            e.Graphics.FillRectangle(SystemBrushes.Window, _
                                      New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, _
                                                      e.Bounds.Height))
 
@@ -379,7 +383,9 @@ Partial Public Class rito
             e.DrawFocusRectangle()
 
             If (IsSelected <> False) And (IsComboDraw = False) Then
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(32, 0, 125, 255)), RectColor)
+                Using BrushSel As New SolidBrush(Color.FromArgb(32, 0, 125, 255))
+                    e.Graphics.FillRectangle(BrushSel, RectColor)
+                End Using
                 e.Graphics.DrawRectangle(Pens.Blue, RectColor)
             End If
 
@@ -723,11 +729,11 @@ Partial Public Class rito
                 IdPunto = IdPunto + 1
                 vPtoTopo = PuntiTopo.AddNewPoint
                 ValoriDefaultPuntiTopo(vPtoTopo)
-                vPtoTopo.Nome = var_globalGPS.LocalVarStringNewPoint(0)
+                vPtoTopo.Nome = LocalVarString(0)
                 vPtoTopo.Tipo = 0
                 vPtoTopo.Pos = P1Click
-                vPtoTopo.Descrizione = var_globalGPS.LocalVarStringNewPoint(3)
-                vPtoTopo.Code = var_globalGPS.LocalVarStringNewPoint(4)
+                vPtoTopo.Descrizione = LocalVarString(1)
+                vPtoTopo.Code = StriCmd
                 vPtoTopo.Layer = var_globalGPS.LayerByName(var_globalGPS.LocalVarStringNewPoint(7), False)
                 vPtoTopo.idLibretto = 0
                 vPtoTopo.idStaz = 0
