@@ -103,6 +103,11 @@ Partial Public Class rito
         For i = 1 To ElencoPtoTopo.GetCount()
             Dim PuntoDaCompletare As CubeDoc.CubePuntoTopo = ElencoPtoTopo.PointByIndex(i)
             Lay_i = Lay.LayerByIndex(PuntoDaCompletare.Layer)
+            ' A layer index that resolves to nothing falls back to layer 1.
+            If IsNothing(Lay_i) Then
+                Lay_i = Lay.LayerByIndex(1)
+                PuntoDaCompletare.Layer = 1
+            End If
             If PuntoDaCompletare.Nome <> "" And Lay_i.visibile = True And Lay_i.bloccato = False Then
                 ptoinp.x = From3Dto2DX(DistPtoVis, SenoBeta, SenoAlfa, CosenoBeta, CosenoAlfa, PuntoDaCompletare.Pos.x - OrigineVista3D.x, PuntoDaCompletare.Pos.y - OrigineVista3D.y, PuntoDaCompletare.Pos.z - OrigineVista3D.z)
                 ptoinp.y = From3Dto2DY(DistPtoVis, SenoBeta, SenoAlfa, CosenoBeta, CosenoAlfa, PuntoDaCompletare.Pos.x - OrigineVista3D.x, PuntoDaCompletare.Pos.y - OrigineVista3D.y, PuntoDaCompletare.Pos.z - OrigineVista3D.z)
