@@ -98,6 +98,7 @@ Partial Public Class rito
                     hght = Punto.HFont / 1000 * var_global.CharFact * var_global.FattScreen
                 End If
 
+                fnt.Dispose()
                 fnt = New Font(Punto.NomeFont, hght, FontStyle.Regular)
                 For lCount1 = 2 To lCount
                     If var_global.StrEstr(lCount1 - 1).Trim <> "" Then
