@@ -34,6 +34,7 @@ Partial Public Class rito
 
         If VarCmdS = 1 Then
             SelezionePuntiTopo(StriCmd)
+            Exit Sub
         ElseIf VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
             ' In CAD modes 1 and 3 an active selection is required. VarCmdS is stepped back so the
             ' command returns to the selection step.
@@ -95,7 +96,7 @@ Partial Public Class rito
                 testo_flag_semplice = etichetta.Replace("[nome]", MsgLoader.GetMsg(10265))
                 testo_flag_semplice = testo_flag_semplice.Replace("[descrizione]", MsgLoader.GetMsg(10267))
                 testo_flag_semplice = testo_flag_semplice.Replace("[codice]", MsgLoader.GetMsg(10268))
-                testo_flag_semplice = testo_flag_semplice.Replace("[quota]", MsgLoader.GetMsg(10159))
+                testo_flag_semplice = testo_flag_semplice.Replace("[quota]", MsgLoader.GetMsg(10266))
                 frm_propPto.txt_etichetta.Text = testo_flag_semplice
 
                 frm_propPto.txt_dim_simb.Text = MyOutFormat(DimSimb, dec_mis, 0)
@@ -405,6 +406,7 @@ Partial Public Class rito
                         End If
                         If EntCadOnPuntoTopo(CoordOld) Then 'sposto l'entità del punto sul piano alla nuova coordinata
                             If Not PuntoModificato Then PuntoModificato = True 'flag per la presenza del punto nel cad.
+                            FlagModifica = True
                             If FlagModifica Then
                                 MemUndo.Seek(4, IO.SeekOrigin.Begin)
                                 MemUndo.Write(NumRec)
@@ -502,7 +504,7 @@ Partial Public Class rito
                                     ' offset x = 1.65. Two lines give 2, three give 2.5, four give
                                     ' 4.
                                     frm_propPto.txt_offsety.Text = QuotaT.ToString().Replace(",", ".")
-                                    frm_propPto.txt_offsetx.Text = (DimSimb / 2) * 1.1
+                                    frm_propPto.txt_offsetx.Text = ((DimSimb / 2) * 1.1).ToString().Replace(",", ".")
                                 Catch ex As Exception
 
                                 End Try
@@ -545,7 +547,7 @@ Partial Public Class rito
                         punto_topo.sqmZ = Val(frm_propPto.txt_sqmz.Text)
                     End If
 
-                    If frm_propPto.lbl_risorsa.Text <> "" Then
+                    If frm_propPto.lbl_risorsa.Text <> "" And frm_propPto.lbl_risorsa.Text <> "- - -" Then
                         ' The label holds the file name, rebuilt under CartellaFoto, or the full path
                         ' picked with the browse button, which Path.Combine keeps as it is.
                         punto_topo.Risorsa = IO.Path.Combine(CartellaFoto, frm_propPto.lbl_risorsa.Text)
