@@ -713,7 +713,7 @@ Partial Public Class rito
         Dim jji As Short
         Dim DefCodePto As String = ""
         Dim DefNumPto As String = ""
-        Dim NumPtoPro As Integer
+        Dim NumPtoPro As Long
         ' Types 1 and 2 take their seed from the LastPtoMis and LastPtoAux settings; 3 and 4 take
         ' it from LocalVarString(0).
         Select Case Tipo
@@ -739,10 +739,10 @@ Partial Public Class rito
                 DefCodePto += CarProposto.Substring(jji, 1)
             End If
         Next jji
-        ' Leading zeros are lost, so "PS007" continues as "PS8". Val yields a Double, and CInt
-        ' throws OverflowException when the digits exceed Integer.MaxValue. With no digits,
+        ' Leading zeros are lost, so "PS007" continues as "PS8". Val yields a Double, and CLng
+        ' throws OverflowException when the digits exceed Long.MaxValue. With no digits,
         ' counting starts from 0.
-        NumPtoPro = CInt(Val(DefNumPto))
+        NumPtoPro = CLng(Val(DefNumPto))
         ' Types 1 to 3 look for the first free name after the seed. From "PS12", "PS13" is
         ' returned unless that libretto already has it. This loop has no cap.
         If Tipo = 1 Or Tipo = 2 Or Tipo = 3 Then
