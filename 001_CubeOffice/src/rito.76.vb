@@ -274,7 +274,7 @@ Partial Public Class rito
                     End If
                     ' This keeps AzInt2 above AzInt1, so the sweep always runs by increasing
                     ' azimuth from point 1 to point 2, crossing north if needed.
-                    If AzInt1 > AzInt2 Then AzInt2 = AzInt2 + DP_Pi * 2
+                    If AzInt1 >= AzInt2 Then AzInt2 = AzInt2 + DP_Pi * 2
 
                     ' One undo record, holding the count before insertion, covers the whole batch
                     ' of stakes.
