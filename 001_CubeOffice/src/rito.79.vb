@@ -25,7 +25,7 @@ Partial Public Class rito
       frm.ThoposDirRes = var_global.ThpResDir
       ' This is read again so CartellaPregeo gets the bare folder, not the archive path built
       ' above.
-      frm.CartellaPregeo = GetSetting(var_globalGPS.ChiaveRegistro, "pregeo", "dir", "")
+      frm.CartellaPregeo = GetSetting(var_globalGPS.ChiaveRegistro, "pregeo", "dir", "c:\pregeo")
       frm.GestioneLibretti(pregeodir)
       frm.Dispose()
     Else
