@@ -16,6 +16,8 @@ Partial Public Class rito
         frm_StileQt.txt_DimSimb.Text = MyOutFormat(DMSimb, dec_mis, 0)
         frm_StileQt.txt_DimFont.Text = MyOutFormat(DMHText, dec_mis, 0)
         frm_StileQt.ListFont.Text = DMFont
+        frm_StileQt.txt_Prefix.Text = DMPrefix
+        frm_StileQt.txt_Suffix.Text = DMSuffix
         ' Each DM index must be -1 or a valid item index of its list. Setting SelectedIndex to any
         ' other value throws.
         frm_StileQt.ListPosiz.SelectedIndex = DMPosQt
@@ -200,39 +202,45 @@ Partial Public Class rito
         Select Case LayoutFin
             Case 1
                 If Not BufferBitmapPianta Is Nothing Then
-                    Call PicCADPianta.CreateGraphics.DrawImage(BufferBitmapPianta, 0, 0)
+                    Call CopiaBufferSuSchermo(PicCADPianta, BufferBitmapPianta)
                 End If
             Case 3
                 If Not BufferBitmap3D Is Nothing Then
-                    Call PicCAD3D.CreateGraphics.DrawImage(BufferBitmap3D, 0, 0)
+                    Call CopiaBufferSuSchermo(PicCAD3D, BufferBitmap3D)
                 End If
             Case 4, 5
                 If Not BufferBitmapPianta Is Nothing Then
-                    Call PicCADPianta.CreateGraphics.DrawImage(BufferBitmapPianta, 0, 0)
+                    Call CopiaBufferSuSchermo(PicCADPianta, BufferBitmapPianta)
                 End If
                 If Not BufferBitmap3D Is Nothing Then
-                    Call PicCAD3D.CreateGraphics.DrawImage(BufferBitmap3D, 0, 0)
+                    Call CopiaBufferSuSchermo(PicCAD3D, BufferBitmap3D)
                 End If
             Case 6, 7
                 If Not BufferBitmapPianta Is Nothing Then
-                    Call PicCADPianta.CreateGraphics.DrawImage(BufferBitmapPianta, 0, 0)
+                    Call CopiaBufferSuSchermo(PicCADPianta, BufferBitmapPianta)
                 End If
             Case 8, 9
                 If Not BufferBitmap3D Is Nothing Then
-                    Call PicCAD3D.CreateGraphics.DrawImage(BufferBitmap3D, 0, 0)
+                    Call CopiaBufferSuSchermo(PicCAD3D, BufferBitmap3D)
                 End If
             Case 11, 12
                 If Not BufferBitmapPianta Is Nothing Then
-                    Call PicCADPianta.CreateGraphics.DrawImage(BufferBitmapPianta, 0, 0)
+                    Call CopiaBufferSuSchermo(PicCADPianta, BufferBitmapPianta)
                 End If
             Case 13, 14
                 If Not BufferBitmap3D Is Nothing Then
-                    Call PicCAD3D.CreateGraphics.DrawImage(BufferBitmap3D, 0, 0)
+                    Call CopiaBufferSuSchermo(PicCAD3D, BufferBitmap3D)
                 End If
             Case 2, 10
 
         End Select
 
+    End Sub
+
+    Private Sub CopiaBufferSuSchermo(ByVal Pic As Control, ByVal Buffer As Image)
+        Using g As Graphics = Pic.CreateGraphics
+            Call g.DrawImage(Buffer, 0, 0)
+        End Using
     End Sub
 
     ''' <summary>
@@ -247,7 +255,10 @@ Partial Public Class rito
                     ' The buffer is sized to the picture box at call time, so a resized box needs
                     ' this to run again. Passing the box's Graphics gives the bitmap the screen
                     ' resolution.
-                    BufferBitmapPianta = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, PicCADPianta.CreateGraphics)
+                    Dim gSchermo As Graphics = PicCADPianta.CreateGraphics
+                    Dim vecchiaBitmap As IDisposable = BufferBitmapPianta
+                    Dim vecchioGraphic As IDisposable = BufferGraphicPianta
+                    BufferBitmapPianta = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, gSchermo)
                     BufferGraphicPianta = Graphics.FromImage(BufferBitmapPianta)
                     Call SetGDIPerformance(BufferGraphicPianta, GdiQual)
 
@@ -255,7 +266,10 @@ Partial Public Class rito
                     ' screen opaque.
                     Call BufferGraphicPianta.Clear(PicCADPianta.BackColor)
                     ' BufferBitmapTemp matches the active view size. RefreshScreen copies into it.
-                    BufferBitmapTemp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, PicCADPianta.CreateGraphics)
+                    BufferBitmapTemp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, gSchermo)
+                    gSchermo.Dispose()
+                    If Not vecchioGraphic Is Nothing Then vecchioGraphic.Dispose()
+                    If Not vecchiaBitmap Is Nothing Then vecchiaBitmap.Dispose()
                     If Not BufferBitmapPianta Is Nothing Then
                         Call BufferGraphicPianta.DrawImage(BufferBitmapPianta, 0, 0)
                     End If
@@ -263,12 +277,18 @@ Partial Public Class rito
                     ' The selection cursor is built from resource bytes.
                     PicCADPianta.Cursor = New Cursor(New System.IO.MemoryStream(My.Resources.sel_norm))
                 Case 3
-                    BufferBitmap3D = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, PicCAD3D.CreateGraphics)
+                    Dim gSchermo As Graphics = PicCAD3D.CreateGraphics
+                    Dim vecchiaBitmap As IDisposable = BufferBitmap3D
+                    Dim vecchioGraphic As IDisposable = BufferGraphic3D
+                    BufferBitmap3D = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, gSchermo)
                     BufferGraphic3D = Graphics.FromImage(BufferBitmap3D)
                     Call SetGDIPerformance(BufferGraphic3D, GdiQual)
 
                     Call BufferGraphic3D.Clear(PicCAD3D.BackColor)
-                    BufferBitmapTemp = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, PicCAD3D.CreateGraphics)
+                    BufferBitmapTemp = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, gSchermo)
+                    gSchermo.Dispose()
+                    If Not vecchioGraphic Is Nothing Then vecchioGraphic.Dispose()
+                    If Not vecchiaBitmap Is Nothing Then vecchiaBitmap.Dispose()
                     If Not BufferBitmap3D Is Nothing Then
                         Call BufferGraphic3D.DrawImage(BufferBitmap3D, 0, 0)
                     End If
@@ -289,7 +309,9 @@ Partial Public Class rito
     Public Function RefreshScreen() As Boolean
         If ThpFinCAD = 1 Then
             Try
+                Dim vecchioTemp As IDisposable = BufferGraphicTemp
                 BufferGraphicTemp = Graphics.FromImage(BufferBitmapTemp)
+                If Not vecchioTemp Is Nothing Then vecchioTemp.Dispose()
                 ' The copy always uses quality 1, whatever quality built the view.
                 Call SetGDIPerformance(BufferGraphicTemp, 1)
                 Call BufferGraphicTemp.DrawImage(BufferBitmapPianta, 0, 0)
@@ -300,7 +322,9 @@ Partial Public Class rito
 
         ElseIf ThpFinCAD = 2 Then
             Try
+                Dim vecchioTemp As IDisposable = BufferGraphicTemp
                 BufferGraphicTemp = Graphics.FromImage(BufferBitmapTemp)
+                If Not vecchioTemp Is Nothing Then vecchioTemp.Dispose()
                 Call SetGDIPerformance(BufferGraphicTemp, 1)
                 Call BufferGraphicTemp.DrawImage(BufferBitmapSez, 0, 0)
                 Return True
@@ -311,7 +335,9 @@ Partial Public Class rito
 
         ElseIf ThpFinCAD = 3 Then
             Try
+                Dim vecchioTemp As IDisposable = BufferGraphicTemp
                 BufferGraphicTemp = Graphics.FromImage(BufferBitmapTemp)
+                If Not vecchioTemp Is Nothing Then vecchioTemp.Dispose()
                 Call SetGDIPerformance(BufferGraphicTemp, 1)
                 Call BufferGraphicTemp.DrawImage(BufferBitmap3D, 0, 0)
                 Return True
