@@ -138,7 +138,7 @@ Partial Public Class rito
                 Exit Sub
             End If
 
-            AnalizzaSelezioneContorni(conte1, conte2, TipoContSel, layeroriginecont, NomeCont, qualita_cont, codclasse, areaAttributo, ra, rd, nrlib, NomeMadre, idLib, AreaInclinata, PerimOrizzontale, PerimInclinato, località, Proprietario, nota1, nota2)
+            AnalizzaSelezioneContorni(conte1, conte2, TipoContSel, layeroriginecont, NomeCont, qualita_cont, codclasse, areaAttributo, ra, rd, nrlib, NomeMadre, idLib, AreaInclinata, PerimOrizzontale, PerimInclinato, Proprietario, località, nota1, nota2)
 
             ' conte1 is the number of selected outlines, and conte2 is the one used when that
             ' number is 1. With none selected, nothing below runs.
@@ -204,16 +204,25 @@ Partial Public Class rito
                             frm_PropCont.ListTipo.Items.Add(MsgLoader.GetMsg(650))
                             frm_PropCont.ListTipo.SelectedIndex = frm_PropCont.ListTipo.Items.Count - 1
                         Else
-                            frm_PropCont.listTipo_g.SelectedIndex = 0
-                            frm_PropCont.txt_proprietario.Text = ""
-                            frm_PropCont.txt_località.Text = ""
+                            ' The generic list shows the outline's own type, with the same positions as
+                            ' ListTipo (10 and 11 at 7 and 8), so confirming keeps it.
+                            Select Case TipoContSel
+                                Case 1, 2, 3, 4, 5, 6, 7
+                                    frm_PropCont.listTipo_g.SelectedIndex = TipoContSel - 1
+                                Case 10
+                                    frm_PropCont.listTipo_g.SelectedIndex = 7
+                                Case 11
+                                    frm_PropCont.listTipo_g.SelectedIndex = 8
+                            End Select
+                            frm_PropCont.txt_proprietario.Text = Proprietario
+                            frm_PropCont.txt_località.Text = località
                             frm_PropCont.txt_area.Text = MyOutFormat(areaAttributo, "0.000", 0)
-                            frm_PropCont.txt_area_inclinata.Text = ""
+                            frm_PropCont.txt_area_inclinata.Text = MyOutFormat(AreaInclinata, "0.000", 0)
                             frm_PropCont.txt_perimetro.Text = MyOutFormat(PerimOrizzontale, "0.000", 0)
                             frm_PropCont.txt_perimetro_inclinato.Text = MyOutFormat(PerimInclinato, "0.000", 0)
 
-                            frm_PropCont.txt_nota1.Text = ""
-                            frm_PropCont.txt_nota2.Text = ""
+                            frm_PropCont.txt_nota1.Text = nota1
+                            frm_PropCont.txt_nota2.Text = nota2
 
                             ' Type 1 always uses the generic panel. For the others checkLanguage()
                             ' decides, with 0 giving the Italian panel and its cadastral fields.
@@ -598,12 +607,12 @@ Partial Public Class rito
                             End If
                         Else
                             If frm_PropCont.listTipo_g.Text <> MsgLoader.GetMsg(650) Then
-                                Select Case frm_PropCont.ListTipo.SelectedIndex + 1
+                                Select Case frm_PropCont.listTipo_g.SelectedIndex + 1
                                     Case 1  'aperto completo
                                         ContornoComune.Tipo = 1
                                     Case 2, 3, 4, 5, 6
                                         If ContornoChiuso(conte) Then
-                                            ContornoComune.Tipo = frm_PropCont.ListTipo.SelectedIndex + 1
+                                            ContornoComune.Tipo = frm_PropCont.listTipo_g.SelectedIndex + 1
                                         Else
                                             AvvisoPerimetroAperto = True
                                         End If
