@@ -142,6 +142,12 @@ Partial Public Class rito
                     End If
 
                 Catch ex As System.Exception
+                    If bmp IsNot Nothing Then bmp.Dispose()
+                    MyBrush.Dispose()
+                    MyFont.Dispose()
+                    myPen.Dispose()
+                    MyBrushOmbra.Dispose()
+                    ContIntelliList = 10
                     MessageBox.Show(GetMsg(1991) & vbCrLf & ex.Message, GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub
                 End Try
@@ -162,12 +168,16 @@ Partial Public Class rito
         ' The composed buffer is painted straight onto the visible box of the active view.
         If ThpFinCAD = 1 Then
             If BufferBitmapTemp IsNot Nothing Then
-                PicCADPianta.CreateGraphics.DrawImage(BufferBitmapTemp, 0, 0)
+                Using g As Graphics = PicCADPianta.CreateGraphics
+                    g.DrawImage(BufferBitmapTemp, 0, 0)
+                End Using
             End If
 
         ElseIf ThpFinCAD = 3 Then
             If BufferBitmapTemp IsNot Nothing Then
-                PicCAD3D.CreateGraphics.DrawImage(BufferBitmapTemp, 0, 0)
+                Using g As Graphics = PicCAD3D.CreateGraphics
+                    g.DrawImage(BufferBitmapTemp, 0, 0)
+                End Using
             End If
 
         End If
