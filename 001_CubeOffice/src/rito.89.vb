@@ -559,7 +559,10 @@ Partial Public Class rito
             Next IndicePT
 
         Catch ex As Exception
-
+            Me.Cursor = Cursors.Default
+            objStreamWriter.Close()
+            File.Delete(pathFinCAD)
+            MessageBox.Show(ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Me.Cursor = Cursors.Default
@@ -606,7 +609,12 @@ Partial Public Class rito
             Dim frmlibrettiSel As New frm_SelezionaPuntiTopo
             frmlibrettiSel.ShowDialog()
 
-            If Annulla Then Exit Sub
+            If Annulla Then
+                frmlibrettiSel.Close()
+                frmlibrettiSel.Dispose()
+                frm_EC.Dispose()
+                Exit Sub
+            End If
             frm_EC.TuttiPuntiTopo = frmlibrettiSel.chk_tuttipunti.Checked
             frm_EC.listBook.Clear()
 
