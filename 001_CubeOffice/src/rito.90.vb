@@ -235,9 +235,9 @@ Partial Public Class rito
                                                 var_global.LibrettiMisure(k).FieldBook(num_sta).HsStazione = Val(Replace(var_global.StrEstr(2), ",", "."))
                                                 var_global.LibrettiMisure(k).FieldBook(num_sta).InfoStazione = var_global.StrEstr(3)
                                                 var_global.LibrettiMisure(k).FieldBook(num_sta).CodiceStazione = var_global.StrEstr(4)
-                                                ' Unlike Val, CShort throws on a blank or
-                                                ' non-numeric field, and no Try handles it here.
-                                                var_global.LibrettiMisure(k).FieldBook(num_sta).TipoStazione = CShort(var_global.StrEstr(5))
+                                                ' Val reads a blank or non-numeric field as 0
+                                                ' before CShort converts it.
+                                                var_global.LibrettiMisure(k).FieldBook(num_sta).TipoStazione = CShort(Val(var_global.StrEstr(5)))
                                                 var_global.LibrettiMisure(k).FieldBook(num_sta).CoordinateStazione.x = Easting
                                                 var_global.LibrettiMisure(k).FieldBook(num_sta).CoordinateStazione.y = Northing
                                                 var_global.LibrettiMisure(k).FieldBook(num_sta).CoordinateStazione.z = Height
@@ -377,10 +377,8 @@ Partial Public Class rito
                     ' entries are.
                     If frmLibretto.CoordP(ii - 1).Tipo > -10 Then ' Punto digit.
                         Dim puntotpo As CubeDoc.CubePuntoTopo
-                        ' The search only runs when k is at least 2, that is when an earlier book
-                        ' exists in LibrettiMisure. It does not depend on how many points the
-                        ' drawing holds.
-                        If (k - 1) > 0 Then
+                        ' The search only runs when the drawing held points before this import.
+                        If linea > 0 Then
                             Try
                                 Dim cont As Integer = 0
                                 ' Only the linea points present before this import are searched,
@@ -531,6 +529,8 @@ Partial Public Class rito
                     If var_global.Annulla Then
                         ' elimina quelli inseriti
                         puntitopo.DeleteAllPointsAfterIndex(linea)
+                        frmLibretto.Close()
+                        frmLibretto.Dispose()
                         Exit Sub
                     End If
 
