@@ -176,7 +176,7 @@ Partial Public Class rito
     Private Sub RibbonButtonVideo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonVideo.Click
         ' Only VerPers values 0 and 1 open a page. Any other value makes the button do nothing.
         If My.Settings.VerPers = 0 Then
-            System.Diagnostics.Process.Start("http:   //www.vendor.example")
+            System.Diagnostics.Process.Start("http://www.vendor.example")
         ElseIf My.Settings.VerPers = 1 Then
             System.Diagnostics.Process.Start("http://survey-blog.example/category/topografia/")
         End If
