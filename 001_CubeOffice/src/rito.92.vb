@@ -321,7 +321,7 @@ Partial Public Class rito
                 Dim MioDrone As New ClsDrone
                 MioDrone.MissioneSuPolilinea(idEntComando)
 
-                entGrafiche.EntDisPiantaByIndex(LocalVarInteger(0)).Sel = False
+                entGrafiche.EntDisPiantaByIndex(idEntComando).Sel = False
                 Call RigeneraGrafica(False)
 
             End If
@@ -733,6 +733,7 @@ Partial Public Class rito
                         End If
                     End If
                 Catch EX As Exception
+                    MessageBox.Show(EX.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
 
                 MyCalcR = Nothing
