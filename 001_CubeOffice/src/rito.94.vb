@@ -516,12 +516,13 @@ Partial Public Class rito
         activeDoc.GetRefSys.SetRefSysParams(refSysPa)
 
         Dim vv As Integer = LibrettiMisure.GetUpperBound(0)
-        ' An exception from TrasformaCoordinate is caught and not shown. The reference system set
+        ' An exception from TrasformaCoordinate is caught and shown to the user. The reference system set
         ' above stays in the document.
         Try
             TrasformaCoordinate(vv)
         Catch ex As Exception
             vv = 0
+            MessageBox.Show(ex.Message, GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         f.Dispose()
     End Sub
