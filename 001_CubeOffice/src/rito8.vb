@@ -246,7 +246,7 @@ Partial Public Class rito
         FrmImport.ShowDialog()
 
         If FrmImport.Annulla Then
-            Annulla = False
+            Annulla = True
             FrmImport.Close()
             FrmImport.Dispose()
             Exit Sub
