@@ -21,8 +21,9 @@ Partial Public Class rito
 
         ' Val returns 0 for text that is not a number and for the empty string a cancelled
         ' InputBox returns. Both cases fall into the zero check below and end the export silently.
-        nuovaX = Convert.ToInt32(Val(InputBox(MsgLoader.GetMsg(1401), MsgLoader.GetMsg(1402), _
-                        FinX.ToString.Trim)))
+        nuovaX = Convert.ToInt32(Math.Max(Integer.MinValue, Math.Min(Integer.MaxValue, _
+                        Val(InputBox(MsgLoader.GetMsg(1401), MsgLoader.GetMsg(1402), _
+                        FinX.ToString.Trim)))))
 
         If nuovaX = 0 Then
             Exit Sub
@@ -62,7 +63,9 @@ Partial Public Class rito
             Try
                 ' The bitmap takes its resolution from the plan control's graphics, but it is
                 ' drawn off screen at the requested size.
-                BufferBitmapPianta = New Bitmap(FinX, FinY, PicCADPianta.CreateGraphics)
+                Using grafControllo As Graphics = PicCADPianta.CreateGraphics
+                    BufferBitmapPianta = New Bitmap(FinX, FinY, grafControllo)
+                End Using
 
                 BufferGraphicPianta = Graphics.FromImage(BufferBitmapPianta)
                 SetGDIPerformance(BufferGraphicPianta, 1)
@@ -132,9 +135,14 @@ Partial Public Class rito
             Catch ex As Exception
 
                 ' Errors from allocating a large bitmap, drawing or saving end here. The
-                ' view-reset calls after the save are then skipped.
+                ' view-reset calls after the save are then skipped, so they are made here.
                 MessageBox.Show(MsgLoader.GetMsg(1410) + vbCrLf + ex.Message, _
                                 MsgLoader.GetMsg(1411), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+
+                FattoreScalaPixel()
+
+                InizializzaVista(0)
+                RigeneraGrafica(False)
 
             End Try
 
@@ -154,7 +162,9 @@ Partial Public Class rito
             End If
 
             Try
-                BufferBitmap3D = New Bitmap(FinX3D, FinY3D, PicCAD3D.CreateGraphics)
+                Using grafControllo3D As Graphics = PicCAD3D.CreateGraphics
+                    BufferBitmap3D = New Bitmap(FinX3D, FinY3D, grafControllo3D)
+                End Using
 
                 BufferGraphic3D = Graphics.FromImage(BufferBitmap3D)
                 SetGDIPerformance(BufferGraphic3D, 1)
@@ -227,6 +237,20 @@ Partial Public Class rito
             Catch ex As Exception
                 MessageBox.Show(MsgLoader.GetMsg(1410) + vbCrLf + ex.Message, _
                                 MsgLoader.GetMsg(1411), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+
+                FinX3D = PicCAD3D.Width
+                FinY3D = PicCAD3D.Height
+
+                If ((FinX3D - 10) / (MaxX3D - MinX3D)) >= ((FinY3D - 10) / (MaxY3D - MinY3D)) Then
+
+                    FattScreen3D = (FinY3D - 10) / (MaxY3D - MinY3D)
+                Else
+                    FattScreen3D = (FinX3D - 10) / (MaxX3D - MinX3D)
+                End If
+
+                InizializzaVista(0)
+                RigeneraGrafica(False)
+
             End Try
         End If
 
