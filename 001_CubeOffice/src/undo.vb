@@ -28,8 +28,10 @@ Public Class undo
             MessageBox.Show(ex.Message & " ; " & GetMsg(2454), GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             LastCodeUndo = 0
         End Try
-        ReadUndo.Close()
-        ReadUndo.Dispose()
+        If ReadUndo IsNot Nothing Then
+            ReadUndo.Close()
+            ReadUndo.Dispose()
+        End If
     End Function
     ''' <summary>
     ''' Undoes the top entry of the undo stack. It reads the action code, runs the handler for that
@@ -312,7 +314,7 @@ Public Class undo
         ' The reader must be closed before OldUndoFile runs. File.Open opens thundo1.tmp without
         ' sharing, so deleting it or moving another file onto it would throw while this stream is
         ' still open.
-        ReadUndo.Close()
+        If ReadUndo IsNot Nothing Then ReadUndo.Close()
         OldUndoFile()
         Try
             ' This only peeks at the new top entry. If it does not match a chain below, it stays
@@ -451,7 +453,7 @@ Public Class undo
 
 
         ' This releases the reader left open by a peek whose entry did not match a chain.
-        ReadUndo.Dispose()
+        If ReadUndo IsNot Nothing Then ReadUndo.Dispose()
 
     End Sub
     ''' <summary>
@@ -462,10 +464,13 @@ Public Class undo
     ''' </summary>
     Private Sub OldUndoFile()
         Dim i As Short
+        If File.Exists(ThpTempDir & "\thundo1.tmp") Then
+            File.Delete(ThpTempDir & "\thundo1.tmp")
+        End If
         For i = 2 To My.Settings.NumUndo
             If File.Exists(ThpTempDir & "\thundo" & i.ToString.Trim & ".tmp") Then
                 ' The lower slot is deleted first because File.Move throws IOException when the
-                ' destination exists. A lower slot is only removed when a higher one is there to
+                ' destination exists. In this loop a lower slot is only removed when a higher one is there to
                 ' replace it.
                 If File.Exists(ThpTempDir & "\thundo" & (i - 1).ToString.Trim & ".tmp") Then
                     File.Delete(ThpTempDir & "\thundo" & (i - 1).ToString.Trim & ".tmp")
@@ -564,8 +569,8 @@ Public Class undo
 
                 .DeleteAllLayersAfterIndex(idLayerAll)
 
-                ' The active layer falls back to 1 when it equals the stored index.
-                If LayerActive = idLayerAll Then
+                ' The active layer falls back to 1 when it was among the removed layers.
+                If LayerActive > idLayerAll Then
                     LayerActive = 1
                 End If
 
@@ -746,13 +751,13 @@ Public Class undo
         idLib = ReadUndo.ReadInt16
 
         oldNumStaz = ReadUndo.ReadInt16
-        ReDim LibrettiMisure(idLib).PuntiGPS(oldNumStaz)
+        ReDim LibrettiMisure(idLib).LibStaz(oldNumStaz)
 
         oldNumStazGPS = ReadUndo.ReadInt16
         ReDim LibrettiMisure(idLib).PuntiGPS(oldNumStazGPS)
 
         'modifiche staz cel
-        For NumSt = 1 To oldNumStazGPS
+        For NumSt = 1 To oldNumStaz
             With LibrettiMisure(idLib).LibStaz(NumSt)
                 .NomeStaz = ReadUndo.ReadString
                 .HStaz = ReadUndo.ReadSingle
