@@ -109,6 +109,7 @@ Public Class CubeSubDocuments
     Public Function AddNewSubDocument(docTypeGUID As String, options As CubeBaseDocument.CreateCubeBaseDocumentOptions, name As String) As CubeSubDocument
         Dim sd As New CubeSubDocument(Me, docTypeGUID, options)
         sd.Name = name
+        mSubDocs.Add(sd)
         Return sd
     End Function
 
