@@ -25,7 +25,7 @@ Public Class CubeDbf
             Dim ContaTitoli As Integer
             Dim RifNomeScheda As String
             Dim ContaScelte As Integer
-            Dim fd As New System.IO.StreamReader(FileP)
+            Using fd As New System.IO.StreamReader(FileP)
             Do While fd.EndOfStream = False
                 RifNomeScheda = fd.ReadLine
                 ' Convert.ToInt32 throws FormatException on a non-numeric count line. A count of 0
@@ -69,6 +69,7 @@ Public Class CubeDbf
             Loop
             fd.Close()
             fd.Dispose()
+            End Using
         End If
     End Sub
 #End Region
