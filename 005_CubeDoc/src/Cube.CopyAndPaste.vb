@@ -150,11 +150,11 @@ Public Class DatiClpElements
                     ' This implicit downcast succeeds only because GetMyType returned GPSStn. A
                     ' subclass reporting the wrong type would raise InvalidCastException here.
                     Dim GPSStation As DatiClpGPSStn = Counts.ElementAt(a)
-                    GPSBsCount = GPSStation.MData1.Count
+                    GPSBsCount += GPSStation.MData1.Count
                 Case DatiClpFB.DataType.TPSStn
                     TSStnCount += 1
                     Dim TSStation As DatiClpTSStn = Counts.ElementAt(a)
-                    TSMsCount = TSStation.MData1.Count
+                    TSMsCount += TSStation.MData1.Count
             End Select
         Next
     End Sub
