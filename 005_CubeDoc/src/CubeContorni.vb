@@ -193,7 +193,7 @@ Public Class CubeContorni
 
 	Public Function IndexByName(ByVal name As String) As Integer
 		For i As Integer = 1 To mContorni.GetUpperBound(0)
-			If (String.Compare(mContorni(i).Nome, name, True) = 0) Then
+			If (Not mContorni(i).IsDeleted() And String.Compare(mContorni(i).Nome, name, True) = 0) Then
 				Return i
 			End If
 		Next
