@@ -452,6 +452,7 @@ Public Class CubeEntDisPianta
             ' skipped.
             cloneEnt = AllocNewEntity(clonedEntDisPianta, currEnt.EntityType, -1)
             currEnt.CopyTo(cloneEnt, True)
+            clonedEntDisPianta.AddThisEntity(cloneEnt)
          End If
       Next
 
