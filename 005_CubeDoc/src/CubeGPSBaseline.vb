@@ -340,7 +340,7 @@ Public Class CubeGPSBaseline
             timeStr = localTime_DDMMYYYY_HHMMSS.Trim()
             ' Any parse failure returns a default DateTimeClass instead of throwing. Passing
             ' inKeepTime = False drops the time part.
-            Return DecodeFormattedDate(DateFormatEnum.DDMMYYYY_HHMMSS, localTime_DDMMYYYY_HHMMSS, Not inKeepTime, "/"c)
+            Return DecodeFormattedDate(DateFormatEnum.DDMMYYYY_HHMMSS, timeStr, Not inKeepTime, "/"c)
 
         Catch ex As Exception
             Return New DateTimeClass
