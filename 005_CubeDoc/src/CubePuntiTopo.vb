@@ -364,6 +364,8 @@ Public Class CubePuntiTopo
             name = p.Nome
             If name <> "" Then
                 mNamesLookupTable.Remove(name.ToLower())
+            Else
+                mDeletedCount -= 1
             End If
 
             p.Dispose()
@@ -561,6 +563,7 @@ Public Class CubePuntiTopo
             End If
         Next i
         mPoints.Clear()
+        mDeletedCount = 0
         ' Cleared after the loop, since blanking a name also goes through the lookup table.
         mNamesLookupTable.Clear()
         NotifyDeleted()
@@ -810,6 +813,8 @@ Public Class CubePuntiTopo
         Dim n As String = childPt.Nome
         If n <> "" Then
             mNamesLookupTable.Add(n.ToLower(), childPt)
+        Else
+            mDeletedCount += 1
         End If
     End Sub
     Friend Sub UnregisterPoint(ByVal childPt As CubePuntoTopo)
