@@ -267,7 +267,7 @@ Public Class CubePuntoTopo : Implements IDisposable
         If tot = 0 Then Return False 'Obviously false in this case
 
         For i As Integer = 0 To tot - 1
-            If mOriginList.Item(i).isNew Then
+            If Not mOriginList.Item(i).isNew Then
                 Return False
             End If
         Next
@@ -538,7 +538,7 @@ Public Class CubePuntoTopo : Implements IDisposable
 
             'Modify fixed coordinate flag
             Dim fixedCoord = mOriginList.Item(0)
-            fixedCoord.isNew = False
+            fixedCoord.isNew = isNew
             mOriginList.Item(0) = fixedCoord
 
             retValue = True
