@@ -155,6 +155,9 @@ Public Class CubeRefSysIGMGrid
 
             ' determinazione degli altri indici
             Dim i As Integer = NumColonne * RigaImat0 + ColImat0 + 1
+            If ColImat0 >= NumColonne - 1 Then
+                Return False
+            End If
 
             ' Nodes are stored row by row, 6 per row, from the south-west corner. Ind0 is the
             ' cell's south-west node, Ind1 its east neighbour, Ind3 the node one row north and
@@ -314,6 +317,9 @@ Public Class CubeRefSysIGMGrid
 
                 ' determinazione degli altri indici
                 Dim i As Integer = NumColonne * RigaImat0 + ColImat0 + 1
+                If ColImat0 >= NumColonne - 1 Then
+                    Return False
+                End If
 
                 Ind0 = (i)
                 Ind1 = (i + 1)
@@ -421,11 +427,14 @@ Public Class CubeRefSysIGMGrid
 
 
             ' determinazione di Indice0
-            Dim RigaImat0Alt As Integer = CInt(Math.Floor((Math.Abs(LatAlt - LatMaxAlt)) / StepLatAlt))
+            Dim RigaImat0Alt As Integer = CInt(Math.Floor((LatMaxAlt - LatAlt) / StepLatAlt))
             ' Geoid rows count south from LatMaxAlt, and columns count east from LonMinAlt, with
             ' 14 nodes per row. Example: LatMaxAlt 46.0 and LatAlt 45.95 give 0.05 / 0.03333 =
             ' 1.5, so row 1.
             Dim ColImat0Alt As Integer = CInt(Math.Floor((LonAlt - LonMinAlt) / StepLonAlt))
+            If ColImat0Alt >= NumColonneAlt - 1 Then
+                Return False
+            End If
 
             ' determinazione degli altri indici
             Dim k As Integer = NumColonneAlt * RigaImat0Alt + ColImat0Alt + 1
