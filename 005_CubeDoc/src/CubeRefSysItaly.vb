@@ -85,7 +85,7 @@ Public Class CubeRefSysItaly
         grid.params.GridType = TipoGrigliatoDaCaricare
 
         ' The grid is cached before its content is read. A later call with the same path returns
-        ' this entry without rereading, however far loading got.
+        ' this entry without rereading; a grid whose loading fails is removed from the cache.
         outGridIndexBase1 = AddGrigliatoIGM(grid)
 
         ' Caricamento dei grigliati
@@ -150,8 +150,8 @@ Public Class CubeRefSysItaly
                     grid.params.AltGeoid(i) = Val(Replace(stringReader.ReadLine(), ",", "."))
                 Next
 
-                dLatInizio = Val(stringReader.ReadLine())
-                dLonInizio = Val(stringReader.ReadLine())
+                dLatInizio = Val(Replace(stringReader.ReadLine(), ",", "."))
+                dLonInizio = Val(Replace(stringReader.ReadLine(), ",", "."))
                 grid.params.LatMinAlt = dLatInizio
                 grid.params.LonMinAlt = dLonInizio
                 ' With FOGLIO the geoid grid spans 9 x 2' = 18' of latitude and 13 x 2' = 26' of
@@ -159,9 +159,13 @@ Public Class CubeRefSysItaly
                 grid.params.LatMaxAlt = dLatInizio + grid.params.StepLatAlt * NumRigheAlt
                 grid.params.LonMaxAlt = dLonInizio + grid.params.StepLonAlt * NumColAlt
             Catch ex As Exception
+                stringReader.Close()
+                GrigliatiIGM.Remove(grid)
+                outGridIndexBase1 = -1
+                Return Nothing
             End Try
-            ' A read or parse error ends the Try silently; values not yet read stay zero and the
-            ' grid is still returned. Close runs either way.
+            ' A read or parse error closes the file, removes the grid from the cache and returns
+            ' Nothing. Close runs either way.
             stringReader.Close()
         ElseIf grid.params.GridType = CubeRefSysIGMGrid.GridTypeEnum.gtGK Then
             ' GK files carry extra header lines that are skipped. After the ETRF89-Roma40 block
@@ -254,6 +258,10 @@ Public Class CubeRefSysItaly
                 grid.params.LonMaxAlt = dLonInizio + grid.params.StepLonAlt * NumColAlt
                 grid.params.LatMaxAlt = dLatInizio + grid.params.StepLatAlt * NumRigheAlt
             Catch ex As Exception
+                stringReader.Close()
+                GrigliatiIGM.Remove(grid)
+                outGridIndexBase1 = -1
+                Return Nothing
             End Try
             stringReader.Close()
         Else
