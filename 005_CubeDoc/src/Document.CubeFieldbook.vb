@@ -313,7 +313,6 @@ Public Class CubeFieldbook
     Public Sub DeleteThisSurvey(survey As CubeSurvey)
         Dim idx As Integer = SurveyToSurveyIndex(survey)
         DeleteSurveyByIndex(idx)
-        NotifySurveyDeleted()
     End Sub
 
     Public Sub DeleteAllSurveysAfterIndex(index As Integer)
