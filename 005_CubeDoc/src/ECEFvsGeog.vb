@@ -46,7 +46,7 @@ Public Module ECEFvsGeog
         ' into the other half. Xt = 0 makes Yt / Xt ±Infinity, which Atan maps to ±π/2.
         LongitudineRad = Math.Atan(Yt / Xt)
 
-        If (Yt > 0) And (Xt < 0) Then LongitudineRad = LongitudineRad + Math.PI
+        If (Yt >= 0) And (Xt < 0) Then LongitudineRad = LongitudineRad + Math.PI
         If (Yt < 0) And (Xt < 0) Then LongitudineRad = LongitudineRad - Math.PI
 
         ' PrimoGrado is eN / (1 - eN). Valore is an auxiliary latitude that gives the latitude in
