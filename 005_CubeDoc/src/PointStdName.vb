@@ -468,7 +468,7 @@ Public Class PointStdName
                 hash = 1
                 Dim lowerStr As String = m_Data.code.ToLower()
                 For Each c As Char In lowerStr
-                    hash = hash * 17 + Asc(c) * 19
+                    hash = (hash * 17 + Asc(c) * 19) Mod &H80000000L
                 Next
                 hash = hash Mod &H80000000L
             End If
@@ -780,7 +780,7 @@ Public Class PointStdName
                     End While
                     If (idx < 0) Then
 
-                        If (sc.prefix.Chars(0) <= "z"c) Then
+                        If (sc.prefix.Chars(0) >= "a"c) Then
                             sc.prefix = New String("z"c, sc.prefix.Length + 1)
                         Else
                             sc.prefix = New String("Z"c, sc.prefix.Length + 1)
@@ -819,16 +819,17 @@ Public Class PointStdName
             If sc.number < 0 Then
                 sc.number = 0
             End If
-            Dim val As Long = (increment + sc.number)
-            If (val > __MAXNUMBERPART) Then
+            Dim val As Long = sc.number
+            If (val > __MAXNUMBERPART - increment) Then
                 sc.number = __MAXNUMBERPART
+                SetValue(sc)
                 MakeNext()
                 If (increment > 1) Then
                     MakeNext((increment - 1))
                 End If
                 Return Me
             End If
-            sc.number = val
+            sc.number = val + increment
         End If
         Me.SetValue(sc)
         Return Me
