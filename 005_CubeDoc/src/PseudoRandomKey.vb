@@ -41,7 +41,7 @@ Public Class PseudoRandomKey
         Random64()
     End Sub
     Public Function Random16() As UShort
-        mSeed = CULng(MULTIPLIER * mSeed + 1UL)
+        mSeed = MulAddWrap(MULTIPLIER, mSeed, 1UL)
         ' Bits 16 to 30 of the state, range 0 to 32767.
         Return CUShort((((mSeed >> 16) And CULng(RNGGENMAX16))))
 
@@ -49,15 +49,23 @@ Public Class PseudoRandomKey
 
 
     Public Function Random32() As UInteger
-        mSeed = CULng(MULTIPLIER * mSeed + 1UL)
+        mSeed = MulAddWrap(MULTIPLIER, mSeed, 1UL)
         ' Low 31 bits, range 0 to 2147483647.
         Return CUInt((mSeed And CULng(RNGGENMAX32)))
     End Function
 
     Public Function Random64() As ULong
 
-        mSeed = CULng(MULTIPLIER * mSeed + 1UL)
+        mSeed = MulAddWrap(MULTIPLIER, mSeed, 1UL)
         Return CULng((mSeed And CULng(RNGGENMAX64)))
+    End Function
+
+    ' Computes (a * b + c) MOD 2^64 using 32-bit halves so no step exceeds the ULong range.
+    Private Shared Function MulAddWrap(ByVal a As ULong, ByVal b As ULong, ByVal c As ULong) As ULong
+        Dim mask As ULong = &HFFFFFFFFUL
+        Dim lo As ULong = (a And mask) * (b And mask) + (c And mask)
+        Dim hi As ULong = (lo >> 32) + (((a >> 32) * (b And mask)) And mask) + (((a And mask) * (b >> 32)) And mask) + (c >> 32)
+        Return ((hi And mask) << 32) Or (lo And mask)
     End Function
 
     ''' <summary>
