@@ -183,7 +183,7 @@ Public Class CubeTPSMeasure
         ElseIf (LVdiritta > -1.0) Then
             mediaAngoliVert = LVdiritta
         ElseIf (LVrovescia > -1.0) Then
-            mediaAngoliVert = LVrovescia
+            mediaAngoliVert = 400.0 - LVrovescia
         End If
 
         If (mediaAngoliVert < 0) Then mediaAngoliVert += 400
