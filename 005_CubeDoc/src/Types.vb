@@ -307,6 +307,7 @@ Public Module Types
                 If pt.x < min.x Then min.x = pt.x Else If pt.x > max.x Then max.x = pt.x
                 If pt.y < min.y Then min.y = pt.y Else If pt.y > max.y Then max.y = pt.y
                 If Not Double.IsNaN(pt.z) Then ''compute min along z only if z is defined
+                    If Double.IsNaN(min.z) Then min.z = pt.z : max.z = pt.z
                     If pt.z < min.z Then min.z = pt.z Else If pt.z > max.z Then max.z = pt.z
                 End If
             End If
@@ -335,6 +336,7 @@ Public Module Types
             End If
 
             If Not Double.IsNaN(z) Then
+                If Double.IsNaN(min.z) Then min.z = z : max.z = z
                 If z < min.z Then
                     min.z = z
                 ElseIf z > max.z Then
@@ -1251,14 +1253,15 @@ Public Module Types
         End Function
 
         ''' <summary>
-        ''' Samples the polyline in plan. params.n takes precedence, with spacing = total open
-        ''' length / n; otherwise params.mStep is the spacing. With both 0 the list is left empty.
+        ''' Samples the polyline in plan. params.n takes precedence, with spacing = total length
+        ''' (closing segment included when closed) / n; otherwise params.mStep is the spacing. With
+        ''' both 0 the list is left empty.
         ''' Direction uses the 2D distance, and z is interpolated along it.
         ''' </summary>
         Public Overrides Sub createPointsfromEntity(ByVal params As Disegno.createPointsParams)
             params.points.Clear() 'Svuota il vettore
 
-            Dim lTot = LunghezzaSpezzata(False)
+            Dim lTot = LunghezzaSpezzata(IsClosed())
             Dim n = GetVertexCount()
             If n <= 1 Then Exit Sub   'Richiede almeno 2 punti 
 
@@ -1691,6 +1694,15 @@ Public Module Types
 
             Box.Add(PosIniz)
             Box.Add(PosFin)
+            Dim AngLo = Math.Min(AngIn, AngIn + AngSpaz)
+            Dim AngHi = Math.Max(AngIn, AngIn + AngSpaz)
+            For k = Math.Ceiling(AngLo / (PI / 2)) To Math.Floor(AngHi / (PI / 2))
+                Dim PosAsse As co3d
+                PosAsse.x = StIniz.x + Raggio * Math.Cos(k * PI / 2)
+                PosAsse.y = StIniz.y - Raggio * Math.Sin(k * PI / 2)
+                PosAsse.z = StIniz.z
+                Box.Add(PosAsse)
+            Next
             Return Box
         End Function
 
@@ -1714,10 +1726,11 @@ Public Module Types
                 Dim sStep As Double = (params.mStep / raggio)
                 For idx As Double = 0 To Tot
                     Dim ang = AngIn + idx * sStep
-                    ' Resetting to Nothing zeroes all fields, so z of each point is 0.
+                    ' Resetting to Nothing zeroes all fields; z is then set to the centre elevation.
                     pToe = Nothing
                     pToe.x = Centro.x + raggio * Math.Cos(ang)
                     pToe.y = Centro.y - raggio * Math.Sin(ang)
+                    pToe.z = Centro.z
                     params.points.Add(pToe)
                 Next
             End If
@@ -1731,6 +1744,7 @@ Public Module Types
                     pToe = Nothing
                     pToe.x = Centro.x + raggio * Math.Cos(ang)
                     pToe.y = Centro.y - raggio * Math.Sin(ang)
+                    pToe.z = Centro.z
                     params.points.Add(pToe)
                 Next
             End If
@@ -1845,14 +1859,16 @@ Public Module Types
                 Dim dist = pt1.Dist3D(pt2)  ''distanza punto-punto in 3D
                 If dist = 0 Then Continue For
 
-                ' In this branch only x and y of pt0 are assigned.
+                ' In this branch x, y and z of pt0 are assigned along the edge.
                 If params.n <> 0 Then
                     Dim step0 = lTot / params.n
                     Dim dx = (pt2.x - pt1.x) / dist 'variazione di X al passaggio successivo
                     Dim dy = (pt2.y - pt1.y) / dist 'variazione di Y al passaggio successivo
+                    Dim dz = (pt2.z - pt1.z) / dist 'variazione di Z al passaggio successivo
                     While l < dist
                         pt0.x = pt1.x + dx * l
                         pt0.y = pt1.y + dy * l
+                        pt0.z = pt1.z + dz * l
                         params.points.Add(pt0)
                         l += step0
                     End While
