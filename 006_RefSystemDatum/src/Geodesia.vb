@@ -1008,6 +1008,7 @@ Public Class Geodesia
 
         ' Seconds that would print as 60 move to the next minute, and a 60th minute moves to the
         ' next degree.
+        Secondi = Math.Round(Secondi, 5, MidpointRounding.AwayFromZero)
         If Secondi >= 59.9999999 Then
             Secondi = 0
             Primi = Primi + 1
@@ -1039,6 +1040,7 @@ Public Class Geodesia
         Primi = Int(PrimiDec)
         Secondi = (PrimiDec - Primi) * 60
 
+        Secondi = Math.Round(Secondi, 5, MidpointRounding.AwayFromZero)
         If Secondi >= 59.9999999 Then
             Secondi = 0
             Primi = Primi + 1
@@ -1083,7 +1085,7 @@ Public Class Geodesia
         ' An Xt of zero makes the division ±Infinity and Atan returns ±π/2; both zero give NaN.
         ' These lines move points with negative Xt into the correct half, giving a range of −π to
         ' π.
-        If Yt > 0 And Xt < 0 Then LongitudineRad = LongitudineRad + Math.PI
+        If Yt >= 0 And Xt < 0 Then LongitudineRad = LongitudineRad + Math.PI
         If Yt < 0 And Xt < 0 Then LongitudineRad = LongitudineRad - Math.PI
 
         '###########################################################################################################################
@@ -1157,7 +1159,7 @@ Public Class Geodesia
                     est = est + Uds
                     nord = nord + Vps
 
-                    Outres = Geo.Krovak_From_Cartesian_To_Geographic(rsParams.DatumR.Ecc, rsParams.ProiezioneRL.Long0, rsParams.ProiezioneRL.Az, rsParams.ProiezioneRL.Psud, rsParams.ProiezioneR.FattoreScala, rsParams.ProiezioneR.Est0, rsParams.ProiezioneR.Nord0, nord, est, DPhi, DLambda, rsParams.Krovak)
+                    Outres = Geo.Krovak_From_Cartesian_To_Geographic(rsParams.DatumR.Ecc, rsParams.ProiezioneRL.Long0, rsParams.ProiezioneRL.Az, rsParams.ProiezioneRL.Psud, Math.Abs(rsParams.ProiezioneR.FattoreScala), rsParams.ProiezioneR.Est0, rsParams.ProiezioneR.Nord0, nord, est, DPhi, DLambda, rsParams.Krovak)
 
                 Case 9804
                     ' Mercator 1SP
@@ -2018,6 +2020,7 @@ Public Class Geodesia
         Pi = CType(Int(Primi), Short)
         Dim Secondi As Double = (Primi - Pi) * 60
 
+        Secondi = Math.Round(Secondi, Math.Min(If(decSecondi > 0, decSecondi, 4), 15), MidpointRounding.AwayFromZero)
         If Secondi >= 59.9999999 Then
             Secondi = 0
             Pi = Pi + 1
@@ -2049,6 +2052,7 @@ Public Class Geodesia
         Dim Secondi As Double = (Primi - Pi) * 60
 
 
+        Secondi = Math.Round(Secondi, Math.Min(If(decSecondi > 0, decSecondi, 4), 15), MidpointRounding.AwayFromZero)
         If Secondi >= 59.9999999 Then
             Secondi = 0
             Pi = Pi + 1
@@ -2119,6 +2123,7 @@ Public Class Geodesia
             rdrSQL.Close()
 
             ' IDNAME becomes a bracket-quoted table name; doubling ] keeps it a single identifier.
+            If IDNazione.Length > 0 Then
             sql = "Select * FROM [" & IDNazione.Replace("]", "]]") & "];"  '   rs(iso)
             cmdSQL.CommandText = sql
             rdrSQL = cmdSQL.ExecuteReader
@@ -2131,7 +2136,7 @@ Public Class Geodesia
                     Dim DatumDEF As String = CType(rdrSQL(rdrSQL.GetOrdinal("DatumName")), String)
                     projTrasf = CType(rdrSQL(rdrSQL.GetOrdinal("ProjectionName")), String)
                     If (DatumDEF = Datum And Proiezione = projTrasf) Then
-                        rsParams.Proiezione = CType(rdrSQL(rdrSQL.GetOrdinal("TransformationName")), String)
+                        rsParams.ProiezioneR.NomeTrasformazione = CType(rdrSQL(rdrSQL.GetOrdinal("TransformationName")), String)
                         rsParams.Proiezione = CType(rdrSQL(rdrSQL.GetOrdinal("ProjectionName")), String)
                         rsParams.Datum = CType(rdrSQL(rdrSQL.GetOrdinal("DatumName")), String)
                         rsParams.Ellissoide = CType(rdrSQL(rdrSQL.GetOrdinal("EllipsoidName")), String)
@@ -2196,6 +2201,7 @@ Public Class Geodesia
                 End Try
             Loop
             rdrSQL.Close()
+            End If
             connSQLite.Close()
 
         End If
