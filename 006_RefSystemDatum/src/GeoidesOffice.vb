@@ -174,8 +174,8 @@ Public Class GeoidesOffice
                 Try
                     ' FileMode.Open without an access argument asks for read and write access, so
                     ' the grid file must be writable.
-                    Dim Stream As New System.IO.FileStream(FileNew, FileMode.Open)
-                    Dim Lettura As New System.IO.BinaryReader(Stream)
+                    Using Stream As New System.IO.FileStream(FileNew, FileMode.Open)
+                    Using Lettura As New System.IO.BinaryReader(Stream)
                     ' Entry 1 is the current cell; No points at it for this call.
                     ContaPosizione = 1
                     ValoriLat(ContaPosizione - 1, 0) = LatInf
@@ -237,8 +237,8 @@ Public Class GeoidesOffice
                         If Colonnasx = True Then
                             Pos = RigaSucc * QuadroX + ColonnaPrec - 1
                             ContaPosizione += 1
-                            ValoriLat(ContaPosizione - 1, 0) = LatSotto
-                            ValoriLat(ContaPosizione - 1, 1) = LatInf
+                            ValoriLat(ContaPosizione - 1, 0) = If(Rovescio, LatSotto, LatSup)
+                            ValoriLat(ContaPosizione - 1, 1) = If(Rovescio, LatInf, LatSopra)
                             ValoriLon(ContaPosizione - 1, 0) = LonSx
                             ValoriLon(ContaPosizione - 1, 1) = LonInf
                             Stream.Position = Offset_2 + Pos * 4
@@ -253,8 +253,8 @@ Public Class GeoidesOffice
                         End If
                         Pos = RigaSucc * QuadroX + Colonna - 1
                         ContaPosizione += 1
-                        ValoriLat(ContaPosizione - 1, 0) = LatSotto
-                        ValoriLat(ContaPosizione - 1, 1) = LatInf
+                        ValoriLat(ContaPosizione - 1, 0) = If(Rovescio, LatSotto, LatSup)
+                        ValoriLat(ContaPosizione - 1, 1) = If(Rovescio, LatInf, LatSopra)
                         ValoriLon(ContaPosizione - 1, 0) = LonInf
                         ValoriLon(ContaPosizione - 1, 1) = LonSup
                         Stream.Position = Offset_2 + Pos * 4
@@ -269,8 +269,8 @@ Public Class GeoidesOffice
                         If Colonnadx = True Then
                             Pos = RigaSucc * QuadroX + ColonnaSucc - 1
                             ContaPosizione += 1
-                            ValoriLat(ContaPosizione - 1, 0) = LatSotto
-                            ValoriLat(ContaPosizione - 1, 1) = LatInf
+                            ValoriLat(ContaPosizione - 1, 0) = If(Rovescio, LatSotto, LatSup)
+                            ValoriLat(ContaPosizione - 1, 1) = If(Rovescio, LatInf, LatSopra)
                             ValoriLon(ContaPosizione - 1, 0) = LonSup
                             ValoriLon(ContaPosizione - 1, 1) = LonDx
                             Stream.Position = Offset_2 + Pos * 4
@@ -290,8 +290,8 @@ Public Class GeoidesOffice
                         If Colonnasx = True Then
                             Pos = RigaPrec * QuadroX + ColonnaPrec - 1
                             ContaPosizione += 1
-                            ValoriLat(ContaPosizione - 1, 0) = LatSup
-                            ValoriLat(ContaPosizione - 1, 1) = LatSopra
+                            ValoriLat(ContaPosizione - 1, 0) = If(Rovescio, LatSup, LatSotto)
+                            ValoriLat(ContaPosizione - 1, 1) = If(Rovescio, LatSopra, LatInf)
                             ValoriLon(ContaPosizione - 1, 0) = LonSx
                             ValoriLon(ContaPosizione - 1, 1) = LonInf
                             Stream.Position = Offset_2 + Pos * 4
@@ -306,8 +306,8 @@ Public Class GeoidesOffice
                         End If
                         Pos = RigaPrec * QuadroX + Colonna - 1
                         ContaPosizione += 1
-                        ValoriLat(ContaPosizione - 1, 0) = LatSup
-                        ValoriLat(ContaPosizione - 1, 1) = LatSopra
+                        ValoriLat(ContaPosizione - 1, 0) = If(Rovescio, LatSup, LatSotto)
+                        ValoriLat(ContaPosizione - 1, 1) = If(Rovescio, LatSopra, LatInf)
                         ValoriLon(ContaPosizione - 1, 0) = LonInf
                         ValoriLon(ContaPosizione - 1, 1) = LonSup
                         Stream.Position = Offset_2 + Pos * 4
@@ -322,8 +322,8 @@ Public Class GeoidesOffice
                         If Colonnadx = True Then
                             Pos = RigaPrec * QuadroX + ColonnaSucc - 1
                             ContaPosizione += 1
-                            ValoriLat(ContaPosizione - 1, 0) = LatSup
-                            ValoriLat(ContaPosizione - 1, 1) = LatSopra
+                            ValoriLat(ContaPosizione - 1, 0) = If(Rovescio, LatSup, LatSotto)
+                            ValoriLat(ContaPosizione - 1, 1) = If(Rovescio, LatSopra, LatInf)
                             ValoriLon(ContaPosizione - 1, 0) = LonSup
                             ValoriLon(ContaPosizione - 1, 1) = LonDx
                             Stream.Position = Offset_2 + Pos * 4
@@ -339,7 +339,11 @@ Public Class GeoidesOffice
                     End If
                     Stream.Close()
                     Lettura.Close()
+                    End Using
+                    End Using
                 Catch ex As Exception
+                    PosizioneInGeo = -1
+                    Return False
                 End Try
             End If
             ' XDist and YDist are offsets from the cell's first corner along latitude and
@@ -472,6 +476,7 @@ Public Class GeoidesOffice
                 Return True
             End If
 
+            GeoidFileFormat = GeoidFileFormatEnum.Unknown
         End If
 
 
@@ -494,7 +499,13 @@ Public Class GeoidesOffice
 
             Dim Codifica As Encoding = Encoding.Default
             Dim Stream As New StreamReader(Filep, Codifica)
-            Dim Stream2 As New System.IO.FileStream(FileNew, System.IO.FileMode.Create)
+            Dim Stream2 As System.IO.FileStream = Nothing
+            Try
+                Stream2 = New System.IO.FileStream(FileNew, System.IO.FileMode.Create)
+            Catch ex As Exception
+                Stream.Close()
+                Throw
+            End Try
             Dim Scrivere As New System.IO.BinaryWriter(Stream2, Codifica)
             Dim Leggi As String = ""
             Try
@@ -590,8 +601,8 @@ Public Class GeoidesOffice
                 Rovescio = False
             End If
 
-            Dim Stream As New System.IO.FileStream(FileNew, FileMode.Open)
-            Dim Lettura As New System.IO.BinaryReader(Stream)
+            Using Stream As New System.IO.FileStream(FileNew, FileMode.Open)
+            Using Lettura As New System.IO.BinaryReader(Stream)
             Stream.Position = Offset_1
             LatMin = Lettura.ReadDouble              ' NS_MIN
             LatMax = Lettura.ReadDouble               ' NS_MAX    
@@ -603,14 +614,16 @@ Public Class GeoidesOffice
             QuadroX = Lettura.ReadInt32
             Lettura.Close()
             Stream.Close()
+            End Using
+            End Using
             Return True
         End If
         If Estensione = ".geo" Then
             FileNew = Filep
             Offset_1 = 48
             Offset_2 = 106
-            Dim Stream As New System.IO.FileStream(FileNew, FileMode.Open)
-            Dim Lettura As New System.IO.BinaryReader(Stream)
+            Using Stream As New System.IO.FileStream(FileNew, FileMode.Open)
+            Using Lettura As New System.IO.BinaryReader(Stream)
             Stream.Position = Offset_1
             ' A 2-byte ordering flag precedes the header, and 1 means rows from LatMax. Values
             ' start at 48 + 2 + 48 + 8 = 106.
@@ -628,6 +641,8 @@ Public Class GeoidesOffice
             QuadroX = Lettura.ReadInt32
             Lettura.Close()
             Stream.Close()
+            End Using
+            End Using
             Return True
 
         End If
