@@ -451,7 +451,7 @@ Public Module RefSysDatumDB
             sqlCmd.Dispose()
 
         Catch ex As Exception
-
+            Return False
         End Try
 
         Return True
@@ -948,7 +948,7 @@ Public Module RefSysDatumDB
 
     Public Sub RefSysList_LoadComboBox(combo As ComboBox, rec As CountryRefSystemData)
         combo.Text = rec.ToString
-        If combo.SelectedIndex < 0 Then combo.SelectedItem = 0
+        If combo.SelectedIndex < 0 AndAlso combo.Items.Count > 0 Then combo.SelectedIndex = 0
     End Sub
 
     ''' <summary>
