@@ -126,6 +126,10 @@ Public Module VarGlobal
             S = Replace(S, "°", " ")
             S = Replace(S, "'", " ")
             S = Replace(S, ChrW(24), " ")
+            Do While S.Contains("  ")
+                S = S.Replace("  ", " ")
+            Loop
+            S = S.Trim
             Tot = estrai(" ", S)
             Gradi = 0
             Primi = 0
@@ -392,7 +396,7 @@ Public Module VarGlobal
             Intestazione = Lettore.ReadLine
             Dim NumStaz As Integer = CInt(Val(Lettore.ReadLine))
             ReDim FieldBook(NumStaz - 1)
-            ' A snapshot cut short (ScriveUndo stops at a station without points) ends the reading.
+            ' A snapshot cut short ends the reading.
             For i As Integer = 1 To NumStaz
                 Dim Riga As String = Lettore.ReadLine
                 If Riga Is Nothing Then Exit For
@@ -596,14 +600,18 @@ Public Module VarGlobal
                 Exit Sub
             End If
             VLv = LVCalcolo
-            ' Any value of -1 or below, ValoreDaScartare included, gives zero distance and height
-            ' difference.
+            ' Any value of -1 or below gives zero distance. ValoreDaScartare gives the marker as
+            ' height difference and elevation, any other such value a zero height difference.
             If VLv > -1 Then
                 ' The distance is taken as slope and the reading as a zenith angle in grads. With
                 ' DT = 100 and LV = 90, Distanza is 98.769 and Dislivello is 15.643. LV = 100
                 ' gives a flat 100 with no height difference.
                 Distanza = DTCalcolo * Sin(VLv * Math.PI / 200) 'Distanza  orizzontale
                 Dislivello = DTCalcolo * Cos(VLv * Math.PI / 200) 'Dislivello
+            ElseIf VLv = ValoreDaScartare Then
+                Distanza = 0
+                Dislivello = ValoreDaScartare
+                QuotaP = ValoreDaScartare
             Else
                 Distanza = 0
                 Dislivello = 0
@@ -634,12 +642,12 @@ Public Module VarGlobal
             ' target's height.
             A = RaggioSferaLocale + QuotaS + HStazione + Dislivello
             B = Math.Sqrt(A * A + Distanza * Distanza)
-            QuotaP = B - RaggioSferaLocale - HPrisma
+            QuotaP = If(Dislivello = ValoreDaScartare, ValoreDaScartare, B - RaggioSferaLocale - HPrisma)
             ' Aux is the central angle in radians between station and target. It is set only
             ' inside this block, and it is read only when DistanzaSferica is true, which always
             ' enters this block.
             Aux = Atan(Distanza / (RaggioSferaLocale + QuotaS + HStazione))
-            QuotaP = B - RaggioSferaLocale - HPrisma
+            QuotaP = If(Dislivello = ValoreDaScartare, ValoreDaScartare, B - RaggioSferaLocale - HPrisma)
         End If
         If DislivelloSferico And Not Dislivello = ValoreDaScartare Then Dislivello = QuotaP - QuotaS
         If DistanzaSferica And Not Distanza = ValoreDaScartare Then
@@ -687,7 +695,7 @@ Public Module VarGlobal
         'Correzione e rifrazione zenitale
         CorrezioneZenitaleRifrazione(LvCorretta, LvCalcolo, LetturaVMedia, DistanzaMedia)
         'Correzione delle distanze: CostantePrisma, Temperatura, Pressione: a priori
-        CorreggeDistanzaCPTempPress(Temperatura, Pressione, DistanzaMedia, DtCorretta, DtCalcolo,
+        CorreggeDistanzaCPTempPress(Temperatura, Pressione, DtCorretta, DtCorretta, DtCalcolo,
                                     CostantePrisma)
         CalcolaDistanzaOrizzontale(DtCalcolo, LvCalcolo, HStazione, HPrisma, QuotaStazione, Quota,
                                    DtOrizzontale, Dislivello)
