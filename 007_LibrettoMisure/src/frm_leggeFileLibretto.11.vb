@@ -649,7 +649,7 @@ Partial Public Class frm_leggeFileLibretto
 		'SCIVER PRIMA LA STAZIONE
 		'POI I PUNTI
 
-		If ContaP < 2 Then Exit Sub
+		If ContaP < 1 Then Exit Sub
 		Dim Indice As Integer
 		For Indice = 1 To ContaP
 			If VarGlobal.FieldBook(Contas - 1).AttivoPunto(Indice - 1) > -10 Then
