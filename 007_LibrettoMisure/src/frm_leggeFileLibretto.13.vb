@@ -257,7 +257,7 @@ Partial Public Class frm_leggeFileLibretto
         'Cambiato click con e.ColmnIndex=0 accesso riga per environment
         Dim riga As Integer
         riga = e.RowIndex
-        If e.ColumnIndex = 0 Then
+        If e.ColumnIndex = 0 And riga >= 0 Then
             Try
                 ' The undo entry is written before the dialog opens. It is removed again on cancel
                 ' or when nothing changed, always together with decrementing ContaUndo.
@@ -286,7 +286,7 @@ Partial Public Class frm_leggeFileLibretto
                     Exit Sub
                 End If
                 'ricarica informazioni su datagrid
-                If punto.CancellaPunto = False And punto.CancellaStazione = False And punto.ModificaPuntoControllo = False And punto.ModificaPuntoSemplice = False Then
+                If punto.CancellaPunto = False And punto.CancellaStazione = False And punto.ModificaStazione = False And punto.ModificaPuntoControllo = False And punto.ModificaPuntoSemplice = False Then
                     CancellaUltimoUndo(ContaUndo)
                     ContaUndo -= 1
                     punto.Close()
@@ -750,7 +750,6 @@ Partial Public Class frm_leggeFileLibretto
 
     Private Sub ToolStripMenuItem11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         'doUndo
-        ScriveUndo()
         CancellaLinee()
 
     End Sub
