@@ -17,7 +17,7 @@ Partial Public Class frm_leggeFileLibretto
         Dim cambiatostazione As Boolean
 
         '== cosa devo modificare?
-        Select Case Cmax
+        Select Case Cmin
             ' Columns 2 and 4 are the station and point heights written below, so the dialog is
             ' set to numeric input for them.
             Case 2, 4
@@ -82,7 +82,11 @@ Partial Public Class frm_leggeFileLibretto
                     '== modifico una sola volta stazione o punto
                     If k = Rmin Then
                         NuovoValore = frm_modificavalore.ValoreStringa
-                        VecchioValore = FieldBook(stazione - 1).NomePunto(punto - 1)
+                        If Cmin = 1 Then
+                            VecchioValore = FieldBook(stazione - 1).NomeStazione
+                        Else
+                            VecchioValore = FieldBook(stazione - 1).NomePunto(punto - 1)
+                        End If
                         Dim trovato As Boolean
                         trovato = False
                         Dim c As Integer
@@ -114,7 +118,7 @@ Partial Public Class frm_leggeFileLibretto
                         End If
 
                         '== aggiorno in memoria per tutti i dati
-                        If (frm_controllapunto.chk_assegnatuttestazioni.Checked Or frm_controllapunto.chk_assegnatuttiosservati.Checked) And trovato Then
+                        If (frm_controllapunto.chk_assegnatuttestazioni.Checked Or frm_controllapunto.chk_assegnatuttiosservati.Checked) Then
                             '== flag scrive misure per scrivere la misure assegnate a tutte le stazioni o i punti
                             cambiatostazione = True
                             '== in esecuzione segnalo...devo attendere
@@ -175,9 +179,9 @@ Partial Public Class frm_leggeFileLibretto
         Next
 
         Me.Cursor = Cursors.WaitCursor
-        ' After a global rename only the rows Rmin..Rmax are redrawn and re-corrected. Otherwise
-        ' the whole grid is rebuilt from FieldBook.
-        If cambiatostazione = True Then
+        ' Without a global rename only the rows Rmin..Rmax are redrawn and re-corrected. After a
+        ' global rename the whole grid is rebuilt from FieldBook.
+        If cambiatostazione = False Then
             Dim coloreoriginale As Color
             For k = Rmin To Rmax
                 stazione = IndGriglia(k).stazione
@@ -208,7 +212,6 @@ Partial Public Class frm_leggeFileLibretto
         frm_modificavalore.Dispose()
     End Sub
     Private Sub ToolStripMenuItem9_Click(sender As Object, e As EventArgs)
-        ScriveUndo()
         CancellaLinee()
     End Sub
 
