@@ -205,6 +205,7 @@ Partial Public Class frm_leggeFileLibretto
 
     Sub ConsegnaPuntiDaLibretto()
         ContaPunti = 0
+        Erase CoordP
         Dim NumStaz As Integer
         Try
             ' Length on a Nothing array throws, so an empty field book gives zero stations.
