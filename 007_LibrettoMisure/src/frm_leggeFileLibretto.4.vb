@@ -131,11 +131,12 @@ Partial Public Class frm_leggeFileLibretto
             If ScriveReport = True Then
 
                 ' The report body goes to reportlib_2.prt in ThpTempDir. If it cannot be created,
-                ' the error is ignored and report writing stays switched on.
+                ' report writing is switched off.
                 myStream = New StreamWriter(ThpTempDir & "\reportlib_2.prt")
             End If
 
         Catch myException As Exception
+            ScriveReport = False
 
 
         End Try
@@ -181,7 +182,6 @@ Partial Public Class frm_leggeFileLibretto
                 line1 = fIn.ReadLine
 
                 estrai(",", line1)
-                NomeLibretto = StrEstr(0).Trim
 
                 ' Blank lines are skipped completely and produce no element.
                 If line1.Trim <> "" Then
@@ -264,12 +264,12 @@ Partial Public Class frm_leggeFileLibretto
                                 TempoMisura = StrEstr(8.ToString) + " " + StrEstr(9).ToString
                                 Try
                                     ' The stored value is ten times the temperature; for example,
-                                    ' 215 becomes 21.5. The factor below is applied only when the
+                                    ' 215 becomes 21.5. The conversion below is applied only when the
                                     ' header unit is 2 (°F).
                                     Temperatura = CDbl(Val(StrEstr(12).Replace(",", ".")) / 10)
                                     'Nei Foif il valore va diviso per 10
                                     If UnitàTemperatura = 2 Then
-                                        Temperatura *= 0.4716981132075472
+                                        Temperatura = (Temperatura - 32) * 5 / 9
 
                                     End If
                                 Catch ex As Exception
@@ -511,7 +511,9 @@ Partial Public Class frm_leggeFileLibretto
 
                 MessaggiReport()
             Catch myException As Exception
-
+                If myStream IsNot Nothing Then myStream.Close()
+                Me.Cursor = Cursors.Default
+                MessageBox.Show(myException.Message)
             End Try
         Else
             Try
@@ -521,6 +523,7 @@ Partial Public Class frm_leggeFileLibretto
             Catch myException As Exception
 
             End Try
+            Me.Cursor = Cursors.Default
         End If
         Noclick = False
 
