@@ -45,6 +45,7 @@ Partial Public Class frm_leggeFileLibretto
         Pressione = 760
 
 
+        TrasferisceInLibretto = rbt_Libretto.Checked
         If TrasferisceInLibretto Then
             DataGridViewMisure.Visible = True
             DataGridViewMisure.BringToFront()
@@ -65,13 +66,13 @@ Partial Public Class frm_leggeFileLibretto
         Dim PuntoPrecedente As String
         Dim ok As Integer
 
-        ' If the report file cannot be created, the error is ignored and reading carries on.
+        ' If the report file cannot be created, report writing is switched off and reading carries on.
         Try
             If ScriveReport = True Then
                 myStream = New StreamWriter(ThpTempDir & "\" & "reportlib_2.prt")
             End If
         Catch ex As Exception
-
+            ScriveReport = False
         End Try
         RigheTab = 3 ' contatore delle righe per la matrice inserita nella stampa Libretto
         ContaStazioni = 0 ' contatore delle stazioni
