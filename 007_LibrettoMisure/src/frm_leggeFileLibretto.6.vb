@@ -59,6 +59,7 @@ Partial Public Class frm_leggeFileLibretto
     Me.Pressione = 760
 
 
+    Me.TrasferisceInLibretto = Me.rbt_Libretto.Checked
     If Me.TrasferisceInLibretto Then
       Me.DataGridViewMisure.Visible = True
       Me.DataGridViewMisure.BringToFront()
@@ -78,6 +79,7 @@ Partial Public Class frm_leggeFileLibretto
         Me.myStream = New System.IO.StreamWriter(Me.ThpTempDir & "\reportlib_2.prt")
       End If
     Catch ex As Exception
+      Me.ScriveReport = False
     End Try
 
     'aggiorna data grid libretti
@@ -205,6 +207,7 @@ Partial Public Class frm_leggeFileLibretto
             'rispetto gli altri punti della stessa battuta
 
             HStazione = 0
+            Hstaz = 0
             Hprisma = 0
             Try
               For ind As Integer = 1 To 2
@@ -278,10 +281,13 @@ Partial Public Class frm_leggeFileLibretto
 
             PuntoLibretto = ""
             LetturaOrizzontale = -1
+            LetturaVerticale = -1
+            DistanzaInclinata = 0
+            DtOrizzontale = 0
 
 
-            ' LetturaVerticale, DistanzaInclinata and DtOrizzontale are not reset for these codes,
-            ' so a line without ZE, SD or HD keeps the previous line's values.
+            ' LetturaVerticale, DistanzaInclinata and DtOrizzontale are reset for these codes too,
+            ' so a line without ZE, SD or HD does not keep the previous line's values.
             Try 'cerca dati sullo stesso rigo
               For ind As Integer = 1 To IndicePar - 1
 
@@ -554,6 +560,7 @@ Partial Public Class frm_leggeFileLibretto
 
       MediaPunti()
       ScriveInGrigliaPunti()
+      Me.Cursor = Cursors.Default
 
     End If
     Noclick = False
