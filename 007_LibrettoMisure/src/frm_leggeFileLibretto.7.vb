@@ -47,6 +47,8 @@ Partial Public Class frm_leggeFileLibretto
         Temperatura = 20
         Pressione = 760
 
+        TrasferisceInLibretto = rbt_Libretto.Checked
+
         If TrasferisceInLibretto Then
             DataGridViewMisure.Visible = True
             DataGridViewMisure.BringToFront()
@@ -66,6 +68,7 @@ Partial Public Class frm_leggeFileLibretto
                 myStream = New IO.StreamWriter(ThpTempDir & "\reportlib_2.prt")
             End If
         Catch ex As Exception
+            ScriveReport = False
         End Try
 
 
