@@ -406,7 +406,7 @@ Partial Public Class frm_leggeFileLibretto
                         If Mid(VarGlobal.StrEstr(i - 1), 6, 1) = "8" Then scale = 100000
 
                         Try
-                            Hstaz = Val(Replace(Mid(VarGlobal.StrEstr(i - 1), 7), ",", ",")) / scale
+                            Hstaz = Val(Replace(Mid(VarGlobal.StrEstr(i - 1), 7), ",", ".")) / scale
                         Catch ex As Exception
                         End Try
 
