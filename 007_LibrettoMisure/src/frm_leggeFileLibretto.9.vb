@@ -336,12 +336,12 @@ Partial Public Class frm_leggeFileLibretto
 
                             ' 0 unless the tolerance check below marks the point.
                             AttivoPunto = 0 'non faccio niente
-                            ' Out-of-tolerance pairs are logged with the current station and
-                            ' point counters, and the point is stored with AttivoPunto -2
-                            ' rather than being dropped.
+                            ' Out-of-tolerance pairs are logged with the current station
+                            ' counter and the paired point's index, and the point is stored
+                            ' with AttivoPunto -2 rather than being dropped.
                             If ControlloLettureF = True Then
                                 'cancello la misura 
-                                IncreContaf(NomeStazione, PuntoLibretto, ContaStazioni, ContaPunti, 0)
+                                IncreContaf(NomeStazione, PuntoLibretto, ContaStazioni, Ind, 0)
                                 LettureFuoriTolleranza(contaFt - 1).TipoMisura = False
                                 AttivoPunto = -2 'punto velato
                             End If
