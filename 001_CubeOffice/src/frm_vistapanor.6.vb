@@ -153,7 +153,7 @@ Partial Public Class frm_vistapanor
         ReDim DistTri(0)
         Dim MaxZ As Double
         Dim MinZ As Double
-        MaxZ = 1 * 10 ^ (-30)
+        MaxZ = -1 * 10 ^ (30)
         ' MinZ starts far above any unit dot product, so the first face lowers it.
         MinZ = 1 * 10 ^ (30)
         Offset.x = 0 : Offset.y = 1 : Offset.z = 0 'metto un offset perchè con angoli verticali=50 (alzato 45°) le irradiazioni non si vedevano, il bordo dei triangoli si sovrapponeva a questi e dal punto di vista lo vedevi sparire
@@ -654,7 +654,7 @@ Partial Public Class frm_vistapanor
                             If TypDes.TipoLin = 1 Then
                                 BufferGraphic.DrawLine(MyPen, RealToScreenX(From3Dto2DX(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypDes.Vertex(2).x - OrigineVista3DX, TypDes.Vertex(2).y - OrigineVista3DY, TypDes.Vertex(2).z - OrigineVista3DZ)), RealToScreenY(From3Dto2DY(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypDes.Vertex(2).x - OrigineVista3DX, TypDes.Vertex(2).y - OrigineVista3DY, TypDes.Vertex(2).z - OrigineVista3DZ)), RealToScreenX(From3Dto2DX(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypDes.Vertex(4).x - OrigineVista3DX, TypDes.Vertex(4).y - OrigineVista3DY, TypDes.Vertex(4).z - OrigineVista3DZ)), RealToScreenY(From3Dto2DY(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypDes.Vertex(4).x - OrigineVista3DX, TypDes.Vertex(4).y - OrigineVista3DY, TypDes.Vertex(4).z - OrigineVista3DZ)))
                             ElseIf TypDes.TipoLin = 2 Then
-                                MyBrushZ = New Drawing.SolidBrush(MyPen.Color)
+                                MyBrushZ.Color = MyPen.Color
                                 ReDim PuntiF(2)
                                 PuntiF(0).X = RealToScreenX(From3Dto2DX(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypDes.Vertex(2).x - OrigineVista3DX, TypDes.Vertex(2).y - OrigineVista3DY, TypDes.Vertex(2).z - OrigineVista3DZ))
                                 PuntiF(0).Y = RealToScreenY(From3Dto2DY(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypDes.Vertex(2).x - OrigineVista3DX, TypDes.Vertex(2).y - OrigineVista3DY, TypDes.Vertex(2).z - OrigineVista3DZ))
@@ -688,7 +688,7 @@ Partial Public Class frm_vistapanor
                             End If
                         Case Tipo_entita.POLYLINE3D
                             ReDim PuntiF(TypDes.Num - 1)
-                            chiuso = False
+                            chiuso = True
                             For ic1 = 1 To TypDes.Num
                                 PuntiF(ic1 - 1).X = RealToScreenX(From3Dto2DX(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypDes.Vertex(ic1).x - OrigineVista3DX, TypDes.Vertex(ic1).y - OrigineVista3DY, TypDes.Vertex(ic1).z - OrigineVista3DZ))
                                 PuntiF(ic1 - 1).Y = RealToScreenY(From3Dto2DY(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypDes.Vertex(ic1).x - OrigineVista3DX, TypDes.Vertex(ic1).y - OrigineVista3DY, TypDes.Vertex(ic1).z - OrigineVista3DZ))
@@ -756,22 +756,22 @@ Partial Public Class frm_vistapanor
                 ' The border colour index picks which ramp shades the face. 1, 10 to 39 and 240 to
                 ' 249 use ColDirLum; 2 and 40 to 79 use ColDirLum45; and so on up to 7 to 9 and
                 ' 250 to 255, which use ColDirLumZ. An index of 0 or above 255 matches no case, so
-                ' MyBrushZ keeps whatever brush it held before.
+                ' MyBrushZ keeps whatever colour it held before.
                 Select Case TriModel(icc).idBorderColor
                     Case 1, 10 To 39, 240 To 249
-                        MyBrushZ = New SolidBrush(ColDirLum(FillCol))
+                        MyBrushZ.Color = ColDirLum(FillCol)
                     Case 2, 40 To 79
-                        MyBrushZ = New SolidBrush(ColDirLum45(FillCol))
+                        MyBrushZ.Color = ColDirLum45(FillCol)
                     Case 3, 80 To 119
-                        MyBrushZ = New SolidBrush(ColDirLum90(FillCol))
+                        MyBrushZ.Color = ColDirLum90(FillCol)
                     Case 4, 120 To 159
-                        MyBrushZ = New SolidBrush(ColDirLum135(FillCol))
+                        MyBrushZ.Color = ColDirLum135(FillCol)
                     Case 5, 160 To 199
-                        MyBrushZ = New SolidBrush(ColDirLum180(FillCol))
+                        MyBrushZ.Color = ColDirLum180(FillCol)
                     Case 6, 200 To 239
-                        MyBrushZ = New SolidBrush(ColDirLum225(FillCol))
+                        MyBrushZ.Color = ColDirLum225(FillCol)
                     Case 7, 8, 9, 250 To 255
-                        MyBrushZ = New SolidBrush(ColDirLumZ(FillCol))
+                        MyBrushZ.Color = ColDirLumZ(FillCol)
                 End Select
                 BufferGraphic.FillPolygon(MyBrushZ, PuntiF)
                 BufferGraphic.DrawLines(MyPen, PuntiF)
@@ -914,7 +914,7 @@ Partial Public Class frm_vistapanor
                         PuntiF(ic2 - 1).X = RealToScreenX(From3Dto2DX(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypCont.vertex(ic2).x - OrigineVista3DX, TypCont.vertex(ic2).y - OrigineVista3DY, TypCont.vertex(ic2).z - OrigineVista3DZ))
                         PuntiF(ic2 - 1).Y = RealToScreenY(From3Dto2DY(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypCont.vertex(ic2).x - OrigineVista3DX, TypCont.vertex(ic2).y - OrigineVista3DY, TypCont.vertex(ic2).z - OrigineVista3DZ))
                     Next
-                    MyBrushZ = New Drawing.SolidBrush(Color.FromArgb(128, Color.Orange))
+                    MyBrushZ.Color = Color.FromArgb(128, Color.Orange)
                     BufferGraphic.FillPolygon(MyBrushZ, PuntiF)
                 End If
                 If TypCont.Tipo = 4 Then
@@ -923,7 +923,7 @@ Partial Public Class frm_vistapanor
                         PuntiF(ic2 - 1).X = RealToScreenX(From3Dto2DX(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypCont.vertex(ic2).x - OrigineVista3DX, TypCont.vertex(ic2).y - OrigineVista3DY, TypCont.vertex(ic2).z - OrigineVista3DZ))
                         PuntiF(ic2 - 1).Y = RealToScreenY(From3Dto2DY(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypCont.vertex(ic2).x - OrigineVista3DX, TypCont.vertex(ic2).y - OrigineVista3DY, TypCont.vertex(ic2).z - OrigineVista3DZ))
                     Next
-                    MyBrushZ = New Drawing.SolidBrush(Color.FromArgb(128, Color.White))
+                    MyBrushZ.Color = Color.FromArgb(128, Color.White)
                     BufferGraphic.FillPolygon(MyBrushZ, PuntiF)
                 End If
                 If TypCont.Tipo = 5 Then
@@ -932,7 +932,7 @@ Partial Public Class frm_vistapanor
                         PuntiF(ic2 - 1).X = RealToScreenX(From3Dto2DX(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypCont.vertex(ic2).x - OrigineVista3DX, TypCont.vertex(ic2).y - OrigineVista3DY, TypCont.vertex(ic2).z - OrigineVista3DZ))
                         PuntiF(ic2 - 1).Y = RealToScreenY(From3Dto2DY(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypCont.vertex(ic2).x - OrigineVista3DX, TypCont.vertex(ic2).y - OrigineVista3DY, TypCont.vertex(ic2).z - OrigineVista3DZ))
                     Next
-                    MyBrushZ = New Drawing.SolidBrush(Color.FromArgb(128, Color.Gray))
+                    MyBrushZ.Color = Color.FromArgb(128, Color.Gray)
                     BufferGraphic.FillPolygon(MyBrushZ, PuntiF)
                 End If
                 If TypCont.Tipo = 6 Then
@@ -941,7 +941,7 @@ Partial Public Class frm_vistapanor
                         PuntiF(ic2 - 1).X = RealToScreenX(From3Dto2DX(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypCont.vertex(ic2).x - OrigineVista3DX, TypCont.vertex(ic2).y - OrigineVista3DY, TypCont.vertex(ic2).z - OrigineVista3DZ))
                         PuntiF(ic2 - 1).Y = RealToScreenY(From3Dto2DY(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, TypCont.vertex(ic2).x - OrigineVista3DX, TypCont.vertex(ic2).y - OrigineVista3DY, TypCont.vertex(ic2).z - OrigineVista3DZ))
                     Next
-                    MyBrushZ = New Drawing.SolidBrush(Color.FromArgb(128, Color.Cyan))
+                    MyBrushZ.Color = Color.FromArgb(128, Color.Cyan)
                     BufferGraphic.FillPolygon(MyBrushZ, PuntiF)
                 End If
             End If
@@ -959,7 +959,11 @@ Partial Public Class frm_vistapanor
 
         ' Everything above went to BufferGraphic. This copies BufferBitmapVP onto the control at
         ' its top-left corner, and is skipped when no bitmap exists.
-        If BufferBitmapVP IsNot Nothing Then PicView.CreateGraphics.DrawImage(BufferBitmapVP, 0, 0)
+        If BufferBitmapVP IsNot Nothing Then
+            Using viewGraphics As Graphics = PicView.CreateGraphics
+                viewGraphics.DrawImage(BufferBitmapVP, 0, 0)
+            End Using
+        End If
 
 
     End Sub
