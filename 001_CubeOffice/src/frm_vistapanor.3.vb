@@ -183,6 +183,7 @@ Partial Public Class frm_vistapanor
 
         Try
 
+            If BufferGraphicVPTemp IsNot Nothing Then BufferGraphicVPTemp.Dispose()
             BufferGraphicVPTemp = Graphics.FromImage(BufferBitmapVPTemp)
             SetGDIPerformance(BufferGraphicVPTemp, 1)
             BufferGraphicVPTemp.DrawImage(BufferBitmapVP, 0, 0)
