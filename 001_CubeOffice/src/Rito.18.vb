@@ -1094,7 +1094,7 @@ Partial Public Class rito
 
         'Disegno sorgent o riceventi della strumentazione gps
         If VarCmdP = "vernorm" And VarCmdS = 2 Or VarCmdP = "adattalib" And VarCmdS = 2 Then
-            Dim PicBan As New Bitmap(My.Resources.bandiera)
+            Dim PicBan As Bitmap = My.Resources.bandiera
             PicBan.MakeTransparent(Color.Magenta)
             For I = 1 To CoordRelX.GetUpperBound(0)
                 ' The bitmap is shifted 16 px left and 32 px up so it stands above the projected
