@@ -44,7 +44,7 @@ Partial Public Class rito
 
         ElseIf VarCmdS = 2 Then
             'Secondo punto
-            EstraiCoordinate(StriCmd, P1, tipo, beta, "")
+            If Not EstraiCoordinate(StriCmd, P1, tipo, beta, "") Then Exit Sub
             ' A second point on top of the first is ignored and the command stays at step 2.
             If Not fCAD.PuntiCoincidenti(P1Click.x, P1Click.y, P1.x, P1.y) Then
                 P2Click = P1
@@ -57,7 +57,7 @@ Partial Public Class rito
         ElseIf VarCmdS = 3 Then
             'Terzo punto
 
-            EstraiCoordinate(StriCmd, P1, tipo, raggio, "")
+            If Not EstraiCoordinate(StriCmd, P1, tipo, raggio, "") Then Exit Sub
 
             If tipo = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, P1.x, P1.y, P1.z, 0)
 
