@@ -147,8 +147,10 @@ Partial Public Class rito
                 ' the redraw is skipped.
                 Try
                     'prepariamo su memoria il disegno in alta definizione
-                    BufferBitmap3D = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, PicCAD3D.CreateGraphics())
-                    BufferBitmapTemp = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, PicCAD3D.CreateGraphics())
+                    Using grPanel As Graphics = PicCAD3D.CreateGraphics()
+                        BufferBitmap3D = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, grPanel)
+                        BufferBitmapTemp = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, grPanel)
+                    End Using
                     BufferGraphic3D = Graphics.FromImage(BufferBitmap3D)
                     SetGDIPerformance(BufferGraphic3D, 0)
 
@@ -174,19 +176,22 @@ Partial Public Class rito
         azzeramentoRettangle.Width = PicCAD3DCont.Width
         azzeramentoRettangle.X = 0
         azzeramentoRettangle.Y = 8
+        myLGBrush.Dispose()
         myLGBrush = New LinearGradientBrush(azzeramentoRettangle, SystemColors.ControlDarkDark, SystemColors.ControlDark, 90, False)
         e.Graphics.FillRectangle(myLGBrush, azzeramentoRettangle)
         azzeramentoRettangle.Height = 16
-        azzeramentoRettangle.Width = PicCADPiantaCont.Width
+        azzeramentoRettangle.Width = PicCAD3DCont.Width
         azzeramentoRettangle.X = 0
         azzeramentoRettangle.Y = 0
         Dim myPen As New Pen(SystemColors.ActiveBorder)
         myPen.Width = 1
         e.Graphics.DrawRectangle(myPen, azzeramentoRettangle)
-        e.Graphics.DrawString(MsgLoader.GetMsg(561), New Font("Microsoft Sans Serif", 9, FontStyle.Regular), New SolidBrush(SystemColors.ControlLightLight), 3, 0)
+        Using myFont As New Font("Microsoft Sans Serif", 9, FontStyle.Regular), myTextBrush As New SolidBrush(SystemColors.ControlLightLight)
+            e.Graphics.DrawString(MsgLoader.GetMsg(561), myFont, myTextBrush, 3, 0)
+        End Using
         Dim myBrush As New SolidBrush(SystemColors.Control)
         e.Graphics.FillRectangle(myBrush, 1, 39, 23, 20)
-        e.Graphics.FillRectangle(myBrush, 1, BarraProsp.Top + BarraProsp.Height, BarraProsp.Top + BarraProsp.Height + 23, 20)
+        e.Graphics.FillRectangle(myBrush, 1, BarraProsp.Top + BarraProsp.Height, 23, 20)
         e.Graphics.DrawImage(My.Resources.assonometria, 5, 41, 16, 16)
         e.Graphics.DrawImage(My.Resources.prospettiva, 5, BarraProsp.Top + BarraProsp.Height + 1, 16, 16)
         myBrush.Dispose()
@@ -300,7 +305,7 @@ Partial Public Class rito
                 ' stored as 1.
                 App_Contorno.SupCens += (((App_Contorno.vertex(i).x - App_Contorno.vertex(i - 1).x) * (App_Contorno.vertex(i).y + App_Contorno.vertex(i - 1).y)) / 2)
                 App_Contorno.Perimetro += Math.Sqrt(((App_Contorno.vertex(i).x - App_Contorno.vertex(i - 1).x) * (App_Contorno.vertex(i).x - App_Contorno.vertex(i - 1).x)) + ((App_Contorno.vertex(i).y - App_Contorno.vertex(i - 1).y) * (App_Contorno.vertex(i).y - App_Contorno.vertex(i - 1).y)))
-                App_Contorno.PerimetroInclinato = App_Contorno.Perimetro + Math.Sqrt((App_Contorno.vertex(i).z - App_Contorno.vertex(i - 1).z) * (App_Contorno.vertex(i).z - App_Contorno.vertex(i - 1).z))
+                App_Contorno.PerimetroInclinato += Math.Sqrt(((App_Contorno.vertex(i).x - App_Contorno.vertex(i - 1).x) * (App_Contorno.vertex(i).x - App_Contorno.vertex(i - 1).x)) + ((App_Contorno.vertex(i).y - App_Contorno.vertex(i - 1).y) * (App_Contorno.vertex(i).y - App_Contorno.vertex(i - 1).y)) + ((App_Contorno.vertex(i).z - App_Contorno.vertex(i - 1).z) * (App_Contorno.vertex(i).z - App_Contorno.vertex(i - 1).z)))
             End If
         Next
         If App_Contorno.SupCens < 0 Then
@@ -393,11 +398,15 @@ Partial Public Class rito
                         End If
                     End If
                 End If
+                PenBack.Dispose()
             Next
         End With
+        myPen.Dispose()
         ' Drawing goes into the plan buffer first and is then copied to the panel in one piece.
         If Not BufferBitmapPianta Is Nothing Then
-            PicCADPianta.CreateGraphics().DrawImage(BufferBitmapPianta, 0, 0)
+            Using grPianta As Graphics = PicCADPianta.CreateGraphics()
+                grPianta.DrawImage(BufferBitmapPianta, 0, 0)
+            End Using
         End If
     End Sub
     '-----------------------------------------------------------------------
@@ -448,13 +457,13 @@ Partial Public Class rito
                                 ' EquazioneRetta gives x as a function of y, so App_Nord here is
                                 ' the segment's x at the click's y; Nord is used as y and Est as
                                 ' x. App_Dist > 0 keeps crossings at smaller x than the click. The
-                                ' product test keeps only crossings between the segment's end x
+                                ' product test keeps only crossings between the segment's end y
                                 ' values, and the nearest one becomes the start. Example: segment
                                 ' (0,0)-(0,10), click (5,3): crossing x 0, distance 5.
                                 App_Nord = (Nord * App_Em) + App_En
                                 App_Dist = (Est - App_Nord)
                                 If App_Dist > 0 Then
-                                    If (App_Nord - X1) * (App_Nord - X2) <= 0 Then
+                                    If (Nord - Y1) * (Nord - Y2) <= 0 Then
                                         N_IntEnt = N_IntEnt + 1
                                         If N_IntEnt = 1 Then
                                             ind_Entita = Ind
@@ -487,7 +496,7 @@ Partial Public Class rito
                                         App_Nord = (Nord * App_Em) + App_En
                                         App_Dist = (Est - App_Nord)
                                         If App_Dist > 0 Then
-                                            If (App_Nord - X1) * (App_Nord - X2) <= 0 Then
+                                            If (Nord - Y1) * (Nord - Y2) <= 0 Then
                                                 N_IntEnt = N_IntEnt + 1
                                                 If N_IntEnt = 1 Then
                                                     ind_Entita = Ind
