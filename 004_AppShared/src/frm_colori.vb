@@ -35,7 +35,9 @@ Public Class frm_colori
 
         Dim Qta, ColorIndex As Integer
 
-        Dim Img As Bitmap = New Bitmap(PicColor.Size.Width, PicColor.Size.Height, PicColor.CreateGraphics)
+        Dim PicGrp As Graphics = PicColor.CreateGraphics
+        Dim Img As Bitmap = New Bitmap(PicColor.Size.Width, PicColor.Size.Height, PicGrp)
+        PicGrp.Dispose()
 
         Dim Grp As Graphics = Graphics.FromImage(Img)
 
@@ -334,6 +336,8 @@ Public Class frm_colori
             RIFERIMENTO = 18
 
         End If
+
+        If RIFERIMENTO = 0 Then Exit Sub
 
         ' The X ranges are inclusive and leave a 1 px gap between columns. For example, a click at
         ' X=23 matches no band and leaves the current choice unchanged.
