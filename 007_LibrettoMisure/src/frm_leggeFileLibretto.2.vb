@@ -131,7 +131,7 @@ Partial Public Class frm_leggeFileLibretto
 				ComeRappresento = enAngleFormat.Seconds
 			End If
 			NomeEllissoide = ComboBoxEllissoidi.Text
-			LatitudineApprossimata = Val(Replace(TextBoxLatitudine.Text, ", ", "."))
+			LatitudineApprossimata = Val(Replace(TextBoxLatitudine.Text, ",", "."))
 			CalcolaSferaLocale()
 			TextBoxSferaLocale.Text = MyOutFormat(RaggioSferaLocale, "0.000", 0)
 
@@ -152,10 +152,10 @@ Partial Public Class frm_leggeFileLibretto
 			DislivelloSferico = CheckBoxSfericitàDislivelli.Checked
 			ConsideraRifrazione = CheckBoxRifrazione.Checked
 			DistanzaLivelloMare = RadioButtonLivelloMare.Checked
-			RifrazioneAtmosferica = Val(Replace(TextBoxRifrazione.Text, ", ", "."))
-			QuotaMediaLavoro = Val(Replace(TextBoxQuotaMedia.Text, ", ", "."))
-			Dim LOt As Double = Val(Replace(TextBoxTolleranzaLO.Text, ", ", "."))
-			Dim LVt As Double = Val(Replace(TextBoxTolleranzaLV.Text, ", ", "."))
+			RifrazioneAtmosferica = Val(Replace(TextBoxRifrazione.Text, ",", "."))
+			QuotaMediaLavoro = Val(Replace(TextBoxQuotaMedia.Text, ",", "."))
+			Dim LOt As Double = Val(Replace(TextBoxTolleranzaLO.Text, ",", "."))
+			Dim LVt As Double = Val(Replace(TextBoxTolleranzaLV.Text, ",", "."))
 			If RappresentazioneAngolare = listRappresentazioneAngolare.Items.Item(1) Then
 				'### le tolleranze LO e LV sono espresse in *g
 				'### quindi se sono espresse in secondi va moltiplicato per 100/324000
@@ -164,13 +164,13 @@ Partial Public Class frm_leggeFileLibretto
 			End If
 			TolleranzaLO = LOt
 			TolleranzaLV = LVt
-			TolleranzaDT = Val(Replace(TextBoxTolleranzaDT.Text, ", ", "."))
-			TolleranzaEN = Val(Replace(TextBoxTollCoordinate.Text, ", ", "."))
-			TolleranzaQt = Val(Replace(TextBoxTollQuota.Text, ", ", "."))
+			TolleranzaDT = Val(Replace(TextBoxTolleranzaDT.Text, ",", "."))
+			TolleranzaEN = Val(Replace(TextBoxTollCoordinate.Text, ",", "."))
+			TolleranzaQt = Val(Replace(TextBoxTollQuota.Text, ",", "."))
 
 			NomeFonteTXT = lbl_font.Text
-			DimSimboliTopo = Val(Replace(txtDimSimbolo.Text, ", ", "."))
-			DimTestiFonte = Val(Replace(txtDimFont.Text, ", ", "."))
+			DimSimboliTopo = Val(Replace(txtDimSimbolo.Text, ",", "."))
+			DimTestiFonte = Val(Replace(txtDimFont.Text, ",", "."))
 			LayerPuntiNoti = lstLayerNoti.Text
 			LayerPuntiStazione = lstLayerStaz.Text
 			LayerPuntiDet = lstLayerDett.Text
@@ -455,7 +455,7 @@ Partial Public Class frm_leggeFileLibretto
 				k = 0
 				Do
 					k = k + 1
-					If k >= NumPunt Then Exit Do
+					If k > NumPunt Then Exit Do
 					' Points flagged 1 are removed by shifting the later entries of the station
 					' down one place.
 					If FieldBook(i - 1).AttivoPunto(k - 1) = 1 And Not FieldBook(i - 1).NomePunto(k - 1) = "" Then
@@ -464,6 +464,7 @@ Partial Public Class frm_leggeFileLibretto
 							SlittaMenoUno(i, j) 'nella lista delle misure dello stazionamento
 						Next j
 						NumPunt = NumPunt - 1
+						k = k - 1
 					End If
 				Loop
 				' The station arrays are resized only when at least one point was removed.
@@ -491,7 +492,7 @@ Partial Public Class frm_leggeFileLibretto
 			Try
 				' The table body goes to reportlib_2.prt during the station loop. The header goes
 				' to reportlib_1.prt only afterwards, and FormaFileTabella runs once both are
-				' closed. Errors in this block are silently ignored.
+				' closed. Errors in this block are shown in a message.
 				myStream.Close()
 				myStream.Dispose()
 				myStream = New StreamWriter(ZalvoroTempDir & "\reportlib_1.prt")
@@ -499,7 +500,8 @@ Partial Public Class frm_leggeFileLibretto
 				myStream.Close()
 				myStream.Dispose()
 				FormaFileTabella()
-			Catch
+			Catch ex As Exception
+				MessageBox.Show(ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			End Try
 		End If
 		Bianco = False
