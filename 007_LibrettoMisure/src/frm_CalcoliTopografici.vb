@@ -1469,8 +1469,10 @@ Public Class frm_CalcoliTopografici
                                    FieldBook(i - 1).SimboloStazione)
 
                 ' The point count comes before the points so a reader knows how many lines follow.
-                StreamScrive.WriteLine(FieldBook(i - 1).NomePunto.Length.ToString)
-                For ii = 1 To FieldBook(i - 1).NomePunto.Length
+                Dim numP As Integer = 0
+                If FieldBook(i - 1).NomePunto IsNot Nothing Then numP = FieldBook(i - 1).NomePunto.Length
+                StreamScrive.WriteLine(numP.ToString)
+                For ii = 1 To numP
                     StreamScrive.WriteLine(FieldBook(i - 1).NomePunto(ii - 1) & ChrW(1) &
                                        FieldBook(i - 1).HpPunto(ii - 1).ToString.Replace(",", ".") & ChrW(1) &
                                        FieldBook(i - 1).InfoPunto(ii - 1) & ChrW(1) &
