@@ -136,7 +136,7 @@ Partial Public Class rito
         ElseIf VarCmdS = 2 Then
             'Raggio
 
-            EstraiCoordinate(StriCmd, P1, tipo, beta, "")
+            If Not EstraiCoordinate(StriCmd, P1, tipo, beta, "") Then Exit Sub
 
             If tipo = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, P1.x, P1.y, P1.z, 0)
 
@@ -249,7 +249,7 @@ ExitFunc:
             'Il punto che definisce il primo semiasse
 
 
-            EstraiCoordinate(StriCmd, P1, tipo, beta, "")
+            If Not EstraiCoordinate(StriCmd, P1, tipo, beta, "") Then Exit Sub
 
             If tipo = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, P1.x, P1.y, P1.z, 0)
 
@@ -275,7 +275,7 @@ ExitFunc:
         ElseIf VarCmdS = 3 Then
             'Il punto che definisce il secondo semiasse
 
-            EstraiCoordinate(StriCmd, P1, tipo, beta, "")
+            If Not EstraiCoordinate(StriCmd, P1, tipo, beta, "") Then Exit Sub
 
             If tipo = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, P1.x, P1.y, P1.z, 0)
 
@@ -602,7 +602,7 @@ ExitFunc:
 
         ElseIf VarCmdS = 3 Then
 
-            EstraiCoordinate(StriCmd, P1, tipo, Raggio, "")
+            If Not EstraiCoordinate(StriCmd, P1, tipo, Raggio, "") Then Exit Sub
             If Raggio = 0 Then
                 P1Click = P1
                 VarCmdS = 4
@@ -623,7 +623,7 @@ ExitFunc:
         If VarCmdS = 4 Then
 
             If Raggio = 0 Then
-                EstraiCoordinate(StriCmd, P1, tipo, Raggio, "")
+                If Not EstraiCoordinate(StriCmd, P1, tipo, Raggio, "") Then Exit Sub
 
                 If tipo = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, P1.x, P1.y, P1.z, 0)
 
