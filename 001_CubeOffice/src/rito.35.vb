@@ -66,7 +66,7 @@ Partial Public Class rito
             VarCmdOpDef = "0"
 
         ElseIf VarCmdS = 3 Then
-            EstraiCoordinate(StriCmd, PuntoRif, methodBy, varElev, "")
+            If Not EstraiCoordinate(StriCmd, PuntoRif, methodBy, varElev, "") Then Exit Sub
             dimPoly = entGrafiche.GetCount()
             SupTot = 0
             VolTot = 0
