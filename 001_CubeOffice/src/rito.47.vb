@@ -405,7 +405,7 @@ Partial Public Class rito
             Dim EstraiFatoreScala As Double
             Dim fatX, fatY, fatZ As Double
             Dim i As Integer
-            EstraiCoordinate(StriCmd, p, TipoInput, EstraiFatoreScala, "")
+            If Not EstraiCoordinate(StriCmd, p, TipoInput, EstraiFatoreScala, "") Then Exit Sub
             If TipoInput = 0 Then
                 ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, p.x, p.y, p.z, 0)
             End If
