@@ -35,7 +35,7 @@ Partial Public Class rito
         Dim TipoQuota As Short
         Dim QuotaZ As Double
         Dim VettoreRif As String = ""
-        EstraiCoordinate(StriCmd, Qt, TipoQuota, QuotaZ, VettoreRif)
+        If Not EstraiCoordinate(StriCmd, Qt, TipoQuota, QuotaZ, VettoreRif) Then Exit Sub
 
         ReindirFileUndo()
         MemUndo.Write(CType(3, Short))
