@@ -435,7 +435,7 @@ Loopentita:
             End If
         ElseIf VarCmdS = 3 Then
             'richiesta valore del raggio da fornire
-            EstraiCoordinate(StriCmd, RCoord, RCotaInt, LocalVarDouble(0), "")
+            If Not EstraiCoordinate(StriCmd, RCoord, RCotaInt, LocalVarDouble(0), "") Then Exit Sub
             If LocalVarDouble(0) <= 0 Then
                 MessageBox.Show(MsgLoader.GetMsg(1837), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
@@ -447,7 +447,7 @@ Loopentita:
             ' The radius is saved before LocalVarDouble(0) is reused for the count typed in this
             ' step, and put back when the count is refused.
             r = LocalVarDouble(0)
-            EstraiCoordinate(StriCmd, RCoord, RCotaInt, LocalVarDouble(0), "")
+            If Not EstraiCoordinate(StriCmd, RCoord, RCotaInt, LocalVarDouble(0), "") Then Exit Sub
             ' The entered count must lie between 3 and 32000, and nline is one more than it, so it
             ' stays within the Short range up to 32767. CShort rounds, so 2.5 passes this check
             ' yet gives nline 3.
