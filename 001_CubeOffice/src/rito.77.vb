@@ -99,7 +99,7 @@ Partial Public Class rito
                 dbPregeo = Dirdbpath & "\arch\arch2.db"
                 PregeoNew.ThoposDirTemp = ThpTempDir
                 PregeoNew.ThoposDirRes = ThpResDir
-                PregeoNew.CartellaPregeo = GetSetting(ChiaveRegistro, "pregeo", "dir", "")
+                PregeoNew.CartellaPregeo = GetSetting(ChiaveRegistro, "pregeo", "dir", "c:\pregeo")
                 PregeoNew.ImportaLavoroPregeo(dbPregeo, dbPregeoFileTemp, dbPregeoPuntiFileTemp)
                 PregeoNew.Dispose()
             Case Else
