@@ -283,4 +283,56 @@ Public Class CubeDocTests
         Assert.Same(pt, doc.GetPuntiTopo().PointByName("P7"))
     End Sub
 
+    <Fact>
+    Public Sub TopoPointWithLongName_GetsItsNameAndThenADuplicate()
+        ' a booklet point with a long name, added as the importers do
+        Dim pts = NewDoc().GetPuntiTopo()
+        Dim nome = "Spigolo_fabbricato_nord_12"
+        Dim pt = pts.AddNewPoint()
+        pt.Nome = pts.FindUniqueDuplicateName(nome)
+        Assert.Equal(nome, pt.Nome)
+        Assert.NotEqual(nome, pts.FindUniqueDuplicateName(nome))
+    End Sub
+
+    <Fact>
+    Public Sub HalfCircleArc_LimitsTakeInItsBulge()
+        ' centre (100, 200), radius 10, from 0 through pi: drawn at x = r cos a, y = -r sin a
+        Dim arc As Disegno = NewDoc().GetEntDisPianta().AddNewEntityOfType(EntityTypeEnum.Arc)
+        ReDim arc.Vertex(2)
+        arc.Vertex(1) = New co3d(100, 200, 5)
+        arc.Vertex(2) = New co3d(10, 0, Math.PI)
+        Dim lim = arc.Get3DLimits()
+        Assert.Equal(90.0, lim.min.x, 9) : Assert.Equal(110.0, lim.max.x, 9)
+        Assert.Equal(190.0, lim.min.y, 9) : Assert.Equal(200.0, lim.max.y, 9)
+    End Sub
+
+    <Fact>
+    Public Sub IgmGrid_PointsOutsideTheGridsEastOrNorthEdge_AreRefused()
+        ' the FOGLIO grid from 45N 9E: ETRF89-Roma40 up to 9.625E, geoid up to 45.3N
+        Dim file = Path.Combine(Path.GetTempPath(), "cubedoc_test_" & Guid.NewGuid().ToString("N") & ".gr1")
+        Dim lines As New List(Of String) From {"""FOGLIO""", "6 6"}
+        For i = 1 To 72 : lines.Add("0") : Next
+        lines.Add("6 6")
+        For i = 1 To 36 : lines.Add("0") : Next
+        For i = 1 To 36 : lines.Add("360") : Next             '0.1° west: a point just east of the grid lands inside it
+        lines.Add("45") : lines.Add("9")
+        lines.Add("14 10")
+        For i = 1 To 140 : lines.Add((i Mod 5).ToString()) : Next
+        lines.Add("45") : lines.Add("9")
+        IO.File.WriteAllLines(file, lines)
+        Try
+            Dim idx As Integer
+            Dim grid = CubeRefSysItaly.CaricaGrigliatoItaliano(file, idx)
+            Dim lat, lon, q As Double
+            Assert.True(grid.TrasformaWGS84_Roma40(45.11, 9.3, 100, 45.11, 9.3, 100, idx, "WGS 84", False, lat, lon, q))
+            ' east of the last column, inside the rows (the columns would wrap into the next row)
+            Assert.False(grid.TrasformaWGS84_Roma40(45.11, 9.7, 100, 45.11, 9.3, 100, idx, "WGS 84", False, lat, lon, q))
+            ' east of the geoid's last column, north of its top row
+            Assert.False(grid.TrasformaWGS84_Roma40(45.11, 9.3, 100, 45.11, 9.45, 100, idx, "WGS 84", False, lat, lon, q))
+            Assert.False(grid.TrasformaWGS84_Roma40(45.11, 9.3, 100, 45.32, 9.3, 100, idx, "WGS 84", False, lat, lon, q))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
 End Class
