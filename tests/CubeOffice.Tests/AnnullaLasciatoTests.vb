@@ -22,4 +22,26 @@ Public Class AnnullaLasciatoTests
         Assert.Equal(4.5F, CSng(altezza))
     End Sub
 
+    ' Il dialogo si apre con prefisso e suffisso dello stile: confermato senza toccarli, restano.
+    <Fact>
+    Public Sub StileDiQuotatura_Conferma_TienePrefissoESuffisso()
+        Dim prefisso As Object = Nothing, suffisso As Object = Nothing
+        ConRito(Sub(f)
+                    GetType(CubeOffice.rito).GetField("DMPrefix", Privato).SetValue(f, "L=")
+                    GetType(CubeOffice.rito).GetField("DMSuffix", Privato).SetValue(f, " m")
+                    DaManager(Sub() f.InviaComando(Messaggio(10), True))
+                    prefisso = GetType(CubeOffice.rito).GetField("DMPrefix", Privato).GetValue(f)
+                    suffisso = GetType(CubeOffice.rito).GetField("DMSuffix", Privato).GetValue(f)
+                End Sub, Function(d)
+                             If d.GetType.Name <> "frm_StileQt" Then Return False
+                             If Not d.Visible Then Return Nothing
+                             d.Controls.Find("txt_DimFont", True)(0).Text = "4.5"
+                             Pulsante(d, "btn_sel").PerformClick()
+                             Return True
+                         End Function)
+
+        Assert.Equal("L=", CStr(prefisso))
+        Assert.Equal(" m", CStr(suffisso))
+    End Sub
+
 End Class
