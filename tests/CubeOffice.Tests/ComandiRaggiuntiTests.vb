@@ -142,4 +142,35 @@ Public Class ComandiRaggiuntiTests
         Assert.Equal(20.0, blocco.Vertex(3).y)
     End Sub
 
+    ' le proprietà di un contorno generico confermate senza toccarle: proprietario, località, nota e area
+    ' inclinata restano
+    <Fact>
+    Public Sub ProprietaContornoGenerico_ConfermaSenzaModifiche_DatiRestano()
+        Dim c As CubeDoc.Contorno = Nothing, tipo As Integer
+        ConRito(Sub(f)
+                    TrePunti(f, {"G81A", "G81B", "G81C"})
+                    f.InviaComando("contornonc", True)
+                    For Each p As String In {"G81", "5000,5000", "5010,5000", "5010,5010", "5000,5000", Messaggio(825)}
+                        f.InviaComando(p, False)
+                    Next
+                    Dim contorni As CubeDoc.CubeContorni = Documento().GetContorni()
+                    c = contorni.ContornoByIndex(contorni.GetCount())
+                    tipo = c.Tipo
+                    c.Proprietario = "Rossi" : c.Località = "Roma" : c.Nota1 = "confine" : c.SupCensEsposta = 12.5 : c.Sel = True
+                    Globali.GetField("Annulla").SetValue(Nothing, False)
+                    f.InviaComando("contornoprop", True)
+                    f.InviaComando(Messaggio(601), False)
+                End Sub, Function(d)
+                             If d.Name <> "frm_PropCont" Then Return False
+                             Pulsante(d, "btn_sel").PerformClick()
+                             Return True
+                         End Function)
+
+        Assert.Equal(1, tipo)
+        Assert.Equal("Rossi", c.Proprietario)
+        Assert.Equal("Roma", c.Località)
+        Assert.Equal("confine", c.Nota1)
+        Assert.Equal(12.5, c.SupCensEsposta, 3)
+    End Sub
+
 End Class
