@@ -157,4 +157,22 @@ Public Class EsportazioniImportazioniTests
         End Using
     End Sub
 
+    ' Esporta immagine con una larghezza scritta troppo grande per un intero (nella casella di InputBox): il
+    ' programma dice che è fuori dai limiti (100-32000), senza eccezione
+    <Fact>
+    Public Sub EsportaImmagine_LarghezzaEnorme_FuoriDaiLimiti()
+        Dim modali As New List(Of String)
+        ConRito(Sub(f) DaManager(Sub() f.InviaComando(Messaggio(2001), True)),
+                Function(d)
+                    Dim casella As TextBox = d.Controls.OfType(Of TextBox).FirstOrDefault()
+                    If casella Is Nothing Then modali.Add(d.Text) : Return False
+                    If Not d.Visible Then Return Nothing
+                    casella.Text = "99999999999"
+                    d.AcceptButton.PerformClick()
+                    Return True
+                End Function)
+
+        Assert.Equal({Messaggio(458)}, modali.ToArray)
+    End Sub
+
 End Class
