@@ -95,4 +95,47 @@ Public Class LibrettoDalProgrammaTests
         Return Nothing
     End Function
 
+    ' il primo libretto in un lavoro che ha già un punto col nome di una sua stazione: si apre la tabella dei
+    ' punti comuni; annullata, il lavoro torna com'era
+    <Fact>
+    Public Sub PrimoLibretto_PuntoGiaNelLavoro_TabellaPuntiComuni()
+        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "rilievo_" & Guid.NewGuid.ToString("N") & ".gsi")
+        File.WriteAllText(nomeFile, LibrettoGsi())
+        Dim campo As FieldInfo = Globali.GetField("LibrettiMisure", Privato)
+        Dim salvati As Object = campo.GetValue(Nothing)
+        Dim tabella As Boolean, nomi As String() = Nothing
+        campo.SetValue(Nothing, Nothing)
+        Try
+            ConRito(Sub(f)
+                        Dim p As CubeDoc.CubePuntoTopo = Documento().GetPuntiTopo().AddNewPoint("S1")
+                        p.Pos = New CubeDoc.Types.co3d(1000, 2000, 100)
+                        p.Layer = 1
+                        Clic(f, "RibbonButtonCaricaLibretto")
+                        Dim punti As CubeDoc.CubePuntiTopo = Documento().GetPuntiTopo()
+                        nomi = Enumerable.Range(1, punti.GetCount()).Select(Function(i) punti.PointByIndex(i).Nome).ToArray()
+                    End Sub, Function(d)
+                                 If TypeOf d Is LibrettoMisure.frm_leggeFileLibretto Then
+                                     d.Controls.Find("txt_file", True).Cast(Of TextBox).First.Text = nomeFile
+                                     For i As Integer = 1 To 3
+                                         d.Controls.Find("btnAvanti", True).Cast(Of Button).First.PerformClick()
+                                     Next
+                                     If d.Visible Then d.Close()
+                                 ElseIf d.Name = "frm_TabellaPuntiComuni" Then
+                                     tabella = True
+                                     Pulsante(d, "btnAnnulla").PerformClick()
+                                 Else
+                                     Dim si As Button = Conferma(d)
+                                     If si Is Nothing Then Return False
+                                     si.PerformClick()
+                                 End If
+                                 Return True
+                             End Function)
+        Finally
+            campo.SetValue(Nothing, salvati)
+            File.Delete(nomeFile)
+        End Try
+        Assert.True(tabella)
+        Assert.Equal({"S1"}, nomi)
+    End Sub
+
 End Class
