@@ -178,4 +178,97 @@ Public Class ModificheCADTests
         End Using
     End Sub
 
+    ' offset di una polilinea quasi lungo +y, il lato scelto a sinistra di entrambi gli estremi: la copia va a sinistra
+    <Fact>
+    Public Sub Offset_PolilineaVersoYLatoSinistro()
+        Using f As CubeOffice.rito = NuovoRito()
+            Dim primo As Integer = Disegna(f, 25, "50,20", "52,60")
+            ' offset: la distanza 5, la polilinea, poi il lato
+            Comando(f, 803, "5", "51,40", "30,40")
+            Assert.Equal(primo + 1, Entita().GetCount())
+            Dim copia As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(primo + 1)
+            Assert.True(copia.Vertex(1).x < 50 AndAlso copia.Vertex(2).x < 52, "copia a destra: " & Vertici(copia))
+        End Using
+    End Sub
+
+    ' il menu di selezione: Annulla selezione toglie la selezione, Inverti selezione la rovescia
+    <Fact>
+    Public Sub MenuSelezione_AnnullaEInverti()
+        Using f As CubeOffice.rito = NuovoRito()
+            Dim primo As Integer = DueLinee(f, {"10,10", "20,10"}, {"10,30", "20,30"})
+            Dim prima As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(primo)
+            Dim seconda As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(primo + 1)
+            Dim voce = Function(nome As String) CType(GetType(CubeOffice.rito).GetProperty(nome, Privato).GetValue(f, Nothing), ToolStripMenuItem)
+            prima.Sel = True
+            voce("InvertiSelezioneToolStripMenuItem").PerformClick()
+            Assert.Equal({False, True}, {prima.Sel, seconda.Sel})
+            voce("AnnullaSelezioneToolStripMenuItem").PerformClick()
+            Assert.Equal({False, False}, {prima.Sel, seconda.Sel})
+        End Using
+    End Sub
+
+    ' rimvertice sul penultimo vertice di una polilinea chiusa: resta chiusa, col vertice di chiusura
+    <Fact>
+    Public Sub RimuoviVertice_PenultimoDiPolilineaChiusa()
+        Using f As CubeOffice.rito = NuovoRito()
+            ' polilinea chiusa col comando chiudi
+            Comando(f, 25, "10,10", "20,10", "20,20", "10,20", Messaggio(828))
+            Dim poli As CubeDoc.Types.Disegno = Entita().EntDisPiantaByIndex(Entita().GetCount())
+            Assert.Equal("10,10 20,10 20,20 10,20 10,10", Vertici(poli))
+            Comando(f, 1192, "15,10", "10,20")
+            Assert.Equal("10,10 20,10 20,20 10,10", Vertici(poli))
+            Assert.Equal(1S, poli.Flag)
+        End Using
+    End Sub
+
+    ' la tabella dei punti annullata al secondo punto del raggio: il cerchio tangente resta al passo, non
+    ' prende l'origine come punto (raggio 40,40-0,0); il punto scritto dopo dà il raggio 10. La tabella
+    ' vuole il rito dell'avvio.
+    <Fact>
+    Public Sub CerchioTangente_TabellaAnnullataRestaAlPasso()
+        DatiInstallati("initfile.lst")
+        ConRito(Sub(f)
+                    Comando(f, 1089, "0,0", "100,100")
+                    Dim primo As Integer = DueLinee(f, {"50,40", "50,90"}, {"20,30", "45,30"})
+                    Comando(f, 1233, "50,70", "30,30", "40,40")
+                    ' la tabella si chiude da un Timer: è l'annullamento
+                    Dim t As New Timer With {.Interval = 200}
+                    AddHandler t.Tick, Sub() Application.OpenForms.OfType(Of CubeOffice.frm_sel_pto).ToList().ForEach(Sub(d) d.Close())
+                    t.Start()
+                    Try
+                        f.InviaComando(Messaggio(1070), False)
+                    Finally
+                        t.Dispose()
+                    End Try
+                    Assert.Equal(primo + 1, Entita().GetCount())
+                    f.InviaComando("50,40", False)
+                    Assert.Equal(primo + 2, Entita().GetCount())
+                    Assert.Equal(10.0, Entita().EntDisPiantaByIndex(primo + 2).Vertex(2).x, 6)
+                End Sub)
+    End Sub
+
+    ' le proprietà di un punto su cui arriva una linea, con la quota nell'etichetta: le nuove coordinate
+    ' spostano anche la linea e l'etichetta resta quella del punto
+    <Fact>
+    Public Sub ProprietaPunto_NuoveCoordinate_SpostanoLaLinea()
+        Dim linea As CubeDoc.Types.Disegno = Nothing, punto As CubeDoc.CubePuntoTopo = Nothing
+        Dim etichetta As String = "[nome]" & vbCrLf & "[quota]"
+        Programma.ConRito(Sub(f)
+                              linea = Entita().EntDisPiantaByIndex(Disegna(f, 24, "10,10", "30,10"))
+                              punto = Documento().GetPuntiTopo().AddNewPoint("Q1")
+                              punto.Pos = New CubeDoc.Types.co3d(10, 10, 0)
+                              punto.Layer = 1 : punto.Etichetta = etichetta : punto.Sel = True
+                              Globali.GetField("Annulla").SetValue(Nothing, False)
+                              f.InviaComando(Messaggio(1248), True)
+                          End Sub, Function(d)
+                                       If d.Name <> "frm_propPto" Then Return False
+                                       d.Controls.Find("txt_coord_x", True)(0).Text = "15"
+                                       Pulsante(d, "btn_sel").PerformClick()
+                                       Return True
+                                   End Function)
+        Assert.Equal(15.0, punto.Pos.x, 3)
+        Assert.Equal(15.0, linea.Vertex(1).x, 3)
+        Assert.Equal(etichetta, punto.Etichetta)
+    End Sub
+
 End Class
