@@ -306,4 +306,27 @@ Public Class RasterSottoMonoTests
         Assert.Matches("1\.279459e-06\s+8\.99754e-07\s", uscita)
     End Sub
 
+    ' lo snap al punto finale col mouse su un raster e nessuna entità sotto: l'angolo più vicino
+    ' dell'immagine; lo snap al punto medio, acceso anch'esso, non prende l'immagine per un'entità
+    <Fact>
+    Public Sub SnapSulRaster_AngoloPiuVicino()
+        Dim testi As New List(Of String)
+        Dim args As Object() = Nothing
+        ConRito(Sub(f)
+                    NuovoRaster(Path.Combine(Cartella(), "alfa.png"), 0, 0)
+                    Ridisegna(f)
+                    Dim osnap As Boolean() = CType(GetType(CubeOffice.rito).GetField("Osnap", Privato).GetValue(f), Boolean())
+                    Array.Clear(osnap, 0, osnap.Length)
+                    osnap(1) = True : osnap(3) = True
+                    Dim schermo As Func(Of String, Integer) = Function(asse) CInt(GetType(CubeOffice.rito).GetMethod("RealToScreen" & asse, Privato).Invoke(f, {3.0}))
+                    args = {0, 0, New CubeDoc.Types.co3d, 0S, False, New Point(schermo("X"), schermo("Y"))}
+                    GetType(CubeOffice.rito).GetMethods(Privato).Single(Function(m) m.Name = "CoordByOsnap" AndAlso m.GetParameters().Length = 6).Invoke(f, args)
+                End Sub, Function(d) Rispondi(testi, d))
+
+        Assert.Empty(testi)
+        Assert.Equal(1S, CShort(args(3)))
+        Dim punto As CubeDoc.Types.co3d = CType(args(2), CubeDoc.Types.co3d)
+        Assert.Equal({0.0, 0.0}, {punto.x, punto.y})
+    End Sub
+
 End Class
