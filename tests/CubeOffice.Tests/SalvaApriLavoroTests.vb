@@ -210,4 +210,30 @@ Public Class SalvaApriLavoroTests
         End Sub)
     End Sub
 
+    ' annullata l'aggiunta di un layer dalla tabella dei layer, il layer corrente di prima (l'ultimo) resta
+    ' quello corrente
+    <Fact>
+    Public Sub LayerAggiuntoAnnullato_TieneIlLayerCorrente()
+        Dim prima, dopo, corrente As Integer
+        ConRito(Sub(f)
+                    Dim layers As CubeDoc.CubeLayers = Documento().GetLayers()
+                    layers.AddNewLayer("SECONDO")
+                    prima = layers.GetCount()
+                    Globali.GetField("LayerActive").SetValue(Nothing, CShort(prima))
+                    f.InviaComando(Messaggio(1096), True)
+                    Clic(f, "RibbonButtonUndo")
+                    dopo = Documento().GetLayers().GetCount()
+                    corrente = CShort(Globali.GetField("LayerActive").GetValue(Nothing))
+                End Sub, Function(d)
+                             If d.GetType.Name <> "frm_layer" Then Return False
+                             If Not d.Visible Then Return Nothing
+                             Pulsante(d, "btn_new").PerformClick()
+                             Pulsante(d, "BtnClose").PerformClick()
+                             Return True
+                         End Function)
+
+        Assert.Equal(prima, dopo)
+        Assert.Equal(prima, corrente)
+    End Sub
+
 End Class
