@@ -27,4 +27,12 @@ Public Class LibrettoAngoliTests
         FieldBook = Nothing
     End Sub
 
+    <Fact>
+    Public Sub AngoloScrittoConGliSpazi_InGon()
+        ' come lo scrive l'utente nella pagina del libretto: "G° P' S''"
+        Dim angolo As Double
+        LibrettoMisure.VarGlobal.ConverteInCentesimale("120° 15' 00''", angolo)
+        Assert.Equal(133.611111, angolo, 6)
+    End Sub
+
 End Class
