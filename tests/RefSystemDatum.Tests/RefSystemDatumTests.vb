@@ -163,4 +163,18 @@ Public Class RefSystemDatumTests
         Assert.Equal(6378388.0, Geodesia.AsseMaggiore)
     End Sub
 
+    <Fact>
+    Public Sub OndulazioneGeoide_PuntoNellaRigaANordDellaCellaLetta()
+        ' griglia 4 x 3 nodi da 44N 10E a 47N 12E, righe da sud: dopo 45.5N la cella a 46.5N
+        ' (nodi 46, 47, 49, 50) viene dalla cache e non dalla riga a sud (nodi 40, 41, 43, 44)
+        File.WriteAllLines(Cartella & "Geoids" & Path.DirectorySeparatorChar & "prova4.gsf",
+                           {"44", "10", "47", "12", "2", "3", "40", "41", "42", "43", "44", "45", "46", "47", "48", "49", "50", "51"})
+        Assert.True(GeoidesOffice.SetGeoide("prova4.gsf"))
+        Dim quota As Double
+        Assert.True(GeoidesOffice.LetturaGeoide(45.5, 10.5, 100, quota))
+        Assert.Equal(55.0, quota, 4)
+        Assert.True(GeoidesOffice.LetturaGeoide(46.5, 10.5, 100, quota))
+        Assert.Equal(52.0, quota, 4)
+    End Sub
+
 End Class
