@@ -139,7 +139,7 @@ Partial Public Class rito
                             ReDim Preserve ent.Vertex(ent.Num - 1)
                         End If
                         'se la polilinea deve essere aperta e il numero dei suoi vertici è inferiore a 3 devo cambiarle il flag "aperta/chiusa"
-                        If ent.Flag = 1 AndAlso (i = 1 Or i = ent.Num) Then ent.Flag = 0
+                        If ent.Flag = 1 AndAlso (i = 1 Or i = ent.Num + 1) Then ent.Flag = 0
                         ent.Sel = False
                         RigeneraGrafica(False)
                         'ora attendo il click sul vertice da cancellare
@@ -435,7 +435,7 @@ Loopentita:
             End If
         ElseIf VarCmdS = 3 Then
             'richiesta valore del raggio da fornire
-            EstraiCoordinate(StriCmd, RCoord, RCotaInt, LocalVarDouble(0), "")
+            If Not EstraiCoordinate(StriCmd, RCoord, RCotaInt, LocalVarDouble(0), "") Then Exit Sub
             If LocalVarDouble(0) <= 0 Then
                 MessageBox.Show(MsgLoader.GetMsg(1837), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
@@ -447,7 +447,7 @@ Loopentita:
             ' The radius is saved before LocalVarDouble(0) is reused for the count typed in this
             ' step, and put back when the count is refused.
             r = LocalVarDouble(0)
-            EstraiCoordinate(StriCmd, RCoord, RCotaInt, LocalVarDouble(0), "")
+            If Not EstraiCoordinate(StriCmd, RCoord, RCotaInt, LocalVarDouble(0), "") Then Exit Sub
             ' The entered count must lie between 3 and 32000, and nline is one more than it, so it
             ' stays within the Short range up to 32767. CShort rounds, so 2.5 passes this check
             ' yet gives nline 3.
@@ -555,7 +555,7 @@ Loopentita:
             If ok AndAlso IndexP > 0 Then
                 Dim ent As CubeDoc.Types.Disegno = entGrafiche.EntDisPiantaByIndex(IndexP)
                 If ent.Tipo <> 8 Then
-                    MessageBox.Show(MsgLoader.GetMsg(1193), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show(MsgLoader.GetMsg(1677), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Exit Sub
                 ElseIf ent.Flag = 1 Then
                     MessageBox.Show(MsgLoader.GetMsg(1843), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
