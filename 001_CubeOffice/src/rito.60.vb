@@ -1122,30 +1122,28 @@ Partial Public Class rito
                             ' PCAD(2), so PCAD(1) is still the cursor for the final comparison; z
                             ' comes from P1Click.
                             intersection(EntCAD(Snap_i).Vertex(1).x, EntCAD(Snap_i).Vertex(1).y, EntCAD(Snap_i).Vertex(2).x, EntCAD(Snap_i).Vertex(2).y, P1Click.x, P1Click.y, PCAD(1).x, PCAD(1).y, PCAD(2).x, PCAD(2).y)
-                            If Not (PCAD(2).x = 0 And PCAD(2).y = 0) Then
-                                NEntSnap = NEntSnap + 1
-                                ReDim Preserve PSnap(NEntSnap)
-                                ReDim Preserve IndEntSnap(NEntSnap)
-                                ReDim Preserve TipoSnap(NEntSnap)
-                                TipoSnap(NEntSnap) = 11 'interseva
-                                PSnap(NEntSnap).x = PCAD(2).x
-                                PSnap(NEntSnap).y = PCAD(2).y
-                                PSnap(NEntSnap).z = P1Click.z
-                                IndEntSnap(NEntSnap) = Snap_i
-                            End If
+                            If PCAD(2).x = 0 And PCAD(2).y = 0 Then Exit Select
+                            NEntSnap = NEntSnap + 1
+                            ReDim Preserve PSnap(NEntSnap)
+                            ReDim Preserve IndEntSnap(NEntSnap)
+                            ReDim Preserve TipoSnap(NEntSnap)
+                            TipoSnap(NEntSnap) = 11 'interseva
+                            PSnap(NEntSnap).x = PCAD(2).x
+                            PSnap(NEntSnap).y = PCAD(2).y
+                            PSnap(NEntSnap).z = P1Click.z
+                            IndEntSnap(NEntSnap) = Snap_i
                         Case 7, 8, 13, 15
                             intersection(EntCAD(Snap_i).Vertex(Snap_Sub_i).x, EntCAD(Snap_i).Vertex(Snap_Sub_i).y, EntCAD(Snap_i).Vertex(Snap_Sub_i + 1).x, EntCAD(Snap_i).Vertex(Snap_Sub_i + 1).y, P1Click.x, P1Click.y, PCAD(1).x, PCAD(1).y, PCAD(2).x, PCAD(2).y)
-                            If Not (PCAD(2).x = 0 And PCAD(2).y = 0) Then
-                                NEntSnap = NEntSnap + 1
-                                ReDim Preserve PSnap(NEntSnap)
-                                ReDim Preserve IndEntSnap(NEntSnap)
-                                ReDim Preserve TipoSnap(NEntSnap)
-                                TipoSnap(NEntSnap) = 11 'interseva
-                                PSnap(NEntSnap).x = PCAD(2).x
-                                PSnap(NEntSnap).y = PCAD(2).y
-                                PSnap(NEntSnap).z = P1Click.z
-                                IndEntSnap(NEntSnap) = Snap_i
-                            End If
+                            If PCAD(2).x = 0 And PCAD(2).y = 0 Then Exit Select
+                            NEntSnap = NEntSnap + 1
+                            ReDim Preserve PSnap(NEntSnap)
+                            ReDim Preserve IndEntSnap(NEntSnap)
+                            ReDim Preserve TipoSnap(NEntSnap)
+                            TipoSnap(NEntSnap) = 11 'interseva
+                            PSnap(NEntSnap).x = PCAD(2).x
+                            PSnap(NEntSnap).y = PCAD(2).y
+                            PSnap(NEntSnap).z = P1Click.z
+                            IndEntSnap(NEntSnap) = Snap_i
                     End Select
                 End If
             End If
