@@ -125,26 +125,20 @@ Partial Public Class rito
                     End If
                 End Using
 
-                ' These run after the dialog whether or not a file was saved, so the view is
-                ' reinitialised and redrawn either way.
-                FattoreScalaPixel()
-
-                InizializzaVista(0)
-                RigeneraGrafica(False)
-
             Catch ex As Exception
 
-                ' Errors from allocating a large bitmap, drawing or saving end here. The
-                ' view-reset calls after the save are then skipped, so they are made here.
+                ' Errors from allocating a large bitmap, drawing or saving end here.
                 MessageBox.Show(MsgLoader.GetMsg(1410) + vbCrLf + ex.Message, _
                                 MsgLoader.GetMsg(1411), MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
-                FattoreScalaPixel()
-
-                InizializzaVista(0)
-                RigeneraGrafica(False)
-
             End Try
+
+            ' These run after the dialog whether or not a file was saved or an error came, so
+            ' the view is reinitialised and redrawn either way.
+            FattoreScalaPixel()
+
+            InizializzaVista(0)
+            RigeneraGrafica(False)
 
         ElseIf ThpFinCAD = CAD_3D Then
             If FinX3D = 0 Then Exit Sub
@@ -219,39 +213,25 @@ Partial Public Class rito
                     End If
                 End Using
 
-                ' The 3D view is returned to the control's size and its scale is recomputed with
-                ' the same fit rule before redrawing.
-                FinX3D = PicCAD3D.Width
-                FinY3D = PicCAD3D.Height
-
-                If ((FinX3D - 10) / (MaxX3D - MinX3D)) >= ((FinY3D - 10) / (MaxY3D - MinY3D)) Then
-
-                    FattScreen3D = (FinY3D - 10) / (MaxY3D - MinY3D)
-                Else
-                    FattScreen3D = (FinX3D - 10) / (MaxX3D - MinX3D)
-                End If
-
-                InizializzaVista(0)
-                RigeneraGrafica(False)
-
             Catch ex As Exception
                 MessageBox.Show(MsgLoader.GetMsg(1410) + vbCrLf + ex.Message, _
                                 MsgLoader.GetMsg(1411), MessageBoxButtons.OK, MessageBoxIcon.Warning)
-
-                FinX3D = PicCAD3D.Width
-                FinY3D = PicCAD3D.Height
-
-                If ((FinX3D - 10) / (MaxX3D - MinX3D)) >= ((FinY3D - 10) / (MaxY3D - MinY3D)) Then
-
-                    FattScreen3D = (FinY3D - 10) / (MaxY3D - MinY3D)
-                Else
-                    FattScreen3D = (FinX3D - 10) / (MaxX3D - MinX3D)
-                End If
-
-                InizializzaVista(0)
-                RigeneraGrafica(False)
-
             End Try
+
+            ' The 3D view is returned to the control's size and its scale is recomputed with
+            ' the same fit rule before redrawing, also after an error.
+            FinX3D = PicCAD3D.Width
+            FinY3D = PicCAD3D.Height
+
+            If ((FinX3D - 10) / (MaxX3D - MinX3D)) >= ((FinY3D - 10) / (MaxY3D - MinY3D)) Then
+
+                FattScreen3D = (FinY3D - 10) / (MaxY3D - MinY3D)
+            Else
+                FattScreen3D = (FinX3D - 10) / (MaxX3D - MinX3D)
+            End If
+
+            InizializzaVista(0)
+            RigeneraGrafica(False)
         End If
 
     End Sub
