@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Issue 39: l'annullamento lasciato acceso da un altro dialogo (var_global.Annulla) non ferma il dialogo
+' L'annullamento lasciato acceso da un altro dialogo (var_global.Annulla) non ferma il dialogo
 ' degli stili di quotatura; la georeferenziazione lo prova in RasterSottoMonoTests.
 Public Class AnnullaLasciatoTests
 

@@ -3,7 +3,7 @@ Imports System.Linq
 Imports System.Reflection
 Imports Xunit
 
-' Pulsanti e parole che arrivano alla loro procedura (issue 19), dal rito dell'avvio: istanza
+' Pulsanti e parole che arrivano alla loro procedura, dal rito dell'avvio: istanza
 ' predefinita, nuova, non mostrata (il controllo di attivazione non parte). I comandi dell'edizione
 ' manager passano il controllo dell'edizione solo durante il test. Un timer risponde alle finestre
 ' modali; passati 20 s le chiude tutte, così nessun test resta appeso.

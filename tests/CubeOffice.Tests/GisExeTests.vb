@@ -4,7 +4,7 @@ Imports NetTopologySuite.Features
 Imports NetTopologySuite.Geometries
 Imports Xunit
 
-' Gli import che passano per lo strumento GIS (issue 38): InOutData.ImportaFileShape e ImportaFileRasterGIS
+' Gli import che passano per lo strumento GIS: InOutData.ImportaFileShape e ImportaFileRasterGIS
 ' avviano gis_exe.exe dal PATH (il sostituto stubs/gis_exe, che "001_CubeOffice/start.sh --dati" vi collega) e ne
 ' leggono i file. Il dialogo dei file è dell'altro programma: mentre il programma lo aspetta, xdotool vi scrive
 ' i file e conferma.

@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Linq
 Imports Xunit
 
-' Altri importatori con nomi già nel lavoro (issue 35): il lavoro Pregeo dall'archivio e la proposta di
+' Altri importatori con nomi già nel lavoro: il lavoro Pregeo dall'archivio e la proposta di
 ' aggiornamento danno al punto nuovo il numero di doppione invece di fermarsi sull'eccezione; Annulla nella
 ' tabella dei punti comuni dopo Cube.A toglie col libretto anche i suoi punti.
 Public Class NomiCondivisiImportatoriTests

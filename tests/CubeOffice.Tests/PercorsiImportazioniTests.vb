@@ -3,7 +3,7 @@ Imports System.Linq
 Imports System.Reflection
 Imports Xunit
 
-' Lavori che prendono o scrivono file con percorsi "/" (issue 22), dal programma come li usa l'utente:
+' Lavori che prendono o scrivono file con percorsi "/", dal programma come li usa l'utente:
 ' rito è l'istanza predefinita, nuova, non mostrata (il controllo di attivazione non parte). Un timer
 ' risponde alle finestre modali; passati 20 s le chiude tutte, così nessun test resta appeso.
 Public Class PercorsiImportazioniTests
@@ -128,7 +128,7 @@ Public Class PercorsiImportazioniTests
 
     <Fact>
     Public Sub EsportaR2Plus_NomeDelJobDalFile()
-        ' in una cartella con maiuscole, dove va anche l'indice .inx (issue 34)
+        ' in una cartella con maiuscole, dove va anche l'indice .inx
         Dim nomeFile As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Cartella(), "Esporta")).FullName, "JOB3.dat")
         ConRito(Sub(f)
                     Dim p As CubeDoc.CubePuntoTopo = Documento().GetPuntiTopo().AddNewPoint("P1")

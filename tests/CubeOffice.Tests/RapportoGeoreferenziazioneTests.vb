@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Linq
 Imports Xunit
 
-' Il rapporto della georeferenziazione affine (issue 40) nella finestra dei report: ogni record ADDTEXT
+' Il rapporto della georeferenziazione affine nella finestra dei report: ogni record ADDTEXT
 ' del file .rep è una riga col suo testo, nell'ordine scritto, e ogni intestazione sta sopra quello che
 ' nomina. Quattro punti dell'immagine e i loro punti reali, come in RasterSottoMonoTests.
 Public Class RapportoGeoreferenziazioneTests

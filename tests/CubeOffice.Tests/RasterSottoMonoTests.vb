@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Linq
 Imports Xunit
 
-' I lavori sulle immagini raster sotto Mono (issue 34), dal programma come li usa l'utente: il lavoro
+' I lavori sulle immagini raster sotto Mono, dal programma come li usa l'utente: il lavoro
 ' salvato che si riapre, il ribaltamento, l'annulla del ritaglio, la georeferenziazione baricentrica,
 ' l'esportazione riaperta, le proprietà; poi il GeoTIFF delle foto Cube-a (l'indice .inx della R2Plus in
 ' una cartella con maiuscole è provato in PercorsiImportazioniTests).
@@ -107,7 +107,7 @@ Public Class RasterSottoMonoTests
     End Sub
 
     ' quattro punti dell'immagine e i loro punti reali (scala 2, spostamento 5000, 6000), in italiano e in
-    ' inglese (la scheda Baricentrica col suo testo della lingua, issue 40)
+    ' inglese (la scheda Baricentrica col suo testo della lingua)
     <Fact>
     Public Sub GeoreferenziaBaricentrica_PortaIPuntiDoveVanno()
         Dim testi As New List(Of String)

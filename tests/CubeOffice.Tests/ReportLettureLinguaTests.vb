@@ -3,7 +3,7 @@ Imports System.Linq
 Imports System.Reflection
 Imports Xunit
 
-' Il report delle letture che "Crea libretto da file" offre dopo le medie (issue 32), in italiano e in
+' Il report delle letture che "Crea libretto da file" offre dopo le medie, in italiano e in
 ' inglese: il titolo è il nome del libretto con 40078, e ogni punto letto nelle due posizioni del
 ' cannocchiale ha accanto al nome 40082, sopra le colonne diretta / inversa / media / scarto.
 Public Class ReportLettureLinguaTests

@@ -3,7 +3,7 @@ Imports System.Linq
 Imports System.Reflection
 Imports Xunit
 
-' Sviste viste usando il programma (issue 33): lavoro riaperto, RW5, DXF con LTYPE, blocco con suffisso,
+' Sviste viste usando il programma: lavoro riaperto, RW5, DXF con LTYPE, blocco con suffisso,
 ' Informazioni del menu, tabella dei punti. rito è l'istanza predefinita, nuova, non mostrata (il controllo
 ' di attivazione non parte); le finestre modali le tratta un timer (Programma.ConRito), che dopo 20 s le
 ' annulla tutte.

@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports Xunit
 
-' I testi dei file di lingua dove il programma li mostra (issue 32), in italiano e in inglese, dal rito
+' I testi dei file di lingua dove il programma li mostra, in italiano e in inglese, dal rito
 ' dell'avvio (Programma.ConRito) con la lingua caricata da SelectLanguage del programma: senza lavoro aperto
 ' il titolo della finestra principale è il nome del prodotto; nell'edizione link il controllo dell'edizione
 ' rifiuta i comandi del drone e lascia passare 923 e 1130. Alla fine torna la lingua installata.

@@ -1,7 +1,7 @@
 Imports System.Linq
 Imports Xunit
 
-' Il comando Vettorizza (issue 38) dal programma come lo usa l'utente, con il sostituto stubs/ras2vec
+' Il comando Vettorizza dal programma come lo usa l'utente, con il sostituto stubs/ras2vec
 ' (potrace) che la cartella dei dati installa: le polilinee stanno sul contorno della figura del raster.
 Public Class VettorizzaRasterTests
 
@@ -51,7 +51,7 @@ Public Class VettorizzaRasterTests
         Assert.All(v, Sub(p) Assert.True(p.x = 4 Or p.x = 12 Or p.y = 4 Or p.y = 8))
     End Sub
 
-    ' l'annulla dopo Vettorizza toglie solo le sue polilinee: la linea già disegnata resta (issue 43)
+    ' l'annulla dopo Vettorizza toglie solo le sue polilinee: la linea già disegnata resta
     <Fact>
     Public Sub AnnullaVettorizza_TieneIlDisegnoDiPrima()
         Dim cad As CubeDoc.CubeEntDisPianta = Nothing

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports LibrettoMisure
 Imports Xunit
 
-' Il titolo del libretto è il nome del file, anche con un percorso "/" (issue 22).
+' Il titolo del libretto è il nome del file, anche con un percorso "/".
 Public Class LibrettoPercorsiTests
 
     <Fact>
