@@ -440,23 +440,23 @@ Partial Class frmImpostazioni
     Private Sub TxtListCognomi_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtListCognomi.SelectedIndexChanged
         TecSel = TxtListCognomi.SelectedIndex
         Dim S As String
-        Dim info As Short
+        Dim NumCampi As Short
         Select Case TxtListCognomi.SelectedIndex
             Case 0
                 S = GetSetting(var_globalGPS.ChiaveRegistro, "tecnici", "t1", "Cognome1|Nome1|Qualifica1|Prov1|Num1|Strum1|CF1|PEC1|SISUTE1|SISPWD1|FIRMA1|")
-                info = var_global.estrai("|", S)
+                NumCampi = var_global.estrai("|", S)
             Case 1
                 S = GetSetting(var_globalGPS.ChiaveRegistro, "tecnici", "t2", "Cognome2|Nome2|Qualifica2|Prov2|Num2|Strum2|CF2|PEC2|SISUTE2|SISPWD2|FIRMA2|")
-                info = var_global.estrai("|", S)
+                NumCampi = var_global.estrai("|", S)
             Case 2
                 S = GetSetting(var_globalGPS.ChiaveRegistro, "tecnici", "t3", "Cognome3|Nome3|Qualifica3|Prov3|Num3|Strum3|CF3|PEC3|SISUTE3|SISPWD3|FIRMA3|")
-                info = var_global.estrai("|", S)
+                NumCampi = var_global.estrai("|", S)
             Case 3
                 S = GetSetting(var_globalGPS.ChiaveRegistro, "tecnici", "t4", "Cognome4|Nome4|Qualifica4|Prov4|Num4|Strum4|CF4|PEC4|SISUTE4|SISPWD4|FIRMA4|")
-                info = var_global.estrai("|", S)
+                NumCampi = var_global.estrai("|", S)
             Case 4
                 S = GetSetting(var_globalGPS.ChiaveRegistro, "tecnici", "t5", "Cognome5|Nome5|Qualifica5|Prov5|Num5|Strum5|CF5|PEC5|SISUTE5|SISPWD5|FIRMA5|")
-                info = var_global.estrai("|", S)
+                NumCampi = var_global.estrai("|", S)
         End Select
         TxtNome.Text = var_global.StrEstr(1)
         TxtListQualifiche.Text = var_global.StrEstr(2)
@@ -468,14 +468,14 @@ Partial Class frmImpostazioni
         TxtUserSister.Text = ""
         TxtPwdSister.Text = ""
         TxtFirma.Text = ""
-        If info > 7 Then
+        If NumCampi > 7 Then
             TxtCodFisc.Text = var_global.StrEstr(6)
             TxtMailPEC.Text = var_global.StrEstr(7)
-            If info > 8 Then
+            If NumCampi > 8 Then
                 TxtUserSister.Text = var_global.StrEstr(8)
                 TxtPwdSister.Text = var_global.StrEstr(9)
             End If
-            If info > 10 Then
+            If NumCampi > 10 Then
                 TxtFirma.Text = var_global.StrEstr(10)
             End If
         End If
