@@ -53,16 +53,16 @@ Partial Public Class rito
 
         Dim CoordSnapTmp(0 To 10) As co2d
 
-        Dim Sena1 As Double, Coså1 As Double, Sena2 As Double, Coså2 As Double
+        Dim Sena1 As Double, Cosa1 As Double, Sena2 As Double, Cosa2 As Double
 
 
     ' AngOriz and AngVert are in gon, 400 to a turn, and π/200 converts them to radians. Example:
     ' 100 gon gives a sine of 1.
     Sena1 = Math.Sin(AngOriz * Math.PI / 200)
-    Coså1 = Math.Cos(AngOriz * Math.PI / 200)
+    Cosa1 = Math.Cos(AngOriz * Math.PI / 200)
 
     Sena2 = Math.Sin(AngVert * Math.PI / 200)
-    Coså2 = Math.Cos(AngVert * Math.PI / 200)
+    Cosa2 = Math.Cos(AngVert * Math.PI / 200)
     
     ' The cursor in view-plane units. Every From3Dto2DX/Y result is measured against it, so slot 1
     ' must stay as set here until the final choice. Slots 2 to 10 are scratch space reused by each
@@ -114,8 +114,8 @@ Partial Public Class rito
                     Case 1, 11 'segmento
                         ' From3Dto2DX/Y take coordinates relative to OrigineVista3D, so each
                         ' vertex is shifted by it before projection.
-                        CoordSnapTmp(2).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)) ^ 2)
-                        CoordSnapTmp(3).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)) ^ 2)
+                        CoordSnapTmp(2).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)) ^ 2)
+                        CoordSnapTmp(3).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)) ^ 2)
 
                         ' Screen distances from the cursor to each end decide which vertex is
                         ' snapped. Equal distances pick vertex 2.
@@ -143,11 +143,11 @@ Partial Public Class rito
                         ' For Tipo 4, Vertex(1) is the centre and Vertex(2).x the radius. The two
                         ' ends lie on azimuth Vertex(2).y + π/2 and Vertex(2).y + Vertex(2).z +
                         ' π/2, in radians, at the centre's height.
-                        CoordSnapTmp(2).x = From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x + .Vertex(2).x * Math.Sin(.Vertex(2).y + Math.PI / 2) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(.Vertex(2).y + Math.PI / 2) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
-                        CoordSnapTmp(2).y = From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x + .Vertex(2).x * Math.Sin(.Vertex(2).y + Math.PI / 2) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(.Vertex(2).y + Math.PI / 2) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
+                        CoordSnapTmp(2).x = From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(1).x + .Vertex(2).x * Math.Sin(.Vertex(2).y + Math.PI / 2) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(.Vertex(2).y + Math.PI / 2) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
+                        CoordSnapTmp(2).y = From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(1).x + .Vertex(2).x * Math.Sin(.Vertex(2).y + Math.PI / 2) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(.Vertex(2).y + Math.PI / 2) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
 
-                        CoordSnapTmp(3).x = From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x + .Vertex(2).x * Math.Sin(.Vertex(2).y + .Vertex(2).z + Math.PI / 2) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(.Vertex(2).y + .Vertex(2).z + Math.PI / 2) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
-                        CoordSnapTmp(3).y = From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x + .Vertex(2).x * Math.Sin(.Vertex(2).y + .Vertex(2).z + Math.PI / 2) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(.Vertex(2).y + .Vertex(2).z + Math.PI / 2) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
+                        CoordSnapTmp(3).x = From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(1).x + .Vertex(2).x * Math.Sin(.Vertex(2).y + .Vertex(2).z + Math.PI / 2) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(.Vertex(2).y + .Vertex(2).z + Math.PI / 2) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
+                        CoordSnapTmp(3).y = From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(1).x + .Vertex(2).x * Math.Sin(.Vertex(2).y + .Vertex(2).z + Math.PI / 2) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(.Vertex(2).y + .Vertex(2).z + Math.PI / 2) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
 
                         CoordSnapTmp(4).x = Math.Sqrt((CoordSnapTmp(1).x - CoordSnapTmp(2).x) ^ 2 + (CoordSnapTmp(1).y - CoordSnapTmp(2).y) ^ 2)
                         CoordSnapTmp(5).x = Math.Sqrt((CoordSnapTmp(1).x - CoordSnapTmp(3).x) ^ 2 + (CoordSnapTmp(1).y - CoordSnapTmp(3).y) ^ 2)
@@ -195,8 +195,8 @@ Partial Public Class rito
                         If Pto1D = 4 Then
                             Pto1D = 1
                         End If
-                        CoordSnapTmp(2).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(Snap_Sub_i).x - OrigineVista3D.x, .Vertex(Snap_Sub_i).y - OrigineVista3D.y, .Vertex(Snap_Sub_i).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(Snap_Sub_i).x - OrigineVista3D.x, .Vertex(Snap_Sub_i).y - OrigineVista3D.y, .Vertex(Snap_Sub_i).z - OrigineVista3D.z)) ^ 2)
-                        CoordSnapTmp(3).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(Pto1D).x - OrigineVista3D.x, .Vertex(Pto1D).y - OrigineVista3D.y, .Vertex(Pto1D).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(Pto1D).x - OrigineVista3D.x, .Vertex(Pto1D).y - OrigineVista3D.y, .Vertex(Pto1D).z - OrigineVista3D.z)) ^ 2)
+                        CoordSnapTmp(2).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(Snap_Sub_i).x - OrigineVista3D.x, .Vertex(Snap_Sub_i).y - OrigineVista3D.y, .Vertex(Snap_Sub_i).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(Snap_Sub_i).x - OrigineVista3D.x, .Vertex(Snap_Sub_i).y - OrigineVista3D.y, .Vertex(Snap_Sub_i).z - OrigineVista3D.z)) ^ 2)
+                        CoordSnapTmp(3).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(Pto1D).x - OrigineVista3D.x, .Vertex(Pto1D).y - OrigineVista3D.y, .Vertex(Pto1D).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(Pto1D).x - OrigineVista3D.x, .Vertex(Pto1D).y - OrigineVista3D.y, .Vertex(Pto1D).z - OrigineVista3D.z)) ^ 2)
 
                         If CoordSnapTmp(2).x >= CoordSnapTmp(3).x Then
                             'vertice 2
@@ -224,8 +224,8 @@ Partial Public Class rito
                     ' at least 1 and below the last vertex.
                     Case 6, 7, 8, 12, 13, 14, 15 'arco
 
-                        CoordSnapTmp(2).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(Snap_Sub_i).x - OrigineVista3D.x, .Vertex(Snap_Sub_i).y - OrigineVista3D.y, .Vertex(Snap_Sub_i).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(Snap_Sub_i).x - OrigineVista3D.x, .Vertex(Snap_Sub_i).y - OrigineVista3D.y, .Vertex(Snap_Sub_i).z - OrigineVista3D.z)) ^ 2)
-                        CoordSnapTmp(3).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(Snap_Sub_i + 1).x - OrigineVista3D.x, .Vertex(Snap_Sub_i + 1).y - OrigineVista3D.y, .Vertex(Snap_Sub_i + 1).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(Snap_Sub_i + 1).x - OrigineVista3D.x, .Vertex(Snap_Sub_i + 1).y - OrigineVista3D.y, .Vertex(Snap_Sub_i + 1).z - OrigineVista3D.z)) ^ 2)
+                        CoordSnapTmp(2).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(Snap_Sub_i).x - OrigineVista3D.x, .Vertex(Snap_Sub_i).y - OrigineVista3D.y, .Vertex(Snap_Sub_i).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(Snap_Sub_i).x - OrigineVista3D.x, .Vertex(Snap_Sub_i).y - OrigineVista3D.y, .Vertex(Snap_Sub_i).z - OrigineVista3D.z)) ^ 2)
+                        CoordSnapTmp(3).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(Snap_Sub_i + 1).x - OrigineVista3D.x, .Vertex(Snap_Sub_i + 1).y - OrigineVista3D.y, .Vertex(Snap_Sub_i + 1).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(Snap_Sub_i + 1).x - OrigineVista3D.x, .Vertex(Snap_Sub_i + 1).y - OrigineVista3D.y, .Vertex(Snap_Sub_i + 1).z - OrigineVista3D.z)) ^ 2)
 
                         If CoordSnapTmp(2).x >= CoordSnapTmp(3).x Then
                             'vertice 2
@@ -397,8 +397,8 @@ Partial Public Class rito
                     ' positions go to slots 2 to 5 and their distances from the cursor to slots 6
                     ' to 9.
                     For cont = 2 To 5
-                        CoordSnapTmp(cont).x = From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x + .Vertex(2).x * Math.Sin(ang1) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(ang1) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
-                        CoordSnapTmp(cont).y = From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x + .Vertex(2).x * Math.Sin(ang1) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(ang1) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
+                        CoordSnapTmp(cont).x = From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(1).x + .Vertex(2).x * Math.Sin(ang1) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(ang1) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
+                        CoordSnapTmp(cont).y = From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(1).x + .Vertex(2).x * Math.Sin(ang1) - OrigineVista3D.x, .Vertex(1).y + .Vertex(2).x * Math.Cos(ang1) - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)
                         ang1 = ang1 + Math.PI / 2
                     Next cont
                     'calcolo distanza tra i due punti
@@ -537,7 +537,7 @@ Partial Public Class rito
                         Azimut(Tmp1, Tmp2, ang1)
 
                         'Calcolo proiezione mouse su piano giacitura segmento
-                        From2Dto3D(DistPtoVis, Sena1, Sena2, Coså1, Coså2, ScreenToRealX3D(CurPos.X), ScreenToRealY3D(CurPos.Y), (.Vertex(1).z + .Vertex(2).z) / 2, CoordSnapTmp(3).x, CoordSnapTmp(3).y, k1)
+                        From2Dto3D(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, ScreenToRealX3D(CurPos.X), ScreenToRealY3D(CurPos.Y), (.Vertex(1).z + .Vertex(2).z) / 2, CoordSnapTmp(3).x, CoordSnapTmp(3).y, k1)
 
                         Tmp1 = CoordSnapTmp(3).x - .Vertex(1).x
                         Tmp2 = CoordSnapTmp(3).y - .Vertex(1).y
@@ -569,7 +569,7 @@ Partial Public Class rito
                         ' For a circle the cursor goes back to the world at the centre's height.
                         ' The snap is the circle point on the azimuth from the centre toward that
                         ' point, which is the circle point nearest in plan.
-                        From2Dto3D(DistPtoVis, Sena1, Sena2, Coså1, Coså2, ScreenToRealX3D(CurPos.X), ScreenToRealY3D(CurPos.Y), .Vertex(1).z, CoordSnapTmp(3).x, CoordSnapTmp(3).y, k1)
+                        From2Dto3D(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, ScreenToRealX3D(CurPos.X), ScreenToRealY3D(CurPos.Y), .Vertex(1).z, CoordSnapTmp(3).x, CoordSnapTmp(3).y, k1)
 
                         Tmp1 = CoordSnapTmp(3).x - .Vertex(1).x
                         Tmp2 = CoordSnapTmp(3).y - .Vertex(1).y
@@ -595,7 +595,7 @@ Partial Public Class rito
                         Azimut(Tmp1, Tmp2, ang1)
 
                         'Calcolo proiezione mouse su piano giacitura segmento
-                        From2Dto3D(DistPtoVis, Sena1, Sena2, Coså1, Coså2, ScreenToRealX3D(CurPos.X), ScreenToRealY3D(CurPos.Y), (.Vertex(Snap_Sub_i).z + .Vertex(Snap_Sub_i + 1).z) / 2, CoordSnapTmp(3).x, CoordSnapTmp(3).y, k1)
+                        From2Dto3D(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, ScreenToRealX3D(CurPos.X), ScreenToRealY3D(CurPos.Y), (.Vertex(Snap_Sub_i).z + .Vertex(Snap_Sub_i + 1).z) / 2, CoordSnapTmp(3).x, CoordSnapTmp(3).y, k1)
 
                         Tmp1 = CoordSnapTmp(3).x - .Vertex(Snap_Sub_i).x
                         Tmp2 = CoordSnapTmp(3).y - .Vertex(Snap_Sub_i).y
@@ -630,7 +630,7 @@ Partial Public Class rito
                         Azimut(Tmp1, Tmp2, ang1)
 
                         'Calcolo proiezione mouse su piano giacitura segmento
-                        From2Dto3D(DistPtoVis, Sena1, Sena2, Coså1, Coså2, ScreenToRealX3D(CurPos.X), ScreenToRealY3D(CurPos.Y), (.Vertex(Snap_Sub_i).z + .Vertex(Pto1D).z) / 2, CoordSnapTmp(3).x, CoordSnapTmp(3).y, k1)
+                        From2Dto3D(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, ScreenToRealX3D(CurPos.X), ScreenToRealY3D(CurPos.Y), (.Vertex(Snap_Sub_i).z + .Vertex(Pto1D).z) / 2, CoordSnapTmp(3).x, CoordSnapTmp(3).y, k1)
 
                         Tmp1 = CoordSnapTmp(3).x - .Vertex(Snap_Sub_i).x
                         Tmp2 = CoordSnapTmp(3).y - .Vertex(Snap_Sub_i).y
@@ -803,8 +803,8 @@ Partial Public Class rito
                     Select Case .Tipo
                         Case 1, 11 'segmento
                             'scelta del punto estremo più vicino proiezione punto iniziale
-                            CoordSnapTmp(2).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)) ^ 2)
-                            CoordSnapTmp(3).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)) ^ 2)
+                            CoordSnapTmp(2).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(1).x - OrigineVista3D.x, .Vertex(1).y - OrigineVista3D.y, .Vertex(1).z - OrigineVista3D.z)) ^ 2)
+                            CoordSnapTmp(3).x = Math.Sqrt((CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)) ^ 2 + (CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, .Vertex(2).x - OrigineVista3D.x, .Vertex(2).y - OrigineVista3D.y, .Vertex(2).z - OrigineVista3D.z)) ^ 2)
 
                             If CoordSnapTmp(2).x >= CoordSnapTmp(3).x Then
                                 CoordSnapTmp(4).x = .Vertex(2).x
@@ -976,14 +976,14 @@ Partial Public Class rito
         ValTipoSnap = TipoSnapIntersection(1)
 
         'cerco l'intersezione più vicino
-        xp = CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, TCSIntersection(1).x - OrigineVista3D.x, TCSIntersection(1).y - OrigineVista3D.y, TCSIntersection(1).z - OrigineVista3D.z)
-        yp = CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, TCSIntersection(1).x - OrigineVista3D.x, TCSIntersection(1).y - OrigineVista3D.y, TCSIntersection(1).z - OrigineVista3D.z)
+        xp = CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, TCSIntersection(1).x - OrigineVista3D.x, TCSIntersection(1).y - OrigineVista3D.y, TCSIntersection(1).z - OrigineVista3D.z)
+        yp = CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, TCSIntersection(1).x - OrigineVista3D.x, TCSIntersection(1).y - OrigineVista3D.y, TCSIntersection(1).z - OrigineVista3D.z)
         Tmp2 = Math.Sqrt(xp * xp + yp * yp)
 
         For cont = 2 To cbis
             'INTERSEZIONE
-            xp = CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Coså1, Coså2, TCSIntersection(cont).x - OrigineVista3D.x, TCSIntersection(cont).y - OrigineVista3D.y, TCSIntersection(cont).z - OrigineVista3D.z)
-            yp = CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Coså1, Coså2, TCSIntersection(cont).x - OrigineVista3D.x, TCSIntersection(cont).y - OrigineVista3D.y, TCSIntersection(cont).z - OrigineVista3D.z)
+            xp = CoordSnapTmp(1).x - From3Dto2DX(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, TCSIntersection(cont).x - OrigineVista3D.x, TCSIntersection(cont).y - OrigineVista3D.y, TCSIntersection(cont).z - OrigineVista3D.z)
+            yp = CoordSnapTmp(1).y - From3Dto2DY(DistPtoVis, Sena1, Sena2, Cosa1, Cosa2, TCSIntersection(cont).x - OrigineVista3D.x, TCSIntersection(cont).y - OrigineVista3D.y, TCSIntersection(cont).z - OrigineVista3D.z)
             Tmp1 = Math.Sqrt(xp * xp + yp * yp)
             ' Strict < keeps the earlier candidate on ties, so section order breaks them: endpoint
             ' first, plane projection last.

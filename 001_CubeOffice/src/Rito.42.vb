@@ -331,7 +331,7 @@ Partial Public Class rito
                 Dim ent As CubeDoc.Types.Disegno = entGrafiche.EntDisPiantaByIndex(i)
                 If ent.Sel Then
                     Select Case ent.Tipo
-                        Case 7          'polilinea
+                        Case 7          'campitura
                             If ent.TipoLin > 0 Then
                                 ' Reads the vertices after the first Num two at a time. Each pair
                                 ' becomes a separate dashed line of thickness 1. A polyline with
@@ -339,7 +339,7 @@ Partial Public Class rito
                                 For subEnt = ent.Num + 1 To ent.Vertex.GetUpperBound(0) Step 2
                                     nvCng += 1
                                     Dim nvEnt As CubeDoc.Types.Disegno
-                                    nvEnt = entGrafiche.AddNewEntityOfType(1)
+                                    nvEnt = entGrafiche.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                                     nvEnt.Tipo = 1
                                     nvEnt.Colore = ent.Colore
                                     nvEnt.TipoLin = 1                           'linea tratteggiata
@@ -351,13 +351,13 @@ Partial Public Class rito
                                     nvEnt.Num = 2
                                 Next subEnt
                             End If
-                        Case 8          'arco
+                        Case 8          'polilinea
                             ' An arc with Num vertices gives Num - 1 chords, keeping its line type
                             ' and thickness. For example, 5 vertices give 4 lines.
                             For subEnt = 1 To ent.Num - 1
                                 nvCng += 1
                                 Dim nvEnt As CubeDoc.Types.Disegno
-                                nvEnt = entGrafiche.AddNewEntityOfType(1)
+                                nvEnt = entGrafiche.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                                 nvEnt.Tipo = 1
                                 nvEnt.Colore = ent.Colore
                                 nvEnt.TipoLin = ent.TipoLin
@@ -368,7 +368,7 @@ Partial Public Class rito
                                 nvEnt.Vertex(2) = ent.Vertex(subEnt + 1)
                                 nvEnt.Num = 2
                             Next subEnt
-                        Case 9           'Testo
+                        Case 9           'faccia 3D
                             ' Makes three edges from vertices 1 to 3. subEntNext wraps 4 back to
                             ' 1, so the last edge closes the shape.
                             For subEnt = 1 To 3
@@ -379,7 +379,7 @@ Partial Public Class rito
                                     subEntNext = 1
                                 End If
                                 Dim nvEnt As CubeDoc.Types.Disegno
-                                nvEnt = entGrafiche.AddNewEntityOfType(1)
+                                nvEnt = entGrafiche.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                                 nvEnt.Colore = ent.Colore
                                 nvEnt.TipoLin = ent.TipoLin
                                 nvEnt.Layer = LayerActive
@@ -396,7 +396,7 @@ Partial Public Class rito
                                 If Math.Abs(ent.Vertex(subEnt).x - ent.Vertex(subEnt + 1).x) > Teta Or Math.Abs(ent.Vertex(subEnt).y - ent.Vertex(subEnt + 1).y) > Teta Then
                                     nvCng += 1
                                     Dim nvEnt As CubeDoc.Types.Disegno
-                                    nvEnt = entGrafiche.AddNewEntityOfType(1)
+                                    nvEnt = entGrafiche.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                                     nvEnt.Colore = ent.Colore
                                     nvEnt.TipoLin = -1
                                     nvEnt.Layer = LayerActive
@@ -411,7 +411,7 @@ Partial Public Class rito
                             ' when no line pair was kept.
                             nvCng += 1
                             Dim nvEntt As CubeDoc.Types.Disegno
-                            nvEntt = entGrafiche.AddNewEntityOfType(10)
+                            nvEntt = entGrafiche.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Text)
                             nvEntt.Colore = ent.Colore
                             nvEntt.TipoLin = 0
                             nvEntt.Layer = LayerActive
@@ -441,7 +441,7 @@ Partial Public Class rito
                     For subEnt = 1 To cont.NumV - 1
                         nvCng += 1
                         Dim nvEnt As CubeDoc.Types.Disegno
-                        nvEnt = entGrafiche.AddNewEntityOfType(1)
+                        nvEnt = entGrafiche.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                         nvEnt.Tipo = 1
                         nvEnt.Colore = -1
                         nvEnt.TipoLin = -1

@@ -7,10 +7,10 @@ Partial Public Class rito
     Private Sub DisegnoDinamicoSingolaEnt(ByVal EntCAD As Disegno, ByVal gr As Graphics, ByVal mouseX As Double, ByVal mouseY As Double)
         Dim CambX, CambY As Double, angolo As Double
         Dim Appoggio() As Point, FContorno As Pen
-        Dim FrutG_0 As Font
+        Dim FontTesto As Font
         Dim Equiv As Single
         ' Alpha 125 makes fills and text half transparent over the drawing.
-        Dim PenOrange As New SolidBrush(Color.FromArgb(125, 96, 96, 96))
+        Dim BrushAnteprima As New SolidBrush(Color.FromArgb(125, 96, 96, 96))
 
         FContorno = New Pen(Brushes.Gray)
         FContorno.DashStyle = Drawing2D.DashStyle.Solid
@@ -68,7 +68,7 @@ Partial Public Class rito
                             Appoggio(i - 1).X = CInt(RealToScreenX(.Vertex(i).x + CambX))
                             Appoggio(i - 1).Y = CInt(RealToScreenY(.Vertex(i).y + CambY))
                         Next
-                        gr.FillPolygon(PenOrange, Appoggio)
+                        gr.FillPolygon(BrushAnteprima, Appoggio)
                     End If
                     '''''''''''''''''''''''''''''''''polilinea vecchia
                 Case 8  'poliLinea vecchia
@@ -95,25 +95,25 @@ Partial Public Class rito
                     ' Sizes at or below 0.8 or at or above 3000 are skipped, so no Font is built
                     ' for unreadable or huge text.
                     If Equiv > 0.8 And Equiv < 3000 Then 'condizione di visualizzazione
-                        FrutG_0 = New Font(.StriNomi, Equiv)
-                        ImpostaFont(FrutG_0, EntCAD, Equiv)
+                        FontTesto = New Font(.StriNomi, Equiv)
+                        ImpostaFont(FontTesto, EntCAD, Equiv)
                         ' The string's top-left corner is moved 1.2 scaled heights from the
                         ' insertion point, along the direction in Vertex(2).y. Sin gives x, and
                         ' cos gives y.
                         gr.TranslateTransform(RealToScreenX(.Vertex(1).x + CambX + (.Vertex(2).x * var_global.CharFact * 1.2) * Math.Sin(.Vertex(2).y)), RealToScreenY(.Vertex(1).y + CambY + (.Vertex(2).x * var_global.CharFact * 1.2) * Math.Cos(.Vertex(2).y)))
                         gr.RotateTransform(Convert.ToSingle(.Vertex(2).y * 180 / Math.PI))
-                        gr.DrawString(.Stri, FrutG_0, PenOrange, 0, 0)
+                        gr.DrawString(.Stri, FontTesto, BrushAnteprima, 0, 0)
                         ' gr is the caller's Graphics. Without this reset, later drawing would
                         ' stay shifted and rotated. It clears any earlier transform too.
                         gr.ResetTransform()
-                        FrutG_0.Dispose()
+                        FontTesto.Dispose()
                     End If
                     '''''''''''''''''''''''''''''''''''''''''quota
                 Case 11  'quota
                     gr.DrawLine(FContorno, RealToScreenX(.Vertex(1).x + CambX), RealToScreenY(.Vertex(1).y + CambY), RealToScreenX(.Vertex(2).x + CambX), RealToScreenY(.Vertex(2).y + CambY))
                     Equiv = CSng(.Vertex(0).z * var_global.CharFact * var_global.FattScreen)
                     If Equiv > 0.8 And Equiv < 3000 Then 'condizione di visualizzazione
-                        FrutG_0 = New Font(.StriNomi, Equiv, FontStyle.Regular)
+                        FontTesto = New Font(.StriNomi, Equiv, FontStyle.Regular)
                         fCAD.Azimut(.Vertex(2).x - .Vertex(1).x, .Vertex(2).y - .Vertex(1).y, angolo)
                         ' An azimuth of π or more would draw the label upside down. So it is
                         ' turned by π and anchored at vertex 1, offset by -Vertex(0), instead of
@@ -126,9 +126,9 @@ Partial Public Class rito
                         End If
                         fCAD.AzimutToDirez(angolo)
                         gr.RotateTransform(Convert.ToSingle(angolo * 180 / Math.PI))
-                        gr.DrawString(.Stri, FrutG_0, PenOrange, 0, 0)
+                        gr.DrawString(.Stri, FontTesto, BrushAnteprima, 0, 0)
                         gr.ResetTransform()
-                        FrutG_0.Dispose()
+                        FontTesto.Dispose()
                     End If
                     '''''''''''''''''''''''''''''''''''triangolo
                 Case 13  'triangolo
@@ -141,7 +141,7 @@ Partial Public Class rito
                     'quota
                     Equiv = CSng(.Vertex(0).z * var_global.CharFact * var_global.FattScreen)
                     If Equiv > 0.8 And Equiv < 3000 Then 'condizione di visualizzazione
-                        FrutG_0 = New Font(.StriNomi, Equiv, FontStyle.Regular)
+                        FontTesto = New Font(.StriNomi, Equiv, FontStyle.Regular)
                         ' The label follows the last segment. If that runs at π or more, the
                         ' branch below switches to the first segment.
                         fCAD.Azimut(.Vertex(.Num).x - .Vertex(.Num - 1).x, .Vertex(.Num).y - .Vertex(.Num - 1).y, angolo)
@@ -154,9 +154,9 @@ Partial Public Class rito
                         End If
                         fCAD.AzimutToDirez(angolo)
                         gr.RotateTransform(Convert.ToSingle(angolo * 180 / Math.PI))
-                        gr.DrawString(.Stri, FrutG_0, PenOrange, 0, 0)
+                        gr.DrawString(.Stri, FontTesto, BrushAnteprima, 0, 0)
                         gr.ResetTransform()
-                        FrutG_0.Dispose()
+                        FontTesto.Dispose()
                     End If
                     ''''''''''''''''''''''''''''''''''''''''poly
                 Case 14  'poly
@@ -172,8 +172,8 @@ Partial Public Class rito
                     ElseIf .TipoLin = 2 Then  'porta b o freccia
                         ' This replaces the translucent brush, so the label below is also drawn
                         ' opaque for this type.
-                        PenOrange.Dispose()
-                        PenOrange = New SolidBrush(FContorno.Color)
+                        BrushAnteprima.Dispose()
+                        BrushAnteprima = New SolidBrush(FContorno.Color)
                         ReDim Appoggio(2)
                         Appoggio(0).X = CInt(RealToScreenX(.Vertex(2).x + CambX))
                         Appoggio(0).Y = CInt(RealToScreenY(.Vertex(2).y + CambY))
@@ -181,23 +181,23 @@ Partial Public Class rito
                         Appoggio(1).Y = CInt(RealToScreenY(.Vertex(3).y + CambY))
                         Appoggio(2).X = CInt(RealToScreenX(.Vertex(4).x + CambX))
                         Appoggio(2).Y = CInt(RealToScreenY(.Vertex(4).y + CambY))
-                        gr.FillPolygon(PenOrange, Appoggio)
+                        gr.FillPolygon(BrushAnteprima, Appoggio)
                     ElseIf .TipoLin = 3 Then  'porta c vuoto o pieno
                         gr.DrawEllipse(FContorno, RealToScreenX(.Vertex(2).x + CambX - .Vertex(0).y * 0.75), RealToScreenY(.Vertex(2).y + CambY + .Vertex(0).y * 0.75), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen))
                     ElseIf .TipoLin = 4 Then  'porta d  pieno
                         gr.DrawEllipse(FContorno, RealToScreenX(.Vertex(2).x + CambX - .Vertex(0).y * 0.75), RealToScreenY(.Vertex(2).y + CambY + .Vertex(0).y * 0.75), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen))
-                        PenOrange.Dispose()
-                        PenOrange = New SolidBrush(FContorno.Color)
+                        BrushAnteprima.Dispose()
+                        BrushAnteprima = New SolidBrush(FContorno.Color)
                         ' Opposite quarters (0–90° and 180–270°) of the circle are filled. Its
                         ' diameter is 1.5 × Vertex(0).y, centred on Vertex(2).
-                        gr.FillPie(PenOrange, RealToScreenX(.Vertex(2).x + CambX - .Vertex(0).y * 0.75), RealToScreenY(.Vertex(2).y + CambY + .Vertex(0).y * 0.75), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), 0, 90)
-                        gr.FillPie(PenOrange, RealToScreenX(.Vertex(2).x + CambX - .Vertex(0).y * 0.75), RealToScreenY(.Vertex(2).y + CambY + .Vertex(0).y * 0.75), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), 180, 90)
+                        gr.FillPie(BrushAnteprima, RealToScreenX(.Vertex(2).x + CambX - .Vertex(0).y * 0.75), RealToScreenY(.Vertex(2).y + CambY + .Vertex(0).y * 0.75), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), 0, 90)
+                        gr.FillPie(BrushAnteprima, RealToScreenX(.Vertex(2).x + CambX - .Vertex(0).y * 0.75), RealToScreenY(.Vertex(2).y + CambY + .Vertex(0).y * 0.75), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), Convert.ToSingle(.Vertex(0).y * 1.5 * var_global.FattScreen), 180, 90)
                     End If
                     Equiv = CSng(.Vertex(0).x * var_global.CharFact * var_global.FattScreen)
                     If Equiv > 0.8 And Equiv < 3000 Then 'condizione di visualizzazione
-                        FrutG_0 = New Font(.StriNomi, Equiv, FontStyle.Regular)
-                        gr.DrawString(.Stri, FrutG_0, PenOrange, RealToScreenX(.Vertex(7).x + CambX), RealToScreenY(.Vertex(7).y + CambY))
-                        FrutG_0.Dispose()
+                        FontTesto = New Font(.StriNomi, Equiv, FontStyle.Regular)
+                        gr.DrawString(.Stri, FontTesto, BrushAnteprima, RealToScreenX(.Vertex(7).x + CambX), RealToScreenY(.Vertex(7).y + CambY))
+                        FontTesto.Dispose()
                     End If
                     '''''''''''''''''''''''''''''''grid
                 Case 15 'grid
@@ -210,20 +210,20 @@ Partial Public Class rito
                     'quota
                     Equiv = CSng(.Vertex(0).z * var_global.CharFact * var_global.FattScreen)
                     If Equiv > 0.8 And Equiv < 3000 Then 'condizione di visualizzazione
-                        FrutG_0 = New Font(.StriNomi, Equiv, FontStyle.Regular)
+                        FontTesto = New Font(.StriNomi, Equiv, FontStyle.Regular)
                         fCAD.Azimut(.Vertex(2).x - .Vertex(1).x, .Vertex(2).y - .Vertex(1).y, angolo)
                         ' Grid labels always sit on the first segment, with no upside-down check.
                         gr.TranslateTransform(RealToScreenX(.Vertex(1).x + .Vertex(0).x + CambX), RealToScreenY(.Vertex(1).y + .Vertex(0).y + CambY))
                         fCAD.AzimutToDirez(angolo)
                         gr.RotateTransform(Convert.ToSingle(angolo * 180 / Math.PI))
-                        gr.DrawString(.Stri, FrutG_0, PenOrange, 0, 0)
+                        gr.DrawString(.Stri, FontTesto, BrushAnteprima, 0, 0)
                         gr.ResetTransform()
-                        FrutG_0.Dispose()
+                        FontTesto.Dispose()
                     End If
             End Select
         End With
         FContorno.Dispose()
-        PenOrange.Dispose()
+        BrushAnteprima.Dispose()
     End Sub
 
 
@@ -231,7 +231,7 @@ Partial Public Class rito
     Private Sub ControlloDirezione(ByVal xlin1 As Double, ByVal ylin1 As Double, ByVal zlin1 As Double, ByRef xlin2 As Double, ByRef ylin2 As Double, ByRef zlin2 As Double, Optional ByVal flag As Integer = 0)
         Dim Z As Double, angolo As Double, angmin As Double
         Dim linpol As Double
-        Dim FrutG_0 As System.Drawing.Pen
+        Dim PennaGuida As System.Drawing.Pen
 
         If Ortho = True Then
             'rototraslazione SDR
@@ -270,16 +270,16 @@ Partial Public Class rito
                     xlin2 = xlin1 + Z * Math.Sin(angolo)
                     ylin2 = ylin1 + Z * Math.Cos(angolo)
                     'disegno croce ortogonale
-                    FrutG_0 = New System.Drawing.Pen(Brushes.Gray)
-                    FrutG_0.Width = 1
-                    FrutG_0.DashStyle = Drawing2D.DashStyle.Dot
+                    PennaGuida = New System.Drawing.Pen(Brushes.Gray)
+                    PennaGuida.Width = 1
+                    PennaGuida.DashStyle = Drawing2D.DashStyle.Dot
                     ' FinY is divided by FattScreen, so the dotted guide ray from the snapped
                     ' point is FinY long on screen, whatever the zoom.
-                    var_global.BufferGraphicTemp.DrawLine(FrutG_0, RealToScreenX(xlin2), RealToScreenY(ylin2), RealToScreenX(xlin2 + var_global.FinY / var_global.FattScreen * Math.Sin(angolo)), RealToScreenY(ylin2 + var_global.FinY / var_global.FattScreen * Math.Cos(angolo)))
-                    FrutG_0.DashStyle = Drawing2D.DashStyle.Solid
-                    var_global.BufferGraphicTemp.DrawLine(FrutG_0, RealToScreenX(xlin2) - 8, RealToScreenY(ylin2) - 8, RealToScreenX(xlin2) + 8, RealToScreenY(ylin2) + 8)
-                    var_global.BufferGraphicTemp.DrawLine(FrutG_0, RealToScreenX(xlin2) - 8, RealToScreenY(ylin2) + 8, RealToScreenX(xlin2) + 8, RealToScreenY(ylin2) - 8)
-                    FrutG_0.Dispose()
+                    var_global.BufferGraphicTemp.DrawLine(PennaGuida, RealToScreenX(xlin2), RealToScreenY(ylin2), RealToScreenX(xlin2 + var_global.FinY / var_global.FattScreen * Math.Sin(angolo)), RealToScreenY(ylin2 + var_global.FinY / var_global.FattScreen * Math.Cos(angolo)))
+                    PennaGuida.DashStyle = Drawing2D.DashStyle.Solid
+                    var_global.BufferGraphicTemp.DrawLine(PennaGuida, RealToScreenX(xlin2) - 8, RealToScreenY(ylin2) - 8, RealToScreenX(xlin2) + 8, RealToScreenY(ylin2) + 8)
+                    var_global.BufferGraphicTemp.DrawLine(PennaGuida, RealToScreenX(xlin2) - 8, RealToScreenY(ylin2) + 8, RealToScreenX(xlin2) + 8, RealToScreenY(ylin2) - 8)
+                    PennaGuida.Dispose()
                     ' Leaving here means only one marker is drawn and only one step is applied.
                     Exit Sub
                 End If

@@ -282,7 +282,7 @@ Partial Public Class rito
                             End If
                         Case 5
                             ' A point is marked by a line one pixel long in each direction.
-                            BufferGr.DrawLine(PennaSel, CSng(RealToScreenX(CurrEnt.Vertex(1).x)), CSng(RealToScreenY(CurrEnt.Vertex(1).y)), CSng(RealToScreenX(CurrEnt.Vertex(1).x) + 1), CSng(RealToScreenY(CurrEnt.Vertex(1).y) + 1))
+                            BufferGr.DrawLine(PennaSel, RealToScreenX(CurrEnt.Vertex(1).x), RealToScreenY(CurrEnt.Vertex(1).y), RealToScreenX(CurrEnt.Vertex(1).x) + 1, RealToScreenY(CurrEnt.Vertex(1).y) + 1)
                         Case 6
                             ReDim Pt(CurrEnt.Num - 1)
                             For j = 1 To CurrEnt.Num
@@ -377,7 +377,7 @@ Partial Public Class rito
                         Case 12
                             ' The three segments are taken from vertex pairs 1-2, 3-4 and 5-6.
                             For j = 1 To 6 Step 2
-                                BufferGr.DrawLine(PennaSel, CSng(RealToScreenX(CurrEnt.Vertex(j).x)), CSng(RealToScreenY(CurrEnt.Vertex(j).y)), CSng(RealToScreenX(CurrEnt.Vertex(j + 1).x)), CSng(RealToScreenY(CurrEnt.Vertex(j + 1).y)))
+                                BufferGr.DrawLine(PennaSel, RealToScreenX(CurrEnt.Vertex(j).x), RealToScreenY(CurrEnt.Vertex(j).y), RealToScreenX(CurrEnt.Vertex(j + 1).x), RealToScreenY(CurrEnt.Vertex(j + 1).y))
                             Next
                     End Select
                 Catch ex As Exception

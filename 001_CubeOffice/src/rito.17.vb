@@ -132,31 +132,31 @@ Partial Public Class rito
                 For CoordX = MinGridX To MaxGridX Step ParamPassoX
                     If (CoordX >= ParamMinX) And (CoordX <= ParamMaxX) Then
                         ValTestoX = MyOutFormat(CoordX, dec_coord, 0)
-                        CoordScrX = CType(RealToScreenX(CoordX), Single)
-                        CoordScrY = CType(RealToScreenY(ParamMaxY), Single)
-                        XEnd = CType(RealToScreenX(CoordX), Single)
-                        YEnd = CType(RealToScreenY(ParamMaxY + ParamDmCroce / 2), Single)
+                        CoordScrX = RealToScreenX(CoordX)
+                        CoordScrY = RealToScreenY(ParamMaxY)
+                        XEnd = RealToScreenX(CoordX)
+                        YEnd = RealToScreenY(ParamMaxY + ParamDmCroce / 2)
                         If (CoordScrX >= -100) And (CoordScrY >= -100) And (CoordScrX <= FinX + 101) And (CoordScrY <= FinY + 101) Then
                             ' The top-edge label runs upwards and is shifted left by about half
                             ' the text height so it sits centred on the tick.
                             CoordScrX = CType((RealToScreenX(CoordX)) - ParamSpessFont / 1.2, Single)
-                            CoordScrY = CType(RealToScreenY(ParamMaxY + ParamDmCroce / 1.8), Single)
+                            CoordScrY = RealToScreenY(ParamMaxY + ParamDmCroce / 1.8)
                             gr.TranslateTransform(CoordScrX, CoordScrY)
                             gr.RotateTransform(270)
                             gr.DrawString(ValTestoX, fnt, br, 0, 0)
                             gr.ResetTransform()
                         End If
 
-                        CoordScrX = CType(RealToScreenX(CoordX), Single)
-                        CoordScrY = CType(RealToScreenY(ParamMinY), Single)
-                        XEnd = CType(RealToScreenX(CoordX), Single)
-                        YEnd = CType(RealToScreenY(ParamMinY - ParamDmCroce / 2), Single)
+                        CoordScrX = RealToScreenX(CoordX)
+                        CoordScrY = RealToScreenY(ParamMinY)
+                        XEnd = RealToScreenX(CoordX)
+                        YEnd = RealToScreenY(ParamMinY - ParamDmCroce / 2)
                         If (CoordScrX >= -100) And (CoordScrY >= -100) And (CoordScrX <= FinX + 101) And (CoordScrY <= FinY + 101) Then
                             TxtBound = gr.MeasureString(ValTestoX, fnt)
                             CoordScrX = CType((RealToScreenX(CoordX)) - ParamSpessFont / 1.2, Single)
                             ' Rotated text grows upwards from its origin, so the origin moves down
                             ' by the text width. This makes the label end just below the frame.
-                            CoordScrY = CType(RealToScreenY(ParamMinY - ParamDmCroce / 1.8) + TxtBound.Width, Single)
+                            CoordScrY = RealToScreenY(ParamMinY - ParamDmCroce / 1.8) + TxtBound.Width
                             gr.TranslateTransform(CoordScrX, CoordScrY)
                             gr.RotateTransform(270)
                             gr.DrawString(ValTestoX, fnt, br, 0, 0)
@@ -169,27 +169,27 @@ Partial Public Class rito
                     If (CoordY >= ParamMinY) And (CoordY <= ParamMaxY) Then
                         ValTestoY = MyOutFormat(CoordY, dec_coord, 0)
 
-                        CoordScrX = CType(RealToScreenX(ParamMaxX), Single)
-                        CoordScrY = CType(RealToScreenY(CoordY), Single)
-                        XEnd = CType(RealToScreenX(ParamMaxX + ParamDmCroce / 2), Single)
-                        YEnd = CType(RealToScreenY(CoordY), Single)
+                        CoordScrX = RealToScreenX(ParamMaxX)
+                        CoordScrY = RealToScreenY(CoordY)
+                        XEnd = RealToScreenX(ParamMaxX + ParamDmCroce / 2)
+                        YEnd = RealToScreenY(CoordY)
                         If (CoordScrX >= -100) And (CoordScrY >= -100) And (CoordScrX <= FinX + 101) And (CoordScrY <= FinY + 101) Then
-                            CoordScrX = CType(RealToScreenX((ParamMaxX + ParamDmCroce / 1.8)), Single)
+                            CoordScrX = RealToScreenX((ParamMaxX + ParamDmCroce / 1.8))
                             CoordScrY = CType((RealToScreenY(CoordY)) - ParamSpessFont / 1.2, Single)
                             gr.TranslateTransform(CoordScrX, CoordScrY)
                             gr.DrawString(ValTestoY, fnt, br, 0, 0)
                             gr.ResetTransform()
                         End If
 
-                        CoordScrX = CType(RealToScreenX(ParamMinX), Single)
-                        CoordScrY = CType(RealToScreenY(CoordY), Single)
-                        XEnd = CType(RealToScreenX(ParamMinX - ParamDmCroce / 2), Single)
-                        YEnd = CType(RealToScreenY(CoordY), Single)
+                        CoordScrX = RealToScreenX(ParamMinX)
+                        CoordScrY = RealToScreenY(CoordY)
+                        XEnd = RealToScreenX(ParamMinX - ParamDmCroce / 2)
+                        YEnd = RealToScreenY(CoordY)
                         If (CoordScrX >= -100) And (CoordScrY >= -100) And (CoordScrX <= FinX + 101) And (CoordScrY <= FinY + 101) Then
                             TxtBound = gr.MeasureString(ValTestoY, fnt)
                             ' The origin moves left by the text width so the label ends just left
                             ' of the frame.
-                            CoordScrX = CType(RealToScreenX((ParamMinX - ParamDmCroce / 1.8)) - TxtBound.Width, Single)
+                            CoordScrX = RealToScreenX((ParamMinX - ParamDmCroce / 1.8)) - TxtBound.Width
                             CoordScrY = CType((RealToScreenY(CoordY)) - ParamSpessFont / 1.2, Single)
                             gr.TranslateTransform(CoordScrX, CoordScrY)
                             gr.DrawString(ValTestoY, fnt, br, 0, 0)
@@ -198,10 +198,10 @@ Partial Public Class rito
                     End If
                 Next
             End If
-            CoordScrX = CType(RealToScreenX(ParamMinX), Single)
-            CoordScrY = CType(RealToScreenY(ParamMinY), Single)
-            XEnd = CType(RealToScreenX(ParamMaxX), Single)
-            YEnd = CType(RealToScreenY(ParamMaxY), Single)
+            CoordScrX = RealToScreenX(ParamMinX)
+            CoordScrY = RealToScreenY(ParamMinY)
+            XEnd = RealToScreenX(ParamMaxX)
+            YEnd = RealToScreenY(ParamMaxY)
             ' Screen Y is inverted, so ParamMaxY gives the top edge (YEnd) and the height is
             ' CoordScrY - YEnd.
             gr.DrawRectangle(pn, CoordScrX, YEnd, XEnd - CoordScrX, CoordScrY - YEnd)
@@ -287,7 +287,7 @@ Partial Public Class rito
 
         Try
             ' Copying the buffered scene over the control first wipes out the previous cursor.
-            PicCAD3D.CreateGraphics.DrawImage(CType(BufferBitmap3D, Image), 0, 0)
+            PicCAD3D.CreateGraphics.DrawImage(BufferBitmap3D, 0, 0)
 
             ' Sin gives X and Cos gives Y, so at RotazAssi 0 the red arm points along +Y. Points
             ' are made relative to OrigineVista3D before projection.

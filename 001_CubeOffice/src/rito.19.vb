@@ -2,9 +2,7 @@ Partial Public Class rito
     Inherits System.Windows.Forms.RibbonForm
 
     Private Function DotProduct(a As CubeDoc.Types.co3d, b As CubeDoc.Types.co3d) As Double
-        Dim ris As Double
-        ris = a.x * b.x + a.y * b.y + a.z * b.z
-        DotProduct = ris
+        DotProduct = a.x * b.x + a.y * b.y + a.z * b.z
     End Function
 
     ''' <summary>

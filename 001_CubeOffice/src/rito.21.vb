@@ -47,7 +47,7 @@ Partial Public Class rito
         ' is used only for the snap-point symbols.
         classe_rot_3D = New Graf3D(OrigineVista3D.x, OrigineVista3D.y, OrigineVista3D.z, AngOriz, AngVert, DistPtoVis, FattScreen3D, FinX3D, FinY3D, MinX3D, MinY3D)
         '---
-        penn = New Pen(CType(PicCAD3D.BackColor, System.Drawing.Color))
+        penn = New Pen(PicCAD3D.BackColor)
         ' The pen uses the view's background colour, so its 5-wide dashes paint background over
         ' the entity already drawn, and the entity shows through only in the gaps.
         penn.Width = 5
@@ -253,7 +253,7 @@ Partial Public Class rito
         Dim SinBe As Double = Math.Sin((AngVert * Math.PI / 200))
         Dim CosBe As Double = Math.Cos((AngVert * Math.PI / 200))
 
-        penn = New Pen(CType(PicCAD3D.BackColor, System.Drawing.Color))
+        penn = New Pen(PicCAD3D.BackColor)
         ' This is the same background-colour pen as in EvidenziaSelezione3D, but 3 wide and
         ' dotted, so a snap highlight looks different from a selection.
         penn.Width = 3

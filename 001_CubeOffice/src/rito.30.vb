@@ -180,7 +180,7 @@ Partial Public Class rito
                 ValVar = Val(StriCmd.Replace(",", "."))
                 ' Any text is accepted, and non-numeric text sets the elevation to 0.
                 Elevazione = ValVar
-                LblElev.Text = MsgLoader.GetMsg(236) & MyOutFormat(CType(Elevazione, Double), dec_coord, 0)
+                LblElev.Text = MsgLoader.GetMsg(236) & MyOutFormat(Elevazione, dec_coord, 0)
             Case "var" & MsgLoader.GetMsg(2381) '"ModoQuota"
                 ' ModoQuota is set from 0 to 4 according to which message text matches. Other text
                 ' keeps the current mode.

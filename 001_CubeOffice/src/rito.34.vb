@@ -4,7 +4,7 @@ Partial Public Class rito
     Inherits System.Windows.Forms.RibbonForm
 
 #Region "Procedure per impostare selezione"
-    Private Sub AnnullaSelezioneToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles InvertiSelezioneToolStripMenuItem.Click
+    Private Sub InvertiSelezioneToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles InvertiSelezioneToolStripMenuItem.Click
         Dim ActiveDoc As CubeDoc.CubeDocument = getActiveDocument()
         Dim myCubeLayers As CubeDoc.CubeLayers = ActiveDoc.GetLayers()
         Dim myCubePunti As CubeDoc.CubePuntiTopo = ActiveDoc.GetPuntiTopo()
@@ -98,7 +98,7 @@ Partial Public Class rito
         RigeneraGrafica(False)
     End Sub
 
-    Private Sub InvertiSelezioneToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AnnullaSelezioneToolStripMenuItem.Click
+    Private Sub AnnullaSelezioneToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AnnullaSelezioneToolStripMenuItem.Click
         ResetSelezione()
     End Sub
 
@@ -616,7 +616,7 @@ Partial Public Class rito
         ' UpgradeBuffer gets the count plus one, the slot of the label being added.
         nEnt += 1
 
-        EntCAD = entGrafiche.AddNewEntityOfType(14)
+        EntCAD = entGrafiche.AddNewEntityOfType(EntityTypeEnum.ZDimension)
         EntCAD.Num = 6
         EntCAD.Layer = LayerActive
         EntCAD.Colore = ImpostDis(1)

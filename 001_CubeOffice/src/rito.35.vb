@@ -317,7 +317,7 @@ Partial Public Class rito
         Dim PuntQuota As Types.co2d
         Dim VersoSca As Short
         Dim Dist1 As Single
-        Dim lenCat, AngCat, d As Double
+        Dim lenCat, d As Double
 
         If VarCmdS = 1 Then
 
@@ -402,7 +402,6 @@ Partial Public Class rito
                     deltay = DisCAD1.Vertex(PoliNum + 1).y - DisCAD1.Vertex(PoliNum).y
                     fCAD.Azimut(deltax, deltay, angolo)
                     lenCat = Math.Sqrt(deltax * deltax + deltay * deltay)
-                    AngCat = distVal
 
 
                     ' Hatch lines start every spacing step along each segment of the first
@@ -410,7 +409,7 @@ Partial Public Class rito
                     ' a 2.3 long segment at spacing 0.5 gives starts at 0, 0.5, 1.0, 1.5 and 2.0.
                     ' A zero spacing would never advance, which is why step 3 rejects values that
                     ' are not positive.
-                    For d = 0 To lenCat Step AngCat
+                    For d = 0 To lenCat Step distVal
                         ' Azimut yields an angle where x goes with sin and y with cos, so adding d
                         ' along it walks along the segment.
                         P2.x = DisCAD1.Vertex(PoliNum).x + d * Math.Sin(angolo)

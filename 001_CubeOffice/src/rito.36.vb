@@ -11,7 +11,7 @@ Partial Public Class rito
     Private Sub DisegnaTestoDinamico(ByVal StriCmd As String, ByVal entGrafiche As CubeDoc.CubeEntDisPianta)
         Dim pt As Types.co3d
         Dim TipoCoord As Short
-        Dim Angle, SvAnglo, PendAng, xp As Double
+        Dim Angle, dx, dy As Double
         Dim Last As Integer
 
         If VarCmdS = 1 Then
@@ -30,10 +30,9 @@ Partial Public Class rito
                 ' An angle of exactly 0 counts as "not given". The direction is then taken from P1
                 ' to the picked point, so a typed 0 gives the same result as no angle.
                 If Angle = 0.0 Then
-                    xp = pt.x - P1Click.x
-                    SvAnglo = pt.y - P1Click.y
-                    fCAD.Azimut(xp, SvAnglo, PendAng)
-                    Angle = PendAng
+                    dx = pt.x - P1Click.x
+                    dy = pt.y - P1Click.y
+                    fCAD.Azimut(dx, dy, Angle)
                 Else
                     Angle = UAngToRad(Angle)
                 End If
@@ -81,7 +80,7 @@ Partial Public Class rito
             ' Last + 1 is passed to UpgradeBuffer as the new entity's index. This relies on
             ' AddNewEntityOfType appending right after the current count.
             Last += 1
-            With entGrafiche.AddNewEntityOfType(10)
+            With entGrafiche.AddNewEntityOfType(Types.EntityTypeEnum.Text)
                 .Num = 2
                 .Layer = LayerActive
                 .Colore = ImpostDis(1)
@@ -188,7 +187,7 @@ Partial Public Class rito
                 MemUndo.Close()
 
                 Last += 1
-                Faccia = entGrafiche.AddNewEntityOfType(9)
+                Faccia = entGrafiche.AddNewEntityOfType(Types.EntityTypeEnum.Face3D)
                 With Faccia
                     .Num = 3
                     .Layer = LayerActive
@@ -277,7 +276,7 @@ Partial Public Class rito
                 MemUndo.Close()
 
                 Last += 1
-                With entGrafiche.AddNewEntityOfType(8)
+                With entGrafiche.AddNewEntityOfType(Types.EntityTypeEnum.Polyline)
                     .Num = NumVC
                     .Layer = LayerActive
                     .Colore = ImpostDis(1)
@@ -357,7 +356,7 @@ Partial Public Class rito
                 MemUndo.Close()
 
                 Last += 1
-                Campitura = entGrafiche.AddNewEntityOfType(7)
+                Campitura = entGrafiche.AddNewEntityOfType(Types.EntityTypeEnum.Hatch)
                 With Campitura
                     .Num = NumVC
                     .Layer = LayerActive
@@ -481,7 +480,7 @@ Partial Public Class rito
                             MemUndo.Close()
 
                             Last += 1
-                            Disegnou = entGrafiche.AddNewEntityOfType(7)
+                            Disegnou = entGrafiche.AddNewEntityOfType(Types.EntityTypeEnum.Hatch)
                             With Disegnou
                                 Contorno = contorni.ContornoByIndex(IdxE)
                                 .Num = Contorno.NumV
@@ -583,7 +582,7 @@ Partial Public Class rito
             MemUndo.Close()
 
             Last += 1
-            Quota = entGrafiche.AddNewEntityOfType(12)
+            Quota = entGrafiche.AddNewEntityOfType(Types.EntityTypeEnum.Dimension)
             With Quota
                 .Num = 12
                 .Layer = LayerActive
@@ -640,7 +639,7 @@ Partial Public Class rito
             MemUndo.Close()
 
             Last += 1
-            Quota = entGrafiche.AddNewEntityOfType(12)
+            Quota = entGrafiche.AddNewEntityOfType(Types.EntityTypeEnum.Dimension)
             With Quota
                 .Num = 12
                 .Layer = LayerActive

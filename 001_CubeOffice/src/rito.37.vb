@@ -76,7 +76,7 @@ Partial Public Class rito
             NC = NC + 1
 
             'Memorizzo la quotatura
-            Dim entDis = entGrafiche.AddNewEntityOfType(12)
+            Dim entDis = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Dimension)
             entDis.Num = 12
             entDis.Layer = LayerActive
             entDis.Colore = ImpostDis(1)
@@ -179,7 +179,7 @@ Partial Public Class rito
 
             NC = NC + 1
 
-            Dim entDis = entGrafiche.AddNewEntityOfType(8)
+            Dim entDis = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Polyline)
             entDis.Num = Nvertex + 1
             entDis.Layer = LayerActive
             entDis.Colore = ImpostDis(1)
@@ -309,7 +309,7 @@ ExitFunc:
                     NC = entGrafiche.GetCount
                     NC = NC + 1
 
-                    Dim entDis = entGrafiche.AddNewEntityOfType(8)
+                    Dim entDis = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Polyline)
                     ' Vertex uses indices 1 up to the returned upper bound, matching the arrays.
                     entDis.Num = X.GetUpperBound(0)
                     entDis.Layer = LayerActive
@@ -395,7 +395,7 @@ ExitFunc:
                     NC = NC + 1
 
 
-                    Dim entDis = entGrafiche.AddNewEntityOfType(8)
+                    Dim entDis = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Polyline)
                     entDis.Num = 5
                     entDis.Layer = LayerActive
                     entDis.Colore = ImpostDis(1)
@@ -493,7 +493,7 @@ ExitFunc:
 
                         NC = NC + 1
 
-                        Dim entDis = entGrafiche.AddNewEntityOfType(1)
+                        Dim entDis = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Line)
                         entDis.Num = 2
                         entDis.Layer = LayerActive
                         entDis.Colore = ImpostDis(1)
@@ -763,7 +763,7 @@ ExitFunc:
             MemUndo.Close()
             NC = NC + 1
 
-            With entGrafiche.AddNewEntityOfType(3)
+            With entGrafiche.AddNewEntityOfType(EntityTypeEnum.Circle)
 
                 .Num = 2
                 .Layer = LayerActive
@@ -849,7 +849,7 @@ ExitFunc:
 
                     NC = NC + 1
 
-                    Dim entDis = entGrafiche.AddNewEntityOfType(3)
+                    Dim entDis = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Circle)
                     entDis.Num = 2
                     entDis.Layer = LayerActive
                     entDis.Colore = ImpostDis(1)
@@ -924,7 +924,7 @@ ExitFunc:
 
                     NC = NC + 1
 
-                    Dim entDis = entGrafiche.AddNewEntityOfType(3)
+                    Dim entDis = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Circle)
                     entDis.Num = 2
                     entDis.Layer = LayerActive
                     entDis.Colore = ImpostDis(1)
@@ -1001,7 +1001,7 @@ ExitFunc:
 
                     NC = NC + 1
 
-                    Dim entDis = entGrafiche.AddNewEntityOfType(3)
+                    Dim entDis = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Circle)
 
                     entDis.Num = 2
                     entDis.Layer = LayerActive
@@ -1036,7 +1036,7 @@ ExitFunc:
 
                         NC = NC + 1
 
-                        Dim entDis = entGrafiche.AddNewEntityOfType(3)
+                        Dim entDis = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Circle)
                         entDis.Num = 2
                         entDis.Layer = LayerActive
                         entDis.Colore = ImpostDis(1)

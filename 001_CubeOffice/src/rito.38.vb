@@ -30,7 +30,7 @@ Partial Public Class rito
         Dim Stato As Short
 
         Dim st As String
-        Dim Indietro As Short
+        Dim NumCampi As Short
         Dim ScalaRaster As Single
         Dim ScalaRasterY As Single
         Dim PtIns As co2d
@@ -132,8 +132,8 @@ Partial Public Class rito
                                         st = SR.ReadLine
 
                                         If st.IndexOf(vbLf) >= 0 Then
-                                            Indietro = estrai(vbLf, st)
-                                            If Indietro >= 6 Then
+                                            NumCampi = estrai(vbLf, st)
+                                            If NumCampi >= 6 Then
                                                 ScalaRaster = Val(StrEstr(0))
                                                 ScalaRasterY = Math.Abs(Val(StrEstr(3)))
                                                 If Val(StrEstr(3)) < 0 Then FlagInvScY = True
@@ -142,7 +142,7 @@ Partial Public Class rito
                                                 Stato = 6
                                                 Exit While
                                             Else
-                                                Stato = Indietro
+                                                Stato = NumCampi
                                             End If
                                         End If
 
@@ -325,7 +325,7 @@ Partial Public Class rito
                     ' The arc is stored as type 4 with Num 2. Vertex(1) is the centre, and
                     ' Vertex(2) holds the radius, start direction and sweep. Index 0 of the array
                     ' is left unused.
-                    Dim currentEnt = entGrafiche.AddNewEntityOfType(4)
+                    Dim currentEnt = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Arc)
                     currentEnt.Num = 2
                     currentEnt.Layer = LayerActive
                     currentEnt.Colore = ImpostDis(1)
@@ -448,7 +448,7 @@ Partial Public Class rito
                 MemUndo.Close()
 
                 numat = numat + 1
-                Dim currentEnt = entGrafiche.AddNewEntityOfType(4)
+                Dim currentEnt = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Arc)
                 currentEnt.Num = 2
                 currentEnt.Layer = LayerActive
                 currentEnt.Colore = ImpostDis(1)
@@ -566,7 +566,7 @@ Partial Public Class rito
                 MemUndo.Close()
 
                 numat = numat + 1
-                Dim currentEnt = entGrafiche.AddNewEntityOfType(4)
+                Dim currentEnt = entGrafiche.AddNewEntityOfType(EntityTypeEnum.Arc)
                 currentEnt.Num = 2
                 currentEnt.Layer = LayerActive
                 currentEnt.Colore = ImpostDis(1)

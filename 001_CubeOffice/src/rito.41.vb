@@ -121,7 +121,7 @@ Partial Public Class rito
         Dim ImgID As Short
         Dim Xcr As Single
         Dim Ycr As Single
-        Dim Teta As Double                  'Valore % di ridimensionamento
+        Dim FattRidim As Double             'Valore % di ridimensionamento
 
         If VarCmdS = 1 Then
             'Operazione indicazione immagine e ridimensiona
@@ -139,12 +139,12 @@ Partial Public Class rito
             End If
         ElseIf VarCmdS = 2 Then
             'Operazione ridimensiona
-            EstraiCoordinate(StriCmd, P3D, Cmd, Teta)
+            EstraiCoordinate(StriCmd, P3D, Cmd, FattRidim)
             ' The percentage becomes a factor, for example 50 gives 0.5. The return value is not
             ' checked, so an empty or unreadable entry ends up as zero or below and is rejected
             ' here.
-            Teta = Teta / 100
-            If Teta <= 0 Then
+            FattRidim = FattRidim / 100
+            If FattRidim <= 0 Then
                 MessageBox.Show(MsgLoader.GetMsg(1743), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End If
@@ -161,12 +161,12 @@ Partial Public Class rito
                 Rimg.TraspON = False
                 ClassRaster.RemoveAlphaChannel(Rimg.Bmp, Rimg.TraspColor)
             End If
-            ClassRaster.RidimensionaImmagine(Rimg.Bmp, Teta, PicCADPianta.BackColor)
+            ClassRaster.RidimensionaImmagine(Rimg.Bmp, FattRidim, PicCADPianta.BackColor)
             ClassRaster = Nothing
             ' The scale factors are divided by the same factor, so the size on the plan is kept.
             ' Example: 1000 px at 0.1 becomes 500 px at 0.2, still 100 units.
-            Rimg.FattScalaX /= Teta
-            Rimg.FattScalaY /= Teta
+            Rimg.FattScalaX /= FattRidim
+            Rimg.FattScalaY /= FattRidim
             AggiornaAutoGestioneProgetto()
             RigeneraGrafica(False)       'Corregge eventuali immagini sozze
             Cursor.Current = Cursors.Default
@@ -514,7 +514,7 @@ Partial Public Class rito
         ReindirFileUndo()
         ' The field order and types here are the layout of the undo record and must match what is
         ' read back. The flag after FileRaster tells whether a PNG path follows.
-        MemUndo.Write(Convert.ToInt16(CodeUndo))
+        MemUndo.Write(CodeUndo)
         MemUndo.Write(ThpFinCAD)
         MemUndo.Write(idImg)
         MemUndo.Write(Rimg.Origine.x)

@@ -352,12 +352,12 @@ Partial Public Class rito
         ' Nothing is written as an empty string, so both string fields are always present in the
         ' block.
         If IsNothing(EntCAD.Stri) = True Then
-            MemUndo.Write(CType("", String))
+            MemUndo.Write("")
         Else
             MemUndo.Write(EntCAD.Stri)
         End If
         If IsNothing(EntCAD.StriNomi) = True Then
-            MemUndo.Write(CType("", String))
+            MemUndo.Write("")
         Else
             MemUndo.Write(EntCAD.StriNomi)
         End If

@@ -182,7 +182,7 @@ Partial Public Class rito
                     Next
 
                     MemUndo.Seek(4, IO.SeekOrigin.Begin)
-                    MemUndo.Write(CInt(Num))
+                    MemUndo.Write(Num)
                     MemUndo.Close()
                     ElaboraTuttiContorni()
 
@@ -294,7 +294,7 @@ Partial Public Class rito
             Next
 
             MemUndo.Seek(4, IO.SeekOrigin.Begin)
-            MemUndo.Write(CInt(Num))
+            MemUndo.Write(Num)
             MemUndo.Close()
 
             ElaboraTuttiContorni()
@@ -384,7 +384,7 @@ Partial Public Class rito
             MemUndo.Write(Convert.ToInt16(8))
             MemUndo.Write(ThpFinCAD)
             ' The undo record stores the element count taken before any copy is appended.
-            MemUndo.Write(CInt(NumElem))
+            MemUndo.Write(NumElem)
             MemUndo.Close()
 
             ' verifica se sono selezionati degli elementi
@@ -802,7 +802,7 @@ Partial Public Class rito
                     Next
 
                     MemUndo.Seek(4, IO.SeekOrigin.Begin)
-                    MemUndo.Write(CInt(Num))
+                    MemUndo.Write(Num)
                     MemUndo.Close()
                     ElaboraTuttiContorni()
 

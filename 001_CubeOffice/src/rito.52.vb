@@ -248,7 +248,7 @@ Loopentita:
                     MemUndo.Close()
                     'inserisco la polilinea
                     IndexP = IndexP + 1
-                    ent = entGrafiche.AddNewEntityOfType(8)
+                    ent = entGrafiche.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
                     ent.Num = nEntVerticiPoli
                     ent.Layer = LayerActive
                     ent.Colore = ImpostDis(1)

@@ -88,9 +88,9 @@ Partial Public Class rito
                 If FileReady(nFiletoOpen) Then
                     Cursor.Current = Cursors.WaitCursor
 
-                    Dim iaplew As InOutData = New InOutData
+                    Dim ioData As InOutData = New InOutData
                     ' Lancia procedura apertura file
-                    Dim esito As Boolean = iaplew.ApriFileLavoro(nFiletoOpen, MinAutosave, 1003,
+                    Dim esito As Boolean = ioData.ApriFileLavoro(nFiletoOpen, MinAutosave, VersioneFile,
                                                                  ScalaPianta,
                                                                  SpessoriVideo,
                                                                   DMOffSet1, DMOffSet2, DMTipoSimb, DMPrec, DMSopprimi,

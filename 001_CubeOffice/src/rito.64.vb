@@ -672,7 +672,7 @@ Partial Public Class rito
             ' At the slider's top the distance is set far beyond any drawing size, overriding the
             ' scaled value above.
             If BarraProsp.Value = BarraProsp.Maximum Then
-                DistPtoVis = 90000000
+                DistPtoVis = Cam.MaxDist
             End If
 
             RigeneraGrafica(False)

@@ -104,8 +104,8 @@ Partial Public Class rito
                 Exit Sub
             End If
             'le coordinate del mouse sono il centro dell'orbita
-            AngOriz = CShort(AngOrizMem - CShort((PZoom.x - e.X) * 0.8))
-            AngVert = CShort(AngVertMem - CShort((PZoom.y - e.Y) * 0.8))
+            AngOriz = AngOrizMem - CShort((PZoom.x - e.X) * 0.8)
+            AngVert = AngVertMem - CShort((PZoom.y - e.Y) * 0.8)
             'verifica valori limite
             If AngVert <= 0 Then
                 AngVert = 0
@@ -788,7 +788,7 @@ Partial Public Class rito
                         End If
                     ' Sections use the same vertex outline, but their rubberband and 3D length
                     ' label appear at step 5.
-                    Case "dissezmul", "disprof" 'Sezione multipla - Sezione profilo #5261
+                    Case "dissezmul", "disprof" 'Sezione multipla - Sezione profilo
                         'disegno le entità già input
                         If NumVC >= 2 Then
                             Dim Punti(NumVC - 1) As Point
@@ -823,7 +823,7 @@ Partial Public Class rito
                         End If
                     ' Thickness: step 2 draws one rubberband. Step 3 draws the triangle P1, P2,
                     ' pointer.
-                    Case MsgLoader.GetMsg(29) '"Spessore entità" #3501
+                    Case MsgLoader.GetMsg(29) '"Spessore entità"
                         If VarCmdS = 2 Then
                             If SimboloSnapTrovato = 0 Then
                                 ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, Pc.x, Pc.y, Pc.z, 0)
@@ -1062,7 +1062,7 @@ Partial Public Class rito
                     ' Same pair display as raster straightening, plus the target image shifted 8
                     ' px up and left of the first end. Step 3 stops at NumVC - 1, step 2 draws all
                     ' pairs.
-                    Case "nuvgeoref" '#2222 2015.03.12
+                    Case "nuvgeoref"
                         If NumVC > 0 Then
                             Using ImgTarghet As Bitmap = My.Resources.targhet
                             myPen.Color = Color.Red

@@ -765,8 +765,7 @@ Partial Public Class rito
                         DisegnaSingoloContornoProvvisorio(obContorno.GetCount, True)
                         ' Yes keeps the contour and goes on to the property dialog. No removes it
                         ' and redraws.
-                        Dim RisDifesaCa As DialogResult = MessageBox.Show(MsgLoader.GetMsg(2517), MsgLoader.GetMsg(458), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-                        If RisDifesaCa = DialogResult.Yes Then
+                        If MessageBox.Show(MsgLoader.GetMsg(2517), MsgLoader.GetMsg(458), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                             Exit Do
                         Else
                             obContorno.DeleteAllContorniAfterIndex(obContorno.GetCount - 1)

@@ -65,7 +65,7 @@ Partial Public Class rito
                 ' handled first.
                 Comando = Me.RigaComando.Text.Trim
 
-                'AGGIUNTO 26 FEB 09 risolve bug 4- VEDERE PUNTO ZERO PER ALLINEAMENTI
+                'AGGIUNTO 26 FEB 09 - VEDERE PUNTO ZERO PER ALLINEAMENTI
                 If Comando <> "" Then
 
                     Me.ScrClick.X = e.X

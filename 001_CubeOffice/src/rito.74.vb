@@ -85,9 +85,9 @@ Partial Public Class rito
                                            ByRef DimSimb As Single, _
                                            ByRef RotSimb As Single, _
                                            ByRef idLibretto As Short)
-        Dim ctqd As CubeDoc.CubeDocument = getActiveDocument()
-        Dim cls As CubeDoc.CubeLayers = ctqd.GetLayers
-        Dim cpt As CubeDoc.CubePuntiTopo = ctqd.GetPuntiTopo
+        Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
+        Dim cls As CubeDoc.CubeLayers = Doc.GetLayers
+        Dim cpt As CubeDoc.CubePuntiTopo = Doc.GetPuntiTopo
         Dim Pto As CubeDoc.CubePuntoTopo
         Dim kk As Integer, ii As Integer
         Dim iii As Integer
@@ -233,9 +233,9 @@ Partial Public Class rito
     Private Sub DisegnoDinamicoOffSetToponimi(ByVal gr As System.Drawing.Graphics, _
                                               ByVal mouseX As Double, _
                                               ByVal mouseY As Double)
-        Dim ctgoc1f As CubeDoc.CubeDocument = getActiveDocument()
-        Dim cls As CubeDoc.CubeLayers = ctgoc1f.GetLayers
-        Dim cpt As CubeDoc.CubePuntiTopo = ctgoc1f.GetPuntiTopo
+        Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
+        Dim cls As CubeDoc.CubeLayers = Doc.GetLayers
+        Dim cpt As CubeDoc.CubePuntiTopo = Doc.GetPuntiTopo
         Dim kk As Integer
         Dim dx As Double, dy As Double
         ' The preview uses the same difference as the final step. With P1Click at (10, 5) and the
@@ -254,9 +254,9 @@ Partial Public Class rito
         Next kk
     End Sub
     Private Sub ModificaOffSetToponimi(ByVal StriCmd As String)
-        Dim ctf As CubeDoc.CubeDocument = getActiveDocument()
-        Dim cls As CubeDoc.CubeLayers = ctf.GetLayers
-        Dim cpt As CubeDoc.CubePuntiTopo = ctf.GetPuntiTopo
+        Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
+        Dim cls As CubeDoc.CubeLayers = Doc.GetLayers
+        Dim cpt As CubeDoc.CubePuntiTopo = Doc.GetPuntiTopo
         Dim Vet1 As CubeDoc.Types.co3d
         Dim IsLast As Short
         ' Step 1 is selection, step 2 is confirmation with option 601, step 3 takes the first
@@ -327,9 +327,9 @@ Partial Public Class rito
         End If
     End Sub
     Private Sub ImpostaPuntoVertice(ByVal StriCmd As String)
-        Dim ctgoc3 As CubeDoc.CubeDocument = getActiveDocument()
-        Dim cls As CubeDoc.CubeLayers = ctgoc3.GetLayers
-        Dim cpt As CubeDoc.CubePuntiTopo = ctgoc3.GetPuntiTopo
+        Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
+        Dim cls As CubeDoc.CubeLayers = Doc.GetLayers
+        Dim cpt As CubeDoc.CubePuntiTopo = Doc.GetPuntiTopo
         Dim idPto As Integer
         Dim Punto As CubeDoc.Types.co3d
         Dim IsLast As Short
@@ -368,9 +368,9 @@ Partial Public Class rito
         End If
     End Sub
     Private Sub ImpostaPuntoDirezione(ByVal StriCmd As String)
-        Dim ctgoc3 As CubeDoc.CubeDocument = getActiveDocument()
-        Dim cls As CubeDoc.CubeLayers = ctgoc3.GetLayers
-        Dim cpt As CubeDoc.CubePuntiTopo = ctgoc3.GetPuntiTopo
+        Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
+        Dim cls As CubeDoc.CubeLayers = Doc.GetLayers
+        Dim cpt As CubeDoc.CubePuntiTopo = Doc.GetPuntiTopo
         Dim idPto As Integer
         Dim Punto As CubeDoc.Types.co3d
         Dim IsLast As Short
@@ -405,9 +405,9 @@ Partial Public Class rito
         End If
     End Sub
     Private Sub AnnullaPVoPD(ByVal StriCmd As String)
-        Dim ctgoc3 As CubeDoc.CubeDocument = getActiveDocument()
-        Dim cls As CubeDoc.CubeLayers = ctgoc3.GetLayers
-        Dim cpt As CubeDoc.CubePuntiTopo = ctgoc3.GetPuntiTopo
+        Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
+        Dim cls As CubeDoc.CubeLayers = Doc.GetLayers
+        Dim cpt As CubeDoc.CubePuntiTopo = Doc.GetPuntiTopo
         Dim idPto As Integer
         Dim Punto As CubeDoc.Types.co3d
         Dim IsLast As Short
@@ -543,16 +543,15 @@ Partial Public Class rito
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         'Elabora e memorizza i codici di punto associati ai punti topo selezionati
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-        Dim ctf As CubeDoc.CubeDocument = getActiveDocument()
-        Dim cls As CubeDoc.CubeLayers = ctf.GetLayers
-        Dim cpt As CubeDoc.CubePuntiTopo = ctf.GetPuntiTopo
+        Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
+        Dim cls As CubeDoc.CubeLayers = Doc.GetLayers
+        Dim cpt As CubeDoc.CubePuntiTopo = Doc.GetPuntiTopo
         If cpt.GetCount = 0 Then
             MessageBox.Show(MsgLoader.GetMsg(1908), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
-        Dim mpiini As Boolean = OpzioniDiElaborazione(5, MsgLoader.GetMsg(1909), MsgLoader.GetMsg(1910) & vbCrLf & MsgLoader.GetMsg(1911), 0)
         ' The drawing is refreshed only when the options dialog returns True.
-        If mpiini Then
+        If OpzioniDiElaborazione(5, MsgLoader.GetMsg(1909), MsgLoader.GetMsg(1910) & vbCrLf & MsgLoader.GetMsg(1911), 0) Then
             Call RigeneraGrafica(False)
             Call PopolaListaLayer()
         End If
@@ -563,9 +562,9 @@ Partial Public Class rito
         'Verifica se alla coordinata CoordP esiste un
         'punto topografico
         '''''''''''''''''''''''''''''''''''''''''''''''''''''
-        Dim ctq As CubeDoc.CubeDocument = getActiveDocument()
-        Dim cls As CubeDoc.CubeLayers = ctq.GetLayers
-        Dim cpd As CubeDoc.CubeEntDisPianta = ctq.GetEntDisPianta
+        Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
+        Dim cls As CubeDoc.CubeLayers = Doc.GetLayers
+        Dim cpd As CubeDoc.CubeEntDisPianta = Doc.GetEntDisPianta
         Dim kkk As Integer, i As Integer
         Dim DxpP As Double, DypP As Double, DzpP As Double
         For kkk = 1 To cpd.GetCount
@@ -594,9 +593,9 @@ Partial Public Class rito
         '''''''''''''''''''''''''''''''''''''''''''''
         ' Modifica i punti CAD sotto punto topografico
         '''''''''''''''''''''''''''''''''''''''''''''
-        Dim ctq As CubeDoc.CubeDocument = getActiveDocument()
-        Dim cls As CubeDoc.CubeLayers = ctq.GetLayers
-        Dim cpd As CubeDoc.CubeEntDisPianta = ctq.GetEntDisPianta
+        Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
+        Dim cls As CubeDoc.CubeLayers = Doc.GetLayers
+        Dim cpd As CubeDoc.CubeEntDisPianta = Doc.GetEntDisPianta
         Call ReindirFileUndo()
         ' Undo code 124 heads a block of records from MemorizzaDatiUndoCAD, not the point layout.
         MemUndo.Write(CShort(124))
@@ -638,9 +637,9 @@ Partial Public Class rito
         MemUndo.Close()
     End Sub
     Private Sub EditaImmaginePunto(ByVal StriCmd As String)
-        Dim ctquno As CubeDoc.CubeDocument = getActiveDocument()
-        Dim cls As CubeDoc.CubeLayers = ctquno.GetLayers
-        Dim cpt As CubeDoc.CubePuntiTopo = ctquno.GetPuntiTopo
+        Dim Doc As CubeDoc.CubeDocument = getActiveDocument()
+        Dim cls As CubeDoc.CubeLayers = Doc.GetLayers
+        Dim cpt As CubeDoc.CubePuntiTopo = Doc.GetPuntiTopo
         Dim idPto As Integer
         Dim Punto As CubeDoc.Types.co3d
         Dim IsLast As Short

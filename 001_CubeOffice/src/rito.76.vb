@@ -602,15 +602,13 @@ Partial Public Class rito
         ' The co2d points are copied into a 1-based co3d array with z = 0, so Vertex must reach
         ' index NumVert.
         Dim VertexM(NumVert) As co3d
-        Dim Area As Double
 
         For From_num As Short = 1 To NumVert
             VertexM(From_num).x = Vertex(From_num).x
             VertexM(From_num).y = Vertex(From_num).y
             VertexM(From_num).z = 0
         Next From_num
-        Area = AreaPoligono(NumVert, VertexM, Perimetro, PaggX, PaggY, BaricX, BaricY)
-        Return Area
+        Return AreaPoligono(NumVert, VertexM, Perimetro, PaggX, PaggY, BaricX, BaricY)
     End Function
     ''' <summary>
     ''' This measures an open polyline in plan: there is no closing segment and z is ignored.

@@ -44,11 +44,11 @@ Partial Public Class rito
         Dim NumeroPuntiTotali As Integer = thePuntiTopo.GetCount()
         ReindirFileUndo()
         ' The undo record holds the operation code 50, ThpFinCAD and the point count before the
-        ' import. Convert.ToInt16 and CInt select the Short and Integer Write overloads, so each
-        ' field has a fixed width.
+        ' import. Convert.ToInt16 and the Integer count select the Short and Integer Write
+        ' overloads, so each field has a fixed width.
         MemUndo.Write(Convert.ToInt16(50))
         MemUndo.Write(ThpFinCAD)
-        MemUndo.Write(CInt(NumeroPuntiTotali))
+        MemUndo.Write(NumeroPuntiTotali)
 
         MemUndo.Close()
 

@@ -27,7 +27,7 @@ Partial Public Class rito
         Dim xCER As CubeDoc.CubeEntRaster = xCD.GetEntRaster
         Dim xCDP As CubeDoc.CubeEntDisPianta = xCD.GetEntDisPianta
 
-        Dim dx, dy, d1, d2, dz, PuO As Double
+        Dim dx, dy, d1, d2, dz, BaricX As Double
         Dim Ang As Double
         Dim i As Short
         Dim p As CubeDoc.CubePuntoTopo
@@ -35,7 +35,7 @@ Partial Public Class rito
         Dim sp As CubeDoc.Types.Disegno
         Dim l1 As CubeDoc.Types.Layer
         Dim Distanza As Single
-        Dim early_2 As Double
+        Dim BaricY As Double
 
         Select Case Tipo
             Case 1
@@ -178,7 +178,7 @@ Partial Public Class rito
                             StriList = StriList & MsgLoader.GetMsg(621) & " " & var_global.MyOutFormat(d1, var_global.dec_mis, 0)
                         Else
                             '*** Spezzata chiusa
-                            d1 = AreaPoligono(sp.Num, sp.Vertex, d2, 0, 0, PuO, early_2)
+                            d1 = AreaPoligono(sp.Num, sp.Vertex, d2, 0, 0, BaricX, BaricY)
                             StriList = MsgLoader.GetMsg(619) & vbCrLf
                             StriList = StriList & MsgLoader.GetMsg(638) & vbCrLf & vbCrLf
                             StriList = StriList & MsgLoader.GetMsg(605) & " " & l1.Nome & vbCrLf
@@ -194,7 +194,7 @@ Partial Public Class rito
                         End If
                     Case 8
                         '*** Muretto
-                        d1 = AreaPoligono(sp.Num, sp.Vertex, d2, 0, 0, PuO, early_2)
+                        d1 = AreaPoligono(sp.Num, sp.Vertex, d2, 0, 0, BaricX, BaricY)
                         StriList = MsgLoader.GetMsg(619) & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(640) & vbCrLf & vbCrLf
                         StriList = StriList & MsgLoader.GetMsg(605) & " " & l1.Nome & vbCrLf
@@ -361,7 +361,7 @@ Partial Public Class rito
                 Dim c As CubeDoc.Contorno = xCCT.ContornoByIndex(Indice)
                 ' Boundaries use NumV and vertex rather than Num and Vertex, but the same area and
                 ' perimeter routine.
-                d1 = AreaPoligono(c.NumV, c.vertex, d2, 0, 0, PuO, early_2)
+                d1 = AreaPoligono(c.NumV, c.vertex, d2, 0, 0, BaricX, BaricY)
                 StriList = "- Contorno -"
                 Select Case c.Tipo
                     Case 1 : StriList = StriList & vbCrLf & "Contorno Pregeo"

@@ -467,32 +467,32 @@ Partial Public Class rito
                             ' Otherwise it comes from detail IndP of station IndS in the book just
                             ' read.
                             If id_pto_det = 0 Then ' punto di stazione o di orientamento allora lavora solo su staz
-                                puntotpo.Layer = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).LayerStazione
+                                puntotpo.Layer = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).LayerStazione
                                 puntotpo.Risorsa = ""
-                                puntotpo.NomeFont = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).NomeFontStazione
-                                puntotpo.HFont = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).HFontStazione
-                                puntotpo.OffsetX = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).OffsetStazione.x
-                                puntotpo.OffsetY = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).OffsetStazione.y
-                                puntotpo.ColoreTxt = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).ColoreTxtStazione
-                                puntotpo.ColoreSimb = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).ColoreSimbStazione
-                                puntotpo.DimSimb = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).DimSimbStazione
-                                puntotpo.RotSimb = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).RotSimbStazione
-                                puntotpo.Simbolo = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).SimboloStazione
+                                puntotpo.NomeFont = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).NomeFontStazione
+                                puntotpo.HFont = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).HFontStazione
+                                puntotpo.OffsetX = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).OffsetStazione.x
+                                puntotpo.OffsetY = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).OffsetStazione.y
+                                puntotpo.ColoreTxt = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).ColoreTxtStazione
+                                puntotpo.ColoreSimb = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).ColoreSimbStazione
+                                puntotpo.DimSimb = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).DimSimbStazione
+                                puntotpo.RotSimb = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).RotSimbStazione
+                                puntotpo.Simbolo = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).SimboloStazione
                             Else ' è un punto di dettaglio
-                                puntotpo.Layer = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).LayerPunto(id_pto_det)
+                                puntotpo.Layer = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).LayerPunto(id_pto_det)
                                 puntotpo.Risorsa = ""
-                                puntotpo.NomeFont = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).NomeFontPunto(id_pto_det)
-                                puntotpo.HFont = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).HFontPunto(id_pto_det)
-                                puntotpo.OffsetX = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).OffsetPunto(id_pto_det).x
-                                puntotpo.OffsetY = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).OffsetPunto(id_pto_det).y
-                                puntotpo.ColoreTxt = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).ColoreTxtPunto(id_pto_det)
-                                puntotpo.ColoreSimb = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).ColoreSimbPunto(id_pto_det)
-                                puntotpo.DimSimb = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).DimSimbPunto(id_pto_det)
-                                puntotpo.RotSimb = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).RotSimbPunto(id_pto_det)
-                                puntotpo.Simbolo = var_global.LibrettiMisure(CType(k, Short)).FieldBook(id_pto_staz).SimboloPunto(id_pto_det)
+                                puntotpo.NomeFont = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).NomeFontPunto(id_pto_det)
+                                puntotpo.HFont = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).HFontPunto(id_pto_det)
+                                puntotpo.OffsetX = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).OffsetPunto(id_pto_det).x
+                                puntotpo.OffsetY = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).OffsetPunto(id_pto_det).y
+                                puntotpo.ColoreTxt = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).ColoreTxtPunto(id_pto_det)
+                                puntotpo.ColoreSimb = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).ColoreSimbPunto(id_pto_det)
+                                puntotpo.DimSimb = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).DimSimbPunto(id_pto_det)
+                                puntotpo.RotSimb = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).RotSimbPunto(id_pto_det)
+                                puntotpo.Simbolo = var_global.LibrettiMisure(k).FieldBook(id_pto_staz).SimboloPunto(id_pto_det)
 
                             End If
-                            puntotpo.idLibretto = CType(k, Short)
+                            puntotpo.idLibretto = k
                             puntotpo.idStaz = id_pto_staz
                             puntotpo.idPoint = id_pto_det
 
