@@ -469,13 +469,12 @@ Partial Public Class Graf3D
         Dim MyDoc = var_global.getActiveDocument()
         Dim myLayers = MyDoc.GetLayers
         Dim PuntiTopo = MyDoc.GetPuntiTopo
-        Dim BrushWhite As SolidBrush
+        Dim BrushRosso As SolidBrush
         Dim XP1Screen, YP1Screen As Single
         Dim D_sa = CShort(My.Settings.dim_sa)
         Dim Pto As CubeDoc.CubePuntoTopo
 
-        ' The fill colour is opaque red, whatever the variable name says.
-        BrushWhite = New SolidBrush(Color.FromArgb(255, 250, 0, 0))
+        BrushRosso = New SolidBrush(Color.FromArgb(255, 250, 0, 0))
         ' The point is read before the hit test, so an invalid idSel fails even when nothing would
         ' be drawn.
         Pto = PuntiTopo.PointByIndex(idSel)
@@ -486,12 +485,12 @@ Partial Public Class Graf3D
             ' Subtracting 5 from each screen coordinate centres the 10 by 10 square on the point.
             XP1Screen = RealToScreenX3D(From3Dto2DX((Pto.Pos.x - OrigVista3D.x), (Pto.Pos.y - OrigVista3D.y), (Pto.Pos.z - OrigVista3D.z))) - 5
             YP1Screen = RealToScreenY3D(From3Dto2DY((Pto.Pos.x - OrigVista3D.x), (Pto.Pos.y - OrigVista3D.y), (Pto.Pos.z - OrigVista3D.z))) - 5
-            BufferGr.FillRectangle(BrushWhite, XP1Screen, YP1Screen, 10, 10)
+            BufferGr.FillRectangle(BrushRosso, XP1Screen, YP1Screen, 10, 10)
         End If
 
 
         ' The brush is released whether or not the square was drawn.
-        BrushWhite.Dispose()
+        BrushRosso.Dispose()
     End Sub
 
 

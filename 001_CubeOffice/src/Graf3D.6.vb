@@ -13,10 +13,10 @@ Partial Public Class Graf3D
         Dim Layer As CubeDoc.CubeLayers = doc.GetLayers()
         Dim EntDisPianta As CubeDoc.CubeEntDisPianta = doc.GetEntDisPianta()
         Dim DashPen As New Pen(Brushes.Gray)
-        Dim PointForePen As New SolidBrush(Color.FromArgb(125, 96, 96, 96))
+        Dim BrushRiempimento As New SolidBrush(Color.FromArgb(125, 96, 96, 96))
         Dim Dx, Dy As Double
         Dim i, k As Integer
-        Dim AngoloDireziones, AngoloDirezioneCursore As Double
+        Dim AngoloDirezione, AngoloDirezioneCursore As Double
         Dim PIniziale As co3d
         Dim PFinale As co3d
         Dim PV() As Drawing.Point
@@ -85,8 +85,8 @@ Partial Public Class Graf3D
                             P2.z = .Vertex(1).z
                             Dx = P2.x - P1.x
                             Dy = P2.y - P1.y
-                            ThpCAD.Azimut(Dx, Dy, AngoloDireziones)
-                            ThpCAD.AzimutToDirez(AngoloDireziones)
+                            ThpCAD.Azimut(Dx, Dy, AngoloDirezione)
+                            ThpCAD.AzimutToDirez(AngoloDirezione)
                         Case 7
                             'Nuova Rotazione sulla Vista
                             If .TipoLin > 0 Then
@@ -117,7 +117,7 @@ Partial Public Class Graf3D
                                 Next
                                 ' A semi-transparent grey fill (alpha 125) shows the area without
                                 ' hiding what lies beneath.
-                                BufferGr.FillPolygon(PointForePen, PV)
+                                BufferGr.FillPolygon(BrushRiempimento, PV)
                             End If
                         Case 12
                             ReDim PV(1)
@@ -141,7 +141,7 @@ Partial Public Class Graf3D
         Next i
         ThpCAD = Nothing
         DashPen.Dispose()
-        PointForePen.Dispose()
+        BrushRiempimento.Dispose()
     End Sub
     ''' <summary>
     ''' Previews a circle lying at the first click's height. Tipo 0 is centre plus a point on the

@@ -93,8 +93,8 @@ Partial Public Class Graf3D
                 ppt = New Point(0) {}
                 ' The label anchor includes the point's offset. In reconstruction mode the offset
                 ' is ignored.
-                ppt(0).X = RealToScreenX3D(From3Dto2DX(CDbl(pt.Pos.x + pt.OffsetX - OrigVista3D.x), CDbl(pt.Pos.y + pt.OffsetY - OrigVista3D.y), CDbl(pt.Pos.z - OrigVista3D.z)))
-                ppt(0).Y = RealToScreenY3D(From3Dto2DY(CDbl(pt.Pos.x + pt.OffsetX - OrigVista3D.x), CDbl(pt.Pos.y + pt.OffsetY - OrigVista3D.y), CDbl(pt.Pos.z - OrigVista3D.z)))
+                ppt(0).X = RealToScreenX3D(From3Dto2DX(pt.Pos.x + pt.OffsetX - OrigVista3D.x, pt.Pos.y + pt.OffsetY - OrigVista3D.y, pt.Pos.z - OrigVista3D.z))
+                ppt(0).Y = RealToScreenY3D(From3Dto2DY(pt.Pos.x + pt.OffsetX - OrigVista3D.x, pt.Pos.y + pt.OffsetY - OrigVista3D.y, pt.Pos.z - OrigVista3D.z))
 
                 hh = pt.HFont / 1000 * CharFact * FattScreen3D / 2 'Dimensione del font del nome in mm
                 '!!!!!ATTENZIONE!!!!! Come attuale fattore di conversione ho usato il fattore usato in grafUtil(2DEDIT) 
@@ -114,8 +114,8 @@ Partial Public Class Graf3D
 
                     For w As Integer = 1 To righe
                         ' Blank lines are skipped without advancing Y, so they leave no gap.
-                        If StrEstr(CInt(w - 1)).Trim = "" Then Continue For
-                        BufferGraphic.DrawString(StrEstr(CInt(w - 1)), FontEtic, BrushTesto, ppt(0))
+                        If StrEstr(w - 1).Trim = "" Then Continue For
+                        BufferGraphic.DrawString(StrEstr(w - 1), FontEtic, BrushTesto, ppt(0))
                         ' The line pitch is 1.3 times the font height.
                         ppt(0).Y = ppt(0).Y + (hh * 1.3)
                     Next

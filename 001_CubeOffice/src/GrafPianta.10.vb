@@ -19,8 +19,8 @@ Partial Public Class GrafPianta
         ZoomFont = (0.005 * CharFact * FattScreen)
         If ZoomFont < 1 Then ZoomFont = 1
 
-        Dim CushionF As Font
-        CushionF = New Font("Arial", ZoomFont, FontStyle.Regular)
+        Dim FontNomi As Font
+        FontNomi = New Font("Arial", ZoomFont, FontStyle.Regular)
 
         Dim Cont As CubeDoc.Contorno
         Dim x1, y1, x2, y2 As Single
@@ -121,7 +121,7 @@ Partial Public Class GrafPianta
                     'Nome Area
                     If ZoomFont > 0.1 And ZoomFont < 3000 Then
                         BrushGen.Color = Color.DarkGreen
-                        BufferGraphic.DrawString(Cont.Nome, CushionF, BrushGen, RealToScreenX(xx), RealToScreenY(yy))
+                        BufferGraphic.DrawString(Cont.Nome, FontNomi, BrushGen, RealToScreenX(xx), RealToScreenY(yy))
                     End If
                 End If
 
@@ -174,7 +174,7 @@ Partial Public Class GrafPianta
         Next cc
 
         ' The font is created on every call and released here.
-        CushionF.Dispose()
+        FontNomi.Dispose()
 
     End Sub
 

@@ -14,9 +14,9 @@ Partial Public Class GrafPianta
     ''' PtDimEtic.
     ''' </summary>
     Public Sub UpgradeBufferPuntoTopo2D(ByVal BufferGraphic As Graphics, ByVal idxP As Integer, ByVal Sfondo As Color, ByVal PtDimEtic As Int16, ByVal PtModoRil As Boolean)
-        Dim myKk As CubeDocument = getActiveDocument()
-        Dim LstLayer As CubeLayers = myKk.GetLayers
-        Dim LstPuntiTopo As CubePuntiTopo = myKk.GetPuntiTopo
+        Dim DocAttivo As CubeDocument = getActiveDocument()
+        Dim LstLayer As CubeLayers = DocAttivo.GetLayers
+        Dim LstPuntiTopo As CubePuntiTopo = DocAttivo.GetPuntiTopo
         Dim ind As Int16
         Dim GP1() As Point
         Dim PunnaAttributiPt As Pen
@@ -127,11 +127,11 @@ Partial Public Class GrafPianta
             ' Alpha 160 makes the label box about 63% opaque in the layer colour.
             BrushTesti.Color = Color.FromArgb(160, GlobalColorTable.ColorTable(lay.colore).R, GlobalColorTable.ColorTable(lay.colore).G, GlobalColorTable.ColorTable(lay.colore).B)
             ' 6×6 marker centred on the point; the label box sits 3 px below and to the right.
-            BufferGraphic.FillRectangle(Brushes.Red, CInt(GP1(0).X) - 3, CInt(GP1(0).Y) - 3, 6, 6)
+            BufferGraphic.FillRectangle(Brushes.Red, GP1(0).X - 3, GP1(0).Y - 3, 6, 6)
             If lay.NomiOFF = False Then
-                BufferGraphic.FillRectangle(BrushTesti, CInt(GP1(0).X) + 3, CInt(GP1(0).Y) + 3, StrDim.Width, StrDim.Height)
-                BufferGraphic.DrawRectangle(PunnaAttributiPt, CInt(GP1(0).X) + 3, CInt(GP1(0).Y) + 3, StrDim.Width, StrDim.Height)
-                BufferGraphic.DrawString(TxtNome, FontNomi, Brushes.Black, CInt(GP1(0).X) + 3, CInt(GP1(0).Y) + 3)
+                BufferGraphic.FillRectangle(BrushTesti, GP1(0).X + 3, GP1(0).Y + 3, StrDim.Width, StrDim.Height)
+                BufferGraphic.DrawRectangle(PunnaAttributiPt, GP1(0).X + 3, GP1(0).Y + 3, StrDim.Width, StrDim.Height)
+                BufferGraphic.DrawString(TxtNome, FontNomi, Brushes.Black, GP1(0).X + 3, GP1(0).Y + 3)
             End If
         End If
 
@@ -492,9 +492,9 @@ Partial Public Class GrafPianta
     ''' the end treatment. LineTypeScale must be positive: with Step 0 the inner loop never ends.
     ''' </summary>
     Private Sub DisegnaLineeConMotivo(ByVal BufferGraphic As Graphics, ByVal EntCad As Disegno, ByVal Penna As Pen, ByVal idLine As Int16)
-        Dim myKk As CubeDocument = getActiveDocument()
-        Dim LstLayer As CubeLayers = myKk.GetLayers
-        Dim LstLineTable As CubeLineTable = myKk.GetLineTable
+        Dim DocAttivo As CubeDocument = getActiveDocument()
+        Dim LstLayer As CubeLayers = DocAttivo.GetLayers
+        Dim LstLineTable As CubeLineTable = DocAttivo.GetLineTable
         Dim Kf As Integer
         Dim DeltaX As Double
         Dim DeltaY As Double

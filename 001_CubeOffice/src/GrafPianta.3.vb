@@ -93,8 +93,7 @@ Partial Public Class GrafPianta
                         Exit Sub
                     End If
                 Case 6
-                    Dim pnum As Integer = Disegno1.Num
-                    For i = 1 To pnum
+                    For i = 1 To Disegno1.Num
                         PuntoNot(1).x = Disegno1.Vertex(i).x            ' Punto iserimento
                         PuntoNot(1).y = Disegno1.Vertex(i).y
                         If SiPuntoSel(PuntoNot(1).x, PuntoNot(1).y, cdsx, cdsy, pDistSa) Then
@@ -113,8 +112,7 @@ Partial Public Class GrafPianta
                     End If
 
                 Case 8
-                    Dim pnum As Integer = Disegno1.Num
-                    For i = 1 To pnum
+                    For i = 1 To Disegno1.Num
                         PuntoNot(1).x = Disegno1.Vertex(i).x            ' Punto iserimento
                         PuntoNot(1).y = Disegno1.Vertex(i).y
                         If SiPuntoSel(PuntoNot(1).x, PuntoNot(1).y, cdsx, cdsy, pDistSa) Then
@@ -127,8 +125,8 @@ Partial Public Class GrafPianta
                         ' Vertex(i + 1) from running past the last vertex.
                         If i < Disegno1.Num Then
                             ' Punti medi
-                            PuntoNot(1).x = CDbl((Disegno1.Vertex(i).x + Disegno1.Vertex(i + 1).x) / 2)
-                            PuntoNot(1).y = CDbl((Disegno1.Vertex(i).y + Disegno1.Vertex(i + 1).y) / 2)
+                            PuntoNot(1).x = (Disegno1.Vertex(i).x + Disegno1.Vertex(i + 1).x) / 2
+                            PuntoNot(1).y = (Disegno1.Vertex(i).y + Disegno1.Vertex(i + 1).y) / 2
                             If SiPuntoSel(PuntoNot(1).x, PuntoNot(1).y, cdsx, cdsy, pDistSa) Then
                                 ' Midpoints get a 12 px circle instead of the 10 px square, so
                                 ' they can be told apart from vertices.
@@ -235,8 +233,7 @@ Partial Public Class GrafPianta
                         Exit Sub
                     End If
                 Case 7 ' CUBO OFFICE_POLIGONALE APERTA  SCALA
-                    Dim pnum As Integer = Disegno1.Num
-                    For i = 1 To pnum
+                    For i = 1 To Disegno1.Num
                         PuntoNot(1).x = Disegno1.Vertex(i).x            ' Punti polilinea
                         PuntoNot(1).y = Disegno1.Vertex(i).y
                         If SiPuntoSel(PuntoNot(1).x, PuntoNot(1).y, cdsx, cdsy, pDistSa) Then
@@ -336,8 +333,7 @@ Partial Public Class GrafPianta
                         End If
                     Next
                 Case 13 'CUBO OFFICE_POLIGONALE CHIUSA
-                    Dim pnum As Integer = Disegno1.Num
-                    For i = 1 To pnum
+                    For i = 1 To Disegno1.Num
                         PuntoNot(1).x = Disegno1.Vertex(i).x            ' Punti polilinea
                         PuntoNot(1).y = Disegno1.Vertex(i).y
                         If SiPuntoSel(PuntoNot(1).x, PuntoNot(1).y, cdsx, cdsy, pDistSa) Then
@@ -347,8 +343,8 @@ Partial Public Class GrafPianta
                         End If
                         If i < Disegno1.Num Then
                             ' Punti medi
-                            PuntoNot(1).x = CDbl((Disegno1.Vertex(i).x + Disegno1.Vertex(i + 1).x) / 2)
-                            PuntoNot(1).y = CDbl((Disegno1.Vertex(i).y + Disegno1.Vertex(i + 1).y) / 2)
+                            PuntoNot(1).x = (Disegno1.Vertex(i).x + Disegno1.Vertex(i + 1).x) / 2
+                            PuntoNot(1).y = (Disegno1.Vertex(i).y + Disegno1.Vertex(i + 1).y) / 2
                             If SiPuntoSel(PuntoNot(1).x, PuntoNot(1).y, cdsx, cdsy, pDistSa) Then
                                 BufferGr.FillEllipse(Pennello, RealToScreenX(PuntoNot(1).x) - 6, RealToScreenY(PuntoNot(1).y) - 6, 12, 12)
                                 Pennello.Dispose()
@@ -432,8 +428,7 @@ Partial Public Class GrafPianta
                         End If
                     Next i
                 Case 15 ' CUBO OFFICE_POLIGONALE CHIUSA CERERCHIO
-                    Dim pnum As Integer = Disegno1.Num
-                    For i = 1 To pnum
+                    For i = 1 To Disegno1.Num
                         PuntoNot(1).x = Disegno1.Vertex(i).x            ' Punti polilinea
                         PuntoNot(1).y = Disegno1.Vertex(i).y
                         If SiPuntoSel(PuntoNot(1).x, PuntoNot(1).y, cdsx, cdsy, pDistSa) Then

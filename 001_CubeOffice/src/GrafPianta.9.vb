@@ -277,9 +277,8 @@ Partial Public Class GrafPianta
         Dim imageAttribs As New ImageAttributes
 
         'Disegno l'elemento grafico
-        Dim Contraster As Integer = CubeEntRaster.GetCount()
 
-        For I As Integer = 1 To Contraster
+        For I As Integer = 1 To CubeEntRaster.GetCount()
             With CubeEntRaster.EntRasterByIndex(I)
                 ' Rasters on layer 0 are never drawn.
                 If .Layer > 0 Then

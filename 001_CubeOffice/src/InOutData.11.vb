@@ -88,7 +88,7 @@ Partial Public Class InOutData
 
         ' The count is written before the loop, so the undo record holds the number of points that
         ' existed before the import.
-        MemUndo.Write(Convert.ToInt16(50))
+        MemUndo.Write(Convert.ToInt16(TipoOggUndoRedoAutoCad.AggregaAggMisureTopo))
         MemUndo.Write(ThpFinCAD)
         MemUndo.Write(TotEt)
         MemUndo.Close()
@@ -212,7 +212,7 @@ Partial Public Class InOutData
 
         For j = 1 To Cx.GetUpperBound(0)
             NewProg = NewProg + 1
-            Dim etdis As CubeDoc.Types.Disegno = myEntDisegnoCad.AddNewEntityOfType(5)
+            Dim etdis As CubeDoc.Types.Disegno = myEntDisegnoCad.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Point)
             etdis.Num = 1
             etdis.Layer = LayerActive
             etdis.Colore = ImpostDis(1)

@@ -9,7 +9,7 @@ Partial Public Class InOutData
         Dim count1 As Short
         Dim count2 As Integer
         Dim i, ix, ix1, ix2 As Integer
-        Dim sè2 As String
+        Dim sep As String
 
         If FileReady(NomeFileBlocco) = True Then
             System.IO.File.Delete(NomeFileBlocco)
@@ -18,7 +18,7 @@ Partial Public Class InOutData
 
         ' Character code 1 separates fields; it matches the separator the importer builds with
         ' Convert.ToChar(1).
-        sè2 = ChrW(1)
+        sep = ChrW(1)
 
         ' The upper bound equals the layer count, giving one slot per layer with index 0 unused.
         ReDim layerOut(Layers.GetCount)
@@ -51,27 +51,27 @@ Partial Public Class InOutData
         ' scrivo testata del file CDD
         '-------------------------------------
         fs.WriteLine("[variabili]")
-        fs.WriteLine("VersioneFile" + sè2 + VersioneFile.ToString.Trim)
-        fs.WriteLine("VersioneSoftware" + sè2 + "" + NumeroVersioneSoftware.ToString.Trim)
-        fs.WriteLine("OrigineBlocco" + sè2 + MyOutFormat(OrigineX, dec_coord, 0) + sè2 + MyOutFormat(OrigineY, dec_coord, 0))
-        fs.WriteLine("eob" + sè2 + "0")
+        fs.WriteLine("VersioneFile" + sep + VersioneFile.ToString.Trim)
+        fs.WriteLine("VersioneSoftware" + sep + "" + NumeroVersioneSoftware.ToString.Trim)
+        fs.WriteLine("OrigineBlocco" + sep + MyOutFormat(OrigineX, dec_coord, 0) + sep + MyOutFormat(OrigineY, dec_coord, 0))
+        fs.WriteLine("eob" + sep + "0")
 
         ' scrivo dimensioni layer 
         '---------------------------------
         fs.WriteLine("[layer]")
-        fs.WriteLine("dm" + sè2 + count1.ToString.Trim)
+        fs.WriteLine("dm" + sep + count1.ToString.Trim)
         For ix2 = 1 To layerOut.GetUpperBound(0)
             ' Commas are replaced by dots so that Val, which takes only a dot as decimal
             ' separator, reads the values back under any regional setting.
-            fs.WriteLine(layerOut(ix2).bloccato.ToString.Trim + sè2 + layerOut(ix2).colore.ToString.Trim + sè2 + layerOut(ix2).LineTypeScale.ToString.Trim.Replace(",", ".") + sè2 + layerOut(ix2).no_print.ToString.Trim + sè2 + layerOut(ix2).Nome + sè2 + layerOut(ix2).spessore.ToString.Trim + sè2 + layerOut(ix2).tipo_linea.ToString.Trim + sè2 + layerOut(ix2).visibile.ToString.Trim + sè2 + layerOut(ix2).NomiOFF.ToString.Trim + sè2 + layerOut(ix2).SimbOFF.ToString.Trim)
+            fs.WriteLine(layerOut(ix2).bloccato.ToString.Trim + sep + layerOut(ix2).colore.ToString.Trim + sep + layerOut(ix2).LineTypeScale.ToString.Trim.Replace(",", ".") + sep + layerOut(ix2).no_print.ToString.Trim + sep + layerOut(ix2).Nome + sep + layerOut(ix2).spessore.ToString.Trim + sep + layerOut(ix2).tipo_linea.ToString.Trim + sep + layerOut(ix2).visibile.ToString.Trim + sep + layerOut(ix2).NomiOFF.ToString.Trim + sep + layerOut(ix2).SimbOFF.ToString.Trim)
         Next
 
-        fs.WriteLine("eob" + sè2 + "0")
+        fs.WriteLine("eob" + sep + "0")
 
         ' scrivo dimensioni entita PROGETTO
         '---------------------------------
         fs.WriteLine("[entprogsez]")
-        fs.WriteLine("dm" + sè2 + count2.ToString.Trim)
+        fs.WriteLine("dm" + sep + count2.ToString.Trim)
 
         For ix = 1 To EntProgSez.GetUpperBound(0)
 
@@ -90,7 +90,7 @@ Partial Public Class InOutData
                     ' The vertex field holds the upper bound, so upper bound + 1 pairs of x and y
                     ' lines follow. The layer name closes the record so the reader can match
                     ' layers by name.
-                    fs.WriteLine("ep" + sè2 + EntProgSez(ix).TipoProg.ToString.Trim + sè2 + EntProgSez(ix).Colore.ToString.Trim + sè2 + EntProgSez(ix).Layer.ToString.Trim + sè2 + EntProgSez(ix).Num.ToString.Trim + sè2 + EntProgSez(ix).Spessore.ToString.Trim + sè2 + EntProgSez(ix).Stri + sè2 + EntProgSez(ix).StriNomi + sè2 + EntProgSez(ix).idPrg.ToString.Trim + sè2 + EntProgSez(ix).idSez.ToString.Trim + sè2 + EntProgSez(ix).OffSetAsse.ToString.Trim.Replace(",", ".") + sè2 + EntProgSez(ix).TipoLin.ToString.Trim + sè2 + EntProgSez(ix).PtoProf1.ToString.Trim + sè2 + EntProgSez(ix).PtoProf2.ToString.Trim + sè2 + EntProgSez(ix).PtoProf3.ToString.Trim + sè2 + EntProgSez(ix).NumBlocco.ToString.Trim + sè2 + EntProgSez(ix).Vertex2D.GetUpperBound(0).ToString.Trim + sè2 + lay.Nome)
+                    fs.WriteLine("ep" + sep + EntProgSez(ix).TipoProg.ToString.Trim + sep + EntProgSez(ix).Colore.ToString.Trim + sep + EntProgSez(ix).Layer.ToString.Trim + sep + EntProgSez(ix).Num.ToString.Trim + sep + EntProgSez(ix).Spessore.ToString.Trim + sep + EntProgSez(ix).Stri + sep + EntProgSez(ix).StriNomi + sep + EntProgSez(ix).idPrg.ToString.Trim + sep + EntProgSez(ix).idSez.ToString.Trim + sep + EntProgSez(ix).OffSetAsse.ToString.Trim.Replace(",", ".") + sep + EntProgSez(ix).TipoLin.ToString.Trim + sep + EntProgSez(ix).PtoProf1.ToString.Trim + sep + EntProgSez(ix).PtoProf2.ToString.Trim + sep + EntProgSez(ix).PtoProf3.ToString.Trim + sep + EntProgSez(ix).NumBlocco.ToString.Trim + sep + EntProgSez(ix).Vertex2D.GetUpperBound(0).ToString.Trim + sep + lay.Nome)
                     For k = 0 To EntProgSez(ix).Vertex2D.GetUpperBound(0)
                         fs.WriteLine(EntProgSez(ix).Vertex2D(k).x.ToString.Trim.Replace(",", "."))
                         fs.WriteLine(EntProgSez(ix).Vertex2D(k).y.ToString.Trim.Replace(",", "."))
@@ -104,7 +104,7 @@ Partial Public Class InOutData
 
         ' chiudo il file temporaneo
         '---------------------------------
-        fs.WriteLine("eob" + sè2 + "0")  'fine entprogsez
+        fs.WriteLine("eob" + sep + "0")  'fine entprogsez
 
         fs.Close()
         fs.Dispose()
@@ -129,7 +129,7 @@ Partial Public Class InOutData
         Dim Ents As CubeDoc.CubeEntDisPianta = cube1.GetEntDisPianta()
 
         Dim nriga As String
-        Dim sè2 As String = System.Convert.ToChar(1)
+        Dim sep As String = System.Convert.ToChar(1)
         Dim TipoRiga As Short
         Dim NewLayer(0) As CubeDoc.Types.Layer
         Dim ix As Integer
@@ -143,7 +143,7 @@ Partial Public Class InOutData
         Try
             Do Until file2.EndOfStream
                 nriga = file2.ReadLine()
-                TipoRiga = estrai(sè2, nriga)
+                TipoRiga = estrai(sep, nriga)
                 If TipoRiga = 1 Then
 
                     Select Case StrEstr(0)
@@ -400,7 +400,7 @@ Partial Public Class InOutData
                                                 ' Field separators inside the label line become line
                                                 ' breaks, so a multi-line label fits on one line of
                                                 ' the file.
-                                                nriga = nriga.Replace(sè2, vbCrLf)
+                                                nriga = nriga.Replace(sep, vbCrLf)
                                                 Pto2.Etichetta = nriga
 
 

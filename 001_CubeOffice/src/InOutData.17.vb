@@ -64,7 +64,7 @@ Partial Public Class InOutData
             Dim NumPuntiTopo As Integer
             NumPuntiTopo = lPuntiTopo.GetCount
             ReindirFileUndo()
-            MemUndo.Write(Convert.ToInt16(50))
+            MemUndo.Write(Convert.ToInt16(TipoOggUndoRedoAutoCad.AggregaAggMisureTopo))
             MemUndo.Write(ThpFinCAD)
             MemUndo.Write(NumPuntiTopo)
             MemUndo.Close()

@@ -388,7 +388,7 @@ ProxScp:
                     Select Case Tipi(i)
                         Case 1, 2
                             OggLetti += 1
-                            Dim NewDis As CubeDoc.Types.Disegno = CubeEntDisegni.AddNewEntityOfType(8)
+                            Dim NewDis As CubeDoc.Types.Disegno = CubeEntDisegni.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
                             NewDis.Layer = LayerByName(NomeLayer(IdLayer(i)), True)
                             NewDis.Colore = 1
                             NewDis.TipoLin = var_global.ImpostDis(2)

@@ -65,7 +65,7 @@ Partial Public Class InOutData
                     If memBLK(idx).Nvrt >= 1 Then
 
                         ne += 1
-                        verl = loc_disegni.AddNewEntityOfType(1)
+                        verl = loc_disegni.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
 
                         verl.Num = 2
                         ReDim verl.Vertex(2)
@@ -108,7 +108,7 @@ Partial Public Class InOutData
                     If memBLK(idx).Nvrt >= 0 Then
 
                         ne += 1
-                        verc = loc_disegni.AddNewEntityOfType(3)
+                        verc = loc_disegni.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Circle)
 
                         verc.Num = 2
 
@@ -144,7 +144,7 @@ Partial Public Class InOutData
                     If memBLK(idx).Nvrt >= 0 Then
 
                         ne += 1
-                        verc = loc_disegni.AddNewEntityOfType(4)
+                        verc = loc_disegni.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Arc)
 
                         verc.Num = 2
                         ReDim verc.Vertex(2)
@@ -187,7 +187,7 @@ Partial Public Class InOutData
                             ne += 1
                             ' Plain points get no block number, unlike lines, circles, arcs,
                             ' polylines, texts and three-vertex faces.
-                            pto = loc_disegni.AddNewEntityOfType(5)
+                            pto = loc_disegni.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Point)
 
                             pto.Num = 1
                             ReDim pto.Vertex(1)
@@ -260,7 +260,7 @@ Partial Public Class InOutData
                     If memBLK(idx).Nvrt >= 1 Then
                         ne += 1
 
-                        verp = loc_disegni.AddNewEntityOfType(8)
+                        verp = loc_disegni.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
 
                         verp.Colore = memBLK(idx).Color
                         verp.TipoLin = memBLK(idx).TipoLinea
@@ -304,7 +304,7 @@ Partial Public Class InOutData
 
                         Dim di As Disegno
 
-                        di = loc_disegni.AddNewEntityOfType(10)
+                        di = loc_disegni.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Text)
                         di.Num = 2
                         ReDim di.Vertex(2)
                         If memBLK(idx).tipo = 4 Then
@@ -366,7 +366,7 @@ Partial Public Class InOutData
                     If memBLK(idx).Nvrt >= 3 Then
 
                         ne += 1
-                        verpoly = loc_disegni.AddNewEntityOfType(7)
+                        verpoly = loc_disegni.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Hatch)
                         verpoly.Colore = memBLK(idx).Color
                         verpoly.TipoLin = 0
                         verpoly.Spessore = -1
@@ -401,7 +401,7 @@ Partial Public Class InOutData
                     If memBLK(idx).Nvrt >= 2 Then
 
                         ne += 1
-                        verc = loc_disegni.AddNewEntityOfType(9)
+                        verc = loc_disegni.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Face3D)
                         verc.Num = 3
                         ReDim verc.Vertex(3)
                         ' Only the first three source vertices are used, even if there are more.

@@ -12,10 +12,10 @@ Partial Public Class InOutData
         Dim cER As CubeDoc.CubeEntRaster = Doc.GetEntRaster()
         Dim iI As Integer
         For iI = 1 To cER.GetCount()
-            Dim RR As CubeDoc.Types.RasterImage = CType(cER.EntRasterByIndex(iI), CubeDoc.Types.RasterImage)
+            Dim RR As CubeDoc.Types.RasterImage = cER.EntRasterByIndex(iI)
             ' Rasters with no layer or on a hidden layer are left out of the KML.
             If RR.Layer > 0 Then
-                If CType(cL.LayerByIndex(CInt(RR.Layer)), CubeDoc.Types.Layer).visibile Then
+                If cL.LayerByIndex(CInt(RR.Layer)).visibile Then
                     Dim Nl As Double
                     Dim Nw As Double
                     Dim Nh As Double
@@ -116,7 +116,7 @@ Partial Public Class InOutData
         Try
             Dim nTrovati As Integer = 0
             For ii = 1 To cPT.GetCount()
-                Dim pp As CubeDoc.CubePuntoTopo = CType(cPT.PointByIndex(ii), CubeDoc.CubePuntoTopo)
+                Dim pp As CubeDoc.CubePuntoTopo = cPT.PointByIndex(ii)
                 ' Points with an empty name are never compared.
                 If pp.Nome = "" Then
                 Else
@@ -480,12 +480,12 @@ Partial Public Class InOutData
         ThpDEM(idx).NRighe = CY
         ThpDEM(idx).magliaX = magliaX
         ThpDEM(idx).magliaY = magliaX
-        ThpDEM(idx).quotaMAX = CSng(cMax)
-        ThpDEM(idx).quotaMIN = CSng(cMin)
+        ThpDEM(idx).quotaMAX = cMax
+        ThpDEM(idx).quotaMIN = cMin
         ThpDEM(idx).Trasp = 255
         ThpDEM(idx).Caricato = True
-        ThpDEM(idx).Origine.x = CDbl(xMin)
-        ThpDEM(idx).Origine.y = CDbl(yMin)
+        ThpDEM(idx).Origine.x = xMin
+        ThpDEM(idx).Origine.y = yMin
         idN = idx
         ReDim ThpDEM(idx).quotaM(CX, CY)
         iNdato = 0

@@ -306,8 +306,8 @@ fine:
     End Sub
     Private Sub InsertArcoSuPoli(ByRef Vert() As Types.co3d, ByRef ivert As Integer, ByRef upV As Integer, ByVal TanArc As Single, ByVal AggFine As Boolean)
         Dim thcad As New ThpCAD
-        Dim Alpha, SemiCorda, RAb, Flecci As Single
-        Dim CentroX, Az1, Az2 As Double
+        Dim Alpha, Corda, RAb, Flecci As Single
+        Dim AzPunto, Az1, Az2 As Double
         Dim PassoAng As Single
         Dim dx, dy, z As Double
 
@@ -317,15 +317,13 @@ fine:
         ' TanArc is the bulge, the tangent of a quarter of the included angle, so Alpha is pi
         ' minus half that angle. Bulge 1 gives Alpha = pi/2, a half circle.
         Alpha = Math.PI - Math.Atan(Math.Abs(TanArc)) * 2
-        ' SemiCorda holds the full chord length, not half of it, and the radius formula below
-        ' relies on that.
-        SemiCorda = Math.Sqrt(dx * dx + dy * dy)
+        Corda = Math.Sqrt(dx * dx + dy * dy)
         ' Radius from chord and angle. Since sin(pi - x) = sin x, this is chord / (2
         ' sin(theta/2)). A chord of 10 with bulge 1 gives a radius of 5.
-        RAb = SemiCorda / (Math.Sin(Alpha) * 2)
+        RAb = Corda / (Math.Sin(Alpha) * 2)
         ' Distance from the chord midpoint to the centre. For the half circle above it is sqrt(25
         ' - 25) = 0, so the centre is the midpoint.
-        Flecci = Math.Sqrt(RAb * RAb - (SemiCorda / 2) ^ 2)
+        Flecci = Math.Sqrt(RAb * RAb - (Corda / 2) ^ 2)
         'il centro dell'arco dipende dal segno del tan arc -----------
         Dim Cent As Types.co2d
         'se l'angolo è di 45° c'è una particolarità
@@ -359,10 +357,10 @@ fine:
         ' setting of 0.5 on radius 5 gives 0.1 rad.
         PassoAng = My.Settings.PassoAngDXF / RAb
         'Genera il profilo
-        Dim bulge As Types.co3d
+        Dim VertFine As Types.co3d
         ' Keeps the end vertex, because ivert is rewound next and the first generated point
         ' overwrites its slot.
-        bulge = Vert(ivert)
+        VertFine = Vert(ivert)
 
         ivert = ivert - 1
 
@@ -370,7 +368,7 @@ fine:
             ' Unwraps the end angle so the loop runs upward. Starting and stopping one step inside
             ' leaves out both endpoints.
             If z < Az2 Then z += Math.PI * 2
-            For CentroX = Az2 + PassoAng To z - PassoAng Step PassoAng
+            For AzPunto = Az2 + PassoAng To z - PassoAng Step PassoAng
                 ivert += 1
                 ' upV is the last usable index. The array grows 2000 slots at a time, and the
                 ' caller gets the new array, ivert and upV back through ByRef.
@@ -378,26 +376,26 @@ fine:
                     upV += 2000
                     Array.Resize(Vert, upV + 1)
                 End If
-                Vert(ivert).x = Cent.x + RAb * Math.Sin(CentroX)
-                Vert(ivert).y = Cent.y + RAb * Math.Cos(CentroX)
+                Vert(ivert).x = Cent.x + RAb * Math.Sin(AzPunto)
+                Vert(ivert).y = Cent.y + RAb * Math.Cos(AzPunto)
                 ' Every arc point takes the height of the end vertex.
-                Vert(ivert).z = bulge.z
-            Next CentroX
+                Vert(ivert).z = VertFine.z
+            Next AzPunto
 
         Else
             ' Same unwrapping for the decreasing direction, used when the bulge is positive or
             ' zero.
             If z > Az2 Then z = z - Math.PI * 2
-            For CentroX = Az2 - PassoAng To z + PassoAng Step -PassoAng
+            For AzPunto = Az2 - PassoAng To z + PassoAng Step -PassoAng
                 ivert += 1
                 If ivert > upV Then
                     upV += 2000
                     Array.Resize(Vert, upV + 1)
                 End If
-                Vert(ivert).x = Cent.x + RAb * Math.Sin(CentroX)
-                Vert(ivert).y = Cent.y + RAb * Math.Cos(CentroX)
-                Vert(ivert).z = bulge.z
-            Next CentroX
+                Vert(ivert).x = Cent.x + RAb * Math.Sin(AzPunto)
+                Vert(ivert).y = Cent.y + RAb * Math.Cos(AzPunto)
+                Vert(ivert).z = VertFine.z
+            Next AzPunto
         End If
         ' Without AggFine the end vertex is dropped and ivert points at the last arc point.
         If AggFine Then
@@ -406,7 +404,7 @@ fine:
                 upV += 2000
                 Array.Resize(Vert, upV + 1)
             End If
-            Vert(ivert) = bulge
+            Vert(ivert) = VertFine
         End If
     End Sub
     Private Sub ValoriDefaultPuntiTopo(ByRef Punto As CubeDoc.CubePuntoTopo)

@@ -422,7 +422,7 @@ Partial Public Class InOutData
                                         ' starts at position 5 and takes 11-(1+1+5) = 4
                                         ' characters, giving "A|B|". With Np = 2 the trailing code
                                         ' stays in the list.
-                                        StrContIN = TestoCont & "|" & Tp & "|" & Ct & "|" & UCase(Mid([Lib], Len(CStr(StrEstr(0))) + Len(StrEstr(1)) + 3, Len([Lib]) - (Len(CStr(StrEstr(0))) + Len(StrEstr(1)) + Np)))
+                                        StrContIN = TestoCont & "|" & Tp & "|" & Ct & "|" & UCase(Mid([Lib], Len(StrEstr(0)) + Len(StrEstr(1)) + 3, Len([Lib]) - (Len(StrEstr(0)) + Len(StrEstr(1)) + Np)))
                                     Else
                                         If Ct = "3" Then
                                             StrContIN = "Punto Direzione|1|0|" & StrEstr(3) & "|"
@@ -453,9 +453,9 @@ Partial Public Class InOutData
                                     ' written as closed "#C|", otherwise as open "#V|". The
                                     ' Right(...) call drops "field0|field1|" from the line.
                                     If "|" & StrEstr(2) & "|" = Right([Lib], Len(StrEstr(2)) + 2) Then
-                                        [Lib] = "#C|" & UCase(Right([Lib], Len([Lib]) - Len(CStr(StrEstr(0))) - Len(StrEstr(1)) - 2))
+                                        [Lib] = "#C|" & UCase(Right([Lib], Len([Lib]) - Len(StrEstr(0)) - Len(StrEstr(1)) - 2))
                                     Else
-                                        [Lib] = "#V|" & UCase(Right([Lib], Len([Lib]) - Len(CStr(StrEstr(0))) - Len(StrEstr(1)) - 2))
+                                        [Lib] = "#V|" & UCase(Right([Lib], Len([Lib]) - Len(StrEstr(0)) - Len(StrEstr(1)) - 2))
                                     End If
                                     FileOutTHR.WriteLine([Lib])
                                 End If

@@ -39,13 +39,13 @@ Partial Public Class InOutData
         Dim SizeChar As Single
         Dim Rot As Single
         Dim PuntoInse, PuntoFin As co2d
-        Dim GeomType, files, Flag As Short
+        Dim GeomType, NumVertici, Flag As Short
         Dim Attr() As Short
         Dim EntColor As Short
         Dim NomeRaster As String
         ' Corners use indices 1 to 4, and index 0 stays unused.
         Dim verticiRaster(4) As co2d
-        Dim VoceCanvas As Boolean = True
+        Dim SiFileSup As Boolean = True
 
         'formatto i vari nomi dei file
         NomeCxfSup = Left(NomeCXF, Len(NomeCXF) - 3) & "sup"
@@ -58,7 +58,7 @@ Partial Public Class InOutData
                             " Impossibile importare le superfici", "Attenzione", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             ' Without the .sup file, area labels, the header code check and the final count checks
             ' are all skipped.
-            VoceCanvas = False
+            SiFileSup = False
         End If
 
         'inizializzo le variabili
@@ -73,7 +73,7 @@ Partial Public Class InOutData
         ' index 1.
         ReDim superfici(0)
 
-        If VoceCanvas = True Then
+        If SiFileSup = True Then
             'leggo l'area delle particelle
             leggi_aree(superfici, NomeCxfSup, numParticelleSup, NomeLayoutCXF, numFabbricatiSup)
         End If
@@ -100,7 +100,7 @@ SelectSezione:
                             If controllo_riga(Sezione) Then
                                 ' A header that differs from the .sup code only warns, and the
                                 ' import goes on.
-                                If VoceCanvas And Sezione <> NomeLayoutCXF Then
+                                If SiFileSup And Sezione <> NomeLayoutCXF Then
                                     MessageBox.Show("Il file .sup trovato non dispone dello stesso codice del file .cxf, probabile che le aree delle particelle siano errate.", "Attenzione", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                 End If
                             Else
@@ -229,7 +229,7 @@ SelectSezione:
                                     ' An area label is added only for parcels, and only when the
                                     ' .sup was found. It sits further back along the text
                                     ' direction.
-                                    If VoceCanvas And Flag = 2 Then
+                                    If SiFileSup And Flag = 2 Then
                                         'se c'è il file con le superfici  cerco il valore da porre accanto al numero di particella
                                         For n1 = 1 To numParticelleSup
                                             If superfici(n1).particella = Linea Then
@@ -261,7 +261,7 @@ SelectSezione:
                             'leggo il numero di vertici
                             Sezione = FilePianta.ReadLine
                             If controllo_riga(Sezione) Then
-                                files = CShort(Val(Sezione))
+                                NumVertici = CShort(Val(Sezione))
                             Else
                                 ErroreLettura = True
                                 GoTo SelectSezione
@@ -292,8 +292,8 @@ SelectSezione:
                                 GeomType = 1
                             End If
                             'leggo la lista dei vertici
-                            ReDim vertici(files)
-                            For n = 1 To files
+                            ReDim vertici(NumVertici)
+                            For n = 1 To NumVertici
                                 Sezione = FilePianta.ReadLine
                                 If controllo_riga(Sezione) Then
                                     vertici(n).x = Val(Sezione)
@@ -311,10 +311,10 @@ SelectSezione:
                             Next
                             ' Borders with three vertices or fewer are still read through, so the
                             ' stream stays aligned, but nothing is drawn for them.
-                            If files > 3 Then
+                            If NumVertici > 3 Then
                                 ' EntColor here is whatever the last LINEA record left, or 0 if
                                 ' none came before.
-                                costruisce_bordi(vertici, files, Attr, GeomType, Flag, EntColor)
+                                costruisce_bordi(vertici, NumVertici, Attr, GeomType, Flag, EntColor)
                             End If
                         Catch ex As Exception
                             MessageBox.Show("Errore inaspettato nella lettura del file CXF " & vbCrLf &
@@ -388,14 +388,14 @@ SelectSezione:
                             'leggo il numero di vertici
                             Sezione = FilePianta.ReadLine()
                             If controllo_riga(Sezione) Then
-                                files = CShort(Val(Sezione))
+                                NumVertici = CShort(Val(Sezione))
                             Else
                                 ErroreLettura = True
                                 GoTo SelectSezione
                             End If
                             'leggo la lista dei vertici
-                            ReDim vertici(files)
-                            For n = 1 To files
+                            ReDim vertici(NumVertici)
+                            For n = 1 To NumVertici
                                 Sezione = FilePianta.ReadLine
                                 If controllo_riga(Sezione) Then
                                     vertici(n).x = Val(Sezione)
@@ -412,9 +412,9 @@ SelectSezione:
                                 End If
                             Next
                             ' A single point cannot form a line, so it is read but not drawn.
-                            If files >= 2 Then
+                            If NumVertici >= 2 Then
                                 'importo le linee solo se sono due o più punti
-                                CostruisciLinee(vertici, files, "LINEE_GENERICHE", EntColor)
+                                CostruisciLinee(vertici, NumVertici, "LINEE_GENERICHE", EntColor)
                             End If
                         Catch ex As Exception
                             MessageBox.Show("Errore inaspettato nella lettura del file CXF " & vbCrLf &
@@ -758,7 +758,7 @@ SelectSezione:
         End Try
 
         ' Counts are compared only when the .sup file was found. iPart and iFab start at 0.
-        If VoceCanvas = True Then
+        If SiFileSup = True Then
             If iPart <> numParticelleSup Then
                 MessageBox.Show("Il numero di particelle dichiarato nel file .SUP non corrisponde al numero di particelle effettivamente trovato nel file .CXF." &
                                             " Probabile che qualche particella risulti priva del valore dell'area.", "Attenzione", MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -215,7 +215,7 @@ Partial Public Class InOutData
         Dim numero_disegno As Integer
         numero_disegno = ent.GetCount() + 1
 
-        Dim d_testo As Types.Disegno = ent.AddNewEntityOfType(10)
+        Dim d_testo As Types.Disegno = ent.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Text)
         d_testo.Num = 2
         d_testo.Colore = -1
         d_testo.StriNomi = "Arial"
@@ -254,7 +254,7 @@ Partial Public Class InOutData
         'dichiaro variabile disegno
         Dim num_punti_poly, i As Short
         'aggiungo nuovo disegno
-        Dim dpoly As Types.Disegno = ent.AddNewEntityOfType(8)
+        Dim dpoly As Types.Disegno = ent.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
         ' vert_bordo is read from index 1 to num_vert, and index 0 is not used.
         ReDim dpoly.Vertex(num_vert)
         dpoly.Num = num_vert
@@ -344,7 +344,7 @@ Partial Public Class InOutData
                 numero_disegno = ent.GetCount() + 1
 
                 'dichiaro variabile disegno
-                poly = ent.AddNewEntityOfType(8)
+                poly = ent.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
                 ' Vertex is used from index 1, and index 0 stays unused.
                 ReDim poly.Vertex(bord_sec(i))
                 poly.Num = bord_sec(i)

@@ -179,7 +179,7 @@ Partial Public Class InOutData
                             End If
                         ElseIf StrEstr(1).IndexOf("T") > 0 Then
                             ContDis = ContDis + 1
-                            Dim ED As Types.Disegno = EntDisPianta.AddNewEntityOfType(10)
+                            Dim ED As Types.Disegno = EntDisPianta.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Text)
                             ED.Num = 2
                             ReDim ED.Vertex(2)
                             ED.Vertex(1).x = Val(StrEstr(3))

@@ -20,7 +20,7 @@ Partial Public Class InOutData
         ReindirFileUndo()
         ' The undo record is a 16-bit code 50, then ThpFinCAD, then the pre-import point count.
         ' The file is closed before the dialog opens.
-        MemUndo.Write(System.Convert.ToInt16(50))
+        MemUndo.Write(System.Convert.ToInt16(TipoOggUndoRedoAutoCad.AggregaAggMisureTopo))
         MemUndo.Write(ThpFinCAD)
         MemUndo.Write(tot)
         MemUndo.Close()
@@ -127,7 +127,7 @@ Partial Public Class InOutData
         Dim tot As Integer
         tot = Doc.GetPuntiTopo().GetCount()
         ReindirFileUndo()
-        MemUndo.Write(System.Convert.ToInt16(50))
+        MemUndo.Write(System.Convert.ToInt16(TipoOggUndoRedoAutoCad.AggregaAggMisureTopo))
         MemUndo.Write(ThpFinCAD)
         MemUndo.Write(tot)
         MemUndo.Close()
@@ -188,7 +188,7 @@ Partial Public Class InOutData
         Dim tot As Integer
         tot = Doc.GetPuntiTopo().GetCount()
         ReindirFileUndo()
-        MemUndo.Write(System.Convert.ToInt16(50))
+        MemUndo.Write(System.Convert.ToInt16(TipoOggUndoRedoAutoCad.AggregaAggMisureTopo))
         MemUndo.Write(ThpFinCAD)
         MemUndo.Write(tot)
         MemUndo.Close()
