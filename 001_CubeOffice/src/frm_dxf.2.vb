@@ -228,10 +228,8 @@ Partial Public Class frm_dxf
     ''' reset only in frm_dxf_Load, so every handle written by one open form is unique and rising.
     ''' </summary>
     Private Function DxfHandleHEX() As String
-        Dim Ris As String
         DxfHandle = DxfHandle + 1
-        Ris = Hex(DxfHandle)
-        DxfHandleHEX = Ris
+        DxfHandleHEX = Hex(DxfHandle)
     End Function
     Private Sub CreaFileDXF(ByVal FileDxf As String)
         Dim FileCreato As Boolean = False

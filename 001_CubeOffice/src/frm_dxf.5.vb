@@ -156,27 +156,27 @@ Partial Public Class frm_dxf
                 ' or the starting offset will not match the number of lines actually written. And
                 ' and Or evaluate both sides, so Etichetta is searched for every named point even
                 ' when OpAttEtichetta is off.
-                If CBool(CBool(op_nome.Checked) Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[nome]") >= 0)) Then
+                If op_nome.Checked Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[nome]") >= 0) Then
                     NumTestoPres += 1
                 End If
                 ' Description and code count only when they are non-empty if they come from their
                 ' own check box. Through the label template they count even when empty.
-                If CBool(CBool(op_descriz.Checked And lp.Descrizione <> "") Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[descrizione]") >= 0)) Then
+                If (op_descriz.Checked And lp.Descrizione <> "") Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[descrizione]") >= 0) Then
                     NumTestoPres += 1
                 End If
-                If CBool(CBool(op_code.Checked And lp.Code <> "") Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[codice]") >= 0)) Then
+                If (op_code.Checked And lp.Code <> "") Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[codice]") >= 0) Then
                     NumTestoPres += 1
                 End If
-                If CBool(CBool(op_quota.Checked) Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[quota]") >= 0)) Then
+                If op_quota.Checked Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[quota]") >= 0) Then
                     NumTestoPres += 1
                 End If
-                If CBool(CBool(op_coordx.Checked) Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[coordx]") >= 0)) Then
+                If op_coordx.Checked Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[coordx]") >= 0) Then
                     NumTestoPres += 1
                 End If
-                If CBool(CBool(op_coordy.Checked) Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[coordy]") >= 0)) Then
+                If op_coordy.Checked Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[coordy]") >= 0) Then
                     NumTestoPres += 1
                 End If
-                If CBool(CBool(op_layer.Checked) Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[layer]") >= 0)) Then
+                If op_layer.Checked Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[layer]") >= 0) Then
                     NumTestoPres += 1
                 End If
 
@@ -233,7 +233,7 @@ Partial Public Class frm_dxf
                 ' ######################################################################################################
 
                 ' definizione attributi secondo STANDARD DXF ##############################################################
-                If CBool(CBool(op_nome.Checked) Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[nome]") >= 0)) Then
+                If op_nome.Checked Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[nome]") >= 0) Then
                     ' The offset drops by one step before each label is written. With three labels
                     ' and a step of 1.1, the lines land at 0, -1.1 and -2.2 above the point's Y
                     ' plus OffsetY. X is the same for every label.
@@ -275,7 +275,7 @@ Partial Public Class frm_dxf
                     End If
                     MyFile.WriteLine("40")
                     ' Text height is one step without the 10% gap.
-                    MyFile.WriteLine(MyOutFormat(CSng(lp.HFont / 1000 * CharFact * FactTxt), prec_dec, 0))
+                    MyFile.WriteLine(MyOutFormat(lp.HFont / 1000 * CharFact * FactTxt, prec_dec, 0))
 
                     MyFile.WriteLine("1")
                     MyFile.WriteLine(lp.Nome)
@@ -293,7 +293,7 @@ Partial Public Class frm_dxf
                     MyFile.WriteLine("0")
                 End If
 
-                If CBool(CBool(op_descriz.Checked And lp.Descrizione <> "") Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[descrizione]") >= 0)) Then
+                If (op_descriz.Checked And lp.Descrizione <> "") Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[descrizione]") >= 0) Then
                     offs_testo = offs_testo - (lp.HFont * CharFact * FactTxt * 1.1F / 1000)
                     MyFile.WriteLine("0")
                     MyFile.WriteLine("ATTRIB")
@@ -328,7 +328,7 @@ Partial Public Class frm_dxf
                         MyFile.WriteLine(MyOutFormat(lp.Pos.z, prec_dec, 0))
                     End If
                     MyFile.WriteLine("40")
-                    MyFile.WriteLine(MyOutFormat(CSng(lp.HFont / 1000 * CharFact * FactTxt), prec_dec, 0))
+                    MyFile.WriteLine(MyOutFormat(lp.HFont / 1000 * CharFact * FactTxt, prec_dec, 0))
 
                     MyFile.WriteLine("1")
                     MyFile.WriteLine(lp.Descrizione)
@@ -343,7 +343,7 @@ Partial Public Class frm_dxf
                     MyFile.WriteLine("0")
                 End If
 
-                If CBool(CBool(op_code.Checked And lp.Code <> "") Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[codice]") >= 0)) Then
+                If (op_code.Checked And lp.Code <> "") Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[codice]") >= 0) Then
                     offs_testo = offs_testo - (lp.HFont * CharFact * FactTxt * 1.1F / 1000)
                     MyFile.WriteLine("0")
                     MyFile.WriteLine("ATTRIB")
@@ -378,7 +378,7 @@ Partial Public Class frm_dxf
                         MyFile.WriteLine(MyOutFormat(lp.Pos.z, prec_dec, 0))
                     End If
                     MyFile.WriteLine("40")
-                    MyFile.WriteLine(MyOutFormat(CSng(lp.HFont / 1000 * CharFact * FactTxt), prec_dec, 0))
+                    MyFile.WriteLine(MyOutFormat(lp.HFont / 1000 * CharFact * FactTxt, prec_dec, 0))
 
                     MyFile.WriteLine("1")
                     MyFile.WriteLine(lp.Code)
@@ -393,7 +393,7 @@ Partial Public Class frm_dxf
                     MyFile.WriteLine("0")
                 End If
 
-                If CBool(CBool(op_quota.Checked) Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[quota]") >= 0)) Then
+                If op_quota.Checked Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[quota]") >= 0) Then
                     offs_testo = offs_testo - (lp.HFont * CharFact * FactTxt * 1.1F / 1000)
                     MyFile.WriteLine("0")
                     MyFile.WriteLine("ATTRIB")
@@ -428,7 +428,7 @@ Partial Public Class frm_dxf
                         MyFile.WriteLine(MyOutFormat(lp.Pos.z, prec_dec, 0))
                     End If
                     MyFile.WriteLine("40")
-                    MyFile.WriteLine(MyOutFormat(CSng(lp.HFont / 1000 * CharFact * FactTxt), prec_dec, 0))
+                    MyFile.WriteLine(MyOutFormat(lp.HFont / 1000 * CharFact * FactTxt, prec_dec, 0))
 
                     MyFile.WriteLine("1")
                     ' The elevation label always shows the real Z, using the screen decimals, even
@@ -445,7 +445,7 @@ Partial Public Class frm_dxf
                     MyFile.WriteLine("0")
                 End If
 
-                If CBool(CBool(op_coordx.Checked) Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[coordx]") >= 0)) Then
+                If op_coordx.Checked Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[coordx]") >= 0) Then
                     offs_testo = offs_testo - (lp.HFont * CharFact * FactTxt * 1.1F / 1000)
                     MyFile.WriteLine("0")
                     MyFile.WriteLine("ATTRIB")
@@ -480,7 +480,7 @@ Partial Public Class frm_dxf
                         MyFile.WriteLine(MyOutFormat(lp.Pos.z, prec_dec, 0))
                     End If
                     MyFile.WriteLine("40")
-                    MyFile.WriteLine(MyOutFormat(CSng(lp.HFont / 1000 * CharFact * FactTxt), prec_dec, 0))
+                    MyFile.WriteLine(MyOutFormat(lp.HFont / 1000 * CharFact * FactTxt, prec_dec, 0))
 
                     MyFile.WriteLine("1")
                     ' Label values use the screen decimal settings, while positions and heights
@@ -497,7 +497,7 @@ Partial Public Class frm_dxf
                     MyFile.WriteLine("0")
                 End If
 
-                If CBool(CBool(op_coordy.Checked) Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[coordy]") >= 0)) Then
+                If op_coordy.Checked Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[coordy]") >= 0) Then
                     offs_testo = offs_testo - (lp.HFont * CharFact * FactTxt * 1.1F / 1000)
                     MyFile.WriteLine("0")
                     MyFile.WriteLine("ATTRIB")
@@ -532,7 +532,7 @@ Partial Public Class frm_dxf
                         MyFile.WriteLine(MyOutFormat(lp.Pos.z, prec_dec, 0))
                     End If
                     MyFile.WriteLine("40")
-                    MyFile.WriteLine(MyOutFormat(CSng(lp.HFont / 1000 * CharFact * FactTxt), prec_dec, 0))
+                    MyFile.WriteLine(MyOutFormat(lp.HFont / 1000 * CharFact * FactTxt, prec_dec, 0))
 
                     MyFile.WriteLine("1")
                     MyFile.WriteLine(MyOutFormat(lp.Pos.y, dec_coordScreen, 0))
@@ -547,7 +547,7 @@ Partial Public Class frm_dxf
                     MyFile.WriteLine("0")
                 End If
 
-                If CBool(CBool(op_layer.Checked) Or CBool(OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[layer]") >= 0)) Then
+                If op_layer.Checked Or (OpAttEtichetta.Checked And lp.Etichetta.IndexOf("[layer]") >= 0) Then
                     ' This is the same step as the other labels, with the division done first. The
                     ' result can differ only by Single rounding.
                     offs_testo = offs_testo - (lp.HFont / 1000 * CharFact * FactTxt * 1.1F)
@@ -584,7 +584,7 @@ Partial Public Class frm_dxf
                         MyFile.WriteLine(MyOutFormat(lp.Pos.z, prec_dec, 0))
                     End If
                     MyFile.WriteLine("40")
-                    MyFile.WriteLine(MyOutFormat(CSng(lp.HFont / 1000 * CharFact * FactTxt), prec_dec, 0))
+                    MyFile.WriteLine(MyOutFormat(lp.HFont / 1000 * CharFact * FactTxt, prec_dec, 0))
 
                     MyFile.WriteLine("1")
                     ' The layer label's value is the point's layer name.

@@ -124,7 +124,7 @@ Partial Public Class frm_prop
                         ' Spessore 4 selects item 5, the one built from 0.5. SelectedIndex outside
                         ' 0..50 raises ArgumentOutOfRangeException, so Spessore here must lie in
                         ' 0..49.
-                        list_spess.SelectedIndex = CInt(myEnt.Spessore + 1)
+                        list_spess.SelectedIndex = myEnt.Spessore + 1
                     End If
 
                     ' --------------------------FLAG strada o edificio----------------------
@@ -350,7 +350,7 @@ Partial Public Class frm_prop
                         Else
                             ' The same + 1 offset as the line kinds applies: Spessore k selects
                             ' the item built from (k + 1) / 10.
-                            list_spess.SelectedIndex = CInt(myEnt.Spessore + 1)
+                            list_spess.SelectedIndex = myEnt.Spessore + 1
                         End If
 
                         ' The scale box is filled here even though its label keeps its designer
@@ -659,7 +659,7 @@ Partial Public Class frm_prop
                     If myEnt.Spessore = -1 Then
                         list_spess.SelectedIndex = 0
                     Else
-                        list_spess.SelectedIndex = CInt(myEnt.Spessore + 1)
+                        list_spess.SelectedIndex = myEnt.Spessore + 1
                     End If
 
                     'Flag: allineamento dell'asse
@@ -814,7 +814,7 @@ Partial Public Class frm_prop
                     If myEnt.Spessore = -1 Then
                         list_spess.SelectedIndex = 0
                     Else
-                        list_spess.SelectedIndex = CInt(myEnt.Spessore + 1)
+                        list_spess.SelectedIndex = myEnt.Spessore + 1
                     End If
 
                     'Flag
@@ -1020,7 +1020,7 @@ Partial Public Class frm_prop
                     If myEnt.Spessore = -1 Then
                         list_spess.SelectedIndex = 0
                     Else
-                        list_spess.SelectedIndex = CInt(myEnt.Spessore + 1)
+                        list_spess.SelectedIndex = myEnt.Spessore + 1
                     End If
 
                     'Flag: allineamento dell'asse
@@ -1167,7 +1167,7 @@ Partial Public Class frm_prop
                     If myEnt.Spessore = -1 Then
                         list_spess.SelectedIndex = 0
                     Else
-                        list_spess.SelectedIndex = CInt(myEnt.Spessore + 1)
+                        list_spess.SelectedIndex = myEnt.Spessore + 1
                     End If
 
                     'Flag
@@ -1301,7 +1301,7 @@ Partial Public Class frm_prop
                     If myEnt.Spessore = -1 Then
                         list_spess.SelectedIndex = 0
                     Else
-                        list_spess.SelectedIndex = CInt(myEnt.Spessore + 1)
+                        list_spess.SelectedIndex = myEnt.Spessore + 1
                     End If
 
                     'Flag

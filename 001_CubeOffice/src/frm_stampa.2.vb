@@ -109,10 +109,7 @@ Partial Public Class frm_stampa
         'GESTIONE STAMPA FILTRANDO LE ENTITA'
         'carico la struttura con i punti
         If ThpFinCAD = 1 Then
-            Dim objMat As CubeDoc.CubeEntDisPianta
-            objMat = getActiveDocument.GetEntDisPianta()
-
-            StampaPagina(objMat, OriginX, e)
+            StampaPagina(getActiveDocument.GetEntDisPianta(), OriginX, e)
         End If
         ' The output always fits on a single page.
         e.HasMorePages = False

@@ -67,7 +67,7 @@ Partial Public Class frm_stampa
             For i = 1 To ThpDEM.GetUpperBound(0)
                 ' The colour table is rebuilt for each model because its Trasp value belongs to
                 ' that model.
-                Dim Rossi() As Color = mappett.TabellaColori(1280, ThpDEM(i).Trasp)
+                Dim ColoriDEM() As Color = mappett.TabellaColori(1280, ThpDEM(i).Trasp)
                 If layers.LayerByIndex(CType(ThpDEM(i).Layer, Integer)).visibile And ThpDEM(i).Caricato Then
                     ' With dq = 0 (quotaMAX equal to quotaMIN) index 256 is used. A height
                     ' outside the range gives an index outside the 1280-entry table.
@@ -89,7 +89,7 @@ Partial Public Class frm_stampa
                             ' never used. Example: quotaMIN 100, quotaMAX 200 and height 150 give
                             ' 1023 × 0.5 = 511.5, which Convert.ToInt16 rounds to even as 512;
                             ' plus 256 that is 768.
-                            riempimento.Color = Rossi(inds)
+                            riempimento.Color = ColoriDEM(inds)
 
                             ' The height is Punti(0).Y - Punti(1).Y, which is positive only when
                             ' RealToPrinterY decreases as real Y grows.

@@ -422,7 +422,7 @@ Uscita:
             ' scaled by this factor too.
             FattConversione = 142 / (MyPrinterSetting.DefaultPageSettings.PaperSize.Width * inchTOmm)
             ' An alpha of 64 keeps the area see-through over the page outline.
-            Pennello.Color = Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
+            Pennello.Color = Color.FromArgb(64, 0, 255, 255)
             graph.FillRectangle(Pennello, 10 + PuntoOrigine.X * FattConversione, 10 + PuntoOrigine.Y * FattConversione, DimensioneArea.Width * FattConversione, DimensioneArea.Height * FattConversione)
             Pennello.Color = Color.Black
             graph.DrawString(MyOutFormat(DimensioneArea.Width, "0", 0) + " mm", FontGen, Pennello, 50, 12)
@@ -439,7 +439,7 @@ Uscita:
             ' In landscape, PaperSize.Height is used as the sheet width, so the orientation is
             ' resolved here by swapping the sides.
             FattConversione = 200 / (MyPrinterSetting.DefaultPageSettings.PaperSize.Height * inchTOmm)
-            Pennello.Color = Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
+            Pennello.Color = Color.FromArgb(64, 0, 255, 255)
             graph.FillRectangle(Pennello, 10 + PuntoOrigine.X * FattConversione, 10 + PuntoOrigine.Y * FattConversione, DimensioneArea.Width * FattConversione, DimensioneArea.Height * FattConversione)
             Pennello.Color = Color.Black
             graph.DrawString(MyOutFormat(DimensioneArea.Width, "0", 0) + " mm", FontGen, Pennello, 90, 12)

@@ -36,7 +36,7 @@ Partial Public Class frm_trasf_coord
                               ByVal MyFont As String, ByVal DimFont As Short, _
                               ByVal FontColor As String, ByVal FontBackColor As String, _
                               ByVal Bold As Short, ByVal Italic As Short, _
-                              ByVal Underline As Short, ByVal Selvabex As Short)
+                              ByVal Underline As Short, ByVal Allineamento As Short)
         MyStreamW.WriteLine("ADDTEXT")
         MyStreamW.WriteLine(MyText)
         MyStreamW.WriteLine(MyFont)
@@ -46,8 +46,8 @@ Partial Public Class frm_trasf_coord
         MyStreamW.WriteLine(Bold.ToString.Trim)
         MyStreamW.WriteLine(Italic.ToString.Trim)
         MyStreamW.WriteLine(Underline.ToString.Trim)
-        ' Selvabex must be 0 to 3. Only these values write the alignment line that ends the record.
-        Select Case Selvabex
+        ' Allineamento must be 0 to 3. Only these values write the alignment line that ends the record.
+        Select Case Allineamento
             Case 0
                 MyStreamW.WriteLine("dx")
             Case 1

@@ -110,7 +110,7 @@ Partial Public Class frm_trasf_coord
         Dim MaxV As Integer
         ' The upper bound is written instead of the count, and vertices 0..MaxV are all saved, so
         ' Vertex must not be Nothing.
-        MaxV = CInt(EntCAD.Vertex.GetUpperBound(0))
+        MaxV = EntCAD.Vertex.GetUpperBound(0)
         var_global.MemUndo.Write(MaxV)
         Dim kVert As Integer
         For kVert = 0 To MaxV

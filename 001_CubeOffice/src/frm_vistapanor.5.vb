@@ -8,9 +8,7 @@ Partial Public Class frm_vistapanor
 
     Private Function DotProduct(ByVal a As co3d, ByVal b As co3d) As Double
 
-        Dim result As Double = a.x * b.x + a.y * b.y + a.z * b.z
-
-        DotProduct = result
+        DotProduct = a.x * b.x + a.y * b.y + a.z * b.z
 
     End Function
 
