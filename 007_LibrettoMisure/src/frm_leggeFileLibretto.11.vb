@@ -165,15 +165,15 @@ Partial Public Class frm_leggeFileLibretto
 				myStream.WriteLine("6")   'colonna
 				myStream.WriteLine(AppShared.MsgLoader.GetMsg(40007))
 
-				Dim PWN As Integer
+				Dim NumPunti As Integer
 				Dim Indice As Integer
 				' A station with no point array prints only its headings and closing blank row.
 				Try
-					PWN = VarGlobal.FieldBook(indF - 1).NomePunto.Length
+					NumPunti = VarGlobal.FieldBook(indF - 1).NomePunto.Length
 				Catch ex As Exception
-					PWN = 0
+					NumPunti = 0
 				End Try
-				For Indice = 1 To PWN
+				For Indice = 1 To NumPunti
 					If VarGlobal.FieldBook(indF - 1).AttivoPunto(Indice - 1) > -10 Then
 						RigheTab += 1
 						myStream.WriteLine("ROWFORMAT")
@@ -645,7 +645,7 @@ Partial Public Class frm_leggeFileLibretto
 	''' points to scan. Bianco is flipped once when the station is done and returned to the caller.
 	''' Righe is the caller's running row count and is passed back advanced.
 	''' </summary>
-	Public Sub ScriveTabellaStazione(ByVal NuovaScriruura As Boolean, ByRef Bianco As Boolean, ByVal Contas As Integer, ByVal ContaP As Integer, ByRef Righe As Integer)
+	Public Sub ScriveTabellaStazione(ByVal NuovaScrittura As Boolean, ByRef Bianco As Boolean, ByVal Contas As Integer, ByVal ContaP As Integer, ByRef Righe As Integer)
 		'SCIVER PRIMA LA STAZIONE
 		'POI I PUNTI
 
@@ -653,9 +653,9 @@ Partial Public Class frm_leggeFileLibretto
 		Dim Indice As Integer
 		For Indice = 1 To ContaP
 			If VarGlobal.FieldBook(Contas - 1).AttivoPunto(Indice - 1) > -10 Then
-				' A row is added and Righe advanced only when NuovaScriruura is True. Otherwise
+				' A row is added and Righe advanced only when NuovaScrittura is True. Otherwise
 				' the row already at Righe is written, so the caller must have it in place.
-				If NuovaScriruura = True Then
+				If NuovaScrittura = True Then
 					DataGridViewMisure.Rows.Add()
 					Righe += 1
 				End If

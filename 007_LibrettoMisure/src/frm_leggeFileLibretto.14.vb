@@ -123,15 +123,15 @@ Partial Public Class frm_leggeFileLibretto
                             cambiatostazione = True
                             '== in esecuzione segnalo...devo attendere
                             Me.Cursor = Cursors.WaitCursor
-                            Dim tagliaStazionimin As Integer
-                            ' If FieldBook is Nothing, reading Length throws. tagliaStazionimin
+                            Dim NumStazioni As Integer
+                            ' If FieldBook is Nothing, reading Length throws. NumStazioni
                             ' then stays 0 and the loop below does nothing.
                             Try
-                                tagliaStazionimin = FieldBook.Length
+                                NumStazioni = FieldBook.Length
                             Catch ex As Exception
                                 ContaStazioni = 0
                             End Try
-                            For j = 1 To tagliaStazionimin
+                            For j = 1 To NumStazioni
                                 If frm_controllapunto.chk_assegnatuttestazioni.Checked = True Then
                                     ' Names are compared as exact, case-sensitive strings, so a
                                     ' name that differs only in case or spacing is left unchanged.
@@ -139,15 +139,15 @@ Partial Public Class frm_leggeFileLibretto
 
                                 End If
                                 If frm_controllapunto.chk_assegnatuttiosservati.Checked = True Then
-                                    Dim TagliaPuntiTrovatomin As Integer
+                                    Dim NumPunti As Integer
                                     Try
                                         ' A station with no point array counts as zero points, so
                                         ' the inner loop is skipped for it.
-                                        TagliaPuntiTrovatomin = FieldBook(j - 1).NomePunto.Length
+                                        NumPunti = FieldBook(j - 1).NomePunto.Length
                                     Catch ex As Exception
-                                        TagliaPuntiTrovatomin = 0
+                                        NumPunti = 0
                                     End Try
-                                    For i = 1 To TagliaPuntiTrovatomin
+                                    For i = 1 To NumPunti
                                         If FieldBook(j - 1).NomePunto(i - 1) = VecchioValore Then FieldBook(j - 1).NomePunto(i - 1) = NuovoValore
                                     Next
                                 End If

@@ -53,10 +53,10 @@ Partial Public Class frm_leggeFileLibretto
             sw.WriteLine(vbTab & "SYSTEM" & c5 & """" & Strumento & """")
         End If
         sw.WriteLine(c5 & "UNITS")
-        Dim ccc As String = "GRADS"
+        Dim UnitaAngolare As String = "GRADS"
         ' Any value other than 1 declares angles in gradians.
-        If (ComeRappresento = 1) Then ccc = "DMS"
-        sw.WriteLine(c5 & c5 & "ANGULAR" & c5 & ccc)
+        If (ComeRappresento = 1) Then UnitaAngolare = "DMS"
+        sw.WriteLine(c5 & c5 & "ANGULAR" & c5 & UnitaAngolare)
         sw.WriteLine(c5 & c5 & "LINEAR" & c5 & "METRE")
         sw.WriteLine(c5 & c5 & "TEMP" & c5 & "CELSIUS")
         sw.WriteLine(c5 & c5 & "PRESS" & c5 & "MMHG")
@@ -118,15 +118,15 @@ Partial Public Class frm_leggeFileLibretto
         For i1 = 1 To NumerrStaz 'ciclo che costruisce le stazioni
             If FieldBook(i1 - 1).NomeStazione <> "" Then 'solo se il nome della stazione è non vuoto
                 'se la stazione non c'è nella lista allora scrivo, se no no... ricerco nell'arraylist
-                Dim Que As Boolean = True
+                Dim NonInLista As Boolean = True
                 ' Only a match matters here, so the scan direction does not change the result.
                 For im = ArrListStazioni.Count To 1 Step -1
                     If FieldBook(i1 - 1).NomeStazione = ArrListStazioni(im - 1) Then
-                        Que = False
+                        NonInLista = False
                         Exit For
                     End If
                 Next
-                If Que = True Then  'stazione non presente nell'Array List
+                If NonInLista = True Then  'stazione non presente nell'Array List
                     'Estrapolo il numero della stazione
                     i = 0
                     ' PointNo is the 1-based position of the name in boxPoint. SETUP and SLOPE
@@ -205,14 +205,14 @@ Partial Public Class frm_leggeFileLibretto
                 For j = 1 To numMisure 'questo è il ciclo delle misure della stazione
                     If FieldBook(i1 - 1).NomePunto(j - 1) <> "" Then 'solo se il nome del punto è non vuoto
                         'se il punto non c'è nella lista allora scrivo, se no no... ricerco nell'arraylist
-                        Que = True
+                        NonInLista = True
                         For im = ArrListStazioni.Count To 1 Step -1
                             If FieldBook(i1 - 1).NomePunto(j - 1) = ArrListStazioni(im - 1) Then
-                                Que = False
+                                NonInLista = False
                                 Exit For
                             End If
                         Next
-                        If Que Then  'punto non presente nell'Array List
+                        If NonInLista Then  'punto non presente nell'Array List
                             'Estrapolo il numero del punto
                             i = 0
                             For im = 1 To boxPoint.Count

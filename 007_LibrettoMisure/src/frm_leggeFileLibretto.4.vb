@@ -167,8 +167,8 @@ Partial Public Class frm_leggeFileLibretto
             Coord = CType(Val(StrEstr(9)), Short) '1 = y x 2 = x y 
             ' Val only accepts a period as the decimal separator, so decimal commas are replaced
             ' first; for example, "12,5" becomes 12.5 instead of 12.
-            Temperatura = CDbl(Val(StrEstr(10).Replace(",", ".")))
-            Pressione = CDbl(Val(StrEstr(11).Replace(",", ".")))
+            Temperatura = Val(StrEstr(10).Replace(",", "."))
+            Pressione = Val(StrEstr(11).Replace(",", "."))
 
         Catch myException As Exception
 
@@ -266,7 +266,7 @@ Partial Public Class frm_leggeFileLibretto
                                     ' The stored value is ten times the temperature; for example,
                                     ' 215 becomes 21.5. The conversion below is applied only when the
                                     ' header unit is 2 (°F).
-                                    Temperatura = CDbl(Val(StrEstr(12).Replace(",", ".")) / 10)
+                                    Temperatura = Val(StrEstr(12).Replace(",", ".")) / 10
                                     'Nei Foif il valore va diviso per 10
                                     If UnitàTemperatura = 2 Then
                                         Temperatura = (Temperatura - 32) * 5 / 9
@@ -280,7 +280,7 @@ Partial Public Class frm_leggeFileLibretto
                                     ' Pressure is also stored times ten and then scaled by the
                                     ' header unit. Unit 2 (hPa) and any code not listed keep the
                                     ' divided value unchanged.
-                                    Pressione = CDbl(Val(StrEstr(13).Replace(",", ".")) / 10)
+                                    Pressione = Val(StrEstr(13).Replace(",", ".")) / 10
                                     Select Case UnitàPressione
                                         Case 1
 
