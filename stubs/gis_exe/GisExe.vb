@@ -85,7 +85,7 @@ Module GisExe
             Dim w() As Double = File.ReadAllLines(mondo).Where(Function(l) l.Trim <> "").Select(Function(l) Double.Parse(l, CultureInfo.InvariantCulture)).ToArray
             Using b As New Bitmap(d.FileName)
                 b.Save(fileBmp, Imaging.ImageFormat.Bmp)
-                ' placed as the program places a raster with its world file (rito.38): the first size for both
+                ' placed as the program places a raster with its world file (rito.ArchiRaster.vb): the first size for both
                 ' axes, the origin at the lower left corner
                 Dim y As Double = If(w(3) < 0, w(5) - b.Height * w(0), w(5))
                 File.WriteAllLines(fileProp, {w(4), y, w(0)}.Select(Function(v) v.ToString(CultureInfo.InvariantCulture)))

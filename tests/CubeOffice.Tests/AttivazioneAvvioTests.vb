@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Reflection
 Imports Xunit
 
-' Il controllo di attivazione che rito esegue dopo l'avvio (rito.94.vb, Timeraativazione_Tick): senza il file
+' Il controllo di attivazione che rito esegue dopo l'avvio (rito.AttivazioneLingua.vb, Timeraativazione_Tick): senza il file
 ' di attivazione, o con un numero sbagliato, chiede l'attivazione; Annulla chiude la finestra principale.
 Public Class AttivazioneAvvioTests
 

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' TIN di rito.TriangolaPunti (TriVinc.ClassTri), con gli array costruiti come li costruisce rito.83.
+' TIN di rito.TriangolaPunti (TriVinc.ClassTri), con gli array costruiti come li costruisce rito.Triangolazione.vb.
 Public Class TriangolazioneTests
 
     ' Triangoli restituiti, ciascuno come testo "x,y|x,y|x,y" con i vertici in ordine.
