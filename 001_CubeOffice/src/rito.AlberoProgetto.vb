@@ -94,7 +94,7 @@ Partial Public Class rito
 
         Dim InOutDati As New InOutData
         ' DummyBool is True only when the load succeeded, and every later step branches on it.
-        DummyBool = InOutDati.ApriFileLavoro(NomeFileThp, MinAutosave, 1003, _
+        DummyBool = InOutDati.ApriFileLavoro(NomeFileThp, MinAutosave, VersioneFile, _
                                    ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb, DMPrec, DMSopprimi, _
                        DMSimb, DMHText, DMPosQt, DMFont, DMPrefix, DMSuffix, DMTpSimbQt, DMSimbQt, _
                        Elevazione, ModoQuota, PosFincSez, PtModoRil, PtDimEtic)
@@ -407,10 +407,10 @@ Partial Public Class rito
                 Exit Sub
             End If
 
-            If ThpFinCAD = 1 Then
+            If ThpFinCAD = CAD_PIANTA Then
                 frm_RegCurve.Location = PicCADPianta.PointToScreen(New Point(0, 0))
                 frm_RegCurve.ShowDialog()
-            ElseIf ThpFinCAD = 3 Then
+            ElseIf ThpFinCAD = CAD_3D Then
                 frm_RegCurve.Location = PicCAD3D.PointToScreen(New Point(0, 0))
                 frm_RegCurve.ShowDialog()
             End If

@@ -124,7 +124,7 @@ Partial Public Class rito
                 ' to still exist, which the paste side tests with FileReady.
                 Stringa = ThpTempDir & "\clipcad.tmp"
                 Dim DatIn As New InOutData
-                DatIn.SalvaBloccoTHP(1003, Stringa, P1Click.x, P1Click.y, P1Click.z)
+                DatIn.SalvaBloccoTHP(VersioneFile, Stringa, P1Click.x, P1Click.y, P1Click.z)
                 Clipboard.Clear()
                 ' The text is "thpclipcad;temp file;x;y;z", which IncollaAppuntiCAD reads back.
                 ' Commas become periods because the paste side parses the numbers with Val, which

@@ -370,7 +370,7 @@ Partial Public Class rito
             'richiede punto1------------------------------------------------------------------------------------------------------------------
             If EstraiCoordinate(StriCmd, Vert, TipoV, 0.0, "") Then
                 P1Click = Vert
-                If ThpFinCAD = 1 Then DisegnaCrocetta(P1Click.x, P1Click.y, BufferGraphicPianta)
+                If ThpFinCAD = CAD_PIANTA Then DisegnaCrocetta(P1Click.x, P1Click.y, BufferGraphicPianta)
                 VarCmdS = 2
 
                 LblIstruz.Text = MsgLoader.GetMsg(1701)
@@ -380,7 +380,7 @@ Partial Public Class rito
             If EstraiCoordinate(StriCmd, Vert, TipoV, 0.0, "") Then
                 If TipoV = 0 Then ControlloDirezione(P1Click.x, P1Click.y, P1Click.z, Vert.x, Vert.y, Vert.z, 0)
                 P2Click = Vert
-                If ThpFinCAD = 1 Then DisegnaCrocetta(P2Click.x, P2Click.y, BufferGraphicPianta)
+                If ThpFinCAD = CAD_PIANTA Then DisegnaCrocetta(P2Click.x, P2Click.y, BufferGraphicPianta)
                 VarCmdS = 3
 
                 LblIstruz.Text = MsgLoader.GetMsg(836) & "/" & MsgLoader.GetMsg(10342)
@@ -488,7 +488,7 @@ Partial Public Class rito
             'richiede punto1------------------------------------------------------------------------------------------------------------------
             If EstraiCoordinate(StriCmd, Vert, TipoV, 0.0, "") Then
                 P1Click = Vert
-                If ThpFinCAD = 1 Then DisegnaCrocetta(P1Click.x, P1Click.y, BufferGraphicPianta)
+                If ThpFinCAD = CAD_PIANTA Then DisegnaCrocetta(P1Click.x, P1Click.y, BufferGraphicPianta)
                 VarCmdS = 2
                 LblIstruz.Text = MsgLoader.GetMsg(1695)
 

@@ -396,7 +396,7 @@ Partial Public Class rito
         pennamis.Dispose()
         FontPunti.Dispose()
         ' In these layouts the buffer is copied straight onto the picture box here.
-        If LayoutFin = 4 Or (LayoutFin = 5 And ThpFinCAD = 3) Then
+        If LayoutFin = 4 Or (LayoutFin = 5 And ThpFinCAD = CAD_3D) Then
             If Not (BufferBitmapPianta Is Nothing) Then
                 Using grPic As Graphics = PicCADPianta.CreateGraphics
                     grPic.DrawImage(BufferBitmapPianta, 0, 0)

@@ -105,16 +105,16 @@ Partial Public Class rito
                 ' corner of a window selection.
                 If Snap_i > 0 Then
                     Contorni.ContornoByIndex(Snap_i).Sel = True
-                    If ThpFinCAD = 1 Then 'Pianta
+                    If ThpFinCAD = CAD_PIANTA Then 'Pianta
                         Call EvidenziaContorno2D(Snap_i, BufferGraphicPianta)
-                    ElseIf ThpFinCAD = 3 Then 'Prospettiva
+                    ElseIf ThpFinCAD = CAD_3D Then 'Prospettiva
                         Call EvidenziaContorno3D(Snap_i, BufferGraphic3D)
                     End If
                 Else
-                    If ThpFinCAD = 1 Then
+                    If ThpFinCAD = CAD_PIANTA Then
                         P1Click = pp
                     ElseIf ThpFinCAD = 2 Then
-                    ElseIf ThpFinCAD = 3 Then
+                    ElseIf ThpFinCAD = CAD_3D Then
                         ' In perspective only x and y are shifted to the view origin.
                         P1Click.x = pp.x - OrigineVista3D.x
                         P1Click.y = pp.y - OrigineVista3D.y
@@ -210,10 +210,10 @@ Partial Public Class rito
 
         End If
 
-        If ThpFinCAD = 1 Then '' se il master è la pianta
+        If ThpFinCAD = CAD_PIANTA Then '' se il master è la pianta
             Call UpgradeBufferContorno2D(LocalVarInteger(1))
         ElseIf ThpFinCAD = 2 Then
-        ElseIf ThpFinCAD = 3 Then
+        ElseIf ThpFinCAD = CAD_3D Then
             Call UpgradeBufferContorno3D(LocalVarInteger(1))
         End If
 

@@ -244,7 +244,7 @@ Partial Public Class rito
         If Osnap(2) Then
             ' Topographic points are tried only when var_global.ThpFinCAD is 1. The candidate
             ' keeps the point's own z and records the point index JJ, not an EntCAD index.
-            If var_global.ThpFinCAD = 1 Then
+            If var_global.ThpFinCAD = CAD_PIANTA Then
                 Call RicercaPuntiTopo2D(xs, ys, JJ)
                 If JJ > 0 Then
                     NEntSnap = NEntSnap + 1

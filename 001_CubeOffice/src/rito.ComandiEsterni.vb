@@ -149,7 +149,7 @@ Partial Public Class rito
                 frm_vistapanor.Location = My.Settings.VPanorLocation
             End If
             ' Only plan (1) and 3D (3) views have an overview; any other view shows a message.
-            If ThpFinCAD = 1 Then
+            If ThpFinCAD = CAD_PIANTA Then
                 'Vista in Pianta
                 frm_vistapanor.MinRiqX = ScreenToRealX(0)
                 ' Screen Y grows downward, so the bottom row FinY maps to the minimum real Y and
@@ -161,7 +161,7 @@ Partial Public Class rito
                 ' Lets the form show before DisegnaVistaPanoramica draws on it.
                 Application.DoEvents()
                 frm_vistapanor.DisegnaVistaPanoramica(True)
-            ElseIf ThpFinCAD = 3 Then
+            ElseIf ThpFinCAD = CAD_3D Then
                 frm_vistapanor.MinRiqX = ScreenToRealX3D(0)
                 frm_vistapanor.MinRiqY = ScreenToRealY3D(FinY3D)
                 frm_vistapanor.MaxRiqX = ScreenToRealX3D(FinX3D)

@@ -276,14 +276,14 @@ Partial Public Class rito
 
     End Sub
     ''' <summary>
-    ''' Ends dynamic pan when the command equals message 1380. Only when ThpFinCAD = 1 is the view
+    ''' Ends dynamic pan when the command equals message 1380. Only when ThpFinCAD = CAD_PIANTA is the view
     ''' redrawn and the saved command, prompt and cursor restored. PanDin is cleared whatever the
     ''' view.
     ''' </summary>
     Private Sub PanDinamico(ByVal StriCmd As String)
         If StriCmd = MsgLoader.GetMsg(1380) Then
 
-            If ThpFinCAD = 1 Then
+            If ThpFinCAD = CAD_PIANTA Then
                 RigeneraGrafica(False)
                 Me.LblIstruz.Text = IstruzMem
                 VarCmdP = VarCmdPMem
@@ -323,7 +323,7 @@ Partial Public Class rito
             Dim imm As String = ""
             If EstraiCoordinate(StriCmd, co, sog, gradi, imm) Then
 
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     ' A window narrower than Teta on either axis cancels the zoom, restoring the
                     ' command and redrawing with the old extents. This check also keeps the ratios
                     ' below from dividing by zero.
@@ -394,7 +394,7 @@ Partial Public Class rito
                     Else
                         FattScreenSez = ((FinXSez - 10) / (MaxXSez - MinXSez))
                     End If
-                ElseIf ThpFinCAD = 3 Then
+                ElseIf ThpFinCAD = CAD_3D Then
 
                     ' In 3D the corners are shifted by the view origin but not projected. PZoom is
                     ' overwritten with the shifted value.
@@ -468,7 +468,7 @@ Partial Public Class rito
                 puntoTopo = pCubePuntiTopo.PointByIndex(i)
                 If Not IsNothing(puntoTopo.Nome) Then
                     If String.Compare(puntoTopo.Nome, StriCmd.Trim, True) = 0 Then
-                        If ThpFinCAD = 1 Then
+                        If ThpFinCAD = CAD_PIANTA Then
                             ' The plan window extends 3 × DimSimb + 1 on each side. For example,
                             ' DimSimb 2 gives a 14 × 14 window around the point.
                             MinX = puntoTopo.Pos.x - (puntoTopo.DimSimb * 3) - 1
@@ -481,7 +481,7 @@ Partial Public Class rito
                             Else
                                 FattScreen = ((FinX - 10) / (MaxX - MinX))
                             End If
-                        ElseIf ThpFinCAD = 3 Then
+                        ElseIf ThpFinCAD = CAD_3D Then
 
                             ' In 3D the point is projected first, and the window is ±DimSimb
                             ' around the projection, without the extra unit. ThpFinCAD = 2 gets
@@ -527,7 +527,7 @@ Partial Public Class rito
     ''' </summary>
     Private Sub ZoomSuCoordinate(ByVal cx As Double, ByVal cy As Double, ByVal cz As Double)
 
-        If ThpFinCAD = 1 Then
+        If ThpFinCAD = CAD_PIANTA Then
             MinX = cx - (4 * CharFact)
             MaxX = cx + (4 * CharFact)
             MinY = cy - (4 * CharFact)
@@ -538,7 +538,7 @@ Partial Public Class rito
             Else
                 FattScreen = ((FinX - 10) / (MaxX - MinX))
             End If
-        ElseIf ThpFinCAD = 3 Then
+        ElseIf ThpFinCAD = CAD_3D Then
 
             Dim s1 As Double = Math.Sin(AngOriz * Math.PI / 200)
             Dim c1 As Double = Math.Cos(AngOriz * Math.PI / 200)

@@ -46,14 +46,14 @@ Partial Public Class rito
             Case MsgLoader.GetMsg(1088)   'zoom tutto
                 ' ThpFinCAD 3 is the only value that also calls TrovaEstremiReali, and it does so
                 ' before TrovaMaxMin runs in the block below.
-                If ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_3D Then
                     TrovaEstremiReali()
                 End If
                 ' ThpFinCAD picks which extent set is used: 1 the plain Min/Max with FattScreen, 2
                 ' the Sez set with FattScreenSez, 3 the 3D set with FattScreen3D. For 1 the scale
                 ' comes from FattoreScalaPixel. For 2 and 3 it is computed inline with the same
                 ' fit rule used by zoom in. Any other value leaves everything unchanged.
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     TrovaMaxMin(ThpFinCAD)
                     FattoreScalaPixel()
                 ElseIf ThpFinCAD = 2 Then
@@ -63,7 +63,7 @@ Partial Public Class rito
                     Else
                         FattScreenSez = (FinXSez - 10) / (MaxXSez - MinXSez)
                     End If
-                ElseIf ThpFinCAD = 3 Then
+                ElseIf ThpFinCAD = CAD_3D Then
                     TrovaMaxMin(ThpFinCAD)
                     If (FinX3D - 10) / (MaxX3D - MinX3D) >= (FinY3D - 10) / (MaxY3D - MinY3D) Then
                         FattScreen3D = (FinY3D - 10) / (MaxY3D - MinY3D)
@@ -72,7 +72,7 @@ Partial Public Class rito
                     End If
                 End If
             Case MsgLoader.GetMsg(1092) 'zoom avanti
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     ' Zoom in moves each side inward by FattZoom / FattScreen. This is a step in
                     ' drawing units, computed with the scale from before the zoom. With FattZoom
                     ' 20 and FattScreen 8, each side moves 2.5, so a width of 100 becomes 95.
@@ -124,7 +124,7 @@ Partial Public Class rito
                     Else
                         FattScreenSez = (FinXSez - 10) / (MaxXSez - MinXSez)
                     End If
-                ElseIf ThpFinCAD = 3 Then
+                ElseIf ThpFinCAD = CAD_3D Then
                     ' Same step, per-axis undo and rescale as the ThpFinCAD 1 branch, applied to
                     ' the 3D extents and FattScreen3D.
                     MaxY3D -= FattZoom / FattScreen3D
@@ -147,7 +147,7 @@ Partial Public Class rito
                     End If
                 End If
             Case MsgLoader.GetMsg(1094) ' zoom indietro
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     ' Zoom out moves each side outward by the same step, so the extents only grow
                     ' and no Min >= Max check is needed before the scale is recomputed.
                     MaxY += FattZoom / FattScreen
@@ -172,7 +172,7 @@ Partial Public Class rito
                     Else
                         FattScreenSez = (FinXSez - 10) / (MaxXSez - MinXSez)
                     End If
-                ElseIf ThpFinCAD = 3 Then
+                ElseIf ThpFinCAD = CAD_3D Then
                     ' Outward step and rescale on the 3D extents; as with ThpFinCAD 1, no collapse
                     ' check is needed.
                     MaxY3D += FattZoom / FattScreen3D
@@ -234,69 +234,69 @@ Partial Public Class rito
                 ' Commands behind this ThpFinCAD 1 or 3 test do nothing when the value is 2. The
                 ' case has still matched, so no unknown-command warning appears either. Commands
                 ' without the test, such as RaccordaCAD, run for any value.
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     CancellaCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1105)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     SpostaCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1106)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     CopiaCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1107)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     RuotaCAD(StriCmd, StruttDisPianta)
                 End If
 
 
             Case MsgLoader.GetMsg(1108)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     SpecchioCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1109)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     ScalaCAD(StriCmd, StruttDisPianta)
                 End If
             ' Both message ids lead to RaggruppaCAD.
             Case MsgLoader.GetMsg(1117), MsgLoader.GetMsg(1182)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     RaggruppaCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1118)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     SeparaCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(803)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     OffSetCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1112)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     CimaCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1111)
                 RaccordaCAD(StriCmd, StruttDisPianta)
             Case MsgLoader.GetMsg(1114)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     EstendiCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1115)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     SpezzaCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1113)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     TagliaCAD(StriCmd, StruttDisPianta)
                 End If
 
             Case MsgLoader.GetMsg(1119)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     PropCAD(StriCmd)
                 End If
             Case MsgLoader.GetMsg(1110)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     AllineaCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1176)
@@ -304,11 +304,11 @@ Partial Public Class rito
             Case MsgLoader.GetMsg(1174)
                 OrdinePrimoPiCAD(StriCmd, StruttDisPianta)
             Case MsgLoader.GetMsg(11)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     CopiaAppuntiCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(12)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     IncollaAppuntiCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1103)
@@ -320,11 +320,11 @@ Partial Public Class rito
             Case MsgLoader.GetMsg(1116)
                 EsplodiCAD(StriCmd, StruttDisPianta)
             Case MsgLoader.GetMsg(1189)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     InserisciVerticePolilinea(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1192)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     CancellaVerticePolilinea(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(1195)
@@ -332,14 +332,14 @@ Partial Public Class rito
             Case MsgLoader.GetMsg(1197)
                 PolilineeToVincolo(StriCmd, StruttDisPianta)
             Case MsgLoader.GetMsg(1199)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     ' The last argument picks which of the two variants RaccordaVerticePoli runs.
                     ' RasterCambiaOrdine, RasterFlip and DisegnaQuotaTerreno likewise take a
                     ' constant that selects their variant.
                     RaccordaVerticePoli(StriCmd, StruttDisPianta, 1)
                 End If
             Case MsgLoader.GetMsg(1200)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     RaccordaVerticePoli(StriCmd, StruttDisPianta, 2)
                 End If
             Case MsgLoader.GetMsg(1203)
@@ -349,27 +349,27 @@ Partial Public Class rito
             Case MsgLoader.GetMsg(1206)
                 PolilineeInQuota(StriCmd, StruttDisPianta)
             Case MsgLoader.GetMsg(1102)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     CreaSerieRettangolareCAD(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(16)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     LayerDaEntita(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(17)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     SpostaSuLayerCorrente(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(18)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     IsolaLayerSelezionati(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(19)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     SpegniLayerSelezionati(StriCmd, StruttDisPianta)
                 End If
             Case MsgLoader.GetMsg(20)
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     BloccaLayerSelezionati(StriCmd, StruttDisPianta)
                 End If
 
@@ -534,13 +534,13 @@ Partial Public Class rito
             Case MsgLoader.GetMsg(1121) 'leggi coordinate
                 LeggiCoordinate(StriCmd)
             Case MsgLoader.GetMsg(1122) 'misura distanza
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     MisuraDistanza(StriCmd)
                 End If
             Case MsgLoader.GetMsg(1123) 'misura angolo
                 MisuraAngolo(StriCmd)
             Case MsgLoader.GetMsg(1124) 'misura area
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     MisuraArea(StriCmd)
                 End If
             Case MsgLoader.GetMsg(1125) 'misura volume

@@ -66,7 +66,7 @@ Partial Public Class rito
         End If
     End Sub
     Private Sub PicCAD3D_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicCAD3D.MouseWheel
-        If ThpFinCAD = 3 Then
+        If ThpFinCAD = CAD_3D Then
             ContIntelliList = 0
             
             ' WZCenter is taken only while MouseStop is False, so successive wheel steps keep
@@ -123,13 +123,13 @@ Partial Public Class rito
         End If
     End Sub
     Private Sub PicCAD3D_PreviewKeyDown(ByVal sender As Object, ByVal e As Windows.Forms.PreviewKeyDownEventArgs) Handles PicCAD3D.PreviewKeyDown
-        If ThpFinCAD = 3 Then
+        If ThpFinCAD = CAD_3D Then
             EventiTastiera3D(e)
         End If
     End Sub
     Private Sub PicCAD3D_Resize(sender As Object, e As EventArgs) Handles PicCAD3D.Resize
         If Me.WindowState <> FormWindowState.Minimized Then
-            If ThpFinCAD = 3 Then
+            If ThpFinCAD = CAD_3D Then
                 FinX3D = PicCAD3D.Width
                 FinY3D = PicCAD3D.Height
                 ' A zero or negative size would leave no area to scale into, and Bitmap rejects

@@ -15,7 +15,7 @@ Partial Public Class rito
         Dim tmpPunto As CubeDoc.CubePuntoTopo
         Dim tmpLayer As CubeDoc.Types.Layer
 
-        If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+        If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
             Dim myCount = myEntGrafiche.GetCount()
             For i = 1 To myCount
                 tmpEntGrafiche = myEntGrafiche.EntDisPiantaByIndex(i)
@@ -69,7 +69,7 @@ Partial Public Class rito
         Dim tmpLayer As CubeDoc.Types.Layer
 
         ' Uses the same eligibility rules as the handler above, but only sets the flags.
-        If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+        If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
             Dim myCount = myEntGrafiche.GetCount()
             For i = 1 To myCount
                 tmpEntGrafiche = myEntGrafiche.EntDisPiantaByIndex(i)
@@ -103,7 +103,7 @@ Partial Public Class rito
     End Sub
 
     Private Sub SelezioneRapidaToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SelezioneRapidaToolStripMenuItem.Click
-        If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+        If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
             SelezioneConProprieta()
             'selezione rapida
         ElseIf ThpFinCAD = 2 Then

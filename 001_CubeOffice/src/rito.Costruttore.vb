@@ -316,7 +316,7 @@ Partial Public Class rito
         tbProject.Stretch = True
         TbBarraComando.Stretch = True
         TreeProject.ImageList = ImageList
-        ThpFinCAD = 1
+        ThpFinCAD = CAD_PIANTA
         PicCADPiantaCont.Dock = DockStyle.Fill
         PicCAD3DCont.Dock = DockStyle.None
         PicCADPiantaCont.BringToFront()

@@ -582,12 +582,12 @@ Partial Public Class rito
       Return False
     End If
     ' View 2 performs no picking.
-    If var_global.ThpFinCAD = 1 Then
+    If var_global.ThpFinCAD = CAD_PIANTA Then
       xvm = RealToScreenX(CoordImp.x)
       yvm = RealToScreenY(CoordImp.y)
       SelezionaContorno(xvm, yvm, Snap_i, Snap_Sub_i)
     ElseIf var_global.ThpFinCAD = 2 Then
-    ElseIf var_global.ThpFinCAD = 3 Then
+    ElseIf var_global.ThpFinCAD = CAD_3D Then
       xvm = RealToScreenX3D(CoordImp.x - OrigineVista3D.x)
       yvm = RealToScreenY3D(CoordImp.y - OrigineVista3D.y)
       SelezionaContorno3D(xvm, yvm, Snap_i, Snap_Sub_i)

@@ -263,7 +263,7 @@ Partial Public Class rito
 
     Private Sub QuotaDaDEMAttivo(ByRef Pto3D As co3d, ByRef TipoQt As Short)
 
-        If ThpFinCAD = 1 Then 'se non siamo in CAD03D
+        If ThpFinCAD = CAD_PIANTA Then 'se non siamo in CAD03D
             Dim mLayer As CubeLayers
             Dim C1 As Integer, C2 As Integer
             Dim PosX As New Integer
@@ -319,7 +319,7 @@ Partial Public Class rito
 
     Private Sub QuotaDaFaccia3D(ByRef Pto3D As co3d, ByRef TipoQt As Short)
 
-        If ThpFinCAD = 1 Then 'se non siamo in CAD03D
+        If ThpFinCAD = CAD_PIANTA Then 'se non siamo in CAD03D
             Dim CadEntity As CubeEntDisPianta = getActiveDocument.GetEntDisPianta()
             'cerco se c'è una faccia 3D sotto il puntatore
             Dim Index1 As Integer, Index2 As Integer
@@ -346,7 +346,7 @@ Partial Public Class rito
 
     Private Sub QuotaDaPianoAttivo(ByRef Pto3D As co3d, ByRef TipoQt As Short)
 
-        If ThpFinCAD = 1 Then 'se non siamo in CAD03D
+        If ThpFinCAD = CAD_PIANTA Then 'se non siamo in CAD03D
             ' Index 0 means no active plane, and a slot with an empty Nome is unused. In both
             ' cases Pto3D is left unchanged.
             If idPianoAttivo <> 0 And idPianoAttivo <= PianiProgetto.GetUpperBound(0) Then

@@ -105,7 +105,7 @@ Partial Public Class rito
                 OpenFileModello.FileName = ""
                 OpenFileModello.Filter = MsgLoader.GetMsg(592) & " (*." & templateExtens & ")|*." & templateExtens
                 OpenFileModello.FilterIndex = 0
-                ThpFinCAD = 1
+                ThpFinCAD = CAD_PIANTA
                 If OpenFileModello.ShowDialog = DialogResult.OK Then
                     FileModello = OpenFileModello.FileName
                 Else
@@ -208,7 +208,7 @@ Partial Public Class rito
             My.Settings.Limiti3DCalc = False
 
 
-            ThpFinCAD = 1
+            ThpFinCAD = CAD_PIANTA
             CancellaFileTemp()
 
             PopolaListaLayer()
@@ -245,7 +245,7 @@ Partial Public Class rito
                 MsgLoader.GetMsg(2526) & " (*." & MsgLoader.GetMsg(1359) & ")|*." & MsgLoader.GetMsg(1359)
         End If
         OpenFileDialog1.FilterIndex = 0
-        ThpFinCAD = 1
+        ThpFinCAD = CAD_PIANTA
 
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
 
@@ -269,7 +269,7 @@ Partial Public Class rito
             ' index leaves ok False, and the session goes to the untitled branch below.
             If OpenFileDialog1.FilterIndex = 1 Then
 
-                ok = ioData.ApriFileLavoro(FileLavoro, MinAutosave, 1003, ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb,
+                ok = ioData.ApriFileLavoro(FileLavoro, MinAutosave, VersioneFile, ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb,
                                            DMPrec, DMSopprimi, DMSimb, DMHText, DMPosQt,
                                            DMFont, DMPrefix, DMSuffix, DMTpSimbQt, DMSimbQt, Elevazione, ModoQuota, PosFincSez, PtModoRil, PtDimEtic)
                 If ok Then
@@ -280,7 +280,7 @@ Partial Public Class rito
 
             ElseIf OpenFileDialog1.FilterIndex = 2 Then
 
-                ok = ioData.ApriFileLavoro(FileLavoro, MinAutosave, 1003, ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb,
+                ok = ioData.ApriFileLavoro(FileLavoro, MinAutosave, VersioneFile, ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb,
                                            DMPrec, DMSopprimi, DMSimb, DMHText, DMPosQt, DMFont, DMPrefix, DMSuffix, DMTpSimbQt, DMSimbQt, Elevazione, ModoQuota,
                                            PosFincSez, PtModoRil, PtDimEtic)
 
@@ -436,7 +436,7 @@ Partial Public Class rito
     Private Sub SalvaModelloLavoro(FileLavoro As String)
 
         Dim ioData As New InOutData
-        ioData.SalvaModelloLavoro(FileLavoro, 1003, ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb,
+        ioData.SalvaModelloLavoro(FileLavoro, VersioneFile, ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb,
                                   DMPrec, DMSopprimi, DMSimb, DMHText, DMPosQt, DMFont, DMPrefix, DMSuffix,
                                   DMTpSimbQt, DMSimbQt, Elevazione, ModoQuota, PosFincSez, MaxZ_V3D, MinZ_V3D)
 
@@ -445,7 +445,7 @@ Partial Public Class rito
     Private Sub ApriModelloLavoro(FileModello As String)
 
         Dim ioData As New InOutData
-        ioData.ApriModelloLavoro(FileModello, 1003, ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb,
+        ioData.ApriModelloLavoro(FileModello, VersioneFile, ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb,
                                    DMPrec, DMSopprimi, DMSimb, DMHText, DMPosQt, DMFont, DMPrefix, DMSuffix, DMTpSimbQt, DMSimbQt, Elevazione, ModoQuota,
                                    PosFincSez)
 
@@ -457,7 +457,7 @@ Partial Public Class rito
 
         Dim ioData As New InOutData
 
-        ioData.SalvaLavoro(FileLavoro, Fast, BufferBitmapPianta, 1003, ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb,
+        ioData.SalvaLavoro(FileLavoro, Fast, BufferBitmapPianta, VersioneFile, ScalaPianta, SpessoriVideo, DMOffSet1, DMOffSet2, DMTipoSimb,
                            DMPrec, DMSopprimi, DMSimb, DMHText, DMPosQt, DMFont, DMPrefix, DMSuffix, DMTpSimbQt, DMSimbQt, Elevazione, ModoQuota,
                            PosFincSez, PtModoRil, PtDimEtic, MaxZ_V3D, MinZ_V3D)
 
@@ -533,7 +533,7 @@ Partial Public Class rito
 
                 ' The file is loaded only when ThpFinCAD is 1 or 3; with any other value the
                 ' dialog closes and nothing is imported.
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     ReindirFileUndo()
                     ' Undo record 6 holds the entity, point and layer counts. It is written
                     ' before LoadDXF runs, so the counts describe the drawing before the
@@ -606,7 +606,7 @@ Partial Public Class rito
                 ResettaComandi()
                 ResetSelezione()
 
-                If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                     ReindirFileUndo()
                     ' Same layout as the DXF undo record, with type code 136.
                     MemUndo.Write(CType(136, Short))

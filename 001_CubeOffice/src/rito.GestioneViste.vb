@@ -22,7 +22,7 @@ Partial Public Class rito
 
         ' Plan-view events are handled only while ThpFinCAD is 1, the value GestioneViste sets for
         ' the plan view; with 3 the 3D view owns the input.
-        If ThpFinCAD <> 1 Then Exit Sub
+        If ThpFinCAD <> CAD_PIANTA Then Exit Sub
 
         tDisPianta = getActiveDocument.GetEntDisPianta
 
@@ -83,7 +83,7 @@ Partial Public Class rito
     Private Sub PicCADPianta_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicCADPianta.MouseWheel
         Dim P1 As CubeDoc.Types.co2d
 
-        If ThpFinCAD <> 1 Then Exit Sub
+        If ThpFinCAD <> CAD_PIANTA Then Exit Sub
         ' Any wheel turn resets ContIntelliList to 0.
         ContIntelliList = 0
 
@@ -151,7 +151,7 @@ Partial Public Class rito
     End Sub
 
     Private Sub PicCADPianta_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PicCADPianta.PreviewKeyDown
-        If ThpFinCAD <> 1 Then Exit Sub
+        If ThpFinCAD <> CAD_PIANTA Then Exit Sub
         Call EventiTastieraPianta(e)
     End Sub
 
@@ -161,7 +161,7 @@ Partial Public Class rito
         If Me.WindowState = FormWindowState.Minimized Then Exit Sub
         ' While another view is active, the resize is only flagged in timeToRedraw for a later
         ' redraw.
-        If ThpFinCAD <> 1 Then
+        If ThpFinCAD <> CAD_PIANTA Then
             timeToRedraw = True
             Exit Sub
         End If
@@ -383,7 +383,7 @@ Partial Public Class rito
             Case GetMsg(1383)       'Solo pianta
                 If LayoutFin <> 1 Then
                     LayoutFin = 1
-                    ThpFinCAD = 1
+                    ThpFinCAD = CAD_PIANTA
                     Call InizializzaVista(0)
                     ' NoRegenGr stays raised while pending layout messages are pumped, and is
                     ' lowered before the single explicit regeneration.
@@ -401,7 +401,7 @@ Partial Public Class rito
             Case GetMsg(1384)       'Solo 3D
                 If LayoutFin <> 3 Then
                     LayoutFin = 3
-                    ThpFinCAD = 3
+                    ThpFinCAD = CAD_3D
                     Call TrovaEstremiReali()
                     ' 3D extents from TrovaMaxMin are computed once; the flag is persisted in
                     ' settings, so later switches reuse MaxX3D and the other limits.
@@ -424,7 +424,7 @@ Partial Public Class rito
                 If LayoutFin = 4 Then Exit Sub
 
                 'Controllo dello stato della finestra quando l'utente sceglie viste diverse
-                If (ThpFinCAD <> 1) And (ThpFinCAD <> 3) Then
+                If (ThpFinCAD <> CAD_PIANTA) And (ThpFinCAD <> CAD_3D) Then
                     MessageBox.Show(GetMsg(1895), GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Exit Sub
                 End If
@@ -440,8 +440,8 @@ Partial Public Class rito
 
                 'se try a pianta...solo pianta...gestione grafiche
                 'Controllo dello stato della finestra
-                If ThpFinCAD = 1 Then
-                    ThpFinCAD = 3
+                If ThpFinCAD = CAD_PIANTA Then
+                    ThpFinCAD = CAD_3D
                     Call TrovaEstremiReali()
                     If My.Settings.Limiti3DCalc = False Then
                         Call TrovaMaxMin(ThpFinCAD)
@@ -456,7 +456,7 @@ Partial Public Class rito
                     End If
                     Call InizializzaVista(0)
                     Call RigeneraGrafica(False)
-                    ThpFinCAD = 1
+                    ThpFinCAD = CAD_PIANTA
                     FinX = PicCADPianta.Width
                     FinY = PicCADPianta.Height
                     If (FinX - 10) / (MaxX - MinX) >= (FinY - 10) / (MaxY - MinY) Then
@@ -470,8 +470,8 @@ Partial Public Class rito
 
                 'se try a vista 3d...solo 3d...gestione grafiche
                 'Controllo dello stato della finestra
-                If ThpFinCAD = 3 Then
-                    ThpFinCAD = 1
+                If ThpFinCAD = CAD_3D Then
+                    ThpFinCAD = CAD_PIANTA
                     FinX = PicCADPianta.Width
                     FinY = PicCADPianta.Height
                     If (FinX - 10) / (MaxX - MinX) >= (FinY - 10) / (MaxY - MinY) Then
@@ -481,7 +481,7 @@ Partial Public Class rito
                     End If
                     Call InizializzaVista(0)
                     Call RigeneraGrafica(False)
-                    ThpFinCAD = 3
+                    ThpFinCAD = CAD_3D
                     Call TrovaEstremiReali()
                     If My.Settings.Limiti3DCalc = False Then
                         Call TrovaMaxMin(ThpFinCAD)
@@ -503,7 +503,7 @@ Partial Public Class rito
                 If LayoutFin = 5 Then Exit Sub
 
                 'Controllo dello stato della finestra quando l'utente sceglie viste diverse
-                If (ThpFinCAD <> 1) And (ThpFinCAD <> 3) Then
+                If (ThpFinCAD <> CAD_PIANTA) And (ThpFinCAD <> CAD_3D) Then
                     MessageBox.Show(GetMsg(1895), GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Exit Sub
                 End If
@@ -516,8 +516,8 @@ Partial Public Class rito
 
                 'se try a pianta...solo pianta...gestione grafiche
                 'Controllo dello stato della finestra
-                If ThpFinCAD = 1 Then
-                    ThpFinCAD = 3
+                If ThpFinCAD = CAD_PIANTA Then
+                    ThpFinCAD = CAD_3D
                     Call TrovaEstremiReali()
                     If My.Settings.Limiti3DCalc = False Then
                         Call TrovaMaxMin(ThpFinCAD)
@@ -532,7 +532,7 @@ Partial Public Class rito
                     End If
                     Call InizializzaVista(0)
                     Call RigeneraGrafica(False)
-                    ThpFinCAD = 1
+                    ThpFinCAD = CAD_PIANTA
                     FinX = PicCADPianta.Width
                     FinY = PicCADPianta.Height
                     If (FinX - 10) / (MaxX - MinX) >= (FinY - 10) / (MaxY - MinY) Then
@@ -546,8 +546,8 @@ Partial Public Class rito
 
                 'se try a vista 3d...solo 3d...gestione grafiche
                 'Controllo dello stato della finestra
-                If ThpFinCAD = 3 Then
-                    ThpFinCAD = 1
+                If ThpFinCAD = CAD_3D Then
+                    ThpFinCAD = CAD_PIANTA
                     FinX = PicCADPianta.Width
                     FinY = PicCADPianta.Height
                     If (FinX - 10) / (MaxX - MinX) >= (FinY - 10) / (MaxY - MinY) Then
@@ -557,7 +557,7 @@ Partial Public Class rito
                     End If
                     Call InizializzaVista(0)
                     Call RigeneraGrafica(False)
-                    ThpFinCAD = 3
+                    ThpFinCAD = CAD_3D
                     Call TrovaEstremiReali()
                     If My.Settings.Limiti3DCalc = False Then
                         Call TrovaMaxMin(ThpFinCAD)

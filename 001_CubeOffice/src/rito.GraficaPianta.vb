@@ -15,7 +15,7 @@ Partial Public Class rito
     Private Sub DisegnaGrafica(ByVal BufferGraphic As Graphics, ByVal Fast As Boolean, ByVal NoVideo As Boolean)
         ' A zero-sized picture box leaves nothing to draw. This guard applies only when ThpFinCAD
         ' is 1.
-        If ThpFinCAD = 1 Then
+        If ThpFinCAD = CAD_PIANTA Then
             If PicCADPianta.Size.Width <= 0 Or PicCADPianta.Size.Height <= 0 Then
                 Exit Sub
             End If
@@ -380,7 +380,7 @@ Partial Public Class rito
         End If
 
         'aggiorna il quadro d'unione se e' attivo
-        If VistaPanoramica And ThpFinCAD = 1 Then
+        If VistaPanoramica And ThpFinCAD = CAD_PIANTA Then
             ' Screen Y grows downward, so bottom-left (0, FinY) gives the real minimum and
             ' top-right (FinX, 0) gives the maximum of the visible area.
             frm_vistapanor.MinRiqX = ScreenToRealX(0)

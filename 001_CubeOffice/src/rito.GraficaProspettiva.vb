@@ -1287,7 +1287,7 @@ Partial Public Class rito
 
 
         ' Screen y grows downward, so FinY3D gives the lower real Y and 0 the upper.
-        If VistaPanoramica = True And ThpFinCAD = 3 Then
+        If VistaPanoramica = True And ThpFinCAD = CAD_3D Then
             frm_vistapanor.MinRiqX = ScreenToRealX3D(0)
             frm_vistapanor.MinRiqY = ScreenToRealY3D(FinY3D)
             frm_vistapanor.MaxRiqX = ScreenToRealX3D(FinX3D)

@@ -20,9 +20,9 @@ Partial Public Class rito
 
         ' Any other ThpFinCAD value leaves PuntoMouse at 0,0 and nothing is copied to the screen
         ' at the end.
-        If ThpFinCAD = 1 Then
+        If ThpFinCAD = CAD_PIANTA Then
             PuntoMouse = PicCADPianta.PointToClient(Cursor.Position)
-        ElseIf ThpFinCAD = 3 Then
+        ElseIf ThpFinCAD = CAD_3D Then
             PuntoMouse = PicCAD3D.PointToClient(Cursor.Position)
         End If
 
@@ -166,14 +166,14 @@ Partial Public Class rito
         MyBrushOmbra.Dispose()
 
         ' The composed buffer is painted straight onto the visible box of the active view.
-        If ThpFinCAD = 1 Then
+        If ThpFinCAD = CAD_PIANTA Then
             If BufferBitmapTemp IsNot Nothing Then
                 Using g As Graphics = PicCADPianta.CreateGraphics
                     g.DrawImage(BufferBitmapTemp, 0, 0)
                 End Using
             End If
 
-        ElseIf ThpFinCAD = 3 Then
+        ElseIf ThpFinCAD = CAD_3D Then
             If BufferBitmapTemp IsNot Nothing Then
                 Using g As Graphics = PicCAD3D.CreateGraphics
                     g.DrawImage(BufferBitmapTemp, 0, 0)
@@ -195,12 +195,12 @@ Partial Public Class rito
             ContIntelliList += 1
             If ContIntelliList >= 3 Then
                 ContIntelliList = 3
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     If PicCADPianta.Focused = True Then
                         Call IntelliListCAD2D()
                         Exit Sub
                     End If
-                ElseIf ThpFinCAD = 3 Then
+                ElseIf ThpFinCAD = CAD_3D Then
                     If PicCAD3D.Focused = True Then
                         If btnSelezione3D.Checked = True Then
                             Call IntelliListCAD3D()

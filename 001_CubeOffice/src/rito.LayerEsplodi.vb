@@ -186,7 +186,7 @@ Partial Public Class rito
                                     PopolaListaLayer()
                                 Else
                                     'Selezione singolo contorno raster
-                                    If ThpFinCAD = 1 Then
+                                    If ThpFinCAD = CAD_PIANTA Then
                                         Dim xp As Single = RealToScreenX(pmou.x)
                                         Dim yp As Single = RealToScreenY(pmou.y)
                                         Dim numImg As Short = IndiceImmagine(xp, yp)
@@ -250,11 +250,11 @@ Partial Public Class rito
             Else
                 Dim pMouse As CubeDoc.Types.co3d, tastoMouse As Short, valore As Double = 0, strivalore As String = ""
                 If EstraiCoordinate(StriCmd, pMouse, tastoMouse, valore, strivalore) Then
-                    If ThpFinCAD = 1 Then
+                    If ThpFinCAD = CAD_PIANTA Then
                         mx = RealToScreenX(pMouse.x)
                         my = RealToScreenY(pMouse.y)
                         SelezioneCAD(mx, my, indCad, subEnt, 0)
-                    ElseIf ThpFinCAD = 3 Then
+                    ElseIf ThpFinCAD = CAD_3D Then
                         mx = RealToScreenX3D(pMouse.x - OrigineVista3D.x)
                         my = RealToScreenY3D(pMouse.y - OrigineVista3D.y)
                         SelezioneCAD3D(mx, my, indCad, subEnt, 0)
@@ -280,33 +280,33 @@ Partial Public Class rito
                     Else
                         ' No CAD entity is under the cursor, so a contour is tried next. View 2
                         ' picks nothing here.
-                        If ThpFinCAD = 1 Then
+                        If ThpFinCAD = CAD_PIANTA Then
                             mx = RealToScreenX(pMouse.x)
                             my = RealToScreenY(pMouse.y)
                             SelezionaContorno(mx, my, indCad, subEnt)
                         ElseIf ThpFinCAD = 2 Then
 
-                        ElseIf ThpFinCAD = 3 Then
+                        ElseIf ThpFinCAD = CAD_3D Then
                             mx = RealToScreenX3D(pMouse.x - OrigineVista3D.x)
                             my = RealToScreenY3D(pMouse.y - OrigineVista3D.y)
                             SelezionaContorno3D(mx, my, indCad, subEnt)
                         End If
                         If indCad > 0 Then
                             cCont.ContornoByIndex(indCad).Sel = True
-                            If ThpFinCAD = 1 Then
+                            If ThpFinCAD = CAD_PIANTA Then
                                 EvidenziaContorno2D(indCad, BufferGraphicPianta)
-                            ElseIf ThpFinCAD = 3 Then
+                            ElseIf ThpFinCAD = CAD_3D Then
                                 EvidenziaContorno3D(indCad, BufferGraphic3D)
                             End If
                         Else
                             ' Nothing was hit, so the point is kept as the first corner of a
                             ' window selection. In the 3D view it is stored relative to
                             ' OrigineVista3D; in plan it stays absolute.
-                            If ThpFinCAD = 1 Then
+                            If ThpFinCAD = CAD_PIANTA Then
                                 P1Click = pMouse
                             ElseIf ThpFinCAD = 2 Then
 
-                            ElseIf ThpFinCAD = 3 Then
+                            ElseIf ThpFinCAD = CAD_3D Then
                                 P1Click.x = pMouse.x - OrigineVista3D.x
                                 P1Click.y = pMouse.y - OrigineVista3D.y
                             End If

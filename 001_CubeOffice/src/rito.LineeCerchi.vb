@@ -607,7 +607,7 @@ ExitFunc:
                 P1Click = P1
                 VarCmdS = 4
 
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     DisegnaCrocetta(P1Click.x, P1Click.y, BufferGraphicPianta)
                 End If
 
@@ -809,7 +809,7 @@ ExitFunc:
             If EstraiCoordinate(StriCmd, P, tipo, 0, "") Then
                 P1Click = P
 
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     DisegnaCrocetta(P1Click.x, P1Click.y, BufferGraphicPianta)
                 End If
 

@@ -374,10 +374,10 @@ Partial Public Class rito
 
                     ' The dialog opens at the top-left corner of the active view. If ThpFinCAD is
                     ' neither 1 nor 3, no dialog is shown, but Dispose still runs.
-                    If (ThpFinCAD = 1) Then
+                    If (ThpFinCAD = CAD_PIANTA) Then
                         frm_drone.Location = Me.PicCADPianta.PointToScreen(New Point(0, 0))
                         frm_drone.ShowDialog(Me)
-                    ElseIf (ThpFinCAD = 3) Then
+                    ElseIf (ThpFinCAD = CAD_3D) Then
                         frm_drone.Location = Me.PicCAD3D.PointToScreen(New Point(0, 0))
                         frm_drone.ShowDialog(Me)
                     End If

@@ -109,7 +109,7 @@ Partial Public Class rito
                 Case 4
                     ' Copies are made only when ThpFinCAD is 1 or 3. Otherwise nothing is written
                     ' or added, yet TipoGrips is still cleared and the view redrawn.
-                    If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                    If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                         NumEnt = EntCAD.GetCount
                         ReindirFileUndo()
                         ' A copy record stores only the header and the entity count taken before
@@ -147,9 +147,9 @@ Partial Public Class rito
                     MemUndo.Write(i)
                     MemUndo.Close()
                 Case 6, 9
-                    ' This copy branch accepts only ThpFinCAD = 1, unlike cases 4, 15, 30, 37, 41
+                    ' This copy branch accepts only ThpFinCAD = CAD_PIANTA, unlike cases 4, 15, 30, 37, 41
                     ' and 47, which also accept 3.
-                    If ThpFinCAD = 1 Then
+                    If ThpFinCAD = CAD_PIANTA Then
                         NumEnt = EntCAD.GetCount
                         ReindirFileUndo()
                         MemUndo.Write(CType(4, Short))
@@ -333,7 +333,7 @@ Partial Public Class rito
                     MemUndo.Write(i)
                     MemUndo.Close()
                 Case 15
-                    If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                    If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                         NumEnt = EntCAD.GetCount
                         ReindirFileUndo()
                         MemUndo.Write(CType(4, Short))
@@ -369,7 +369,7 @@ Partial Public Class rito
                     MemUndo.Write(i)
                     MemUndo.Close()
                 Case 17
-                    If ThpFinCAD = 1 Then
+                    If ThpFinCAD = CAD_PIANTA Then
                         NumEnt = EntCAD.GetCount
                         ReindirFileUndo()
                         MemUndo.Write(CType(4, Short))
@@ -432,7 +432,7 @@ Partial Public Class rito
                     MemUndo.Close()
                     GeneraCampitura(idx)
                 Case 20
-                    If ThpFinCAD = 1 Then
+                    If ThpFinCAD = CAD_PIANTA Then
                         NumEnt = EntCAD.GetCount
                         ReindirFileUndo()
                         MemUndo.Write(CType(4, Short))
@@ -465,7 +465,7 @@ Partial Public Class rito
                     MemUndo.Write(i)
                     MemUndo.Close()
                 Case 22
-                    If ThpFinCAD = 1 Then
+                    If ThpFinCAD = CAD_PIANTA Then
                         NumEnt = EntCAD.GetCount
                         ReindirFileUndo()
                         MemUndo.Write(CType(4, Short))
@@ -586,7 +586,7 @@ Partial Public Class rito
                     MemUndo.Write(i)
                     MemUndo.Close()
                 Case 30
-                    If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                    If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                         NumEnt = EntCAD.GetCount
                         ReindirFileUndo()
                         MemUndo.Write(CType(4, Short))
@@ -700,7 +700,7 @@ Partial Public Class rito
                     MemUndo.Write(i)
                     MemUndo.Close()
                 Case 37
-                    If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                    If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                         NumEnt = EntCAD.GetCount
                         ReindirFileUndo()
                         MemUndo.Write(CType(4, Short))
@@ -775,7 +775,7 @@ Partial Public Class rito
 
                 Case 41
 
-                    If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                    If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                         NumEnt = EntCAD.GetCount
                         ReindirFileUndo()
                         MemUndo.Write(CType(4, Short))
@@ -889,7 +889,7 @@ Partial Public Class rito
                     MemUndo.Close()
 
                 Case 47
-                    If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+                    If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                         NumEnt = EntCAD.GetCount
                         ReindirFileUndo()
                         MemUndo.Write(CType(4, Short))

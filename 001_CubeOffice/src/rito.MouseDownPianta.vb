@@ -21,13 +21,13 @@ Partial Public Class rito
 
         'Inizializzo il CAD ed in base alla modalità chiamo la routine apposita
 
-        If ThpFinCAD <> 1 Then '<============ SOLO PIANTA
+        If ThpFinCAD <> CAD_PIANTA Then '<============ SOLO PIANTA
 
             If ThpFinCAD = 2 Then '<============ VERIFICO SE CI SONO UNA O PIU' FIN IN MODALITA COMANDO
                 ResettaComandi()
             End If
 
-            ThpFinCAD = 1 '<============ SOLO PIANTA
+            ThpFinCAD = CAD_PIANTA '<============ SOLO PIANTA
             FattoreGraficaPianta()
             InizializzaVista(0)
             DisegnaGrafica(BufferGraphicPianta, False, False) '<===== Interattiva = False, i reticoli vengono gestiti diversamente in modalità grafica

@@ -29,7 +29,7 @@ Partial Public Class rito
 
         ' The handler does nothing unless ThpFinCAD is 3, so the cursor shape, coordinates and
         ' previews are left as they were.
-        If var_global.ThpFinCAD <> 3 Then
+        If var_global.ThpFinCAD <> CAD_3D Then
             Exit Sub
         End If
 

@@ -28,7 +28,7 @@ Partial Public Class rito
                                         Handles PicCADPianta.MouseMove 'PER OUTPUT SU SCHERMO
         'ROUTINE PER LA RAPPRESENTAZIONE DINAMICA ASSOCIATA AI COMANDI
 
-        If ThpFinCAD = 1 Then
+        If ThpFinCAD = CAD_PIANTA Then
             'Controlla se deve smettere la visualizzazione delle misure del mouse
             If MouseStop Then
                 ' The measure display stops being held once the mouse moves more than 20 px from

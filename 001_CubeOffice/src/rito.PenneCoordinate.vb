@@ -485,7 +485,7 @@ Partial Public Class rito
         penna.DashStyle = Drawing2D.DashStyle.Solid
         penna.Width = 1
 
-        If ThpFinCAD = 1 Then
+        If ThpFinCAD = CAD_PIANTA Then
             gr.DrawLine(penna, RealToScreenX(posX) - 4, RealToScreenY(posY), RealToScreenX(posX) + 4, RealToScreenY(posY))
             gr.DrawLine(penna, RealToScreenX(posX), RealToScreenY(posY) - 4, RealToScreenX(posX), RealToScreenY(posY) + 4)
         End If

@@ -99,10 +99,10 @@ Partial Public Class rito
                 ' view and returns to wait for the next pick.
                 If indexcont > 0 Then
                     C.ContornoByIndex(indexcont).Sel = True
-                    If ThpFinCAD = 1 Then
+                    If ThpFinCAD = CAD_PIANTA Then
                         EvidenziaContorno2D(indexcont, BufferGraphicPianta)
                         Exit Sub
-                    ElseIf ThpFinCAD = 3 Then
+                    ElseIf ThpFinCAD = CAD_3D Then
                         EvidenziaContorno3D(indexcont, BufferGraphic3D)
                         Exit Sub
                     End If
@@ -112,13 +112,13 @@ Partial Public Class rito
                     ' si stanno selezionando ENTITA' PUNTUALI O TESTI
                     ' oppure stiamo selezionando un contorno e si stà praticamnete uscendo dalla selezione con INVIO.
                     ' Nel caso di selezione da documento caricato (ThpFinCAD = 2) il contorno è già selezionato.
-                    ' Nel caso di selezione di un contorno all'interno di una vista 3D (ThpFinCAD = 3)
+                    ' Nel caso di selezione di un contorno all'interno di una vista 3D (ThpFinCAD = CAD_3D)
                     '   la selezione rientra in questo blocco e il punto P1click è relativo ad un contorno e quindi vano.
                     '#################
-                    If ThpFinCAD = 1 Then
+                    If ThpFinCAD = CAD_PIANTA Then
                         P1Click = Pto
                     ElseIf ThpFinCAD = 2 Then
-                    ElseIf ThpFinCAD = 3 Then
+                    ElseIf ThpFinCAD = CAD_3D Then
                         ' In the 3D view the pick is kept relative to OrigineVista3D.
                         P1Click.x = Pto.x - OrigineVista3D.x
                         P1Click.y = Pto.y - OrigineVista3D.y

@@ -38,7 +38,7 @@ Partial Public Class rito
         ElseIf VarCmdS = 2 And StriCmd = MsgLoader.GetMsg(601) Then
             ' In CAD modes 1 and 3 an active selection is required. VarCmdS is stepped back so the
             ' command returns to the selection step.
-            If (ThpFinCAD = 1 Or ThpFinCAD = 3) AndAlso Not SelezioneAttiva(2) Then
+            If (ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D) AndAlso Not SelezioneAttiva(2) Then
                 MessageBox.Show(MsgLoader.GetMsg(1396), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 VarCmdS = VarCmdS - 1
                 Exit Sub
@@ -574,13 +574,13 @@ Partial Public Class rito
             frm_propPto.Close() 'PulisciSchermo
             frm_propPto.Dispose()
 
-            If SelezioneAttiva(1) AndAlso ThpFinCAD = 1 Then
+            If SelezioneAttiva(1) AndAlso ThpFinCAD = CAD_PIANTA Then
                 ' Entities are deselected only in CAD mode 1 with selection type 1 active.
                 For ii As Integer = 1 To EntDisP.GetCount
                     EntDisP.EntDisPiantaByIndex(ii).Sel = False 'deseleziono le sel. prec.
                 Next
             End If
-            If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+            If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
                 RigeneraGrafica(False)
                 AggiornaAutoGestioneProgetto()
                 LblIstruz.Text = MsgLoader.GetMsg(652)

@@ -536,11 +536,11 @@ Partial Class rito
             ' bitmap is still built at the plan view size, but the cursor position is not read and
             ' nothing is copied to the screen.
             Select Case ThpFinCAD
-                Case 1
+                Case CAD_PIANTA
                     Using gRis As Graphics = PicCADPianta.CreateGraphics()
                         mbmp = New Bitmap(PicCADPianta.Size.Width, PicCADPianta.Size.Height, gRis)
                     End Using
-                Case 3
+                Case CAD_3D
                     Using gRis As Graphics = PicCAD3D.CreateGraphics()
                         mbmp = New Bitmap(PicCAD3D.Size.Width, PicCAD3D.Size.Height, gRis)
                     End Using
@@ -555,9 +555,9 @@ Partial Class rito
             ' the previous text does not remain.
             graf.DrawImage(BufferBitmapTemp, 0, 0)
             Select Case ThpFinCAD
-                Case 1
+                Case CAD_PIANTA
                     RealPointLoc = (PicCADPianta.PointToClient(Cursor.Position))
-                Case 3
+                Case CAD_3D
                     RealPointLoc = (PicCAD3D.PointToClient(Cursor.Position))
             End Select
 
@@ -579,13 +579,13 @@ Partial Class rito
             graf.DrawRectangle(plg, RealPointLoc.X - 3, RealPointLoc.Y - 2, szfnt.Width + 4, szfnt.Height + 3)
             graf.DrawString(Me.RigaComando.Text, Font, Brushes.White, RealPointLoc)
             Select Case ThpFinCAD
-                Case 1
+                Case CAD_PIANTA
                     If Not mbmp Is Nothing Then
                         Using gVis As Graphics = PicCADPianta.CreateGraphics()
                             gVis.DrawImage(mbmp, 0, 0)
                         End Using
                     End If
-                Case 3
+                Case CAD_3D
                     If Not mbmp Is Nothing Then
                         Using gVis As Graphics = PicCAD3D.CreateGraphics()
                             gVis.DrawImage(mbmp, 0, 0)

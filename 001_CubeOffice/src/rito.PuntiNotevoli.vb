@@ -503,7 +503,7 @@ Partial Public Class rito
 
         ' The outline is drawn only while ThpFinCAD is 1; otherwise the call only creates and
         ' disposes the pens.
-        If (ThpFinCAD = 1) Then
+        If (ThpFinCAD = CAD_PIANTA) Then
             Try
 
                 CubeEnt = CalqDoc.EntDisPiantaByIndex(Snap_i)

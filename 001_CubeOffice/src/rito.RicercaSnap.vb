@@ -535,13 +535,13 @@ Partial Public Class rito
     Private Sub PicCAD3D_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicCAD3D.MouseDown
         ' A click while another view is active only switches to the 3D view and redraws. It is not
         ' used as a pick.
-        If ThpFinCAD <> 3 Then
+        If ThpFinCAD <> CAD_3D Then
             ' Leaving the 2D view drops any pending command, so a command started there does not
             ' receive 3D input.
             If ThpFinCAD = 2 Then ' Se stava lavorando in 2D, resetta i comandi/route
                 ResettaComandi()
             End If
-            ThpFinCAD = 3
+            ThpFinCAD = CAD_3D
             FattoreGraficaVista3D()
             InizializzaVista(0)
             DisegnaGrafica3D(BufferGraphic3D, False, False)
@@ -659,7 +659,7 @@ Partial Public Class rito
 
     Private Sub BarraProsp_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles BarraProsp.ValueChanged
         ' Slider changes are ignored unless the 3D view is active.
-        If ThpFinCAD = 3 Then
+        If ThpFinCAD = CAD_3D Then
 
             ' The perspective distance scales with the shorter side of the 3D extents. Example:
             ' width 300, height 450 and slider 75 give 300 * 75 / 150 = 150.

@@ -251,7 +251,7 @@ Partial Public Class rito
         Try
 
             Select Case ThpFinCAD
-                Case 1
+                Case CAD_PIANTA
                     ' The buffer is sized to the picture box at call time, so a resized box needs
                     ' this to run again. Passing the box's Graphics gives the bitmap the screen
                     ' resolution.
@@ -276,7 +276,7 @@ Partial Public Class rito
 
                     ' The selection cursor is built from resource bytes.
                     PicCADPianta.Cursor = New Cursor(New System.IO.MemoryStream(My.Resources.sel_norm))
-                Case 3
+                Case CAD_3D
                     Dim gSchermo As Graphics = PicCAD3D.CreateGraphics
                     Dim vecchiaBitmap As IDisposable = BufferBitmap3D
                     Dim vecchioGraphic As IDisposable = BufferGraphic3D
@@ -307,7 +307,7 @@ Partial Public Class rito
     ''' not 1 to 3 or when the copy throws, for example if a bitmap is Nothing.
     ''' </summary>
     Public Function RefreshScreen() As Boolean
-        If ThpFinCAD = 1 Then
+        If ThpFinCAD = CAD_PIANTA Then
             Try
                 Dim vecchioTemp As IDisposable = BufferGraphicTemp
                 BufferGraphicTemp = Graphics.FromImage(BufferBitmapTemp)
@@ -333,7 +333,7 @@ Partial Public Class rito
             End Try
 
 
-        ElseIf ThpFinCAD = 3 Then
+        ElseIf ThpFinCAD = CAD_3D Then
             Try
                 Dim vecchioTemp As IDisposable = BufferGraphicTemp
                 BufferGraphicTemp = Graphics.FromImage(BufferBitmapTemp)

@@ -358,7 +358,7 @@ Partial Public Class rito
         Dim Sel As Boolean
         ' Modes 1, 3 and 4 clear entities, topo points and contours. Mode 2 clears only the
         ' section points.
-        If var_global.ThpFinCAD = 1 Or var_global.ThpFinCAD = 3 Or var_global.ThpFinCAD = 4 Then
+        If var_global.ThpFinCAD = CAD_PIANTA Or var_global.ThpFinCAD = CAD_3D Or var_global.ThpFinCAD = 4 Then
             'reset selezione entità grafiche
             For i = 1 To entGrafiche.GetCount()
                 Dim EntAus As CubeDoc.Types.Disegno
@@ -421,7 +421,7 @@ Partial Public Class rito
         entGrafiche = Doc.GetEntDisPianta
         Dim i As Integer
         ' Mode 4 is cleared by ResetSelezione but never reported here.
-        If var_global.ThpFinCAD = 1 Or var_global.ThpFinCAD = 3 Then
+        If var_global.ThpFinCAD = CAD_PIANTA Or var_global.ThpFinCAD = CAD_3D Then
             If Flag = 1 Or Flag = 3 Then
                 For i = 1 To entGrafiche.GetCount()
                     Dim EntAus As CubeDoc.Types.Disegno
@@ -453,7 +453,7 @@ Partial Public Class rito
 #End Region
 
     ''' <summary>
-    ''' Handles one click in the 3D view, and only when ThpFinCAD = 3. With a grip active, the click
+    ''' Handles one click in the 3D view, and only when ThpFinCAD = CAD_3D. With a grip active, the click
     ''' becomes the target of the move. Otherwise topo points are searched before entities, and
     ''' empty space starts a window selection.
     ''' </summary>
@@ -481,7 +481,7 @@ Partial Public Class rito
         Dim PAus As co3d
         Call From2Dto3D(DistPtoVis, Alfa, Teta1, Beta, Teta2, ScreenToRealX3D(e.X), ScreenToRealY3D(e.Y), Elevazione, PAus.x, PAus.y, PAus.z)
 
-        If var_global.ThpFinCAD = 3 Then
+        If var_global.ThpFinCAD = CAD_3D Then
             'Ho deciso quale sposto e mi sposto, modifica grips
             Dim strCmd As String
             ' Builds the command "x,y". Any decimal comma from the current culture becomes a point
@@ -610,7 +610,7 @@ Partial Public Class rito
     End Sub
 
     ''' <summary>
-    ''' Plan counterpart of GestioneGrips3D, active only when ThpFinCAD = 1. Picks take Elevazione
+    ''' Plan counterpart of GestioneGrips3D, active only when ThpFinCAD = CAD_PIANTA. Picks take Elevazione
     ''' as their Z.
     ''' </summary>
     Private Sub GestioneGrips(ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -633,7 +633,7 @@ Partial Public Class rito
         PAus.z = Elevazione
 
         'Deve esserci attiva una selezione oppure bisogna avere ancora da selezionare}
-        If var_global.ThpFinCAD = 1 Then
+        If var_global.ThpFinCAD = CAD_PIANTA Then
             'Ho deciso quale sposto e mi sposto, modifica grips 
             Dim strCmd As String
             ' Same "x.y,x.y" format as in the 3D handler. The last argument of the grip calls is

@@ -314,7 +314,7 @@ Partial Public Class rito
             If n = 2 Then
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(1))
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     ' The plan window is the point plus or minus (3 * DimSimb + 1) on each axis.
                     ' For example, x = 100 with DimSimb = 2 gives MinX = 93 and MaxX = 107. The
@@ -333,7 +333,7 @@ Partial Public Class rito
                     Else
                         FattScreen = (FinX - 10) / (MaxX - MinX)
                     End If
-                ElseIf ThpFinCAD = 3 Then
+                ElseIf ThpFinCAD = CAD_3D Then
                     ' Angles are converted with PI/200, so AngOriz and AngVert are treated as gon
                     ' (400 per full turn). For example, 100 becomes PI/2 and 200 becomes PI. Keep
                     ' this divisor the same wherever these angles are turned into radians.
@@ -373,7 +373,7 @@ Partial Public Class rito
             ElseIf n = 3 Then
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(2))
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     MinX = pt.Pos.x - (pt.DimSimb * 3) - 1
                     MaxX = pt.Pos.x + (pt.DimSimb * 3) + 1
@@ -384,7 +384,7 @@ Partial Public Class rito
                     Else
                         FattScreen = (FinX - 10) / (MaxX - MinX)
                     End If
-                ElseIf ThpFinCAD = 3 Then
+                ElseIf ThpFinCAD = CAD_3D Then
                     Dim SenOri As Double = Math.Sin(AngOriz * Math.PI / 200)
                     Dim CosOri As Double = Math.Cos(AngOriz * Math.PI / 200)
                     Dim SenVer As Double = Math.Sin(AngVert * Math.PI / 200)
@@ -416,7 +416,7 @@ Partial Public Class rito
             ElseIf n = 3 Then
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(2))
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     MinX = pt.Pos.x - (pt.DimSimb * 3) - 1
                     MaxX = pt.Pos.x + (pt.DimSimb * 3) + 1
@@ -427,7 +427,7 @@ Partial Public Class rito
                     Else
                         FattScreen = (FinX - 10) / (MaxX - MinX)
                     End If
-                ElseIf ThpFinCAD = 3 Then
+                ElseIf ThpFinCAD = CAD_3D Then
                     Dim SenOri As Double = Math.Sin(AngOriz * Math.PI / 200)
                     Dim CosOri As Double = Math.Cos(AngOriz * Math.PI / 200)
                     Dim SenVer As Double = Math.Sin(AngVert * Math.PI / 200)
@@ -457,7 +457,7 @@ Partial Public Class rito
             ElseIf n = 3 Then
                 'punto topografico
                 Dim IndPto As Integer = Convert.ToInt32(StrEstr(2))
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     Dim pt As CubeDoc.CubePuntoTopo = PtiTopo.PointByIndex(IndPto)
                     MinX = pt.Pos.x - (pt.DimSimb * 3) - 1
                     MaxX = pt.Pos.x + (pt.DimSimb * 3) + 1
@@ -468,7 +468,7 @@ Partial Public Class rito
                     Else
                         FattScreen = (FinX - 10) / (MaxX - MinX)
                     End If
-                ElseIf ThpFinCAD = 3 Then
+                ElseIf ThpFinCAD = CAD_3D Then
                     Dim SenOri As Double = Math.Sin(AngOriz * Math.PI / 200)
                     Dim CosOri As Double = Math.Cos(AngOriz * Math.PI / 200)
                     Dim SenVer As Double = Math.Sin(AngVert * Math.PI / 200)

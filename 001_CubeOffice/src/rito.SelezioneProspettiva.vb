@@ -202,7 +202,7 @@ Partial Public Class rito
         classe_rot_3D = Nothing
 
         '---GESTIONE DELL'EVIDENZIAZIONE IN 3D SULLA RIVISITAZIONE!!!
-        If LayoutFin = 4 Or (LayoutFin = 5 And (var_global.ThpFinCAD = 1)) Then
+        If LayoutFin = 4 Or (LayoutFin = 5 And (var_global.ThpFinCAD = CAD_PIANTA)) Then
             ' The bitmap is redrawn only for LayoutFin 4, or for 5 when ThpFinCAD is 1. It goes
             ' straight onto the control through CreateGraphics, outside a Paint event, so the next
             ' repaint of PicCAD3D replaces it.
@@ -263,7 +263,7 @@ Partial Public Class rito
         HiddenPen.DashStyle = Drawing2D.DashStyle.Dot
 
         '---Disegno tutte le entità grafiche memorizzate nella tabella SQLite corrente...
-        If var_global.ThpFinCAD = 3 Then
+        If var_global.ThpFinCAD = CAD_3D Then
 
             ' Any exception while drawing is shown in a message box, and the method still goes on
             ' to dispose the pens.

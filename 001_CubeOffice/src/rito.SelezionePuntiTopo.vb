@@ -166,14 +166,14 @@ Partial Public Class rito
             If EstraiCoordinate(StriCmd, CoordImp, ValTipoSnap, 0, "") = False Then
                 SelezionaSingoloPuntoTopo = False
             Else
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     CoSchX = RealToScreenX(CoordImp.x)
                     CoSchY = RealToScreenY(CoordImp.y)
                     Call RicercaPuntiTopo2D(CoSchX, CoSchY, Snap_i)
                 ElseIf ThpFinCAD = 2 Then
                 Else
                     'asso 3d
-                    If ThpFinCAD = 3 Then 'modalità 3D
+                    If ThpFinCAD = CAD_3D Then 'modalità 3D
                         ' Shifted by OrigineVista3D because RicercaPuntiTopo3D projects points
                         ' relative to that origin.
                         CoSchX = RealToScreenX3D(CoordImp.x - OrigineVista3D.x)

@@ -230,7 +230,7 @@ Partial Public Class rito
         'ricerca endPoint PuntoTopo
         If Osnap(2) Then
             ' Survey points are searched only when ThpFinCAD is 1. G > 0 means a point was found.
-            If ThpFinCAD = 1 Then
+            If ThpFinCAD = CAD_PIANTA Then
                 RicercaPuntiTopo2D(CurPos.X, CurPos.Y, G)
                 If G > 0 Then
                     k = k + 1

@@ -256,7 +256,7 @@ Partial Public Class rito
     End If
 
     If Osnap(2) Then 'punti topografici
-        If ThpFinCAD = 1 Or ThpFinCAD = 3 Then
+        If ThpFinCAD = CAD_PIANTA Or ThpFinCAD = CAD_3D Then
             'ricerca punto topografico nell'intorno del punto
             RicercaPuntiTopo3D(CurPos.X, CurPos.Y, cmin)
 

@@ -107,7 +107,7 @@ Partial Public Class rito
         ElseIf VarCmdS = 2 Then 'Cerco primo punto di distacco
             If EstraiCoordinate(StriCmd, Ppto, CodEnt, 0.0, "") Then
                 P1Click = Ppto
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     DisegnaCrocetta(P1Click.x, P1Click.y, BufferGraphicPianta)
                 End If
                 LblIstruz.Text = GetMsg(1768)
@@ -127,7 +127,7 @@ Partial Public Class rito
                 End If
             End If
 
-            If ThpFinCAD = 1 Then
+            If ThpFinCAD = CAD_PIANTA Then
                 DisegnaCrocetta(P2Click.x, P2Click.y, BufferGraphicPianta)
             End If
             Dim myent As Disegno = entGrafiche.EntDisPiantaByIndex(LocalVarInteger(0))

@@ -138,10 +138,10 @@ Partial Public Class rito
                 frm_txt.txt_angle.Text = MyOutFormat(ang * 200 / Math.PI, dec_ang, 0)
                 ' For ThpFinCAD values other than 1 and 3 no dialog opens, but the command still
                 ' regenerates the drawing and returns to step 1.
-                If ThpFinCAD = 1 Then
+                If ThpFinCAD = CAD_PIANTA Then
                     frm_txt.Location = PicCADPianta.PointToScreen(New Point(0, 0))
                     frm_txt.ShowDialog(Me)
-                ElseIf ThpFinCAD = 3 Then
+                ElseIf ThpFinCAD = CAD_3D Then
                     frm_txt.Location = PicCAD3D.PointToScreen(New Point(0, 0))
                     frm_txt.ShowDialog(Me)
                 End If
@@ -456,13 +456,13 @@ Partial Public Class rito
                     ' coordinates; the 3D view measures from OrigineVista3D. For ThpFinCAD 2 no
                     ' lookup is done and IdxE keeps its value from the selection, which is not
                     ' above 0, so nothing is added.
-                    If ThpFinCAD = 1 Then
+                    If ThpFinCAD = CAD_PIANTA Then
                         SX = RealToScreenX(pt.x)
                         SY = RealToScreenY(pt.y)
                         SelezionaContorno(SX, SY, IdxE, IdxC)
                     ElseIf ThpFinCAD = 2 Then
 
-                    ElseIf ThpFinCAD = 3 Then
+                    ElseIf ThpFinCAD = CAD_3D Then
                         SX = RealToScreenX3D(pt.x - OrigineVista3D.x)
                         SY = RealToScreenY3D(pt.y - OrigineVista3D.y)
                         SelezionaContorno3D(SX, SY, IdxE, IdxC)
