@@ -84,7 +84,7 @@ Public Enum TipoEntDwg As Short
     ed_Niente = 0
     ed_Poly = 3
     ed_TextDx = 4
-    ed_Geoide = 12
+    ed_MText = 12
     ed_Point = 13
 End Enum
 

@@ -101,7 +101,7 @@ fine:
                     memDXF(i).tipo = TipoEntDwg.ed_Niente
                 End If
             End If
-            If memDXF(i).tipo = TipoEntDwg.ed_Geoide Then
+            If memDXF(i).tipo = TipoEntDwg.ed_MText Then
                 If memDXF(i).TextHeight <= 0 Then
                     memDXF(i).tipo = TipoEntDwg.ed_Niente
                 End If
@@ -130,7 +130,7 @@ fine:
                     memBLK(i).tipo = TipoEntDwg.ed_Niente
                 End If
             End If
-            If memBLK(i).tipo = TipoEntDwg.ed_Geoide Then
+            If memBLK(i).tipo = TipoEntDwg.ed_MText Then
                 If memBLK(i).TextHeight <= 0 Then
                     memBLK(i).tipo = TipoEntDwg.ed_Niente
                 End If

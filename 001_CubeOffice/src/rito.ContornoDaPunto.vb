@@ -241,14 +241,14 @@ Partial Public Class rito
         End If
     End Sub
     '-----------------------------------------------------------------------
-    Public Function ElementoFatto(ByVal IndAttuale_1 As Integer, ByVal IndAttuale_2 As Integer, ByVal ContaContorno As Integer) As Boolean
+    Public Function ElementoNonFatto(ByVal IndAttuale_1 As Integer, ByVal IndAttuale_2 As Integer, ByVal ContaContorno As Integer) As Boolean
         For Cont As Integer = ContaContorno To 1 Step -1
             If ListaContorno(Cont - 1).ind_1 = IndAttuale_1 And ListaContorno(Cont - 1).ind_2 = IndAttuale_2 Then
-                ElementoFatto = False
+                ElementoNonFatto = False
                 Exit Function
             End If
         Next
-        ElementoFatto = True
+        ElementoNonFatto = True
     End Function
     '-----------------------------------------------------------------------
     Public Sub CreaEntitàContorno(ByVal contacontorni As Integer)
@@ -572,7 +572,7 @@ Partial Public Class rito
             'iniziamo la caccia al contorno
             Dim ind_contorno As Integer = 2
             ' Entries 0 and 1 are the upper and lower ends of the hit segment, both tagged with
-            ' its ids, so ElementoFatto keeps that segment out of the search. Tracing starts from
+            ' its ids, so ElementoNonFatto keeps that segment out of the search. Tracing starts from
             ' the lower end and closes when it comes back to entry 0.
             ReDim Preserve ListaContorno(0)
             ListaContorno(0).Coord.x = Max_x
@@ -602,7 +602,7 @@ Partial Public Class rito
                         Try
                             Select Case App_disegno.Tipo
                                 Case 1
-                                    If ElementoFatto(Ind, 0, ind_contorno) Then
+                                    If ElementoNonFatto(Ind, 0, ind_contorno) Then
                                         Dim myTrovato As Boolean = False
                                         X1 = App_disegno.Vertex(1).x
                                         Y1 = App_disegno.Vertex(1).y
@@ -675,7 +675,7 @@ Partial Public Class rito
                                         Y2 = App_disegno.Vertex(Ind2).y
                                         Z2 = App_disegno.Vertex(Ind2).z
                                         If Ind2 > 1 Then
-                                            If ElementoFatto(Ind, Ind2, ind_contorno) Then
+                                            If ElementoNonFatto(Ind, Ind2, ind_contorno) Then
                                                 Dim myTrovato As Boolean = False
                                                 'per primo vertice
                                                 If X1 = min_x And Y1 = min_y Then
