@@ -8,7 +8,7 @@ Public Class CAD_DDE
         MyDoc.GetLayers()
         Dim pts As CubeDoc.CubePuntiTopo = MyDoc.GetPuntiTopo()
         Dim iden As CubeDoc.CubeEntDisPianta = MyDoc.GetEntDisPianta()
-        Dim Nvert As Integer
+        Dim NumEntita As Integer
         Dim nv As Integer
         Dim i As Integer
         Dim mystr As String
@@ -31,8 +31,8 @@ Public Class CAD_DDE
 
         Dim Offset As Single
 
-        Nvert = iden.GetCount
-        For nv = 1 To Nvert
+        NumEntita = iden.GetCount
+        For nv = 1 To NumEntita
             Dim curr As Disegno
             curr = iden.EntDisPiantaByIndex(nv)
             If curr.Tipo <> CubeDoc.Types.EntityTypeEnum.Deleted And curr.Sel = True Then

@@ -65,7 +65,7 @@ Public Class CalcCurve
             ' Seeds min and max from the first visible face (type 9), so later comparisons don't
             ' start from 0. With no such face both stay 0 and the check below stops the command.
             Dim EleDis As CubeDoc.Types.Disegno = cdEntGraf.EntDisPiantaByIndex(i)
-            If cdLayer.LayerByIndex((EleDis.Layer)).visibile And EleDis.Tipo = 9 Then
+            If cdLayer.LayerByIndex((EleDis.Layer)).visibile And EleDis.Tipo = CubeDoc.Types.EntityTypeEnum.Face3D Then
                 q_max_princ = EleDis.Vertex(1).Z
                 p = EleDis.Vertex(1).Z
                 Exit For
@@ -79,7 +79,7 @@ Public Class CalcCurve
             '*   se il Layer è visualizzato e        *
             '*   l'elemento ha la quota determinata  *
             '***************************************
-            If cdLayer.LayerByIndex((EleDis.Layer)).visibile And EleDis.Tipo = 9 Then
+            If cdLayer.LayerByIndex((EleDis.Layer)).visibile And EleDis.Tipo = CubeDoc.Types.EntityTypeEnum.Face3D Then
                 '*********************************
                 '*  conto quante facce di DEM ho *
                 '*********************************
@@ -188,7 +188,7 @@ Public Class CalcCurve
                 l = 0
                 For n = 1 To cdEntGraf.GetCount()
                     Dim EleDis As CubeDoc.Types.Disegno = cdEntGraf.EntDisPiantaByIndex(n)
-                    If cdLayer.LayerByIndex((EleDis.Layer)).visibile And EleDis.Tipo = 9 Then
+                    If cdLayer.LayerByIndex((EleDis.Layer)).visibile And EleDis.Tipo = CubeDoc.Types.EntityTypeEnum.Face3D Then
                         ' dd must start False for each face, so the face's first crossing opens a
                         ' new slot.
                         dd = False
@@ -320,7 +320,7 @@ Public Class CalcCurve
             '* visualizzato e di uno dei tipi ammessi
             '**************************************************
 
-            If iLay.LayerByIndex((EleDis.Layer)).visibile And (EleDis.Tipo = 6 Or EleDis.Tipo = 8) Then
+            If iLay.LayerByIndex((EleDis.Layer)).visibile And (EleDis.Tipo = CubeDoc.Types.EntityTypeEnum.IsoLine Or EleDis.Tipo = CubeDoc.Types.EntityTypeEnum.Polyline) Then
                 For j = 1 To (EleDis.Num - 1)
                     '*****************************************************************************
                     '*  Ottengo dalla routine il punto di intersezione e poi le coordinate del   *
@@ -345,7 +345,7 @@ Public Class CalcCurve
                         End If
                         cad.AzimutToDirez(ang_a)
                         nr = nr + 1
-                        EleDis1 = cdEntGraf.AddNewEntityOfType(10)
+                        EleDis1 = cdEntGraf.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Text)
                         EleDis1.Num = 2
                         EleDis1.Layer = LayerActive
                         EleDis1.Colore = -1
@@ -458,8 +458,8 @@ Public Class CalcCurve
         Dim flg_q_princ As Boolean
         Dim i, last_pt, j_i As Integer
         Dim num_curr_punti As Integer
-        Dim num_punti As Integer = entGrafiche.GetCount()
-        Dim Puntatore_Undo As Integer = num_punti
+        Dim num_entita As Integer = entGrafiche.GetCount()
+        Dim Puntatore_Undo As Integer = num_entita
         Dim punto1, punto2, punti(), pr As CubeDoc.Types.co2d
         ' ricerco le coppie di punti ravvicinati fino ad eliminare le
         ' linee doppie
@@ -473,7 +473,7 @@ Public Class CalcCurve
         'num. entita iniziale
         MemUndo.Write(ThpFinCAD)
         'numero elementi aggiunti
-        MemUndo.Write(num_punti)
+        MemUndo.Write(num_entita)
         ' The undo header is written before any entity is added: code 58, ThpFinCAD and the entity
         ' count before the additions.
         MemUndo.Close()
@@ -671,9 +671,9 @@ SEGUE_CICLO_PRINCIPALE_ASC:
             If SiPoli Then
                 ' Type 8 when polylines are chosen, otherwise type 6; QuotaCurveLivello looks for
                 ' exactly these two types.
-                temp = entGrafiche.AddNewEntityOfType(8)
+                temp = entGrafiche.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
             Else
-                temp = entGrafiche.AddNewEntityOfType(6)
+                temp = entGrafiche.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.IsoLine)
             End If
             temp.Num = curr_pt
             If Not flg_q_princ Then

@@ -194,7 +194,7 @@ Public Class CalcDTM
             Exit Sub
         End If
         Dim DomandaLatLon As New frm_dtm_srtm3
-        Dim Stato As co3d
+        Dim Origine As co3d
         Dim XCubo As Single, YCubo As Single, DXRife As Double
         Dim DYRife As Double, DZ As Double
         LatRad = LatRad * 180 / Math.PI
@@ -208,18 +208,18 @@ Public Class CalcDTM
         LonRad = Int(LonRad)
         LatRad = LatRad * Math.PI / 180
         LonRad = LonRad * Math.PI / 180
-        ' Stato is the CAD position of the tile's south-west corner and serves as the grid origin
+        ' Origine is the CAD position of the tile's south-west corner and serves as the grid origin
         ' in QuotaSRTM3.
-        If CalcGPS.FromWGS84ToCAD(LatRad, LonRad, DZ, True, idxLib, Stato.x, Stato.y, Stato.z) = True Then
+        If CalcGPS.FromWGS84ToCAD(LatRad, LonRad, DZ, True, idxLib, Origine.x, Origine.y, Origine.z) = True Then
             LatRad = LatRad + (1 * (Math.PI / 180))
             LonRad = LonRad + (1 * (Math.PI / 180))
             ' The corner one degree north-east gives the CAD extent of the whole tile.
-            If CalcGPS.FromWGS84ToCAD(LatRad, LonRad, DZ, True, idxLib, DXRife, DYRife, Stato.z) = True Then
+            If CalcGPS.FromWGS84ToCAD(LatRad, LonRad, DZ, True, idxLib, DXRife, DYRife, Origine.z) = True Then
                 ' One degree holds 1200 intervals of 3 seconds (1201 samples). This gives the CAD
                 ' width of one tile cell. For example, if a degree spans 80000 units, each cell is
                 ' about 66.67 units wide.
-                XCubo = ((DXRife - Stato.x) / 1200)
-                YCubo = ((DYRife - Stato.y) / 1200)
+                XCubo = ((DXRife - Origine.x) / 1200)
+                YCubo = ((DYRife - Origine.y) / 1200)
                 DomandaLatLon.LatStri = LatStri
                 DomandaLatLon.LonStri = LonStri
                 DomandaLatLon.DrasanexTempDir = var_global.ThpTempDir
@@ -255,7 +255,7 @@ Public Class CalcDTM
                     For k = 1 To NumColonne
                         vetXMesh(i, k) = MinX + (PassoX * (k - 1))
                         vetYMesh(i, k) = MinY + (PassoY * (i - 1))
-                        vetQuota(i, k) = QuotaSRTM3(GridSRTM3, vetXMesh(i, k), vetYMesh(i, k), Stato, XCubo, YCubo, OutOfGrid)
+                        vetQuota(i, k) = QuotaSRTM3(GridSRTM3, vetXMesh(i, k), vetYMesh(i, k), Origine, XCubo, YCubo, OutOfGrid)
                     Next k
                 Next i
                 ' The tile is no longer needed once every mesh elevation has been sampled.

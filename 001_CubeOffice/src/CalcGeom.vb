@@ -363,7 +363,7 @@ Public Class CalcGeom
         Dim PL As CubeDoc.CubePuntiTopo = aDoc.GetPuntiTopo
         Dim DP As CubeDoc.CubeEntDisPianta = aDoc.GetEntDisPianta
 
-        Dim estrNord, estrSud, j, nPtiPol, old_At As Integer
+        Dim estrEst, estrOvest, j, nPtiPol, old_At As Integer
         Dim ang As Double
         Dim TrX, [TrY] As Double
         Dim min_ang As Double
@@ -386,8 +386,8 @@ Public Class CalcGeom
         For j = 1 To num_pt
             At_j_P = PL.PointByIndex(j)
             If At_j_P.Nome <> "" And La.IsLayerVisible(At_j_P.Layer) Then
-                estrSud = j
-                estrNord = j
+                estrOvest = j
+                estrEst = j
                 Xmin = At_j_P
                 Xmax = At_j_P
                 Exit For
@@ -402,29 +402,29 @@ Public Class CalcGeom
             If At_j_P.Nome <> "" And La.IsLayerVisible(At_j_P.Layer) Then
 
                 If At_j_P.Pos.x > Xmax.Pos.x Then
-                    estrNord = j
+                    estrEst = j
                     Xmax = At_j_P
                 End If
 
                 If At_j_P.Pos.x < Xmin.Pos.x Then
-                    estrSud = j
+                    estrOvest = j
                     Xmin = At_j_P
                 End If
 
             End If
         Next
 
-        If estrSud = estrNord Or estrSud = 0 Or estrNord = 0 Then
+        If estrOvest = estrEst Or estrOvest = 0 Or estrEst = 0 Then
             MessageBox.Show(MsgLoader.GetMsg(2073), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             gesTr = Nothing
             idNewEnt = -1
             Exit Sub
         Else
 
-            old_At = estrSud
+            old_At = estrOvest
             old_At_P = Xmin
             ReDim vett(1)
-            vett(1) = estrSud
+            vett(1) = estrOvest
             Do
                 ' 1000 exceeds any angle, so the first candidate always replaces it.
                 min_ang = 1000
@@ -453,14 +453,14 @@ Public Class CalcGeom
                         End If
                     End If
                 Next
-                ' vett is 1-based and ends with estrSud again, so the outline's last vertex
+                ' vett is 1-based and ends with estrOvest again, so the outline's last vertex
                 ' repeats its first.
                 ass = UBound(vett)
                 ReDim Preserve vett(ass + 1)
                 vett(ass + 1) = nPtiPol
-                If nPtiPol = estrSud Then
+                If nPtiPol = estrOvest Then
                     Exit Do
-                ElseIf nPtiPol = estrNord Then
+                ElseIf nPtiPol = estrEst Then
                     trov_estr = True
                 End If
                 old_At = nPtiPol

@@ -70,7 +70,7 @@ Public Class CalcMatrix
         ' +1 or -1 by the parity of row swaps, so the determinant is D times the product of the
         ' diagonal. Returns False for an all-zero row, after showing a message box, and also when
         ' a zero pivot had to be replaced.
-        Dim azioni As Double 'Valore temporaneo
+        Dim temp As Double 'Valore temporaneo
         Dim i, j As Integer 'Contatori di righe e colonne
         Dim dimVet As Integer 'Dimensione dei vettori della matrice B
 
@@ -125,19 +125,19 @@ Public Class CalcMatrix
                     somma = somma - a(i, k) * a(k, j)
                 Next k
                 a(i, j) = somma
-                azioni = VV(i) * Math.Abs(somma)
-                If azioni >= Grande_voce Then
+                temp = VV(i) * Math.Abs(somma)
+                If temp >= Grande_voce Then
                     imax = i
-                    Grande_voce = azioni
+                    Grande_voce = temp
                 End If
             Next i
 
             If j <> imax Then
                 For k = 1 To dimVet
                     'Scambia le righe imax e j
-                    azioni = a(imax, k)
+                    temp = a(imax, k)
                     a(imax, k) = a(j, k)
-                    a(j, k) = azioni
+                    a(j, k) = temp
                 Next k
                 'Cambia il segno di D a ogni scambio di righe
                 D = -D
@@ -158,9 +158,9 @@ Public Class CalcMatrix
 
             If j <> dimVet Then
                 ' Dividing by the pivot stores the L multipliers below the diagonal.
-                azioni = 1 / a(j, j)
+                temp = 1 / a(j, j)
                 For i = j + 1 To dimVet
-                    a(i, j) = a(i, j) * azioni
+                    a(i, j) = a(i, j) * temp
                 Next i
             End If
         Next j

@@ -146,7 +146,7 @@ Public Class CalcRaster
         Dim Dt As Disegno
         Dim Cont As Integer
         Dim DeltaYX, DeltaXX, AzimutX, Dxy, scalaSelezXY, scalaSelezZ As Double
-        Dim Pofz As New ThpCAD
+        Dim cad As New ThpCAD
         '-------
         NumVC = 0
 
@@ -161,7 +161,7 @@ Public Class CalcRaster
                 '---calcolo lunghezza del segmento proiettato sul piano xy
                 DeltaXX = Dt.Vertex(2).x - Dt.Vertex(1).x
                 DeltaYX = Dt.Vertex(2).y - Dt.Vertex(1).y
-                Call Pofz.Azimut(DeltaXX, DeltaYX, AzimutX)
+                Call cad.Azimut(DeltaXX, DeltaYX, AzimutX)
                 Dxy = Sqrt(DeltaXX * DeltaXX + DeltaYX * DeltaYX)
                 ' And binds tighter than Or, so this tests two separate azimuth bands, [PI/4,
                 ' 3PI/4) and [5PI/4, 7PI/4). Those segments feed scalaSelezZ and X; all others
@@ -252,15 +252,15 @@ Public Class CalcRaster
         ' produced a scale, or nothing is rescaled.
         If NumVC < 4 Then
             MessageBox.Show(MsgLoader.GetMsg(2088), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Pofz = Nothing
+            cad = Nothing
             Return False
         ElseIf scalaSelezZ = 0 Then
             MessageBox.Show(MsgLoader.GetMsg(2089), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Pofz = Nothing
+            cad = Nothing
             Return False
         ElseIf scalaSelezXY = 0 Then
             MessageBox.Show(MsgLoader.GetMsg(2090), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Pofz = Nothing
+            cad = Nothing
             Return False
         Else
             ' Scaling runs only after every segment is read, so all points use the final averages.
@@ -268,7 +268,7 @@ Public Class CalcRaster
                 CoordAssX(Cont) = CoordAssX(Cont) * scalaSelezZ
                 CoordAssY(Cont) = CoordAssY(Cont) * scalaSelezXY
             Next
-            Pofz = Nothing
+            cad = Nothing
             Return True
         End If
 
@@ -688,15 +688,15 @@ Public Class CalcRaster
         ' Outputs set before a missing tag keep their new values even when the function returns
         ' False.
         Try
-            chIndex = CInt(2)       'latitude {T}
+            chIndex = 2       'latitude {T}
             objExifTag = objExifTagCollection.Item(chIndex)
             Latit = cgps.DegToRad(objExifTag.Value.ToString)
 
-            chIndex = CInt(4)       'longitude {T}
+            chIndex = 4       'longitude {T}
             objExifTag = objExifTagCollection.Item(chIndex)
             Longit = cgps.DegToRad(objExifTag.Value.ToString)
 
-            chIndex = CInt(6)       'quota {T}
+            chIndex = 6       'quota {T}
             objExifTag = objExifTagCollection.Item(chIndex)
             ' Val reads only a dot as the decimal separator, so a comma is replaced first.
             Quota = CSng(Val(objExifTag.Value.ToString.Replace(",", ".")))

@@ -13,7 +13,7 @@ Public Class ClsDrone
         Dim fCAD As New ThpCAD
         Dim ds, dl As Single
         Dim Qvolo, FovCamera As Single
-        Dim FattoreQuota As Short
+        Dim FormatoFoto As Short
         Dim OkErrore As Boolean
         Dim dscala, doverload As Single
         Dim OklandStart As Boolean
@@ -23,12 +23,12 @@ Public Class ClsDrone
 
         FovCamera = Val(frm_Elaborazioni.TxtFOV.Text) * PI / 180
         Qvolo = Val(frm_Elaborazioni.TxtQuotaVolo.Text)
-        FattoreQuota = frm_Elaborazioni.ListAspectFoto.SelectedIndex + 1
+        FormatoFoto = frm_Elaborazioni.ListAspectFoto.SelectedIndex + 1
         ' dscala is treated as the ground diagonal of one photo. At height 100 and a 90° view
         ' angle it is 2*100*tan(45°) = 200.
         dscala = 2 * Qvolo * Math.Tan(FovCamera / 2)
-        ' When no aspect is selected FattoreQuota is 0, no case matches, and ds and dl stay 0.
-        Select Case FattoreQuota
+        ' When no aspect is selected FormatoFoto is 0, no case matches, and ds and dl stay 0.
+        Select Case FormatoFoto
             ' Each case splits the diagonal by the sides of a right triangle with that aspect. For
             ' 4:3 the diagonal has 5 parts, so dl = 0.6*200 = 120 and ds = 0.8*200 = 160. The
             ' square roots below are 2²+3², 9²+16², 9²+17² and 10²+16².
@@ -154,8 +154,8 @@ Public Class ClsDrone
         Dialogo.Description = MsgLoader.GetMsg(2109)
         If Dialogo.ShowDialog = Windows.Forms.DialogResult.OK Then
             Cursor.Current = Cursors.WaitCursor
-            Dim Dirxx As New DirectoryInfo(Dialogo.SelectedPath)
-            Dim TuttiFilejpeg() As FileInfo = Dirxx.GetFiles
+            Dim DirFoto As New DirectoryInfo(Dialogo.SelectedPath)
+            Dim TuttiFilejpeg() As FileInfo = DirFoto.GetFiles
             GpsCalculation = New CalcGPS
             Raster = New CalcRaster
             fCAD = New ThpCAD
@@ -259,7 +259,7 @@ Public Class ClsDrone
                 ' the photo centre.
                 Figura(4) = Figura(0)
                 Figura(5) = Pt1.Pos
-                DisFoto = DIS.AddNewEntityOfType(8)
+                DisFoto = DIS.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
                 DisFoto.Num = 6
                 DisFoto.Layer = idxLPoli
                 DisFoto.Colore = ImpostDis(1)
@@ -273,7 +273,7 @@ Public Class ClsDrone
             Next
             ' This last polyline links all new photo points in file order.
             FotoInStr = DIS.GetCount
-            DisFoto = DIS.AddNewEntityOfType(8)
+            DisFoto = DIS.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
             DisFoto.Num = idxF
             DisFoto.Layer = idxF_Ok
             DisFoto.Colore = ImpostDis(1)
@@ -296,7 +296,7 @@ Public Class ClsDrone
         Dim Dis As CubeDoc.CubeEntDisPianta = DOC.GetEntDisPianta()
         Dim DlTmp, FovCamera, Qvolo As Single
         Dim DsTmp As Integer
-        Dim FattoreQuota As Short
+        Dim FormatoFoto As Short
         Dim dscala As Single
         Dim dl, ds As Single
         If OpzioniDiElaborazione(9, MsgLoader.GetMsg(2115), MsgLoader.GetMsg(2105) + vbCrLf + MsgLoader.GetMsg(2106), idxPoli) = False Then
@@ -305,9 +305,9 @@ Public Class ClsDrone
 
         FovCamera = Val(frm_Elaborazioni.TxtFOV_P.Text) * PI / 180
         Qvolo = Val(frm_Elaborazioni.TxtQuotaVolo_P.Text)
-        FattoreQuota = frm_Elaborazioni.ListAspectFoto_P.SelectedIndex + 1
+        FormatoFoto = frm_Elaborazioni.ListAspectFoto_P.SelectedIndex + 1
         dscala = 2 * Qvolo * Math.Tan(FovCamera / 2)
-        Select Case FattoreQuota
+        Select Case FormatoFoto
             Case 1 ' 4:3
                 dl = 0.6 * dscala
                 ds = 0.8 * dscala
@@ -519,7 +519,7 @@ Jump1:
             MemUndo.Close()
 
             nProg = nProg + 1
-            With Dis.AddNewEntityOfType(8)
+            With Dis.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
                 .Colore = ImpostDis(1)
                 .TipoLin = ImpostDis(2)
                 .Spessore = ImpostDis(3)

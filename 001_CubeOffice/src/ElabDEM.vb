@@ -68,7 +68,7 @@ Public Class ElabDEM
                 If CubeDoc.CubeGeomUtils.PtoInside(poli, p.Num - 1, p2.x, p2.y, Teta) > 1 Then
                     ElementiAdded = ElementiAdded + 1
                     Dim triangAdd As CubeDoc.Types.Disegno
-                    triangAdd = PianTrasf.AddNewEntityOfType(9)
+                    triangAdd = PianTrasf.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Face3D)
                     triangAdd.Num = 3
                     triangAdd.Colore = -1
                     triangAdd.Spessore = -1
@@ -99,7 +99,7 @@ Public Class ElabDEM
                 If CubeDoc.CubeGeomUtils.PtoInside(poli, p.Num - 1, p2.x, p2.y, Teta) > 1 Then
                     ElementiAdded = ElementiAdded + 1
                     Dim triangAdd As CubeDoc.Types.Disegno
-                    triangAdd = PianTrasf.AddNewEntityOfType(9)
+                    triangAdd = PianTrasf.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Face3D)
                     triangAdd.Num = 3
                     triangAdd.Colore = -1
                     triangAdd.Spessore = -1

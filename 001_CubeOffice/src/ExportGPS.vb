@@ -304,15 +304,15 @@ Public Class ExportGPS
                                         NomePunto = var_global.LibrettiMisure(I).PuntiGPS(A).gpsNomiP(B)
                                         CodePunto = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCodeP(B)
 
-                                        nord_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).x
-                                        est_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).y
+                                        est_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).x
+                                        nord_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).y
                                         zp = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).z
 
                                         ' Each record is kept as comma-separated text so the whole
                                         ' list can be sorted and then split again. Names and codes
                                         ' must not contain commas, or the fields shift. Values
                                         ' survive only to 3 decimals.
-                                        azCRD = NomePunto + "," + var_global.MyOutFormat(est_as, "0.000", 0) + "," + var_global.MyOutFormat(nord_as, "0.000", 0) + "," + var_global.MyOutFormat(zp, "0.000", 0) + "," + CodePunto
+                                        azCRD = NomePunto + "," + var_global.MyOutFormat(nord_as, "0.000", 0) + "," + var_global.MyOutFormat(est_as, "0.000", 0) + "," + var_global.MyOutFormat(zp, "0.000", 0) + "," + CodePunto
                                         collClas.Add(azCRD)
                                         contaPunti += 1
 
@@ -337,10 +337,10 @@ Public Class ExportGPS
                             CodePunto = punto.Code
 
 
-                            nord_as = punto.Pos.x
-                            est_as = punto.Pos.y
+                            est_as = punto.Pos.x
+                            nord_as = punto.Pos.y
                             zp = punto.Pos.z
-                            azCRD = NomePunto + "," + var_global.MyOutFormat(est_as, "0.000", 0) + "," + var_global.MyOutFormat(nord_as, "0.000", 0) + "," + var_global.MyOutFormat(zp, "0.000", 0) + "," + CodePunto
+                            azCRD = NomePunto + "," + var_global.MyOutFormat(nord_as, "0.000", 0) + "," + var_global.MyOutFormat(est_as, "0.000", 0) + "," + var_global.MyOutFormat(zp, "0.000", 0) + "," + CodePunto
                             collClas.Add(azCRD)
                             contaPunti += 1
 
@@ -353,11 +353,11 @@ Public Class ExportGPS
 
                             azCRD = collClas(np - 1)
                             Dim str() As String = Split(azCRD, ",")
-                            est_as = Val(str(1))
-                            nord_as = Val(str(2))
+                            nord_as = Val(str(1))
+                            est_as = Val(str(2))
                             zp = Val(str(3))
-                            bw.Write(est_as)
                             bw.Write(nord_as)
+                            bw.Write(est_as)
                             bw.Write(zp)
 
                             azCRD = str(4)
@@ -425,16 +425,16 @@ Public Class ExportGPS
                         For B = 1 To Alim
 
                             If var_global.LibrettiMisure(I).PuntiGPS(A).gpsNomiP(B) <> "" Then
-                                nord_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).x
-                                est_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).y
+                                est_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).x
+                                nord_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).y
                                 zp = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).z
 
-                                If nord_as < Minx_as Then Minx_as = nord_as
-                                If est_as < Miny_as Then Miny_as = est_as
+                                If est_as < Minx_as Then Minx_as = est_as
+                                If nord_as < Miny_as Then Miny_as = nord_as
                                 If zp < minz_as Then minz_as = zp
 
-                                If nord_as > maxx_as Then maxx_as = nord_as
-                                If est_as > maxy_as Then maxy_as = est_as
+                                If est_as > maxx_as Then maxx_as = est_as
+                                If nord_as > maxy_as Then maxy_as = nord_as
                                 If zp > maxz_as Then maxz_as = zp
 
                                 NumGpsTot += 1
@@ -512,8 +512,7 @@ Public Class ExportGPS
                 End Try
 
                 SQLiteConnection.CreateFile(FileDWG)
-                Dim dbConStr = "Data Source=" & FileDWG & ";Version=3"
-                con.ConnectionString = dbConStr
+                con.ConnectionString = "Data Source=" & FileDWG & ";Version=3"
                 con.Open()
                 cmd.Connection = con
                 ' With synchronous off, inserts are faster, but a crash during the export can
@@ -607,8 +606,8 @@ Public Class ExportGPS
                     CodePunto = punto.Code
 
 
-                    nord_as = punto.Pos.x
-                    est_as = punto.Pos.y
+                    est_as = punto.Pos.x
+                    nord_as = punto.Pos.y
                     zp = punto.Pos.z
 
                     Latitude = 0.0
@@ -620,10 +619,10 @@ Public Class ExportGPS
                     valori.LoadDefaults(-1L)
                     valori.Name = NomePunto
                     valori.Code = CodePunto
-                    ' nord_as holds x and est_as holds y, whatever their names say. Here and in
+                    ' est_as holds x and nord_as holds y. Here and in
                     ' the RW5 lines, y goes to North and x goes to East.
-                    valori.North = est_as
-                    valori.East = nord_as
+                    valori.North = nord_as
+                    valori.East = est_as
                     valori.Height = zp
                     valori.CoordinateType = 0
                     valori.PointType = 3
@@ -802,8 +801,8 @@ Public Class ExportGPS
                         Latitude = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoordg(B).Lat
                         Longitude = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoordg(B).Lon
                         ellipsHeight = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoordg(B).Alt
-                        nord_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).x
-                        est_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).y
+                        est_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).x
+                        nord_as = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).y
                         zp = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCoord(B).z
 
                         CodePunto = var_global.LibrettiMisure(I).PuntiGPS(A).gpsCodeP(B)
@@ -845,8 +844,7 @@ Public Class ExportGPS
                             ' With no epochs, the key is NumGPSId + 1. That is the ID the Point
                             ' row receives at the increment below, so both tables still share one
                             ' key.
-                            Dim A0 As Integer = (NumGPSId + 1)
-                            datainizio = A0.ToString
+                            datainizio = (NumGPSId + 1).ToString
                             StartDate = "2018-01-01"
                             TimeStart = "00:00:00"
                         End If
@@ -864,7 +862,7 @@ Public Class ExportGPS
                                 cmd.CommandText = "INSERT INTO Point (ID ,NAME ,CODE ,Latitude ,Longitude ,Altitude , 
                                 North ,East ,Height ,CoordinateType ,PointType ,DeleteSign,
                                 GPSID ,EntityID ,NetConvertType ,HostIMEI ,TotalxyhDis,
-                                LastxyhDis, TotalspaceDis ,LastspaceDis ,ElevMask, StartTime, EndTime) VALUES ( " & NumGPSId.ToString() & ",@Nome,@Codice," & Latitude.ToString.Replace(",", ".") & "," & Longitude.ToString.Replace(",", ".") & "," & ellipsHeight.ToString.Replace(",", ".") & "," & est_as.ToString.Replace(",", ".") & "," & nord_as.ToString.Replace(",", ".") & "," & zp.ToString.Replace(",", ".") & "," & Propr1.ToString() & "," & Propr1.ToString() & "," & hostIMEI.ToString() & ",'" & datainizio & "'," & hostIMEI.ToString() & "," & hostIMEI.ToString() & ",@Strumento," & hostIMEI.ToString() & "," & hostIMEI.ToString() & "," & hostIMEI.ToString() & "," & hostIMEI.ToString() & ",10,'" & StartDate & " " & TimeStart & "','" & StartDate & " " & TimeStart & "' );"
+                                LastxyhDis, TotalspaceDis ,LastspaceDis ,ElevMask, StartTime, EndTime) VALUES ( " & NumGPSId.ToString() & ",@Nome,@Codice," & Latitude.ToString.Replace(",", ".") & "," & Longitude.ToString.Replace(",", ".") & "," & ellipsHeight.ToString.Replace(",", ".") & "," & nord_as.ToString.Replace(",", ".") & "," & est_as.ToString.Replace(",", ".") & "," & zp.ToString.Replace(",", ".") & "," & Propr1.ToString() & "," & Propr1.ToString() & "," & hostIMEI.ToString() & ",'" & datainizio & "'," & hostIMEI.ToString() & "," & hostIMEI.ToString() & ",@Strumento," & hostIMEI.ToString() & "," & hostIMEI.ToString() & "," & hostIMEI.ToString() & "," & hostIMEI.ToString() & ",10,'" & StartDate & " " & TimeStart & "','" & StartDate & " " & TimeStart & "' );"
                                 cmd.Parameters.Clear()
                                 cmd.Parameters.AddWithValue("@Nome", If(NomePunto, ""))
                                 cmd.Parameters.AddWithValue("@Codice", If(CodePunto, ""))
@@ -981,7 +979,7 @@ Public Class ExportGPS
                                 header = "GPS,PN" & NomePunto & ",LA" & tm & ",LN" & lonm & ",EL" & var_global.MyOutFormat(ellipsHeight, "0.0000", 0) & ",--" & CodePunto
                                 F0.WriteLine(header)
 
-                                header = "--GS,PN" & NomePunto & ",N " & var_global.MyOutFormat(est_as, "0.0000", 0) & ",E" & var_global.MyOutFormat(nord_as, "0.0000", 0) & ",EL" & var_global.MyOutFormat(zp, "0.0000", 0) & ",--" & CodePunto
+                                header = "--GS,PN" & NomePunto & ",N " & var_global.MyOutFormat(nord_as, "0.0000", 0) & ",E" & var_global.MyOutFormat(est_as, "0.0000", 0) & ",EL" & var_global.MyOutFormat(zp, "0.0000", 0) & ",--" & CodePunto
                                 F0.WriteLine(header) 'gruppo per un punto
 
                                 If epoch_inizio > 0 And epoch_fine > 0 Then
@@ -1058,8 +1056,8 @@ Public Class ExportGPS
 
                                 Dim geogisout As Short = 2
                                 bw.Write(geogisout)
-                                bw.Write(nord_as)
                                 bw.Write(est_as)
+                                bw.Write(nord_as)
                                 bw.Write(zp)
 
                                 Dim TipoCoordinate As Short = 4   ' WGS84_2D =  2  WGS84_3D = 4 WGS84_LAYER_2D = 8 WGS84_LAYER_3D = 12
@@ -1190,26 +1188,26 @@ Public Class ExportGPS
                                 End If
 
                                 'simbolo
-                                Dim sfew As Short = var_global.LibrettiMisure(I).PuntiGPS(A).gpsSimbolo(B)
-                                bw.Write(sfew)
+                                Dim SimboloPunto As Short = var_global.LibrettiMisure(I).PuntiGPS(A).gpsSimbolo(B)
+                                bw.Write(SimboloPunto)
                                 ' Size in thousandths: 1.5 gives 1500. Convert.ToInt32 rounds
                                 ' halves to even.
-                                Dim gew As Integer = Convert.ToInt32(var_global.LibrettiMisure(I).PuntiGPS(A).gpsDimSimb(B) * 1000)
-                                bw.Write(gew)
+                                Dim DimSimbolo As Integer = Convert.ToInt32(var_global.LibrettiMisure(I).PuntiGPS(A).gpsDimSimb(B) * 1000)
+                                bw.Write(DimSimbolo)
 
-                                Dim ef As Short = var_global.LibrettiMisure(I).PuntiGPS(A).gpsColoreSimb(B)
+                                Dim ColoreSimbolo As Short = var_global.LibrettiMisure(I).PuntiGPS(A).gpsColoreSimb(B)
                                 ' Colours below 1 become 1. Layer 0 becomes 1, and negative layers
                                 ' are kept.
-                                If ef < 1 Then
-                                    ef = 1
+                                If ColoreSimbolo < 1 Then
+                                    ColoreSimbolo = 1
                                 End If
-                                bw.Write(ef)
+                                bw.Write(ColoreSimbolo)
 
-                                Dim ewf As Short = var_global.LibrettiMisure(I).PuntiGPS(A).gpsLayer(B)
-                                If ewf = 0 Then
-                                    ewf = 1
+                                Dim LayerPunto As Short = var_global.LibrettiMisure(I).PuntiGPS(A).gpsLayer(B)
+                                If LayerPunto = 0 Then
+                                    LayerPunto = 1
                                 End If
-                                bw.Write(ewf)
+                                bw.Write(LayerPunto)
 
                                 Dim Wd As Short = 0
                                 bw.Write(Wd)
@@ -1265,7 +1263,7 @@ Public Class ExportGPS
                         ' Only types 1, 8, 3 and 4 are copied. Any other type leaves flag False
                         ' and is skipped. pg is the EntType written.
                         Select Case tp
-                            Case 1
+                            Case CubeDoc.Types.EntityTypeEnum.Line
                                 ReDim px(1)
                                 ReDim py(1)
                                 ReDim pz(1)
@@ -1280,7 +1278,7 @@ Public Class ExportGPS
                                 id = 2
                                 pg = 2
 
-                            Case 8
+                            Case CubeDoc.Types.EntityTypeEnum.Polyline
                                 ' For type 8, ed.Num is the vertex count and must be at least 1.
                                 ReDim px(id - 1)
                                 ReDim py(id - 1)
@@ -1293,7 +1291,7 @@ Public Class ExportGPS
                                 flag = True
                                 pg = 2
 
-                            Case 3
+                            Case CubeDoc.Types.EntityTypeEnum.Circle
                                 ReDim px(1)
                                 ReDim py(1)
                                 ReDim pz(1)
@@ -1313,7 +1311,7 @@ Public Class ExportGPS
                                 flag = True
                                 id = 2
                                 pg = 3
-                            Case 4
+                            Case CubeDoc.Types.EntityTypeEnum.Arc
 
                                 ReDim px(2)
                                 ReDim py(2)
@@ -1431,9 +1429,9 @@ Public Class ExportGPS
         S0 &= vbNullChar
         ' Len returns an Integer. Text longer than 32766 characters overflows the Short and
         ' throws.
-        Dim prod As Short = Len(S0)
-        binary_w.Write(prod)
-        For i = 1 To prod
+        Dim Lunghezza As Short = Len(S0)
+        binary_w.Write(Lunghezza)
+        For i = 1 To Lunghezza
             A1 = Mid(S0, i, 1)
             binary_w.Write(A1)
         Next

@@ -68,7 +68,7 @@ Partial Public Class FrmImpGeoGis
                             LeggeLinea(P1.x, P1.y, P1.z, P2.x, P2.y, P2.z, G1.x, G1.y, G1.z, G2.x, G2.y, G2.z, Ncolore, Nlinea, Npiano, Nome, True)
                             ControllaLayer(Npiano, Ncolore)
                             If EntDis Is Nothing Then EntDis = getActiveDocument().GetEntDisPianta()
-                            Dim Linea As CubeDoc.Types.Disegno = EntDis.AddNewEntityOfType(1)
+                            Dim Linea As CubeDoc.Types.Disegno = EntDis.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
                             Linea.Num = 2
                             ReDim Linea.Vertex(2)
                             Linea.Vertex(1) = P1
@@ -86,7 +86,7 @@ Partial Public Class FrmImpGeoGis
                             If NumeroPunti > 1 Then
                                 ControllaLayer(Npiano, Ncolore)
                                 If EntDis Is Nothing Then EntDis = getActiveDocument().GetEntDisPianta()
-                                Dim Percorso As CubeDoc.Types.Disegno = EntDis.AddNewEntityOfType(8)
+                                Dim Percorso As CubeDoc.Types.Disegno = EntDis.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
                                 Percorso.Num = NumeroPunti
                                 ReDim Percorso.Vertex(NumeroPunti)
                                 For i As Integer = 1 To NumeroPunti

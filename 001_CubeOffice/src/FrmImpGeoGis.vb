@@ -284,8 +284,8 @@ Public Class FrmImpGeoGis
             LeggeStringa(Tbase)
             If Tbase <> "" Then
                 Try
-                    Dim pippo() As String = Split(Tbase, "|")
-                    If pippo.Length > 0 Then Tbase = pippo(0)
+                    Dim Parti() As String = Split(Tbase, "|")
+                    If Parti.Length > 0 Then Tbase = Parti(0)
                 Catch ex As Exception
 
                 End Try
@@ -372,9 +372,7 @@ Public Class FrmImpGeoGis
         End If
 
         Nsimbolo = binary_r.ReadInt16
-        Dim [DIM] As Integer
-        [DIM] = binary_r.ReadInt32
-        Dimensione = [DIM] / 1000
+        Dimensione = binary_r.ReadInt32 / 1000
         Ncolore = binary_r.ReadInt16
         If Ncolore < 1 Then Ncolore = 1
         NPiano = binary_r.ReadInt16
@@ -492,9 +490,9 @@ Public Class FrmImpGeoGis
         Try
             Dim gll_Lay As CubeLayers = getActiveDocument.GetLayers
             Dim Nome As String = Nomely(npiano - 1)
-            Dim pip As Integer = gll_Lay.LayerIndexByName(Nome)
-            If pip > 0 Then
-                npiano = pip - 1
+            Dim idxLayer As Integer = gll_Lay.LayerIndexByName(Nome)
+            If idxLayer > 0 Then
+                npiano = idxLayer - 1
             Else
                 Dim lay As CubeDoc.Types.Layer = gll_Lay.AddNewLayer(Nome)
                 lay.colore = Ncolore

@@ -602,9 +602,9 @@ Public Class FrmImpRW5
         Dim strLetta As String
         Dim Cr As Char = ","
         Dim Cart As String = ""
-        Dim Ensto As Integer
+        Dim NumCampi As Integer
         Dim j2 As Integer
-        Dim st1 As String = ""
+        Dim UltimaBase As String = ""
         Dim Identifica As Boolean = False
         Dim Identifica2 As Boolean = False
         Dim Identifica3 As Boolean = False
@@ -616,7 +616,7 @@ Public Class FrmImpRW5
             While Not reader.EndOfStream
                 strLetta = reader.ReadLine
                 If strLetta.Trim <> "" Then
-                    Ensto = estrai(Cr, strLetta)
+                    NumCampi = estrai(Cr, strLetta)
                     ' Records are comma-separated, and field 0 names the type. Notes start with
                     ' "--" and are matched in Case Else on the text up to and including the first
                     ' ':'.
@@ -655,7 +655,7 @@ Public Class FrmImpRW5
                             AltitudineBase = Val(Mid(StrEstr(4).Trim.Replace(",", "."), 3))
                             ' A base is stored only when its id differs from the last stored one,
                             ' so repeated BP lines for the same base add nothing.
-                            If st1 <> IdBase Then
+                            If UltimaBase <> IdBase Then
                                 Dim M3E As Double = LatitudineBase * Math.PI / 180
                                 Dim M2E As Double = LongitudineBase * Math.PI / 180
                                 Call Geodesia.Da_Geografiche_a_Geocentriche(M3E, M2E, AltitudineBase, Gx, Gy, Gz, AsseMaggioreWGS, eWGS)
@@ -664,7 +664,7 @@ Public Class FrmImpRW5
                                 Gdz = 0
                                 idLayer = InOutData.LayerByName("GPSbase", True)
                                 Call MemoBaseRW5()
-                                st1 = IdBase
+                                UltimaBase = IdBase
                             End If
                         Case "CV" ' matrice di varianza covarianza
                             Try
@@ -752,7 +752,7 @@ Public Class FrmImpRW5
                                     Try
                                         ' Field 0 carries the label and the first key together, so
                                         ' the first key is matched with its label.
-                                        For nf As Integer = 1 To Ensto
+                                        For nf As Integer = 1 To NumCampi
                                             j2 = InStr(StrEstr(nf - 1), "=")
                                             If j2 > 0 Then
                                                 Dim sp() As String = Split(StrEstr(nf - 1), "=")
@@ -792,7 +792,7 @@ Public Class FrmImpRW5
                                         Hrms = 0
                                         Vrms = 0
                                         Satellite = 0
-                                        For nf As Integer = 1 To Ensto
+                                        For nf As Integer = 1 To NumCampi
                                             j2 = InStr(StrEstr(nf - 1), "=")
                                             If j2 > 0 Then
                                                 Dim sp() As String = Split(StrEstr(nf - 1), "=")
@@ -838,7 +838,7 @@ Public Class FrmImpRW5
                                     Identifica2 = False
                                     Identifica3 = False
                                     RTCM = ""
-                                    For nf As Integer = 1 To Ensto
+                                    For nf As Integer = 1 To NumCampi
                                         j2 = InStr(StrEstr(nf - 1), "=")
                                         If j2 > 0 Then
                                             Dim sp() As String = Split(StrEstr(nf - 1), "=")
@@ -945,7 +945,7 @@ Public Class FrmImpRW5
                                     ' A base is stored only when latitude, longitude and height
                                     ' were all read and its id differs from the last stored base.
                                     If Identifica And Identifica2 And Identifica3 Then
-                                        If st1 <> IdBase Then
+                                        If UltimaBase <> IdBase Then
                                             Dim M3E As Double = LatitudineBase * Math.PI / 180
                                             Dim M2E As Double = LongitudineBase * Math.PI / 180
                                             Call Geodesia.Da_Geografiche_a_Geocentriche(M3E, M2E, AltitudineBase, Gx, Gy, Gz, AsseMaggioreWGS, eWGS)
@@ -954,13 +954,13 @@ Public Class FrmImpRW5
                                             Gdz = 0
                                             idLayer = InOutData.LayerByName("GPSbase", True)
                                             Call MemoBaseRW5()
-                                            st1 = IdBase
+                                            UltimaBase = IdBase
                                         End If
                                     End If
                                 Case "--GNSS Profile Tolerance PP:"
                                 Case "--GNSS Statistics PP:"
                                 Case "--Antenna:"
-                                    For nf As Integer = 1 To Ensto
+                                    For nf As Integer = 1 To NumCampi
                                         j2 = InStr(StrEstr(nf - 1), "=")
                                         If j2 > 0 Then
                                             Dim sp() As String = Split(StrEstr(nf - 1), "=")

@@ -602,7 +602,7 @@ Friend Class Frm_EsportaCoordinateLibretto
 
         Dim cart(3) As Boolean
 
-        For ikuy As Integer = 1 To ListBoxRiserva.Items.Count
+        For iUnita As Integer = 1 To ListBoxRiserva.Items.Count
 
             cart(0) = False
             cart(1) = False
@@ -610,32 +610,32 @@ Friend Class Frm_EsportaCoordinateLibretto
             cart(3) = False
 
             ' UnitaCorrente is the root of the program's drive, e.g. "C:\".
-            If ListBoxRiserva.Items(ikuy - 1) = UnitaCorrente Then Continue For
+            If ListBoxRiserva.Items(iUnita - 1) = UnitaCorrente Then Continue For
 
             Try
 
                 Dim drinf As System.IO.DriveInfo = _
-                    New System.IO.DriveInfo(ListBoxRiserva.Items(ikuy - 1))
+                    New System.IO.DriveInfo(ListBoxRiserva.Items(iUnita - 1))
 
                 If drinf.IsReady Then
                     ' This changes the process current directory to each ready drive inspected.
-                    ChDir(ListBoxRiserva.Items(ikuy - 1))
+                    ChDir(ListBoxRiserva.Items(iUnita - 1))
 
                     ListBoxCopia.Items.Clear()
-                    ListBoxCopia.Items.AddRange(System.IO.Directory.GetDirectories(ListBoxRiserva.Items(ikuy - 1)))
+                    ListBoxCopia.Items.AddRange(System.IO.Directory.GetDirectories(ListBoxRiserva.Items(iUnita - 1)))
 
-                    For kju As Integer = 1 To ListBoxCopia.Items.Count
-                        Dim stringa As String = ListBoxCopia.Items(kju - 1)
+                    For iCartella As Integer = 1 To ListBoxCopia.Items.Count
+                        Dim stringa As String = ListBoxCopia.Items(iCartella - 1)
                         ' InStr matches anywhere in the path, so a folder such as \FILES also
                         ' counts.
                         If InStr(stringa, "\FILE") Then cart(0) = True
                         If InStr(stringa, "\CODE") Then cart(1) = True
                         If InStr(stringa, "\ROAD") Then cart(2) = True
                         If InStr(stringa, "\SYS") Then cart(3) = True
-                    Next kju
+                    Next iCartella
 
                     If cart(0) And cart(1) And cart(2) And cart(3) Then
-                        Cartella = ListBoxRiserva.Items(ikuy - 1) & "FILE"
+                        Cartella = ListBoxRiserva.Items(iUnita - 1) & "FILE"
                         Exit For
                     End If
 
@@ -643,7 +643,7 @@ Friend Class Frm_EsportaCoordinateLibretto
             Catch ex As Exception
             End Try
 
-        Next ikuy
+        Next iUnita
 
     End Sub
 

@@ -27,7 +27,7 @@ Public Class Frm_propPuntoLibretto
         DialogResult = Windows.Forms.DialogResult.Cancel
     End Sub
 
-    Private Sub Frm_propGPS_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_propPuntoLibretto_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.ApplicaMessaggi()
         ' k = 0 always selects the station view, so a point at index 0 can't be opened as a point
         ' here.

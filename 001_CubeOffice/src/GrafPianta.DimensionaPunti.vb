@@ -118,7 +118,7 @@ Partial Public Class GrafPianta
     ''' index 0 is not touched. Types other than 10 and 12 leave the array unchanged.
     ''' </summary>
     Private Sub RettangoloTesto(EntCad As Disegno, ByRef VertRett() As co2d)
-        If EntCad.Tipo = 10 Then 'testo
+        If EntCad.Tipo = EnTE.EnTeT Then 'testo
             ' The box spans 0.25 of the text height below the insertion point and 0.7 above, then
             ' is widened by Vertex(0).x at a right angle. Example: point (0,0), height 2, width 5,
             ' angle 0 gives corners (0,-0.5), (0,1.4), (5,1.4), (5,-0.5).
@@ -130,7 +130,7 @@ Partial Public Class GrafPianta
             VertRett(3).y = VertRett(2).y + (EntCad.Vertex(0).x * Math.Cos(EntCad.Vertex(2).y + Math.PI / 2))
             VertRett(4).x = VertRett(1).x + (EntCad.Vertex(0).x * Math.Sin(EntCad.Vertex(2).y + Math.PI / 2))
             VertRett(4).y = VertRett(1).y + (EntCad.Vertex(0).x * Math.Cos(EntCad.Vertex(2).y + Math.PI / 2))
-        ElseIf EntCad.Tipo = 12 Then
+        ElseIf EntCad.Tipo = EnTE.EnStT Then
             ' The corner comes from Vertex(9), the height from Vertex(12).y, the width from
             ' Vertex(12).x and the rotation from Vertex(11).x.
             VertRett(1).x = EntCad.Vertex(9).x - (EntCad.Vertex(12).y * Math.Sin(EntCad.Vertex(11).x))

@@ -61,10 +61,8 @@ Partial Public Class InOutData
     End Sub
 
     Private Function AddApex(ByVal Stringa As String) As String
-        Dim Stringasave As String
         ' Chr(34) is the double quote, so abc becomes "abc".
-        Stringasave = Chr(34) & Stringa & Chr(34)
-        AddApex = Stringasave
+        AddApex = Chr(34) & Stringa & Chr(34)
     End Function
 
     Private Function idPtoByNomeByLib(ByVal NomePunto As String, ByVal idLibretto As Short) As Integer
@@ -150,7 +148,7 @@ Partial Public Class InOutData
                 ' 1).
                 If memDXF(i).Nvrt >= 1 Then
                     TotEnt += 1
-                    With cEntDisPianta.AddNewEntityOfType(1)
+                    With cEntDisPianta.AddNewEntityOfType(EntityTypeEnum.Line)
                         .Num = 2
                         ReDim .Vertex(2)
                         .Vertex(1) = memDXF(i).Vert(0)
@@ -172,7 +170,7 @@ Partial Public Class InOutData
             If memDXF(i).tipo = 5 Then
                 If memDXF(i).Nvrt >= 0 Then
                     TotEnt += 1
-                    With cEntDisPianta.AddNewEntityOfType(3)
+                    With cEntDisPianta.AddNewEntityOfType(EntityTypeEnum.Circle)
                         .Num = 2
                         ReDim .Vertex(2)
 
@@ -194,7 +192,7 @@ Partial Public Class InOutData
             If memDXF(i).tipo = 8 Then
                 If memDXF(i).Nvrt >= 0 Then
                     TotEnt += 1
-                    With cEntDisPianta.AddNewEntityOfType(4)
+                    With cEntDisPianta.AddNewEntityOfType(EntityTypeEnum.Arc)
                         .Num = 2
                         ReDim .Vertex(2)
                         .Vertex(1) = memDXF(i).Vert(0)
@@ -222,7 +220,7 @@ Partial Public Class InOutData
                 If NewPoint = False Then
                     If memDXF(i).Nvrt >= 0 Then
                         TotEnt += 1
-                        With cEntDisPianta.AddNewEntityOfType(5)
+                        With cEntDisPianta.AddNewEntityOfType(EntityTypeEnum.Point)
                             .Num = 1
                             ReDim .Vertex(1)
                             .Vertex(1) = memDXF(i).Vert(0)
@@ -270,7 +268,7 @@ Partial Public Class InOutData
             If memDXF(i).tipo = 3 Or memDXF(i).tipo = 10 Then
                 If memDXF(i).Nvrt >= 1 Then
                     TotEnt += 1
-                    With cEntDisPianta.AddNewEntityOfType(8)
+                    With cEntDisPianta.AddNewEntityOfType(EntityTypeEnum.Polyline)
                         .Colore = memDXF(i).Color
                         .TipoLin = memDXF(i).TipoLinea
                         .Spessore = -1
@@ -303,7 +301,7 @@ Partial Public Class InOutData
             If (memDXF(i).tipo = 4 Or memDXF(i).tipo = 12 Or memDXF(i).tipo = 14) And ControlloTesti(memDXF(i)) = True Then
                 If memDXF(i).Nvrt >= 0 Then
                     TotEnt += 1
-                    With cEntDisPianta.AddNewEntityOfType(10)
+                    With cEntDisPianta.AddNewEntityOfType(EntityTypeEnum.Text)
                         .Num = 2
                         ReDim .Vertex(2)
                         If memDXF(i).tipo = 4 Then
@@ -358,7 +356,7 @@ Partial Public Class InOutData
                 ' A solid needs at least four source vertices (Nvrt >= 3).
                 If memDXF(i).Nvrt >= 3 Then
                     TotEnt += 1
-                    With cEntDisPianta.AddNewEntityOfType(7)
+                    With cEntDisPianta.AddNewEntityOfType(EntityTypeEnum.Hatch)
                         .Colore = memDXF(i).Color
                         .TipoLin = 0
                         .Spessore = -1
@@ -388,7 +386,7 @@ Partial Public Class InOutData
                 ' vertices are kept.
                 If memDXF(i).Nvrt >= 2 Then
                     TotEnt += 1
-                    Dim entFace As Disegno = cEntDisPianta.AddNewEntityOfType(9)
+                    Dim entFace As Disegno = cEntDisPianta.AddNewEntityOfType(EntityTypeEnum.Face3D)
                     With entFace
                         .Num = 3
                         ReDim .Vertex(3)

@@ -22,7 +22,7 @@ Partial Public Class InOutData
         Dim AllContorni = IndDocAtt.GetContorni
         Dim AllRasters = IndDocAtt.GetEntRaster()
         Dim AllPolil = IndDocAtt.GetEntDisPianta()
-        Dim MioStrener As String
+        Dim Riga As String
         Dim NumP, NumPol As Integer
         Dim NumCont, NumDesc As Integer
         Dim indLayPuntiAgg, indLayParAggV, indLayFabAggV, indLayArIAggV, ind As Short
@@ -88,18 +88,18 @@ Partial Public Class InOutData
         Do While Not Filein.EndOfStream
             'legge il primo capoverso
 
-            MioStrener = Filein.ReadLine
-            If Not IsNothing(MioStrener) Then
+            Riga = Filein.ReadLine
+            If Not IsNothing(Riga) Then
 
                 'verifico se è un estratto di mappa senza informazioni trigonometriche 
-                If MioStrener = "6|ESTRATTO DI MAPPA AGGIORNATO|" Then TipoConDettTL = True
+                If Riga = "6|ESTRATTO DI MAPPA AGGIORNATO|" Then TipoConDettTL = True
 
                 ' TipoConDettTL is never reset: every line before the "6|ESTRATTO DI MAPPA
                 ' AGGIORNATO|" header is ignored, and every line after it is parsed, the
                 ' header itself included.
                 If TipoConDettTL Then
 
-                    I2 = estrai("|", MioStrener) - 1 'tolgo il codice del contenuto del capoverso
+                    I2 = estrai("|", Riga) - 1 'tolgo il codice del contenuto del capoverso
                     tipoTL = StrEstr(0)
 
                     Select Case tipoTL
@@ -336,9 +336,7 @@ Partial Public Class InOutData
 
         ' One record: fields 2 to 5, birth date and birth place, each followed by "|". The
         ' file holds only this last record, since it is deleted and recreated on every call.
-        Dim fr As String = StrEstr(2) & "|" & StrEstr(3) & "|" & StrEstr(4) & "|" & StrEstr(5) & "|" & DataNascita & "|" & luogonascita & "|"
-
-        wrt.WriteLine(fr)
+        wrt.WriteLine(StrEstr(2) & "|" & StrEstr(3) & "|" & StrEstr(4) & "|" & StrEstr(5) & "|" & DataNascita & "|" & luogonascita & "|")
         Finally
         wrt.Close()
         wrt.Dispose()
@@ -403,10 +401,10 @@ Partial Public Class InOutData
 
 
         'mese di nascita
-        Dim ModelloForm As String = CodFisc.Substring(8, 1).ToUpper
+        Dim LetteraMese As String = CodFisc.Substring(8, 1).ToUpper
         ' Month letters follow the tax code table, A=1 to T=12 skipping F, G, I, N, O and Q.
         ' Any other letter leaves MeseN at 0, and the date then reads as month "00".
-        Select Case ModelloForm
+        Select Case LetteraMese
             Case "A"
                 MeseN = 1
             Case "B"

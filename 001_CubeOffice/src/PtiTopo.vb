@@ -118,7 +118,7 @@ Public Class PtiTopo
                                 With disp.EntDisPiantaByIndex(DCorr)
                                     ' Only selected entities of type 10 are candidates, and
                                     ' each is located by its first vertex.
-                                    If .Tipo = 10 And .sel Then
+                                    If .Tipo = Types.EntityTypeEnum.Text And .sel Then
                                         ' The search area is a square of side 2 * Raggio
                                         ' centred on the point, not a circle. With Raggio 5
                                         ' and the point at (100, 200), a text anchored at
@@ -126,7 +126,7 @@ Public Class PtiTopo
                                         If .Vertex(1).x >= (ptoX - Raggio) And .Vertex(1).x <= (ptoX + Raggio) And .Vertex(1).y >= (ptoY - Raggio) And .Vertex(1).y <= (ptoY + Raggio) Then
                                             NumPtiSelez += 1
                                             ReDim Preserve EntSel(NumPtiSelez)
-                                            EntSel(NumPtiSelez) = CType(disp.EntDisPiantaByIndex(DCorr), Types.Disegno)
+                                            EntSel(NumPtiSelez) = disp.EntDisPiantaByIndex(DCorr)
                                         End If
                                     End If
                                 End With
@@ -152,7 +152,7 @@ Public Class PtiTopo
                             ' Connected points are left unchanged but still deselected. The
                             ' undo snapshot is taken before any field changes, and only for
                             ' points that can change.
-                            If Not PuntoCollegato(CType(pti.PointByIndex(CCorr), CubeDoc.CubePuntoTopo)) Then
+                            If Not PuntoCollegato(pti.PointByIndex(CCorr)) Then
                                 MemorizzaDatiUndoPuntiTopo(Punti, pti.PointByIndex(CCorr), CCorr)
                                 Select Case Opzioni
                                     Case 1
@@ -444,7 +444,7 @@ Public Class PtiTopo
                             k = disp.GetCount()
                             For elemento3d = 1 To EntBlocco.GetUpperBound(0)
                                 Dim disegno = disp.AddNewEntityOfType(EntBlocco(elemento3d).Tipo)
-                                CreaCopiaEntCAD(CType(EntBlocco(elemento3d), Types.Disegno), disegno)
+                                CreaCopiaEntCAD(EntBlocco(elemento3d), disegno)
                                 ' Set after the copy, because CreaCopiaEntCAD also copies
                                 ' NumBlocco from the template and would otherwise overwrite
                                 ' the new block number.

@@ -53,7 +53,7 @@ Public Class UpdateDownloadForm
         Dim btr As Double = CType(e.TotalBytesToReceive, Double)
         If btr > 0 Then
             'calculate percent complete
-            Dim percentDone As Integer = CInt(Math.Truncate(CType((br / btr) * 100.0, Double)))
+            Dim percentDone As Integer = CInt(Math.Truncate((br / btr) * 100.0))
             lblPercentDone.Text = percentDone & "%"
             progressBar.Value = percentDone 'update progress bar
         End If

@@ -175,7 +175,7 @@ Public Class cls_raccordi
             NumElTipo = NumElTipo + 2
             Dim segmAdd As CubeDoc.Types.Disegno
 
-            segmAdd = PianTrasf.AddNewEntityOfType(1)
+            segmAdd = PianTrasf.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
             segmAdd.Tipo = 1
             segmAdd.TipoLin = p.TipoLin
             segmAdd.Num = 2
@@ -193,7 +193,7 @@ Public Class cls_raccordi
             segmAdd.NumBlocco = 0
             segmAdd.Sel = False
 
-            segmAdd = PianTrasf.AddNewEntityOfType(1)
+            segmAdd = PianTrasf.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
             segmAdd.TipoLin = p.TipoLin
             segmAdd.Num = 2
             segmAdd.Colore = p.Colore

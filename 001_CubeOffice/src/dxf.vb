@@ -42,7 +42,7 @@ Partial Public Class InOutData
         Docum.GetLayers()
         Dim MyTopo As CubePuntiTopo = Docum.GetPuntiTopo()
 
-        Dim NumBlkVert As Integer = Nothing
+        Dim PtoStart As Integer = Nothing
 
         Dim ArcBulg As Single = 0.0
 
@@ -130,7 +130,7 @@ Partial Public Class InOutData
                     My.Settings.AttCode = DxfAttCode
                     My.Settings.Save()
                 End If
-                NumBlkVert = Val(frm_OpCalc.txt_dxf_nomestart.Text)
+                PtoStart = Val(frm_OpCalc.txt_dxf_nomestart.Text)
                 DescriPT = frm_OpCalc.txt_dxf_descr.Text
             Else
                 PointAsAtc = False
@@ -709,7 +709,7 @@ Partial Public Class InOutData
         BlkStart = 1
         ImpostaLayer()
 
-        DisegnaDXF(ForceLayerCurrent, PointAsAtc, Scala, NumBlkVert, DescriPT, NewNomeSeq, _
+        DisegnaDXF(ForceLayerCurrent, PointAsAtc, Scala, PtoStart, DescriPT, NewNomeSeq, _
                    DxfAttName, DxfAttDescri, DxfAttCode)
 
         rito.ProgBar.Value = 0

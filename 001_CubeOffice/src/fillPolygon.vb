@@ -323,10 +323,10 @@ Public Class fillPolygon
                 var_global.estrai(",", st)
                 n_ele = CShort(n_ele + 2)
                 ReDim Preserve vert(n_ele)
-                vert(n_ele - 1).x = CType(Val(var_global.StrEstr(0)), Double)
-                vert(n_ele - 1).y = CType(Val(var_global.StrEstr(1)), Double)
-                vert(n_ele).x = CType(Val(var_global.StrEstr(2)), Double)
-                vert(n_ele).y = CType(Val(var_global.StrEstr(3)), Double)
+                vert(n_ele - 1).x = Val(var_global.StrEstr(0))
+                vert(n_ele - 1).y = Val(var_global.StrEstr(1))
+                vert(n_ele).x = Val(var_global.StrEstr(2))
+                vert(n_ele).y = Val(var_global.StrEstr(3))
             End If
             If st.StartsWith("#") And trovato = False Then
                 st = st.Replace("#", "")
@@ -391,7 +391,7 @@ Public Class fillPolygon
         End If
 
 
-        Call find_max_min(P_vertex, CShort(nvert), xmax, xmin, ymax, ymin)
+        Call find_max_min(P_vertex, nvert, xmax, xmin, ymax, ymin)
 
         ' The box is widened by one cell plus Teta so that cells only partly overlapping the
         ' polygon are still generated.

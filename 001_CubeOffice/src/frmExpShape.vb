@@ -1628,10 +1628,8 @@ Public Class frmExpShape
     ''' </summary>
     Sub Inverso(ByVal binary As System.IO.BinaryWriter, ByVal Valore As Integer)
         Dim netInt As Int32
-        Dim intTmp As Int32
-        intTmp = Valore
         netInt = System.Net.IPAddress.HostToNetworkOrder(
-            intTmp)
+            Valore)
         binary.Write(netInt)
     End Sub
     ''' <summary>
@@ -2281,7 +2279,7 @@ Public Class frmExpShape
 
         Dim RecordInizio As Int16
         Dim CodiceTipoDBF As Char
-        Dim LunghezzaRecord As Int16
+        Dim OffsetSecolo As Int16
         Dim AnnoAttuale As Integer, meseAttuale As Integer, giornoAttuale As Integer
         Dim stringa0b As String
 
@@ -2312,10 +2310,9 @@ Public Class frmExpShape
             AnnoAttuale = System.DateTime.Now.Year
             meseAttuale = System.DateTime.Now.Month
             giornoAttuale = System.DateTime.Now.Day
-            LunghezzaRecord = 0
-            ' LunghezzaRecord is used here only as the century offset, not as a length.
+            OffsetSecolo = 0
             If AnnoAttuale > 1999 Then
-                LunghezzaRecord = 100
+                OffsetSecolo = 100
             End If
             ' Keeps the last two digits of the year. The assignment to Integer rounds away the
             ' floating error of the division (the product comes out a hair under the digit value).
@@ -2327,7 +2324,7 @@ Public Class frmExpShape
             Dim stringa1 As String
             ' Year, month and day each go out as a single character through the ANSI encoding, one
             ' per slot of the YYMMDD bytes 1-3.
-            stringa1 = Convert.ToChar(AnnoAttuale + LunghezzaRecord) & Convert.ToChar(meseAttuale) & Convert.ToChar(giornoAttuale)
+            stringa1 = Convert.ToChar(AnnoAttuale + OffsetSecolo) & Convert.ToChar(meseAttuale) & Convert.ToChar(giornoAttuale)
             Dim LunghezzaCampo As Int16
             Dim i1 As Int16
 
@@ -2436,7 +2433,7 @@ Public Class frmExpShape
 
         Dim RecordInizio As Int16
         Dim CodiceTipoDBF As Char
-        Dim LunghezzaRecord As Int16
+        Dim OffsetSecolo As Int16
         Dim AnnoAttuale As Integer, meseAttuale As Integer, giornoAttuale As Integer
         Dim stringa0b As String
 
@@ -2465,15 +2462,15 @@ Public Class frmExpShape
             AnnoAttuale = System.DateTime.Now.Year
             meseAttuale = System.DateTime.Now.Month
             giornoAttuale = System.DateTime.Now.Day
-            LunghezzaRecord = 0
+            OffsetSecolo = 0
             If AnnoAttuale > 1999 Then
-                LunghezzaRecord = 100
+                OffsetSecolo = 100
             End If
             AnnoAttuale = (AnnoAttuale / 100 - Int(AnnoAttuale / 100)) * 100
 
             Dim carattere As Char
             Dim stringa1 As String
-            stringa1 = Convert.ToChar(AnnoAttuale + LunghezzaRecord) & Convert.ToChar(meseAttuale) & Convert.ToChar(giornoAttuale)
+            stringa1 = Convert.ToChar(AnnoAttuale + OffsetSecolo) & Convert.ToChar(meseAttuale) & Convert.ToChar(giornoAttuale)
             Dim LunghezzaCampo As Int16
             Dim i1 As Int16
 

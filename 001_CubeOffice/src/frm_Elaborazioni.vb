@@ -244,8 +244,7 @@ ProssimoPunto:
         MemUndo.Write(ThpFinCAD)    '*** Memorizzo come "Memoria dell'utente" il valore di FinCAD ***
         ' Entities drawn by the line and polyline routines are appended after this count, so it
         ' marks where the new ones begin.
-        Dim nn As Integer = EntCAD.GetCount
-        MemUndo.Write(nn)           '*** Memorizzo come "Memoria dell'utente" il numero di entità grafiche ***
+        MemUndo.Write(EntCAD.GetCount)           '*** Memorizzo come "Memoria dell'utente" il numero di entità grafiche ***
         ' Four bytes are reserved here for the number of point records. That number is known only
         ' after the loop and is written at offset 8 further down.
         MemUndo.Seek(4, IO.SeekOrigin.Current)    '*** Salto il numero intero relativo alla variabile 
@@ -555,8 +554,8 @@ ProssimoPunto:
                     id1 = CEDP.GetCount + 1
                     ' Line entity with two vertices in slots 1 and 2; slot 0 of Vertex is not
                     ' used.
-                    Dim disx As Disegno = CEDP.AddNewEntityOfType(1)
-                    disx.Tipo = 1
+                    Dim disx As Disegno = CEDP.AddNewEntityOfType(EntityTypeEnum.Line)
+                    disx.Tipo = EntityTypeEnum.Line
                     disx.Num = 2
                     disx.Layer = idLayer
                     disx.Colore = CodiciAttivi(idc).Colore
@@ -593,7 +592,7 @@ ProssimoPunto:
             Else
                 If PuntoFinalePossibile(j, idPuntiFatti) Then
                     id1 = CEDP.GetCount + 1
-                    Dim disx As Disegno = CEDP.AddNewEntityOfType(1)
+                    Dim disx As Disegno = CEDP.AddNewEntityOfType(EntityTypeEnum.Line)
                     disx.Num = 2
                     disx.Layer = idLayer
                     disx.Colore = CodiciAttivi(idc).Colore
@@ -632,7 +631,7 @@ ProssimoPunto:
             Else
                 If PuntoFinalePossibile(j, idPuntiFatti) Then
                     id1 = CEDP.GetCount + 1
-                    Dim disx As Disegno = CEDP.AddNewEntityOfType(1)
+                    Dim disx As Disegno = CEDP.AddNewEntityOfType(EntityTypeEnum.Line)
                     disx.Num = 2
                     disx.Layer = idLayer
                     disx.Colore = CodiciAttivi(idc).Colore
@@ -745,7 +744,7 @@ ProssimoPunto:
                                         VP(NumVP) = ptop.Pos
                                         If NumVP >= 2 Then
                                             id1 = CEDP.GetCount + 1
-                                            Dim disx As Disegno = CEDP.AddNewEntityOfType(8)
+                                            Dim disx As Disegno = CEDP.AddNewEntityOfType(EntityTypeEnum.Polyline)
                                             disx.Num = NumVP
                                             disx.Layer = idLayer
                                             disx.Colore = CodiciAttivi(idc).Colore
@@ -776,7 +775,7 @@ ProssimoPunto:
                                     VP(NumVP) = ptop.Pos
                                     If NumVP >= 2 Then
                                         id1 = CEDP.GetCount + 1
-                                        Dim disx As Disegno = CEDP.AddNewEntityOfType(8)
+                                        Dim disx As Disegno = CEDP.AddNewEntityOfType(EntityTypeEnum.Polyline)
                                         disx.Num = NumVP
                                         disx.Layer = idLayer
                                         disx.Colore = CodiciAttivi(idc).Colore
@@ -814,7 +813,7 @@ ProssimoPunto:
                                 VP(NumVP) = ptop.Pos
                                 If NumVP >= 2 Then
                                     id1 = CEDP.GetCount + 1
-                                    Dim disx As Disegno = CEDP.AddNewEntityOfType(8)
+                                    Dim disx As Disegno = CEDP.AddNewEntityOfType(EntityTypeEnum.Polyline)
                                     disx.Num = NumVP
                                     disx.Layer = idLayer
                                     disx.Colore = CodiciAttivi(idc).Colore
@@ -841,7 +840,7 @@ ProssimoPunto:
                             VP(NumVP) = ptop.Pos
                             If NumVP >= 2 Then
                                 id1 = CEDP.GetCount + 1
-                                Dim disx As Disegno = CEDP.AddNewEntityOfType(8)
+                                Dim disx As Disegno = CEDP.AddNewEntityOfType(EntityTypeEnum.Polyline)
                                 disx.Num = NumVP
                                 disx.Layer = idLayer
                                 disx.Colore = CodiciAttivi(idc).Colore
@@ -1258,7 +1257,7 @@ ProssimoPunto:
         Dim RectArea As Rectangle
 
         ' Disegna il rettangolo bianco superiore della form
-        Using b As New SolidBrush(Color.FromArgb(CInt((CType(255, Integer))), CInt((CType(240, Integer))), CInt((CType(240, Integer))), CInt((CType(240, Integer)))))
+        Using b As New SolidBrush(Color.FromArgb(255, 240, 240, 240))
             ' The 60-pixel band lies above the panels, which start at Y 65. The label takes the
             ' band's colour so it blends in.
             e.Graphics.FillRectangle(b, 0, 0, Me.ClientRectangle.Width, 60)
@@ -1268,7 +1267,7 @@ ProssimoPunto:
         ' Disegna la cornice inferiore
         RectArea = New Rectangle(0, btn_annulla.Top - 6, Me.ClientRectangle.Width, Me.ClientRectangle.Height - btn_annulla.Top + 6)
         ' Vertical gradient, white to grey, from 6 pixels above the buttons to the bottom edge.
-        Using lb As New LinearGradientBrush(RectArea, Color.FromArgb(CInt((CType(255, Integer))), CInt((CType(255, Integer))), CInt((CType(255, Integer))), CInt((CType(255, Integer)))), Color.FromArgb(CInt((CType(255, Integer))), CInt((CType(180, Integer))), CInt((CType(180, Integer))), CInt((CType(180, Integer)))), 90.0!, False)
+        Using lb As New LinearGradientBrush(RectArea, Color.FromArgb(255, 255, 255, 255), Color.FromArgb(255, 180, 180, 180), 90.0!, False)
             e.Graphics.FillRectangle(lb, RectArea)
         End Using
 

@@ -423,10 +423,8 @@ Public Class frm_TabellaPuntiComuni
         Dim PuntiTopo As CubePuntiTopo = doc.GetPuntiTopo()
 
         Dim i As Short
-        Dim Indice As Short
 
-        Indice = 1
-        Call CancellaFileUndo(Indice)
+        Call CancellaFileUndo(1)
 
         Select Case ComandoUscita
             Case "assegnamedialibretto"
@@ -1179,12 +1177,9 @@ UltimoPunto:
 
     Private Sub RecuperaInizioMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RecuperaInizioMenuItem.Click
 
-        Dim i As Short
-
         ' Drops every step above the starting state and reads back file 1, which LeggeUndo never
         ' deletes.
-        i = 2
-        Call CancellaFileUndo(i)
+        Call CancellaFileUndo(2)
         ContaUndo = 1 'indice attuale per leggere 
         Call LeggeUndo()
         Call AnalisiPuntiComuni()

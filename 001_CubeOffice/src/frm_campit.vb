@@ -18,7 +18,7 @@ Public Class frm_campit
     Private Function CaricaTratteggi() As Boolean
 
         Dim objR As StreamReader
-        Dim Casello As String
+        Dim Riga As String
 
         Try
             ' If the catalogue cannot be opened, the message is shown, False is returned and
@@ -37,9 +37,9 @@ Public Class frm_campit
             ' Only lines starting with "#" that split into exactly two comma-separated fields are
             ' listed, as "number) name". For example "#12,Brick" becomes "12) Brick". All other
             ' lines are ignored.
-            Casello = objR.ReadLine()
-            If Casello.StartsWith("#") = True Then
-                If estrai(",", Casello) = 2 Then
+            Riga = objR.ReadLine()
+            If Riga.StartsWith("#") = True Then
+                If estrai(",", Riga) = 2 Then
                     ListPattern.Items.Add(StrEstr(0).Replace("#", "") & ") " & StrEstr(1))
                 End If
             End If
@@ -56,7 +56,7 @@ Public Class frm_campit
 
         Dim VertX(4), VertY(4), SecX(0), SecY(0) As Double
         Dim i As Integer
-        Dim Cancella As Integer
+        Dim NumPunti As Integer
 
         ' Scale must be in (0, 32500]. The same bounds are checked in txt_scala_TextChanged and
         ' both select buttons, so keep them in step.
@@ -94,14 +94,14 @@ Public Class frm_campit
         ' raw value typed.
         FPoly.scale_pattern = Val(txt_scala.Text.Trim) * var_global.FattScreen
 
-        If FPoly.fill_polygon(NumeroTratt, VertX, VertY, 4, SecX, SecY, Cancella) Then
+        If FPoly.fill_polygon(NumeroTratt, VertX, VertY, 4, SecX, SecY, NumPunti) Then
 
             ' Above 200000 endpoints nothing is drawn and only the message is shown; the preview
             ' is left blank.
-            If Cancella < 200000 Then
-                ' Cancella counts segment endpoints, so they are taken in pairs (i, i+1) from
+            If NumPunti < 200000 Then
+                ' NumPunti counts segment endpoints, so they are taken in pairs (i, i+1) from
                 ' index 1.
-                For i = 1 To Cancella Step 2
+                For i = 1 To NumPunti Step 2
                     ' Fill coordinates have Y growing upward and bitmap rows grow downward, so Y
                     ' is flipped inside the 200-pixel box: SecY = 0 lands on row 200.
                     myGraph.DrawLine(mypen, Convert.ToSingle(SecX(i)), Convert.ToSingle(200 - SecY(i)), Convert.ToSingle(SecX(i + 1)), Convert.ToSingle(200 - SecY(i + 1)))
@@ -128,7 +128,7 @@ Public Class frm_campit
         Dim livello As CubeLayers = getActiveDocument.GetLayers
         Dim mypen As New Pen(Color.White)
         Dim Myfill As New SolidBrush(Color.White)
-        Dim assy As Int16
+        Dim Alfa As Int16
         Dim myPoint As Point()
         Dim angrot As Single
         Dim T_colore As Types.Layer
@@ -145,15 +145,15 @@ Public Class frm_campit
         myGraph.DrawLine(mypen, 200, 0, 0, 200)
 
         ' The transparency value 1..255 is used directly as the alpha channel.
-        assy = Convert.ToInt16(ListTrasp.Text)
+        Alfa = Convert.ToInt16(ListTrasp.Text)
 
         ' -1 means the fill takes the colour of the active layer. Otherwise ImpostDis(1) is itself
         ' a colour table index.
         If ImpostDis(1) = -1 Then
             T_colore = livello.LayerByIndex(LayerActive)
-            Myfill.Color = Color.FromArgb(assy, GlobalColorTable.ColorTable(T_colore.colore).R, GlobalColorTable.ColorTable(T_colore.colore).G, GlobalColorTable.ColorTable(T_colore.colore).B)
+            Myfill.Color = Color.FromArgb(Alfa, GlobalColorTable.ColorTable(T_colore.colore).R, GlobalColorTable.ColorTable(T_colore.colore).G, GlobalColorTable.ColorTable(T_colore.colore).B)
         Else
-            Myfill.Color = Color.FromArgb(assy, GlobalColorTable.ColorTable(ImpostDis(1)).R, GlobalColorTable.ColorTable(ImpostDis(1)).G, GlobalColorTable.ColorTable(ImpostDis(1)).B)
+            Myfill.Color = Color.FromArgb(Alfa, GlobalColorTable.ColorTable(ImpostDis(1)).R, GlobalColorTable.ColorTable(ImpostDis(1)).G, GlobalColorTable.ColorTable(ImpostDis(1)).B)
         End If
 
         If op_campit_piena.Checked = True Then

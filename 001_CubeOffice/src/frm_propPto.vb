@@ -628,7 +628,7 @@ Partial Public Class frm_propPto
                                     FrmProp.txt_gcx.Text = StrBasex
                                     FrmProp.txt_gcy.Text = StrBasey
                                     FrmProp.txt_gcz.Text = StrBasez
-                                    FrmProp.txt_distanza.Text = StrbDist.ToString
+                                    FrmProp.txt_distanza.Text = StrbDist
                                     FrmProp.lbl_DataBasetx.Text = StrdBase
 
                                     FrmProp.PanProp.BringToFront()

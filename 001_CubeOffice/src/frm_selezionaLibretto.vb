@@ -157,8 +157,8 @@ Public Class frm_selezionaLibretto
                              LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CoordinateStazione.y.ToString.Replace(",", ".") & DBfield & _
                              LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).CoordinateStazione.z.ToString.Replace(",", ".") & DBfield & _
                              LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Lat.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Lon.ToString.ToString.Replace(",", ".") & DBfield & _
-                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Alt.ToString.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Lon.ToString.Replace(",", ".") & DBfield & _
+                             LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).GeograficheStazione.Alt.ToString.Replace(",", ".") & DBfield & _
                              LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).AttivoStazione.ToString & DBfield & _
                              LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).LayerStazione & DBfield & _
                              LibrettiMisure(IDone).FieldBook(NumeroFiedlBook).ColoreSimbStazione.ToString & DBfield & _

@@ -187,7 +187,7 @@ Public Class frm_selezione
             Case "TabCAD"
                 ' CAD entities are selected only when ThpFinCAD is 1 or 3. Otherwise the button
                 ' does nothing and the dialog stays open.
-                If var_global.ThpFinCAD = 1 Or var_global.ThpFinCAD = 3 Then
+                If var_global.ThpFinCAD = var_global.tipoDoc.Pianta Or var_global.ThpFinCAD = var_global.tipoDoc.Oblique Then
                     ' Selezione delle entità Cad
                     If SelezioneEntitaCAD(entGrafiche) Then
                         Me.Close()
@@ -484,85 +484,85 @@ Public Class frm_selezione
                             ' with equal text wins.
                             Case MsgLoader.GetMsg(1478)
                                 ' 1478=Linee
-                                If entcad.Tipo = 1 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Line Then
                                     ' E' una linea
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1479)
                                 ' 1479=Polilinee
-                                If entcad.Tipo = 8 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Polyline Then
                                     ' E' una polilinea
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1480)
                                 ' 1480=Cerchi
-                                If entcad.Tipo = 3 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Circle Then
                                     ' E' un cerchio
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1481)
                                 ' 1481=Archi
-                                If entcad.Tipo = 4 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Arc Then
                                     ' E' un arco
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1482)
                                 ' 1482=Punti
-                                If entcad.Tipo = 5 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Point Then
                                     ' E' un punto
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1483)
                                 ' 1483=Facce 3D
                                 ' E' una faccia 3D
-                                If entcad.Tipo = 9 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Face3D Then
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(854)
                                 ' 854=Curve di livello
-                                If entcad.Tipo = 6 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.IsoLine Then
                                     ' E' una curva di livello
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1484)
                                 ' 1484=Sezioni
-                                If entcad.Tipo = 11 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.CrossSection Then
                                     ' E' una sezione
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1485)
                                 ' 1485=Sezioni multiple
-                                If entcad.Tipo = 13 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.MultipleCrossSection Then
                                     ' E' una sezione multipla
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1486)
                                 ' 1486=Profili
-                                If entcad.Tipo = 15 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Profile Then
                                     ' E' un profilo
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1487)
                                 ' 1487=Retini
-                                If entcad.Tipo = 7 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Hatch Then
                                     ' E' un retino
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1488)
                                 ' 1488=Quote
-                                If entcad.Tipo = 12 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Dimension Then
                                     ' E' una quota
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1489)
                                 ' 1489=Quote altimetriche
-                                If entcad.Tipo = 14 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.ZDimension Then
                                     ' E' una quota altimetrica
                                     entcad.Sel = True
                                 End If
                             Case MsgLoader.GetMsg(1490)
                                 ' 1490=Testi
-                                If entcad.Tipo = 10 Then
+                                If entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Text Then
                                     ' E' un testo
                                     entcad.Sel = True
                                 End If
@@ -1167,7 +1167,7 @@ Public Class frm_selezione
             layer = layers.LayerByIndex(entcad.Layer)
             If layer.visibile = True And layer.bloccato = False Then
                 ' Layer visisbile e sbloccato
-                If entcad.Sel = False And entcad.Tipo = 10 Then
+                If entcad.Sel = False And entcad.Tipo = CubeDoc.Types.EntityTypeEnum.Text Then
                     ' E' un Testo e non è selezionato
                     RettangoloTesto(entcad, RettanTesto1)
                     For j = i + 1 To entGrafiche.GetCount
@@ -1177,7 +1177,7 @@ Public Class frm_selezione
                         layer_2 = layers.LayerByIndex(entcad_2.Layer)
                         If layer_2.visibile = True And layer_2.bloccato = False Then
                             ' Layer visisbile e sbloccato
-                            If entcad_2.Sel = False And entcad_2.Tipo = 10 Then
+                            If entcad_2.Sel = False And entcad_2.Tipo = CubeDoc.Types.EntityTypeEnum.Text Then
                                 ' E' un Testo e non è selezionato
                                 RettangoloTesto(entcad_2, RettanTesto2)
                                 ' The second text is marked when PtoInside returns 4 for any one

@@ -194,7 +194,6 @@ Public Class frm_tabCoord
         Dim cdDoc As CubeDoc.CubeDocument
         Dim POint As CubeDoc.CubePuntoTopo
         Dim idx As Integer
-        Dim stIdx As String
         Dim j As Integer
         Dim nItems As Integer
         Dim PT As CubeDoc.CubePuntiTopo
@@ -209,8 +208,7 @@ Public Class frm_tabCoord
             If ListPunti.Items(idx - 1).Checked = True Then
                 ' Index 12 is the hidden column written in CostruisciTabella. If columns are added
                 ' before it, this index must change.
-                stIdx = ListPunti.Items(idx - 1).SubItems(12).Text
-                j = Convert.ToInt32(stIdx)
+                j = Convert.ToInt32(ListPunti.Items(idx - 1).SubItems(12).Text)
 
                 POint = PT.PointByIndex(j)
                 POint.Sel = True
@@ -222,7 +220,6 @@ Public Class frm_tabCoord
 
     Private Sub StampaTabella()
         Dim PrtFile As StreamWriter
-        Dim sPRT As String
         Dim nRows As Integer
         Dim i As Integer
         Dim j As Short
@@ -350,8 +347,7 @@ Public Class frm_tabCoord
         ' Visualizzazione editor
         Dim SE As ShowEditor = New ShowEditor
 
-        sPRT = ThpTempDir & "\tabcoord.prt"
-        SE.VisualizzaEditor(sPRT, EditorStartMode.Modeless, Nothing, 0, 0)
+        SE.VisualizzaEditor(ThpTempDir & "\tabcoord.prt", EditorStartMode.Modeless, Nothing, 0, 0)
     End Sub
 
     Private Sub btnStampa_Click(sender As System.Object, e As System.EventArgs) Handles btnStampa.Click

@@ -182,7 +182,7 @@ Public Class frm_txt
             MemUndo.Close()
             IndCurRec += 1
             'Prima memorizzazione del testo
-            Dim mydisegno As CubeDoc.Types.Disegno = MyDis.AddNewEntityOfType(10)
+            Dim mydisegno As CubeDoc.Types.Disegno = MyDis.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Text)
             mydisegno.Num = 2
             mydisegno.Layer = LayerActive
             ' ImpostDis(1) is stored as it is, including -1, which the preview resolves to the
@@ -222,7 +222,7 @@ Public Class frm_txt
             'Ciclo per stampare i successivi
             For i As Integer = 2 To txt_LineNumber
                 IndCurRec += 1
-                mydisegno = MyDis.AddNewEntityOfType(10)
+                mydisegno = MyDis.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Text)
                 mydisegno.Num = 2
                 mydisegno.Layer = LayerActive
                 mydisegno.Colore = ImpostDis(1)

@@ -281,18 +281,14 @@ Partial Public Class frm_vistapanor
     Private Function From3Dto2DX(ByVal dpv As Double, ByVal s1 As Single, ByVal s2 As Single, ByVal c1 As Single, ByVal c2 As Single, ByVal cpX As Double, ByVal cpY As Double, ByVal cpZ As Double) As Double
         ' Trasforma le coordinate 3D in 2D col metodo del punto di vista per piano di osservazione correlabile al piano
         ' Questa routine associa le X-2D alle coordinate 3D
-        Dim x2 As Double
         ' This shares its denominator with From3Dto2DY, so the two formulas must change together.
-        x2 = dpv * (cpY * s1 + cpX * c1) / (cpY * c1 * s2 - cpX * s1 * s2 - cpZ * c2 + 2 * dpv)
-        From3Dto2DX = x2
+        From3Dto2DX = dpv * (cpY * s1 + cpX * c1) / (cpY * c1 * s2 - cpX * s1 * s2 - cpZ * c2 + 2 * dpv)
     End Function
 
     Private Function From3Dto2DY(ByVal dpv As Double, ByVal s1 As Single, ByVal s2 As Single, ByVal c1 As Single, ByVal c2 As Single, ByVal cpX As Double, ByVal cpY As Double, ByVal cpZ As Double) As Double
         ' Trasforma le coordinate 3D in 2D col metodo del punto di vista per piano di osservazione correlabile al piano
         ' Questa routine associa le Y-2D alle coordinate 3D
-        Dim y2 As Double
-        y2 = (dpv * (cpY * c1 * c2 - cpX * s1 * c2 + cpZ * s2)) / (cpY * c1 * s2 - cpX * s1 * s2 - cpZ * c2 + 2 * dpv)
-        From3Dto2DY = y2
+        From3Dto2DY = (dpv * (cpY * c1 * c2 - cpX * s1 * c2 + cpZ * s2)) / (cpY * c1 * s2 - cpX * s1 * s2 - cpZ * c2 + 2 * dpv)
     End Function
 
 #End Region

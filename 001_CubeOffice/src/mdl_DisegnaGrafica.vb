@@ -51,7 +51,7 @@ Module mdl_DisegnaGrafica
 
         Dim SpCor As Short
         Dim TLiPen As Short
-        Dim myPalette(4) As CubeDoc.Types.co2d
+        Dim VertRett(4) As CubeDoc.Types.co2d
         Dim LastPW As Short 'Utilizzato per controllare se la penna deve essere sostituita o meno (impedisce di ricrearla se ha gia le caratteristiche suddette) 
         Dim ColCor As Short
         Dim ColLay As Short
@@ -132,8 +132,8 @@ Module mdl_DisegnaGrafica
 
                 ' stampo tutti i vertici della polilinea
                 For j As Integer = 1 To var_global.MappaDTM(i).NumV
-                    myPoly(j - 1).X = CType(params.rito.RealToScreenX(var_global.MappaDTM(i).Vertex(j).X), Single)
-                    myPoly(j - 1).Y = CType(params.rito.RealToScreenY(var_global.MappaDTM(i).Vertex(j).Y), Single)
+                    myPoly(j - 1).X = params.rito.RealToScreenX(var_global.MappaDTM(i).Vertex(j).X)
+                    myPoly(j - 1).Y = params.rito.RealToScreenY(var_global.MappaDTM(i).Vertex(j).Y)
 
                     ' Only the edges between consecutive vertices are tested; the closing edge
                     ' back to the first vertex is not.
@@ -841,12 +841,12 @@ Module mdl_DisegnaGrafica
                                     ActualTyp.Vertex(0).Y = myBoundRect.Height / var_global.FattScreen
 
                                     If ActualTyp.Vertex(2).Z = 1 Then
-                                        params.rito.RettangoloTesto(ActualTyp, myPalette) ' compensa errori in corretto riconoscimento dimensione testi 095
+                                        params.rito.RettangoloTesto(ActualTyp, VertRett) ' compensa errori in corretto riconoscimento dimensione testi 095
                                         'solo se opaco coprente
                                         ReDim myPoly(4)
                                         For ii = 1 To 4
-                                            myPoly(ii - 1).X = params.rito.RealToScreenX(myPalette(ii).X)
-                                            myPoly(ii - 1).Y = params.rito.RealToScreenY(myPalette(ii).Y)
+                                            myPoly(ii - 1).X = params.rito.RealToScreenX(VertRett(ii).X)
+                                            myPoly(ii - 1).Y = params.rito.RealToScreenY(VertRett(ii).Y)
 
                                         Next
                                         myPoly(4) = myPoly(0)
@@ -870,11 +870,11 @@ Module mdl_DisegnaGrafica
                                     FontPlot.Dispose()
 
                                     If ActualTyp.Sel Then
-                                        params.rito.RettangoloTesto(ActualTyp, myPalette) ' compensa errori in corretto riconoscimento dimensione testi 095
+                                        params.rito.RettangoloTesto(ActualTyp, VertRett) ' compensa errori in corretto riconoscimento dimensione testi 095
                                         ReDim myPoly(4)
                                         For ii = 1 To 4
-                                            myPoly(ii - 1).X = params.rito.RealToScreenX(myPalette(ii).X)
-                                            myPoly(ii - 1).Y = params.rito.RealToScreenY(myPalette(ii).Y)
+                                            myPoly(ii - 1).X = params.rito.RealToScreenX(VertRett(ii).X)
+                                            myPoly(ii - 1).Y = params.rito.RealToScreenY(VertRett(ii).Y)
 
                                         Next
                                         myPoly(4) = myPoly(0)
@@ -1073,11 +1073,11 @@ Module mdl_DisegnaGrafica
                                     ActualTyp.Vertex(12).Y = myBoundRect.Height / var_global.FattScreen ' lunghezza stringa proiettata su asse-y 
 
                                     If ActualTyp.Vertex(11).Y = 1 Then
-                                        params.rito.RettangoloTesto(ActualTyp, myPalette) ' compensa errori in corretto riconoscimento dimensione testi 095
+                                        params.rito.RettangoloTesto(ActualTyp, VertRett) ' compensa errori in corretto riconoscimento dimensione testi 095
                                         ReDim myPoly(4)
                                         For ii = 1 To 4
-                                            myPoly(ii - 1).X = params.rito.RealToScreenX(myPalette(ii).X)
-                                            myPoly(ii - 1).Y = params.rito.RealToScreenY(myPalette(ii).Y)
+                                            myPoly(ii - 1).X = params.rito.RealToScreenX(VertRett(ii).X)
+                                            myPoly(ii - 1).Y = params.rito.RealToScreenY(VertRett(ii).Y)
                                         Next
                                         myPoly(4) = myPoly(0) ' definizione di poly chiuso
                                         'solo se opaco coprente

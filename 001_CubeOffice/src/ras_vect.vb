@@ -122,7 +122,7 @@ Public Class ras_vect
                         If npti > 2000 Then npti = 2000
                         For ix = 1 To npti - 1
                             ntot += 1
-                            Dim tmpent As CubeDoc.Types.Disegno = EntCad.AddNewEntityOfType(1)
+                            Dim tmpent As CubeDoc.Types.Disegno = EntCad.AddNewEntityOfType(EntityTypeEnum.Line)
 
                             tmpent.Colore = -1
                             tmpent.TipoLin = -1
@@ -211,7 +211,7 @@ Public Class ras_vect
 
 
                         ntot += 1
-                        Dim tmpent As CubeDoc.Types.Disegno = EntCad.AddNewEntityOfType(8)
+                        Dim tmpent As CubeDoc.Types.Disegno = EntCad.AddNewEntityOfType(EntityTypeEnum.Polyline)
 
                         tmpent.Colore = -1
                         tmpent.TipoLin = -1

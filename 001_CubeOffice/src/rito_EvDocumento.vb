@@ -487,7 +487,7 @@ Partial Public Class rito
 
                     ' The picked entity must have Tipo 8 and Flag 1, and Num must be at least 3.
                     ' Each failed check shows its own message and ends the step.
-                    If retDisegno.Tipo <> 8 Then
+                    If retDisegno.Tipo <> EntityTypeEnum.Polyline Then
                         MessageBox.Show(MsgLoader.GetMsg(1677), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Exit Sub
                     ElseIf retDisegno.Flag <> 1 Then

@@ -1729,14 +1729,14 @@ Public Class undo
 
     End Sub
     ''' <summary>
-    ''' arrivelayer here counts section entities, not layers. Vertex2D holds sizearray+1 points.
+    ''' NumEntSez counts section entities. Vertex2D holds sizearray+1 points.
     ''' </summary>
     Private Sub undo_modifica_sez()
-        Dim arrivelayer, i, j, k, sizearray As Integer
+        Dim NumEntSez, i, j, k, sizearray As Integer
         Select Case ReadUndo.ReadInt16
             Case 2
-                arrivelayer = ReadUndo.ReadInt32
-                For j = 1 To arrivelayer
+                NumEntSez = ReadUndo.ReadInt32
+                For j = 1 To NumEntSez
 
                     k = ReadUndo.ReadInt32
                     With EntProgSez(k)
@@ -1770,12 +1770,12 @@ Public Class undo
     ''' ProgettiSez is cut back to the stored upper bound with Preserve.
     ''' </summary>
     Private Sub undo_nuovo_progetto_sez()
-        Dim idLayerAll, UndoAction As Short
+        Dim PrevNumPrgSez, UndoAction As Short
         UndoAction = ReadUndo.ReadInt16
         If UndoAction = 1 Or UndoAction = 2 Or UndoAction = 3 Or UndoAction = 4 Then
-            idLayerAll = ReadUndo.ReadInt16
+            PrevNumPrgSez = ReadUndo.ReadInt16
 
-            ReDim Preserve ProgettiSez(idLayerAll)
+            ReDim Preserve ProgettiSez(PrevNumPrgSez)
 
             rito.ExternalCommand(26, 0)
 
@@ -1784,14 +1784,14 @@ Public Class undo
     End Sub
 
     Private Sub undo_elimina_progettosez()
-        Dim idLayer As Short
+        Dim idPrgSez As Short
         Dim UndoAction As Short
         UndoAction = ReadUndo.ReadInt16
         Select Case UndoAction
             Case 1, 2, 3, 4
-                idLayer = ReadUndo.ReadInt16
+                idPrgSez = ReadUndo.ReadInt16
 
-                ProgettiSez(idLayer).Tipo = ReadUndo.ReadInt16
+                ProgettiSez(idPrgSez).Tipo = ReadUndo.ReadInt16
 
                 rito.ExternalCommand(26, 0)
 
@@ -1817,11 +1817,11 @@ Public Class undo
     ''' Unlike undo_modifica_sez, the vertex count is an Int16 and Vertex2D(0) is not stored.
     ''' </summary>
     Private Sub undo_spezzaSez()
-        Dim arrivelayer, j, k, sizearray As Integer
+        Dim PrevNumEntSez, j, k, sizearray As Integer
         Select Case ReadUndo.ReadInt16
             Case 2
-                arrivelayer = ReadUndo.ReadInt32
-                ReDim Preserve EntProgSez(arrivelayer)
+                PrevNumEntSez = ReadUndo.ReadInt32
+                ReDim Preserve EntProgSez(PrevNumEntSez)
 
                 k = ReadUndo.ReadInt32
                 EntProgSez(k).TipoProg = ReadUndo.ReadInt16

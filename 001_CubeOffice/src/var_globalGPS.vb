@@ -65,16 +65,16 @@ Module var_globalGPS
     Public Sub CalcolaArcoSecondo(ByVal Latid As Double, ByVal longi As Double, ByVal dLongi As Double, ByVal dLatid As Double, ByRef Xtr As Double, ByRef Ytr As Double)
 
         'area di calcolo
-        Dim eastW, nordW, ellP, ell2, ell4, ell6, Ln, ellM As Double
+        Dim lat0, lon0, ellP, ell2, ell4, ell6, Ln, ellM As Double
 
-        ' eastW holds the start latitude and nordW the start longitude, both in radians. Both must
+        ' lat0 holds the start latitude and lon0 the start longitude, both in radians. Both must
         ' be taken before Latid and longi are shifted below.
-        eastW = (Latid * Pi / 180)
-        nordW = (longi * Pi / 180)
-        ellP = Sin(eastW)
+        lat0 = (Latid * Pi / 180)
+        lon0 = (longi * Pi / 180)
+        ellP = Sin(lat0)
         ell2 = Sqrt(1 - eWGS * ellP * ellP)
         ell4 = AsseMaggioreWGS * (1 - eWGS) / (ell2 * ell2 * ell2)
-        ell6 = (3 * Sin(2 * eastW) * eWGS) / (4 * ell2 * ell2)
+        ell6 = (3 * Sin(2 * lat0) * eWGS) / (4 * ell2 * ell2)
 
         Latid = Latid + dLatid
         longi = longi + dLongi
@@ -85,10 +85,10 @@ Module var_globalGPS
         ell2 = Sqrt(1 - eWGS * ellP * ellP)
         Ln = AsseMaggioreWGS / ell2
         ellM = AsseMaggioreWGS * (1 - eWGS) / (ell2 * ell2 * ell2)
-        Xtr = (longi - nordW) * Ln * Cos(Latid)
+        Xtr = (longi - lon0) * Ln * Cos(Latid)
         ' At this point Ytr is still an angle: the latitude change plus a second-order term from
         ' the longitude change.
-        Ytr = Latid + (longi - nordW) * (longi - nordW) * Ln * Sin(2 * Latid) / (4 * ellM) - eastW
+        Ytr = Latid + (longi - lon0) * (longi - lon0) * Ln * Sin(2 * Latid) / (4 * ellM) - lat0
         ' Converts the angle to metres with the meridian radius taken at the middle of the arc;
         ' ell6 carries the change of radius with latitude.
         Ytr = ell4 * Ytr * (1 + ell6 * Ytr)
