@@ -77,20 +77,19 @@ Public Structure CubeGPSTime
         mTimeOfWeek = 0.0
     End Sub
     ''' <summary>
-    ''' 604799 is the last whole second of a week. It matches SecondsInOneWeek - 1, so both
-    ''' literals must change together with the constant. IsValid rejects this sentinel, and
-    ''' TotalSeconds returns 0 for it. It is the natural starting value before a series of
+    ''' 604799 is the last whole second of a week, SecondsInOneWeek - 1. IsValid rejects this
+    ''' sentinel, and TotalSeconds returns 0 for it. It is the natural starting value before a series of
     ''' AssignIfBefore calls.
     ''' </summary>
     Public Sub SetMaxValues()
         mWeek = Integer.MaxValue
-        mTimeOfWeek = 604800 - 1
+        mTimeOfWeek = SecondsInOneWeek - 1
     End Sub
     Public Function HasMinValues() As Boolean
-        Return CBool(mWeek = 0 And mTimeOfWeek = 0)
+        Return mWeek = 0 And mTimeOfWeek = 0
     End Function
     Public Function HasMaxValues() As Boolean
-        Return CBool(mWeek = Integer.MaxValue And mTimeOfWeek = 604800 - 1)
+        Return mWeek = Integer.MaxValue And mTimeOfWeek = SecondsInOneWeek - 1
     End Function
     ''' <summary>
     ''' Valid means week 0 to Integer.MaxValue - 1 and time of week 0 up to, but not including,
@@ -100,7 +99,7 @@ Public Structure CubeGPSTime
         If mWeek < 0 Or
            mWeek = Integer.MaxValue Then Return False
         If mTimeOfWeek < 0 Or
-           mTimeOfWeek >= 604800 Then Return False
+           mTimeOfWeek >= SecondsInOneWeek Then Return False
         Return True
     End Function
 
@@ -190,7 +189,7 @@ Public Structure CubeGPSTime
         If mWeek < other.mWeek Then
             Return True
         ElseIf mWeek = other.mWeek Then
-            Return CBool(mTimeOfWeek < other.mTimeOfWeek)
+            Return mTimeOfWeek < other.mTimeOfWeek
         Else
             Return False
         End If
@@ -199,7 +198,7 @@ Public Structure CubeGPSTime
         If mWeek < other.mWeek Then
             Return True
         ElseIf mWeek = other.mWeek Then
-            Return CBool(mTimeOfWeek <= other.mTimeOfWeek)
+            Return mTimeOfWeek <= other.mTimeOfWeek
         Else
             Return False
         End If
@@ -208,7 +207,7 @@ Public Structure CubeGPSTime
         If mWeek > other.mWeek Then
             Return True
         ElseIf mWeek = other.mWeek Then
-            Return CBool(mTimeOfWeek > other.mTimeOfWeek)
+            Return mTimeOfWeek > other.mTimeOfWeek
         Else
             Return False
         End If
@@ -217,7 +216,7 @@ Public Structure CubeGPSTime
         If mWeek > other.mWeek Then
             Return True
         ElseIf mWeek = other.mWeek Then
-            Return CBool(mTimeOfWeek >= other.mTimeOfWeek)
+            Return mTimeOfWeek >= other.mTimeOfWeek
         Else
             Return False
         End If
@@ -228,7 +227,7 @@ Public Structure CubeGPSTime
     ''' </summary>
     Public Function TotalSeconds() As Double
         If Not IsValid() Then Return 0.0
-        Return CDbl(mWeek * SecondsInOneWeek + mTimeOfWeek)
+        Return mWeek * SecondsInOneWeek + mTimeOfWeek
     End Function
     ''' <summary>
     ''' Positive when this time is later than other. A result of 0 also comes back when either
@@ -653,7 +652,7 @@ Public Class CubeGPSStation
     End Function
     '
     Public Function IsDeleted() As Boolean
-        Return CBool(name = "")
+        Return name = ""
     End Function
     '
     Public Overrides Function DeleteLogically() As Boolean

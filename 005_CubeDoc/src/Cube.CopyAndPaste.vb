@@ -598,12 +598,12 @@ Public Class Contorno
         Clone.PhotoCT = PhotoCT
     End Function
     Public Function HasInternArea(ByVal AreaName As String) As Boolean
-        Dim RefazioniList As List(Of String)
+        Dim AreeInterneList As List(Of String)
         ' AreeInterne is a list of internal area names separated by "|", and the match below
         ' ignores case.
-        RefazioniList = AppSharedCS.StringUtils.SplitStrToList("|", AreeInterne, False, False)
-        For a = 0 To RefazioniList.Count - 1
-            If String.Compare(AreaName, RefazioniList.ElementAt(a), True) = 0 Then
+        AreeInterneList = AppSharedCS.StringUtils.SplitStrToList("|", AreeInterne, False, False)
+        For a = 0 To AreeInterneList.Count - 1
+            If String.Compare(AreaName, AreeInterneList.ElementAt(a), True) = 0 Then
                 Return True
             End If
         Next

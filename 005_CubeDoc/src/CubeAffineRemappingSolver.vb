@@ -153,14 +153,12 @@ Public Class CubeAffineRemappingSolver
                     ' example, src along +x (0) and dst along +y (pi/2) give pi/2. Lengths are
                     ' non-zero here, so when dx is 0, dy is not.
                     If (dx_d <> 0) Then
-                        Dim alfa_d = Math.Atan2(dy_d, dx_d)
-                        angle = alfa_d
+                        angle = Math.Atan2(dy_d, dx_d)
                     Else
                         angle = If(dy_d > 0, 1, -1) * Math.PI * (1 / 2)
                     End If
                     If (dx_s <> 0) Then
-                        Dim alfa_s = Math.Atan2(dy_s, dx_s)
-                        angle -= alfa_s
+                        angle -= Math.Atan2(dy_s, dx_s)
                     Else
                         angle -= If(dy_s > 0, 1, -1) * Math.PI * (1 / 2)
                     End If

@@ -20,7 +20,7 @@ Public Class CubeDocument
    End Class
 
    Sub New(ByRef options As CreateCubeDocumentOptions)
-      MyBase.New(Nothing, "{B347C13F-45BC-4863-81B9-2E423EBD516C}", options)
+      MyBase.New(Nothing, CubeDocumentGUIDs.guidMainDocument, options)
 
       Me.mSubDocs = New CubeSubDocuments(Me)
       Me.mDBF = New CubeDbf

@@ -415,9 +415,9 @@ Public Class CubePuntiTopo
     ''' The argument is passed straight through as SendNotifyObservers, so True sends the pending
     ''' notifications.
     ''' </summary>
-    Public Sub ResumeAllNotifications(ByVal NotSendingNotifyObservers As Boolean)
+    Public Sub ResumeAllNotifications(ByVal SendNotifyObservers As Boolean)
         For reason As PuntiTopoObsNotifyReason = PuntiTopoObsNotifyReason.First To PuntiTopoObsNotifyReason.Last
-            ResumeNotification(reason, NotSendingNotifyObservers)
+            ResumeNotification(reason, SendNotifyObservers)
         Next
     End Sub
     ''' <summary>
@@ -657,8 +657,7 @@ Public Class CubePuntiTopo
 
                 ' A point with no valid source keeps its previous avgPos.
                 If (mycount > 0) Then
-                    Dim avg As co3d = coords.opDiv(mycount)
-                    pt.avgPos = avg
+                    pt.avgPos = coords.opDiv(mycount)
                 End If
             End If
         Next
@@ -752,7 +751,7 @@ Public Class CubePuntiTopo
             Return Nothing
         End If
 
-        Dim ownerSurvey As CubeFieldbook = survey.GetOwner()
+        Dim ownerFieldbook As CubeFieldbook = survey.GetOwner()
         Dim clonedPt As CubePuntoTopo = srcPt.Owner.AddNewPoint(newName)
         clonedPt.copyProperties(srcPt, includeName:=False)
 

@@ -764,39 +764,37 @@ Public Class CubeRefSys
                 End If
 
             Else
-                ' The renaming keeps the positional order x, y, z used in the other branch.
-                ' NEst then carries the height through the grid transforms.
-                NEst = gridCoords.z
-                NNord = gridCoords.x
-                qoi = gridCoords.y
+                qoi = gridCoords.z
+                NEst = gridCoords.x
+                NNord = gridCoords.y
                 grigliato = CubeRefSysItaly.GetGrigliatoIGMByIndex(Me.mGridInd)
                 If Not IsNothing(grigliato) Then
-                    result = Geodesia.Da_Cartografiche_a_Geografiche(mParams.gps_predef, NNord, qoi, NEst, llhCoords.Lat, llhCoords.Lon, llhCoords.Alt, True)
+                    result = Geodesia.Da_Cartografiche_a_Geografiche(mParams.gps_predef, NEst, NNord, qoi, llhCoords.Lat, llhCoords.Lon, llhCoords.Alt, True)
 
                     If result Then
                         sWgs84 = False
 
                         Dim x1 As Double = llhCoords.Lat * 180.0 / Math.PI
                         Dim y1 As Double = llhCoords.Lon * 180.0 / Math.PI
-                        Dim z1 As Double = NEst
+                        Dim z1 As Double = qoi
                         Dim lat As Double = x1
                         Dim lon As Double = y1
                         Dim tx, ty As Double
                         ' Inverse order of the forward path: grid transform first, then the
                         ' ETRF shift. The result in tx/ty is already in degrees.
-                        grigliato.TrasformaWGS84_Roma40(x1, y1, NEst, lat, lon, NEst, Me.mGridInd, Me.mParams.gps_predef.Datum, sWgs84, tx, ty, NEst, True)
+                        grigliato.TrasformaWGS84_Roma40(x1, y1, qoi, lat, lon, qoi, Me.mGridInd, Me.mParams.gps_predef.Datum, sWgs84, tx, ty, qoi, True)
                         If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.FromETRF2000toETRF89 Then
-                            grigliato.TrasformaETRF2000_ETRF89(tx, ty, NEst, Me.mGridInd, True)
-                            z1 = NEst
+                            grigliato.TrasformaETRF2000_ETRF89(tx, ty, qoi, Me.mGridInd, True)
+                            z1 = qoi
                         End If
                         If mParams.gps_predef.Origine_Destinazione = Geodesia.GridTrasformation.FromETRF89toETRF2000 Then
-                            grigliato.TrasformaETRF2000_ETRF89(tx, ty, NEst, Me.mGridInd, False)
-                            z1 = NEst
+                            grigliato.TrasformaETRF2000_ETRF89(tx, ty, qoi, Me.mGridInd, False)
+                            z1 = qoi
                         End If
 
                         llhCoords.Lat = tx
                         llhCoords.Lon = ty
-                        llhCoords.Alt = NEst
+                        llhCoords.Alt = qoi
                     End If
 
                 End If
@@ -986,10 +984,10 @@ Public Class CubeRefSys
 
                     Try
                         If splitter.fields(1) <> "Locale" Then
-                            Dim read_ok As Boolean = True
+                            Dim getClone As Boolean = True
                             ' Starts from a copy of the current parameters. Only the set being
                             ' loaded is reset, and the other set keeps its current values.
-                            Dim refSeys As CubeRefSys.RefSysParams = GetRefSysParams(read_ok)
+                            Dim refSeys As CubeRefSys.RefSysParams = GetRefSysParams(getClone)
                             refSeys.refSysType = RefSysTypeEnum.rstPredefined
                             refSeys.InitPredefinedParams()
                             refSeys.gps_predef.NomePaese = splitter.fields(1)
@@ -1027,8 +1025,8 @@ Public Class CubeRefSys
                             SetRefSysParams(refSeys)
                         Else
                             ' gps_locale
-                            Dim read_ok As Boolean = True
-                            Dim refSeys As CubeRefSys.RefSysParams = GetRefSysParams(read_ok)
+                            Dim getClone As Boolean = True
+                            Dim refSeys As CubeRefSys.RefSysParams = GetRefSysParams(getClone)
                             refSeys.refSysType = RefSysTypeEnum.rstLocal
                             refSeys.InitLocalParams()
                             ' Field 1 holds the "Locale" marker, so the local values start at

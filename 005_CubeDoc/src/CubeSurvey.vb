@@ -545,13 +545,13 @@ Public Class CubeSurvey
 
     Public Function Recalc(refSys As CubeRefSys) As Boolean
         'this method recalculates all GPS stations
-        Dim AllIsOk As Boolean = True       'fixup006
+        Dim AllIsOk As Boolean = True
         ' Every station is recalculated even after one fails. The result is False if any station
         ' failed.
         For i As Integer = 1 To Me.GetGPSStationCount()
-            If Not Me.GPSStationByIndex(i).Recalc(refSys) Then AllIsOk = False        'fixup006
+            If Not Me.GPSStationByIndex(i).Recalc(refSys) Then AllIsOk = False
         Next
-        Return AllIsOk          'fixup006
+        Return AllIsOk
     End Function
 
     'starting from the current survey object, this function builds and returns a GeoPlusLocalsPtList object
@@ -675,7 +675,7 @@ Public Class CubeSurvey
     Friend Function LogicDeleteOfSurveyElementsByPtName(ptName As String) As Integer
         'performs logic delete of all survey elements referring to supplied ptName
         'returns the unlinked survey elements count
-        Dim fb As CubeBaseDocument = mOwner.GetOwner()
+        Dim doc As CubeBaseDocument = mOwner.GetOwner()
         Dim retval As Integer = 0
 
         'possibile bug
@@ -689,7 +689,7 @@ Public Class CubeSurvey
                     If String.Compare(gs.name, ptName, True) = 0 Then
                         'questo punto gps non va disallineato: lo verrà perchè tutti i punti appresi sono legati automaticamente
                         'alla statione gps stessa. InvalidateAllInvolvedGPSPointsGroup() non va richiamato
-                        fb.UnlinkPointsFromThisGPSStation(gs)
+                        doc.UnlinkPointsFromThisGPSStation(gs)
                         gs.name = ""            'questo comando faila anche LogicDeleteAllGPSBaselinesOfThisStationByPtName
                         retval += 1
                     End If
@@ -703,7 +703,7 @@ Public Class CubeSurvey
                     If String.Compare(ts.NomeStazione, ptName, True) = 0 Then
                         'questo punto topo va disallineato: non è detto che lo saranno tutti i punti appresi da questa
                         'stazione perchè posson essere stati calibrati e bloccati o com eposizionamento non oriantato e reale
-                        fb.UnlinkPointsFromThisTPSStation(ts)
+                        doc.UnlinkPointsFromThisTPSStation(ts)
                         ts.NomeStazione = ""
                         retval += 1
                     End If
@@ -722,7 +722,7 @@ Public Class CubeSurvey
     ''' Lon and Alt. Returns Nothing when no station matches.
     ''' </summary>
     Public Function FindCompatibleGPSBase(roverModelName As String, roverARPToAPCOffset As Double, baseID As String, baseLatDeg As Double, baseLonDeg As Double, baseAltAtAPC As Double) As CubeGPSStation
-        Dim foundSurvey As CubeGPSStation = Nothing
+        Dim foundStation As CubeGPSStation = Nothing
         For k As Integer = 1 To Me.GetGPSStationCount()
             Dim gpsStn As CubeGPSStation = Me.GPSStationByIndex(k)
             'cerco la prima occorenza con stesso nome, modello e pole offset
@@ -746,19 +746,19 @@ Public Class CubeSurvey
                         'Devo ora verificare che il modello dello strumento gps e la sigla del gps base siano corrette
                         'c'erano delle stazioni gps che condividevano lo stesso nome (nelle available gps), 
                         'e le coordinare erano diverse pur essendo analoga la chiave pubblica.
-                        foundSurvey = gpsStn
+                        foundStation = gpsStn
                         Exit For
                     End If
                 End If
             End If
         Next
-        Return foundSurvey
+        Return foundStation
     End Function
 
     Public Function CalcSurveyBounds(useTopoPointIfPossible As Boolean) As coRect3d
         Dim result As coRect3d
         result.SetAllNaNs()
-        Dim fb As CubeBaseDocument = mOwner.GetOwner()
+        Dim doc As CubeBaseDocument = mOwner.GetOwner()
 
         ' Deleted stations add nothing. With no station left, every bound of the result stays NaN.
         For Each gs As CubeGPSStation In GPSStations

@@ -28,7 +28,7 @@ Public Class CubeFieldbook
         mObservers = New List(Of IFieldbookObserver)(2)
         ' One pause flag per notification reason, indexed by the reason value, so every
         ' FieldbookObsNotifyReason must fall within 0..3.
-        ReDim mPausedNotifications(3)
+        ReDim mPausedNotifications(FieldbookObsNotifyReason.Last)
     End Sub
 
 

@@ -72,12 +72,9 @@ Public Class Plane
             Dim dx3 As Double = p3.x - p1.x
             Dim dy3 As Double = p3.y - p1.y
             Dim dz3 As Double = p3.z - p1.z
-            Dim prodY2Z3MinusProdZ2Y3 As Double = dy2 * dz3 - dz2 * dy3
-            Dim prodZ2X3MinusProdX2Z3 As Double = dz2 * dx3 - dx2 * dz3
-            Dim prodX2Y3MinusProdY2X3 As Double = dx2 * dy3 - dy2 * dx3
-            normal.x = prodY2Z3MinusProdZ2Y3
-            normal.y = prodZ2X3MinusProdX2Z3
-            normal.z = prodX2Y3MinusProdY2X3
+            normal.x = dy2 * dz3 - dz2 * dy3
+            normal.y = dz2 * dx3 - dx2 * dz3
+            normal.z = dx2 * dy3 - dy2 * dx3
             Dim modN As Double = Math.Sqrt(normal.x ^ 2 + normal.y ^ 2 + normal.z ^ 2)
             If (modN <> 0) Then
                 normal.x /= modN
@@ -102,12 +99,9 @@ Public Class Plane
             Dim dx3 As Double = x3 - x1
             Dim dy3 As Double = y3 - y1
             Dim dz3 As Double = z3 - z1
-            Dim prodY2Z3MinusProdZ2Y3 As Double = dy2 * dz3 - dz2 * dy3
-            Dim prodZ2X3MinusProdX2Z3 As Double = dz2 * dx3 - dx2 * dz3
-            Dim prodX2Y3MinusProdY2X3 As Double = dx2 * dy3 - dy2 * dx3
-            normal.x = prodY2Z3MinusProdZ2Y3
-            normal.y = prodZ2X3MinusProdX2Z3
-            normal.z = prodX2Y3MinusProdY2X3
+            normal.x = dy2 * dz3 - dz2 * dy3
+            normal.y = dz2 * dx3 - dx2 * dz3
+            normal.z = dx2 * dy3 - dy2 * dx3
             Dim modN As Double = Math.Sqrt(normal.x ^ 2 + normal.y ^ 2 + normal.z ^ 2)
             If (modN <> 0) Then
                 normal.x /= modN

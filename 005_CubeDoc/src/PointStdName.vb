@@ -644,17 +644,17 @@ Public Class PointStdName
                     m_Data.code = "Z"
                 End If
             End If
-            Dim handled As Boolean = True
+            Dim changePrefix As Boolean = True
             If sc.number >= 0 Then
 
                 If (sc.number < __MAXNUMBERPART) Then
                     sc.number += 1
-                    handled = False
+                    changePrefix = False
                 Else
                     sc.number = CLng(1)
                 End If
             End If
-            If handled Then
+            If changePrefix Then
 
                 ' An empty prefix with no number becomes "P", so "-" becomes "P-".
                 If (sc.prefix.Length = 0) Then
@@ -666,7 +666,7 @@ Public Class PointStdName
                     Dim lastIdx As Integer = sc.prefix.Length - 1
                     Dim idx As Integer = lastIdx
                     While (idx >= 0)
-                        Dim c As Char = CChar(sc.prefix.Chars(idx))
+                        Dim c As Char = sc.prefix.Chars(idx)
                         If Not IsSeparatorChar(c) Then
                             If (c >= "0"c And c <= "9"c) Then
                                 If (c < "9"c) Then
@@ -732,23 +732,23 @@ Public Class PointStdName
                     m_Data.code = "AB"
                 End If
             End If
-            Dim handled As Boolean = True
+            Dim changePrefix As Boolean = True
             If sc.number >= 0 Then
                 If sc.number > 0 Then
                     sc.number -= 1
-                    handled = False
+                    changePrefix = False
                 Else
                     sc.number = 99
                 End If
             End If
-            If handled Then
+            If changePrefix Then
                 If (sc.prefix.Length = 0) Then
                     sc.prefix = "P"
                 Else
                     Dim lastIdx As Integer = sc.prefix.Length - 1
                     Dim idx As Integer = lastIdx
                     While (idx >= 0)
-                        Dim c As Char = CChar(sc.prefix.Chars(idx))
+                        Dim c As Char = sc.prefix.Chars(idx)
                         If Not IsSeparatorChar(c) Then
                             If (c >= "0"c And c <= "9"c) Then
                                 If (c > "0"c) Then

@@ -37,11 +37,11 @@ Public Class PseudoRandomKey
     ''' returned.
     ''' </summary>
     Public Sub SetSeed(ByVal seed As ULong)
-        mSeed = CULng((seed And RNGGENMAX64))
+        mSeed = seed And RNGGENMAX64
         Random64()
     End Sub
     Public Function Random16() As UShort
-        mSeed = MulAddWrap(MULTIPLIER, mSeed, 1UL)
+        mSeed = MulAddWrap(MULTIPLIER, mSeed, INCREMENT)
         ' Bits 16 to 30 of the state, range 0 to 32767.
         Return CUShort((((mSeed >> 16) And CULng(RNGGENMAX16))))
 
@@ -49,15 +49,15 @@ Public Class PseudoRandomKey
 
 
     Public Function Random32() As UInteger
-        mSeed = MulAddWrap(MULTIPLIER, mSeed, 1UL)
+        mSeed = MulAddWrap(MULTIPLIER, mSeed, INCREMENT)
         ' Low 31 bits, range 0 to 2147483647.
         Return CUInt((mSeed And CULng(RNGGENMAX32)))
     End Function
 
     Public Function Random64() As ULong
 
-        mSeed = MulAddWrap(MULTIPLIER, mSeed, 1UL)
-        Return CULng((mSeed And CULng(RNGGENMAX64)))
+        mSeed = MulAddWrap(MULTIPLIER, mSeed, INCREMENT)
+        Return mSeed And RNGGENMAX64
     End Function
 
     ' Computes (a * b + c) MOD 2^64 using 32-bit halves so no step exceeds the ULong range.

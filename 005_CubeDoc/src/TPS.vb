@@ -496,17 +496,17 @@ Public Class CubeTPSStation
     End Sub
 
     Friend Function LogicDeleteOfSurveyElementsByPtName(ByVal ptName As String) As Integer
-        Dim mothersCall As CubeBaseDocument = mOwner.GetOwner().GetOwner()
+        Dim doc As CubeBaseDocument = mOwner.GetOwner().GetOwner()
         Dim curr As CubeTPSMeasure
-        Dim found As Integer = Me.GetTPSMeasureCount()
+        Dim countMsr As Integer = Me.GetTPSMeasureCount()
         Dim numDel As Integer = 0
 
-        For ii As Integer = 0 To found - 1
+        For ii As Integer = 0 To countMsr - 1
             curr = tpsMeasures.ElementAt(ii)
             If (String.Compare(curr.NomePunto, ptName, True) = 0) Then
                 ' Links are removed while the measure still has its name. Clearing the name then
                 ' marks it deleted directly, bypassing DeleteMeasureLogically.
-                mothersCall.UnlinkPointsFromThisTPSMeasure(curr)
+                doc.UnlinkPointsFromThisTPSMeasure(curr)
                 curr.NomePunto = ""
                 numDel += 1
             End If

@@ -1713,9 +1713,9 @@ Public Module Types
             Dim Centro = mVertices(1)
             Dim raggio = mVertices(2).x
             Dim AngIn = mVertices(2).y
-            Dim SenAng = mVertices(2).z
+            Dim AngSpaz = mVertices(2).z
             'lunghezza dell'arco: raggio per angolo sotteso
-            Dim Sotteso As Double = raggio * SenAng
+            Dim Sotteso As Double = raggio * AngSpaz
 
             If params.mStep <> 0 Then  'discretizza l'arco con passo fisso
                 ' Arc length = radius × swept angle. Tot + 1 points at spacing mStep, starting at
@@ -1737,7 +1737,7 @@ Public Module Types
 
             If params.n <> 0 Then  'senza step generato dall'operatore
                 ' This makes n + 1 points, both ends of the arc included.
-                Dim st As Double = SenAng / params.n
+                Dim st As Double = AngSpaz / params.n
                 'discretizza l'arco inserendo i vertici intermedi 
                 For i = 0 To params.n
                     Dim ang = AngIn + i * st
