@@ -459,7 +459,7 @@ Public Class Geodesia
         Dim Lambda As Double
         Dim Tetha As Double
         Dim secondeOra As Double = 3600
-        Dim Platform As Double
+        Dim OreDecimali As Double
         Dim minuto As Double = 60
 
         Try
@@ -468,12 +468,12 @@ Public Class Geodesia
             Lambda = GpsTime / secondiGiorno
             Tetha = GpsTime - Int(Lambda) * secondiGiorno
 
-            Platform = Tetha / secondeOra
-            'Calcolo dell'ora dalla variabile intermedia Plat
+            OreDecimali = Tetha / secondeOra
+            'Calcolo dell'ora dalla variabile intermedia OreDecimali
 
-            Ora = Int(Platform)
+            Ora = Int(OreDecimali)
 
-            Minuti = Int((Platform - Ora) * minuto)
+            Minuti = Int((OreDecimali - Ora) * minuto)
             ' Seconds are truncated, not rounded. The check below keeps them under 60 when
             ' floating-point error carries them there.
             Secondi = Math.Floor(Tetha - Ora * secondeOra - Minuti * minuto)
@@ -592,19 +592,19 @@ Public Class Geodesia
         Dim Lambda As Double
         Dim Tetha As Double
         Dim secondeOra As Double = 3600
-        Dim Platform As Double
+        Dim OreDecimali As Double
         Dim minuto As Double = 60
 
         Try
             Lambda = GpsTime / secondiGiorno
             Tetha = GpsTime - Int(Lambda) * secondiGiorno
 
-            Platform = Tetha / secondeOra
-            'Calcolo dell'ora dalla variabile intermedia Plat
+            OreDecimali = Tetha / secondeOra
+            'Calcolo dell'ora dalla variabile intermedia OreDecimali
 
-            Ora = Int(Platform)
+            Ora = Int(OreDecimali)
 
-            Minuti = Int((Platform - Ora) * minuto)
+            Minuti = Int((OreDecimali - Ora) * minuto)
             Secondi = Tetha - Ora * secondeOra - Minuti * minuto
 
         Catch ex As Exception
@@ -1465,7 +1465,7 @@ Public Class Geodesia
             rsParams.DatumR.Active_AsseMinore = AsseMinore
             ' eNinCorso is always recomputed as e² from the two axes. The datum shift therefore
             ' does not depend on which form of eccentricity the projection setup returned in ecc.
-            rsParams.DatumR.eNinCorso = CType((AsseMaggiore * AsseMaggiore - AsseMinore * AsseMinore) / (AsseMaggiore * AsseMaggiore), Double)
+            rsParams.DatumR.eNinCorso = (AsseMaggiore * AsseMaggiore - AsseMinore * AsseMinore) / (AsseMaggiore * AsseMaggiore)
         End If
 
     End Sub

@@ -34,7 +34,7 @@ Public Class GeoidesOffice
             Case GeoidesOffice.GeoidFileFormatEnum.NGS_USA_2012B
                 ' ValoreErrato doubles as the no-data value, so only results above it count as
                 ' valid.
-                Valor = USAGeodInterop.GetUndulation(13, Latitudine, Longitudine, GeoidesOffice.ValoreErrato)
+                Valor = USAGeodInterop.GetUndulation(USAGeodInterop.ModelGeoid12B, Latitudine, Longitudine, GeoidesOffice.ValoreErrato)
                 If Valor > GeoidesOffice.ValoreErrato Then
                     QuotaCalcolata -= Valor
                     Esito = True
@@ -386,9 +386,7 @@ Public Class GeoidesOffice
                 Dim Geo As Double = A8 * YDist + A9 * XDist + A10 * YDist * XDist + A1
                 Quota = Altitudine - Geo
             ElseIf Conta > 0 Then
-                Dim Geoi As Double
-                Geoi = quota2 / Conta
-                Quota = Altitudine - Geoi
+                Quota = Altitudine - quota2 / Conta
             Else
                 ' All four corners missing gives Quota 0 while still returning True.
                 Quota = 0

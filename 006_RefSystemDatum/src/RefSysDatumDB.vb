@@ -181,7 +181,7 @@ Public Module RefSysDatumDB
         ''' field added to the class must be added here as well.
         ''' </summary>
         Public Function Clone() As CountryRefSystemData
-            Dim myNew As New CountryRefSystemData With {
+            Return New CountryRefSystemData With {
                     .sqlID = Me.sqlID,
                     .TransformationName = Me.TransformationName,
                     .ProjectionName = Me.ProjectionName,
@@ -219,7 +219,6 @@ Public Module RefSysDatumDB
                     .MeasureType = Me.MeasureType,
                     .StatePlane = Me.StatePlane
                 }
-            Return myNew
         End Function
 
         ''' <summary>

@@ -274,15 +274,15 @@ Public Class frm_CalcoliTopografici
     Private Sub frm_CalcoliTopografici_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         'carica simbolo programma 32 per 32
 
-        Dim myPenBlue As New SolidBrush(Color.White)
+        Dim myWhiteBrush As New SolidBrush(Color.White)
         ' Paints a white band 40 pixels high across the top, behind lbl_istruz and the icon. The
         ' label takes the same colour so it blends into the band.
-        e.Graphics.FillRectangle(myPenBlue, 0, 20, ClientRectangle.Width, 40)
-        lbl_istruz.BackColor = myPenBlue.Color
+        e.Graphics.FillRectangle(myWhiteBrush, 0, 20, ClientRectangle.Width, 40)
+        lbl_istruz.BackColor = myWhiteBrush.Color
 
         e.Graphics.DrawImage(My.Resources.LibrettoEsistente32, 10, 25, 30, 30)
 
-        myPenBlue.Dispose()
+        myWhiteBrush.Dispose()
 
     End Sub
 
@@ -850,7 +850,7 @@ Public Class frm_CalcoliTopografici
         Dim dz As Double
 
         Dim dd As Double
-        Dim kart As Double
+        Dim AzimutLato As Double
         Dim Sez As Double
 
         ' With no stations analysed there is nothing to compute, and the result buttons stay
@@ -913,7 +913,7 @@ Public Class frm_CalcoliTopografici
             'preso l'orientamento come queloa ppena calcolato
 
             dd = SeriAngoli / c
-            kart = dd
+            AzimutLato = dd
             ' With a single orientation there is nothing to compare, so no tolerance check is
             ' made.
             If c > 1 Then
@@ -1007,7 +1007,7 @@ Public Class frm_CalcoliTopografici
             '********************************************************************************************************************************************************'
         Else 'E' una poligonale aperta senza orientamenti a partire da una stazione
             'Il coeficiente esatto  la letteratura della stazione di partenza
-            kart = ListaStazioniPoliginale(0).LOAvanti
+            AzimutLato = ListaStazioniPoliginale(0).LOAvanti
         End If
 
         '******************************************************************************************************************************************************'
@@ -1023,9 +1023,9 @@ Public Class frm_CalcoliTopografici
             '  Somma coeficente errore orientamento
             If jj > 1 Then
                 ' Carries the bearing forward from the second leg on: previous bearing + 200 +
-                ' (forward - back reading). For example, kart 50, LOAvanti 120 and LOIndietro 30
+                ' (forward - back reading). For example, AzimutLato 50, LOAvanti 120 and LOIndietro 30
                 ' give 340 gon.
-                kart += 200.0# + (ListaStazioniPoliginale(jj - 1).LOAvanti - ListaStazioniPoliginale(jj - 1).LOIndietro)
+                AzimutLato += 200.0# + (ListaStazioniPoliginale(jj - 1).LOAvanti - ListaStazioniPoliginale(jj - 1).LOIndietro)
             End If
 
             ' Mediare rf e dz
@@ -1049,9 +1049,9 @@ Public Class frm_CalcoliTopografici
             End If
 
             ' Keeps the bearing in 0..400 gon before converting from gon to radians.
-            If kart < 0.0# Then kart = kart + 400.0#
-            If kart >= 400.0# Then kart -= 400.0#
-            Sez = kart * Math.PI / 200.0#
+            If AzimutLato < 0.0# Then AzimutLato = AzimutLato + 400.0#
+            If AzimutLato >= 400.0# Then AzimutLato -= 400.0#
+            Sez = AzimutLato * Math.PI / 200.0#
 
             ' Intermediate stations get computed coordinates. The first station keeps its field
             ' book coordinates as the start point.
@@ -1454,8 +1454,8 @@ Public Class frm_CalcoliTopografici
                                    FieldBook(i - 1).CoordinateStazione.y.ToString.Replace(",", ".") & ChrW(1) &
                                    FieldBook(i - 1).CoordinateStazione.z.ToString.Replace(",", ".") & ChrW(1) &
                                    FieldBook(i - 1).GeograficheStazione.Lat.ToString.Replace(",", ".") & ChrW(1) &
-                                   FieldBook(i - 1).GeograficheStazione.Lon.ToString.ToString.Replace(",", ".") & ChrW(1) &
-                                   FieldBook(i - 1).GeograficheStazione.Alt.ToString.ToString.Replace(",", ".") & ChrW(1) &
+                                   FieldBook(i - 1).GeograficheStazione.Lon.ToString.Replace(",", ".") & ChrW(1) &
+                                   FieldBook(i - 1).GeograficheStazione.Alt.ToString.Replace(",", ".") & ChrW(1) &
                                    FieldBook(i - 1).AttivoStazione.ToString & ChrW(1) &
                                    FieldBook(i - 1).LayerStazione & ChrW(1) &
                                    FieldBook(i - 1).ColoreSimbStazione.ToString & ChrW(1) &
