@@ -130,9 +130,9 @@ Partial Public Class InOutData
                                             ' separator.
                                             Writer.WriteLine("       " & (LAT0 * 180 / Math.PI).ToString.Trim.Replace(",", ".") & "," & (LL0 * 180 / Math.PI).ToString.Trim.Replace(",", ".") & "," & Q0.ToString.Trim.Replace(",", "."))
                                         Next
-                                        xg = .Vertex(m).x
-                                        yg = .Vertex(m).y
-                                        Q0 = .Vertex(m).z + Qsep
+                                        xg = .Vertex(1).x
+                                        yg = .Vertex(1).y
+                                        Q0 = .Vertex(1).z + Qsep
 
                                         Geodesia.Da_Cartografiche_a_Geografiche(refSys.gps_predef, xg, yg, Q0, LL0, LAT0, Q0, True)
                                         If active Then

@@ -240,10 +240,10 @@ Partial Public Class InOutData
                         dmin = Val(linea)
                     End If
                 Next
-                ' A CENTER header moves the origin back by half the grid extent. With XLLCENTER
-                ' 1000, CELLSIZE 10 and 200 columns, the origin becomes 0.
-                If Att Then ThpDEM(idx).Origine.x = ThpDEM(idx).Origine.x - ThpDEM(idx).magliaX * Colonne / 2
-                If Att Then ThpDEM(idx).Origine.y = ThpDEM(idx).Origine.y - ThpDEM(idx).magliaY * Righe / 2
+                ' A CENTER header gives the centre of the lower-left cell, so the origin moves back
+                ' by half a cell. With XLLCENTER 1000 and CELLSIZE 10, the origin becomes 995.
+                If Att Then ThpDEM(idx).Origine.x = ThpDEM(idx).Origine.x - ThpDEM(idx).magliaX / 2
+                If Att Then ThpDEM(idx).Origine.y = ThpDEM(idx).Origine.y - ThpDEM(idx).magliaY / 2
                 ThpDEM(idx).NColonne = Colonne
                 ThpDEM(idx).NRighe = Righe
                 ' Index 0 in both dimensions is unused, and cells run from 1 to NCOLS and from 1

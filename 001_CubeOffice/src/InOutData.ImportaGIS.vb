@@ -323,7 +323,7 @@ ProxScp:
 
                     a = Reader.ReadInt32
                     ReDim Z(a)
-                    For i As Integer = 1 To a
+                    For i As Integer = 0 To a
                         Z(i) = Reader.ReadDouble
                     Next
                     Reader.Close()

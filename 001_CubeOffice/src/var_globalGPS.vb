@@ -510,7 +510,8 @@ Module var_globalGPS
                 End With
 
             Catch ex As Exception
-
+                ' A failure part way leaves the coordinates half transformed: it is not a success.
+                Return False
             End Try
         End With
         Return True

@@ -21,7 +21,7 @@ Module GisExe
     ' The program reads inpshp.tmp whenever it exists, so one left by an earlier import goes first.
     ' Layout (InOutData.ImportaFileShape): Int32 layer count and the layer names, Int32 record count, Int32 ABG
     ' (unused), then the arrays Tipi (Int16), ID_Obj, IdLayer (Int32), X, Y, Z (Double), each an Int32 upper
-    ' bound and its values from index 0, but Z, whose values the program reads from index 1. Records from
+    ' bound and its values from index 0. Records from
     ' index 1: 1 open polyline, 2 closed polyline (a polygon ring), with ID_Obj vertices, 5 a point; the
     ' coordinates follow the records in order, from index 1.
     Private Sub Shape(ByVal fileOut As String, ByVal inglese As Boolean)
@@ -61,7 +61,7 @@ Module GisExe
                 w.Write(coord.Count - 1) : coord.ForEach(Sub(c) w.Write(c.X))
                 w.Write(coord.Count - 1) : coord.ForEach(Sub(c) w.Write(c.Y))
                 ' Z is NaN where the file has none
-                w.Write(coord.Count - 1) : coord.Skip(1).ToList.ForEach(Sub(c) w.Write(If(Double.IsNaN(c.Z), 0.0, c.Z)))
+                w.Write(coord.Count - 1) : coord.ForEach(Sub(c) w.Write(If(Double.IsNaN(c.Z), 0.0, c.Z)))
             End Using
         End Using
     End Sub

@@ -97,6 +97,52 @@ Public Class EsportazioniImportazioniTests
         End Try
     End Sub
 
+    ' una griglia col centro della cella in basso a sinistra (XLLCENTER) ha l'origine mezza cella più in basso
+    ' e a sinistra, nell'angolo come con XLLCORNER
+    <Fact>
+    Public Sub ImportazioneDEM_CentroDellaCella_OrigineNellAngolo()
+        Dim nome As String = Path.Combine(Path.GetTempPath(), "dem_" & Guid.NewGuid.ToString("N") & ".asc")
+        File.WriteAllLines(nome, {"ncols 3", "nrows 2", "xllcenter 1005", "yllcenter 2005", "cellsize 10", "NODATA_value -9999",
+                                  "1 2 3", "4 5 6"})
+        Dim campo As FieldInfo = Globali.GetField("ThpDEM", Privato)
+        Dim salvato As Object = campo.GetValue(Nothing)
+        Try
+            campo.SetValue(Nothing, New CubeDoc.Types.DEM(0) {})
+            Call New CubeOffice.InOutData().ImportaDEMascPuglia(nome, "centro", 0S)
+            Dim dem As CubeDoc.Types.DEM = CType(campo.GetValue(Nothing), CubeDoc.Types.DEM())(1)
+            Assert.Equal({1000.0, 2000.0}, {dem.Origine.x, dem.Origine.y})
+        Finally
+            campo.SetValue(Nothing, salvato)
+            File.Delete(nome)
+        End Try
+    End Sub
+
+    ' KML col disegno (InOutData.CreaFileKML): l'anello di un triangolo torna al suo primo vertice
+    <Fact>
+    Public Sub EsportazioneKML_Triangolo_AnelloChiusoSulPrimoVertice()
+        Dim kml As String = Path.Combine(Path.GetTempPath(), "kml_" & Guid.NewGuid.ToString("N") & ".kml")
+        ' (Comprimi lascia la cartella corrente in quella del programma)
+        Dim corrente As String = Environment.CurrentDirectory
+        ConRito(Sub(f)
+                    Dim t As CubeDoc.Types.Disegno = Documento().GetEntDisPianta().AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Face3D)
+                    t.Num = 3 : t.Layer = 1
+                    ReDim t.Vertex(3)
+                    t.Vertex(1).x = 500000 : t.Vertex(1).y = 5000000 : t.Vertex(2).x = 500100 : t.Vertex(2).y = 5000000
+                    t.Vertex(3).x = 500000 : t.Vertex(3).y = 5000100
+                    Call New CubeOffice.InOutData().CreaFileKML(kml, False, False, False, True, "FF", "2", 0S, 0S, False, False)
+                End Sub)
+        Environment.CurrentDirectory = corrente
+        ' il KML impacchettato nel .kmz accanto
+        Dim righe As String()
+        Using kmz As New ICSharpCode.SharpZipLib.Zip.ZipFile(Path.ChangeExtension(kml, "kmz")), r As New StreamReader(kmz.GetInputStream(kmz.GetEntry(Path.GetFileName(kml))))
+            righe = r.ReadToEnd.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        End Using
+        File.Delete(Path.ChangeExtension(kml, "kmz"))
+        Dim anello As String() = righe.SkipWhile(Function(r) r.Trim <> "<coordinates>").Skip(1).TakeWhile(Function(r) r.Trim <> "</coordinates>").ToArray
+        Assert.Equal(4, anello.Length)
+        Assert.Equal(anello(0), anello(3))
+    End Sub
+
     ' DTM da DEM (ElabDEM.DTMdaDEM) su una griglia di 130 x 130 nodi tutta dentro il poligono: 2 x 129 x 129
     ' triangoli, più di quanti ne conta uno Short
     <Fact>

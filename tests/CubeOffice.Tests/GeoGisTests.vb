@@ -122,6 +122,34 @@ Public Class GeoGisTests
         Assert.Equal({"G1", "G2"}, nomi)
     End Sub
 
+    ' var_globalGPS.TrasformaCoordinate, che gli import chiamano dopo la scelta del sistema: la riserva
+    ' geografica di una polilinea a cui poi si è aggiunto un vertice ferma la trasformazione a metà, e
+    ' il risultato è False (l'import si annulla), non True
+    <Fact>
+    Public Sub TrasformaCoordinate_FermataAMeta_False()
+        Dim gps As Type = Globali.Assembly.GetType("CubeOffice.var_globalGPS")
+        Dim campo As FieldInfo = gps.GetField("RiseravaGeografiche", Privato)
+        Dim esito As Object = Nothing
+        ConRito(Sub(f)
+                    ' il sistema come lo lascia il dialogo, senza geoide
+                    Dim sistema As CubeDoc.CubeRefSys.RefSysParams = Documento().GetRefSys().GetRefSysParams(True)
+                    sistema.gps_predef.NomeGeoide = "Null"
+                    Documento().GetRefSys().SetRefSysParams(sistema)
+                    Dim linea As CubeDoc.Types.Disegno = Documento().GetEntDisPianta().AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Polyline)
+                    linea.Num = 3 : ReDim linea.Vertex(3)
+                    Dim riserva As Array = Array.CreateInstance(campo.FieldType.GetElementType(), 2)
+                    ' (come ValueType: in un Object VB copierebbe la struttura a ogni SetValue)
+                    Dim r As ValueType = CType(riserva.GetValue(1), ValueType)
+                    r.GetType.GetField("Tipo").SetValue(r, 1S)
+                    r.GetType.GetField("NumeroStruttura").SetValue(r, Documento().GetEntDisPianta().GetCount())
+                    r.GetType.GetField("CoordG").SetValue(r, New CubeDoc.Types.co3g(2) {})
+                    riserva.SetValue(r, 1)
+                    campo.SetValue(Nothing, riserva)
+                    esito = gps.GetMethod("TrasformaCoordinate").Invoke(Nothing, {0})
+                End Sub)
+        Assert.False(CBool(esito))
+    End Sub
+
     ' "Esporta GeoGIS" (ExportGPS "geogisout") dopo l'importazione: il primo punto porta nel file la
     ' sua altezza dell'antenna (2 m).
     <Fact>
