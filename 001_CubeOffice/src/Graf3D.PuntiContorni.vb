@@ -82,14 +82,12 @@ Partial Public Class Graf3D
                 p.Color = GlobalColorTable.ColorTable(CInt(pt.ColoreSimb))
             End If
 
-            Dim lavor As CubeDoc.Types.Layer = Lay.LayerByIndex(CInt(LayerActive)) ' ritrovamento del layer attivo
-
-            ' Symbol and name visibility here follow the active layer, not the point's own layer.
-            If lavor.SimbOFF = False Then
+            ' Symbol and name visibility follow the point's own layer.
+            If lr.SimbOFF = False Then
                 DisegnaSimboloPuntoTopo3D(idxP, pt.Pos.x, pt.Pos.y, pt.Pos.z, p, BufferGraphic)
             End If
 
-            If lavor.NomiOFF = False Then
+            If lr.NomiOFF = False Then
                 ppt = New Point(0) {}
                 ' The label anchor includes the point's offset. In reconstruction mode the offset
                 ' is ignored.

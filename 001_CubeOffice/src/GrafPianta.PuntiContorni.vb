@@ -53,14 +53,12 @@ Partial Public Class GrafPianta
             Else
                 PunnaAttributiPt.Color = GlobalColorTable.ColorTable(pt.ColoreSimb)
             End If
-            ' Symbol and name visibility here follow the active layer's flags, while survey mode
-            ' uses the point's own layer.
-            Dim LayAttivo As Layer = LstLayer.LayerByIndex(LayerActive)
-            If LayAttivo.SimbOFF = False Then
+            ' Symbol and name visibility follow the point's own layer, as in survey mode.
+            If lay.SimbOFF = False Then
                 DisegnaSimboloPuntoTopo(idxP, PunnaAttributiPt, pt.Pos.x, pt.Pos.y, BufferGraphic)
             End If
 
-            If LayAttivo.NomiOFF = False Then
+            If lay.NomiOFF = False Then
                 GP1(0).X = RealToScreenX(pt.Pos.x + pt.OffsetX)
                 GP1(0).Y = RealToScreenY(pt.Pos.y + pt.OffsetY)
                 ' HFont is scaled to screen size. For example, 2500 with CharFact 1 and FattScreen

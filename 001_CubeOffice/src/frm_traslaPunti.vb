@@ -205,13 +205,17 @@ Public Class frm_traslaPunti
                         MemorizzaDatiUndoPuntiTopo(kk, point, i)
 
                         If chk_tuttipunti.Checked = False Then
+                            Dim Scelto As Boolean = False
                             For z As Integer = 1 To LibrettiMisure.GetUpperBound(0)
                                 If DataGridViewLibretti.Rows(z - 1).Cells(0).Value = True Then
                                     If point.idLibretto = z Then
+                                        Scelto = True
                                         Exit For
                                     End If
                                 End If
                             Next
+                            ' Points of the books not chosen are left as they are.
+                            If Not Scelto Then Continue For
                         End If
 
                         'ESEGUO LA SOMMA DEI VALORI
@@ -232,7 +236,8 @@ Public Class frm_traslaPunti
                         Dim TrasY As Double
                         Dim TrasZ As Double
 
-                        If i = 1 Then
+                        ' The first point changed seeds the scale origin.
+                        If FattoMinMax = False Then
                             TrasX = x1
                             TrasY = y1
                             TrasZ = z1
@@ -240,17 +245,17 @@ Public Class frm_traslaPunti
                             ' A factor of exactly 1 leaves the translated value unchanged.
                             If cambio_x <> 1 Then
                                 'FATTORE DI SCALA DELLE X
-                                x1 = (x1 - TrasX) * cambio_x
+                                x1 = TrasX + (x1 - TrasX) * cambio_x
                             End If
 
                             If cambio_y <> 1 Then
                                 'FATTORE DI SCALA DELLE Y
-                                y1 = (y1 - TrasY) * cambio_y
+                                y1 = TrasY + (y1 - TrasY) * cambio_y
                             End If
 
                             If cambio_z <> 1 Then
                                 'FATTORE DI SCALA DELLE Z
-                                z1 = (z1 - TrasZ) * cambio_z
+                                z1 = TrasZ + (z1 - TrasZ) * cambio_z
                             End If
                         End If
 

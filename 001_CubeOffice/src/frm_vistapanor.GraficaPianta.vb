@@ -446,7 +446,8 @@ Partial Class frm_vistapanor
 
 
                                 ReDim Vertici(.Num - 1)
-                                LTyOK = False
+                                ' Drawn when it has at least one segment.
+                                LTyOK = .Num > 1
                                 For I = 1 To .Num
                                     Vertici(I - 1).X = RealToScreenX(.Vertex(I).x)
                                     Vertici(I - 1).Y = RealToScreenY(.Vertex(I).y)

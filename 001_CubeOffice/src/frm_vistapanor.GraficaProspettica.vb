@@ -837,6 +837,8 @@ Partial Public Class frm_vistapanor
                     VecchiocoloreBordo = coloreBordo
                 End If
 
+                PuntiF(0).X = RealToScreenX(From3Dto2DX(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, myTypDesc.Pos.x - OrigineVista3DX, myTypDesc.Pos.y - OrigineVista3DY, myTypDesc.Pos.z - OrigineVista3DZ))
+                PuntiF(0).Y = RealToScreenY(From3Dto2DY(DistPtoVis, mySin, mySinBeta, myCos, myCosBeta, myTypDesc.Pos.x - OrigineVista3DX, myTypDesc.Pos.y - OrigineVista3DY, myTypDesc.Pos.z - OrigineVista3DZ))
                 'disegno cerchietto
                 BufferGraphic.FillRectangle(Drawing.Brushes.Red, PuntiF(0).X - 3, PuntiF(0).Y - 3, 6, 6)
             End If

@@ -252,7 +252,7 @@ Partial Public Class rito
         BaricPoliline(poly, RealBaric.x, RealBaric.y, 0)
 
         ' The text's top-left corner is anchored at the polyline centroid.
-        BufferGraphic.DrawString(MyOutFormat(poly.Vertex(0).x, "0.00", 0), ft, Brushes.Orange, RealToScreenX(RealBaric.x), RealToScreenY(RealBaric.y))
+        BufferGraphic.DrawString(MyOutFormat(Math.Abs(AreaPoligono(poly.Num, poly.Vertex)), "0.00", 0), ft, Brushes.Orange, RealToScreenX(RealBaric.x), RealToScreenY(RealBaric.y))
 
         ft.Dispose()
 
