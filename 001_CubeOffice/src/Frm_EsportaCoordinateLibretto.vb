@@ -342,9 +342,12 @@ Friend Class Frm_EsportaCoordinateLibretto
                     End Try
                 End If
 
-                ' A JOB name with no leading number after "JOB" leaves strJob at 0 and stops here.
-                ' No preview is shown, so Conferma refuses to save.
+                ' A JOB name with no leading number after "JOB" leaves strJob at 0 and stops here,
+                ' closing the temporary files. No preview is shown, so Conferma refuses to save.
                 If strJob = 0 Then
+                    FileDestinazione.Close()
+                    nStrIndice.Close()
+                    Me.Cursor = Cursors.Default
                     Exit Sub
                 End If
 

@@ -2106,9 +2106,9 @@ Public Class frmExpShape
         '----- definisce il contenuto file record
         Select Case TipoFileSHP
             Case 3, 5
-                ContenutoFile = (48 + ((Tnumc + 1) * 16)) / 2
+                ContenutoFile = (48 + (Tnumc * 16)) / 2
             Case 13, 15
-                ContenutoFile = (48 + ((Tnumc + 1) * 16) + 48 + ((Tnumc + 1) * 8)) / 2
+                ContenutoFile = (48 + (Tnumc * 16) + 48 + Tnumc * 8) / 2
         End Select
 
         Call Inverso(binary_SHX, PosizioneFile)

@@ -4,9 +4,9 @@ Imports System.Reflection
 Imports Xunit
 
 ' Sviste viste usando il programma: lavoro riaperto, RW5, DXF con LTYPE, blocco con suffisso,
-' Informazioni del menu, tabella dei punti. rito è l'istanza predefinita, nuova, non mostrata (il controllo
-' di attivazione non parte); le finestre modali le tratta un timer (Programma.ConRito), che dopo 20 s le
-' annulla tutte.
+' Informazioni del menu, tabella dei punti, punto su un layer spento, area in SHAPE, R2Plus senza numero
+' del job. rito è l'istanza predefinita, nuova, non mostrata (il controllo di attivazione non parte); le
+' finestre modali le tratta un timer (Programma.ConRito), che dopo 20 s le annulla tutte.
 Public Class SvisteInUsoTests
 
     Private Shared Function Cartella() As String
@@ -221,6 +221,75 @@ Public Class SvisteInUsoTests
                 End Sub)
 
         Assert.Equal({"ULTIMO"}, righe)
+    End Sub
+
+    ' un punto su un layer con simboli e nomi spenti, attivo un altro layer: il suo disegno resta vuoto
+    <Fact>
+    Public Sub PuntoSuLayerSpento_NonDisegnato()
+        Using b As New Bitmap(200, 200), g As Graphics = Graphics.FromImage(b)
+            ConRito(Sub(f)
+                        Dim p As CubeDoc.CubePuntoTopo = NuovoPunto("P1", 10, 10)
+                        p.Layer = CubeOffice.InOutData.LayerByName("SPENTO", True)
+                        Documento().GetLayers().LayerByIndex(p.Layer).SimbOFF = True
+                        Documento().GetLayers().LayerByIndex(p.Layer).NomiOFF = True
+                        ' la vista: (10,10) cade in (104,96)
+                        Globali.GetField("MinX").SetValue(Nothing, 0.0) : Globali.GetField("MinY").SetValue(Nothing, 0.0)
+                        Globali.GetField("FattScreen").SetValue(Nothing, 10.0) : Globali.GetField("FinY").SetValue(Nothing, 200)
+                        Globali.GetField("LayerActive").SetValue(Nothing, 1S)
+                        Call New CubeOffice.GrafPianta().UpgradeBufferPuntoTopo2D(g, Documento().GetPuntiTopo().GetCount(), Color.White, 10, False)
+                    End Sub)
+            Assert.True(Enumerable.Range(0, 40000).All(Function(i) b.GetPixel(i Mod 200, i \ 200).A = 0))
+        End Using
+    End Sub
+
+    ' un'area chiusa esportata in SHAPE: il file delle aree ha il suo anello e la lunghezza del record
+    <Fact>
+    Public Sub EsportaShapeArea_AnelloRiletto()
+        Dim c As String = Cartella()
+        ConRito(Sub(f)
+                    Dim area As CubeDoc.Contorno = Documento().GetContorni().AddNewContorno()
+                    area.Nome = "A1" : area.Tipo = 2 : area.NumV = 5
+                    ReDim area.vertex(5) : ReDim area.ColTl(5)
+                    area.vertex(2).y = 10 : area.vertex(3).x = 10 : area.vertex(3).y = 10 : area.vertex(4).x = 10
+                    f.InviaComando(Messaggio(2029), True)
+                End Sub, Function(d As Form) As Boolean?
+                             If d.GetType.Name <> "frmExpShape" Then Return SoloFile(d, Path.Combine(c, "rilievo.shp"))
+                             Pulsante(d, "ButtonFile").PerformClick()
+                             Pulsante(d, "btnAvanti").PerformClick()
+                             Return True
+                         End Function)
+
+        Dim nome As String = Path.Combine(c, "rilievo_" & Messaggio(15967) & ".shp")
+        Dim anello = NetTopologySuite.IO.Esri.Shapefile.ReadAllGeometries(nome).Single().Coordinates
+        Assert.Equal({"0 0", "0 10", "10 10", "10 0", "0 0"}, anello.Select(Function(p) p.X & " " & p.Y).ToArray())
+        ' l'unico record: la lunghezza dichiarata (parole di 16 bit, byte 104-107) arriva alla fine del file
+        Dim shp As Byte() = File.ReadAllBytes(nome)
+        Assert.Equal(shp.Length - 108, 2 * (shp(106) * 256 + shp(107)))
+    End Sub
+
+    ' esportazione R2Plus in JOBA.dat: senza numero del job non c'è anteprima, e la clessidra se ne va
+    <Fact>
+    Public Sub EsportaR2PlusJobSenzaNumero_CursoreNormale()
+        Dim cursore As Cursor = Nothing
+        ConRito(Sub(f)
+                    NuovoPunto("P1", 10, 20)
+                    f.InviaComando("expr2plus", True)
+                End Sub, Function(d As Form) As Boolean?
+                             Select Case d.GetType.Name
+                                 Case "frm_SelezionaPuntiTopo"
+                                     CType(d.Controls.Find("chk_tuttipunti", True)(0), CheckBox).Checked = True
+                                     Pulsante(d, "btnAvanti").PerformClick()
+                                 Case "Frm_EsportaCoordinateLibretto"
+                                     If d.Controls.Find("txt_file", True)(0).Text = "" Then Return Nothing
+                                     cursore = d.Cursor
+                                     Return False
+                                 Case Else
+                                     Return SoloFile(d, Path.Combine(Cartella(), "JOBA.dat"))
+                             End Select
+                             Return True
+                         End Function)
+
+        Assert.Equal(Cursors.Default, cursore)
     End Sub
 
 End Class
