@@ -126,20 +126,20 @@ Public Module CubeGeomUtils
       'NON RITORNARE VERO MA CALCOLA SE Č INTERNO O SUL LATO PERCHE' SE IL PUNTO Č SUL LATO CALCOLA CORRETTAMENTE IN QUESTA PARTE 
       'LA SOMMATORIA DEGLI ANGOLI E RITORNERA' IL VALORE GIUSTO
       'La somma degli angoli sottesi dallo spigolo verificato vengono sommati ..
-      '... da i = 0 a i = nlati - 2
+      '... da i = 0 a i = nlati - 1, tornando al vertice 0
       angolo = 0
 
-      ' Sums the edges from vertex 0 to vertex nlati - 1.
-      For i = 0 To nlati - 2
+      ' Sums the edges from vertex 0 to vertex nlati - 1 and the closing edge back to vertex 0.
+      For i = 0 To nlati - 1
          'prendo l'angolo tra i due lati un segmento
          angolo1 = System.Math.Atan2(Vertices(i).y - ypt, Vertices(i).x - xpt)
          'Calcolare la ruotazione del sistema di riferimento solidale con il punto ..
          '... per poterlo allineare il piano di proiezione e controllare se 
          'l'intersezione avviene su un punto interno od esterno
-         xPf = ((Vertices(i + 1).x - xpt) * Math.Cos(angolo1)) + _
-               ((Vertices(i + 1).y - ypt) * Math.Sin(angolo1))
-         yPf = ((Vertices(i + 1).y - ypt) * Math.Cos(angolo1)) - _
-               ((Vertices(i + 1).x - xpt) * Math.Sin(angolo1))
+         xPf = ((Vertices((i + 1) Mod nlati).x - xpt) * Math.Cos(angolo1)) + _
+               ((Vertices((i + 1) Mod nlati).y - ypt) * Math.Sin(angolo1))
+         yPf = ((Vertices((i + 1) Mod nlati).y - ypt) * Math.Cos(angolo1)) - _
+               ((Vertices((i + 1) Mod nlati).x - xpt) * Math.Sin(angolo1))
 
          angolo2 = Math.Atan2(yPf, xPf)
 

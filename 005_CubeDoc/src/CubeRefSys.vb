@@ -1012,7 +1012,7 @@ Public Class CubeRefSys
                                     Case 1
                                         refSeys.gps_predef.Origine_Destinazione = GridTrasformation.FromETRF2000toETRF89
                                     Case 2
-                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.FromETRF89toETRF2000
+                                        refSeys.gps_predef.Origine_Destinazione = GridTrasformation.FromETRF2000toETRF2000
                                     Case 3
                                         refSeys.gps_predef.Origine_Destinazione = GridTrasformation.FromETRF89toETRF89
 

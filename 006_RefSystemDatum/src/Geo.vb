@@ -1057,6 +1057,14 @@ Namespace Global.Geo
             Return Valido(p.n, p.C, p.Rho0)
         End Function
 
+        Public Sub AlbersEqualArea_From_Geographic_To_Cartesian(ByVal a As Double, ByVal Ecc As Double, ByVal Lat0 As Double, ByVal Long0 As Double, ByVal Est0 As Double, ByVal Nord0 As Double,
+                                                                ByVal Lat As Double, ByVal Lon As Double, ByRef Nord As Double, ByRef Est As Double, ByVal p As AlbersEqualArea)
+            Dim Rho As Double = a * Math.Sqrt(p.C - p.n * qF(Lat, Ecc)) / p.n
+            Dim Teta As Double = p.n * (Lon - Long0)
+            Est = Est0 + Rho * Math.Sin(Teta)
+            Nord = Nord0 + p.Rho0 - Rho * Math.Cos(Teta)
+        End Sub
+
         Public Function AlbersEqualArea_From_Cartesian_To_Geographic(ByVal a As Double, ByVal Ecc As Double, ByVal Lat0 As Double, ByVal Long0 As Double, ByVal Est0 As Double, ByVal Nord0 As Double,
                                                                      ByVal Nord As Double, ByVal Est As Double, ByRef Lat As Double, ByRef Lon As Double, ByVal p As AlbersEqualArea) As Boolean
             Dim s As Double = Segno(p.n)

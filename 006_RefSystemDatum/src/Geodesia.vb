@@ -880,6 +880,8 @@ Public Class Geodesia
                     Geo.LambertAEA_From_Geographic_To_Cartesian(rsParams.DatumR.AsseA, rsParams.DatumR.Ecc, rsParams.ProiezioneRL.Lat0, rsParams.ProiezioneRL.Long0, rsParams.ProiezioneR.Est0, rsParams.ProiezioneR.Nord0, DPhi, DLambda, Nord, Est, rsParams.LambertAEA)
                 Case 9829
                     Geo.PolarStereographicVB_From_Geographic_To_Cartesian(rsParams.DatumR.AsseA, rsParams.DatumR.Ecc, rsParams.ProiezioneRL.Lat0, rsParams.ProiezioneRL.Long0, rsParams.ProiezioneR.Est0, rsParams.ProiezioneR.Nord0, DPhi, DLambda, Nord, Est, rsParams.PolarStereographic)
+                Case 9822
+                    Geo.AlbersEqualArea_From_Geographic_To_Cartesian(rsParams.DatumR.AsseA, rsParams.DatumR.Ecc, rsParams.ProiezioneRL.Lat0, rsParams.ProiezioneRL.Long0, rsParams.ProiezioneR.Est0, rsParams.ProiezioneR.Nord0, DPhi, DLambda, Nord, Est, rsParams.AlbersEqualArea)
                 Case 9834
                     Geo.LambertCEAS_From_Geographic_To_Cartesian(rsParams.DatumR.AsseA, rsParams.DatumR.Ecc, rsParams.ProiezioneRL.Lat0, rsParams.ProiezioneRL.Long0, rsParams.ProiezioneR.Est0, rsParams.ProiezioneR.Nord0, DPhi, DLambda, Nord, Est, rsParams.LambertCAES)
                 Case 9828
@@ -897,7 +899,7 @@ Public Class Geodesia
                 Case 9803
 
                 ' These codes, and 9803 above, select no routine.
-                Case 9810, 9811, 9816, 9821, 9822, 9823, 9824, 9825, 9827, 9830
+                Case 9810, 9811, 9816, 9821, 9823, 9824, 9825, 9827, 9830
 
             End Select
         Catch ex As Exception

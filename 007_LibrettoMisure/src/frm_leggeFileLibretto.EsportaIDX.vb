@@ -70,7 +70,7 @@ Partial Public Class frm_leggeFileLibretto
         ' station order. If there is none, the date stays empty.
         Do
             i1 = i1 + 1
-            If i1 >= NumerrStaz Then Exit Do
+            If i1 > NumerrStaz Then Exit Do
             ' Names made only of blanks are skipped here. The later loops compare without
             ' Trim, so those stations still get written there.
             If FieldBook(i1 - 1).NomeStazione.Trim <> "" Then   'solo se il nome della stazione è non vuoto
@@ -148,7 +148,7 @@ Partial Public Class frm_leggeFileLibretto
                     im = 0
                     Do
                         im = im + 1
-                        If im >= NumerrStaz Then Exit Do
+                        If im > NumerrStaz Then Exit Do
                         ' A station's date is taken from another station that sighted it as a
                         ' target, never from its own measurements. If no station sighted it,
                         ' TempoMisura stays empty and the Date field is written blank.

@@ -93,6 +93,11 @@ Public Class CubeDocTests
             Assert.Equal("UTM zone 33N", bp.Proiezione)
             Assert.Equal("WGS 84", bp.Datum)
             Assert.Equal(RefSystemDatum.Geodesia.GridTrasformation.FromETRF89toETRF89, bp.Origine_Destinazione)
+            pp.gps_predef.Origine_Destinazione = RefSystemDatum.Geodesia.GridTrasformation.FromETRF2000toETRF2000
+            pre.SetRefSysParams(pp)
+            pre.WriteOnFile(file)
+            Assert.True(back.ReadFromFile(file))
+            Assert.Equal(RefSystemDatum.Geodesia.GridTrasformation.FromETRF2000toETRF2000, back.GetRefSysParams(False).gps_predef.Origine_Destinazione)
         Finally
             IO.File.Delete(file)
         End Try
@@ -292,6 +297,16 @@ Public Class CubeDocTests
         pt.Nome = pts.FindUniqueDuplicateName(nome)
         Assert.Equal(nome, pt.Nome)
         Assert.NotEqual(nome, pts.FindUniqueDuplicateName(nome))
+    End Sub
+
+    <Fact>
+    Public Sub PolygonAsVertexList_ClosingEdgeCounts()
+        ' (-1, 5) lies outside the triangle, beside its closing edge from (0, 10) back to (0, 0)
+        Dim tri As New List(Of co3d) From {New co3d(0, 0, 0), New co3d(10, 0, 0), New co3d(0, 10, 0)}
+        Assert.Equal(1S, CubeGeomUtils.PtoInside(tri, -1, 5, 0.001))
+        tri.Add(tri(0))
+        Assert.Equal(1S, CubeGeomUtils.PtoInside(tri, -1, 5, 0.001))
+        Assert.Equal(4S, CubeGeomUtils.PtoInside(tri, 2, 2, 0.001))
     End Sub
 
     <Fact>

@@ -110,6 +110,33 @@ Partial Public Class LibrettoTests
     End Sub
 
     <Fact>
+    Public Sub LibrettoRawDiUnaStazione_LIDXHaLaDataDiCreazione()
+        ' una sola stazione: la data e l'ora del JB sono la data di creazione del file IDX
+        Dim cartella As String = NuovaCartella()
+        Dim nomeFile As String = Path.Combine(cartella, "rilievo.raw")
+        File.WriteAllLines(nomeFile, {"JB,NMLibretto,DT06-01-2020,TM10:00:00", "OC,OPS1,N 2000.000,E 1000.000,EL100.000,--",
+                                      "LS,HI1.500,HR1.300", "SS,OPS1,FPP1,AR100.0000,ZE95.0000,SD100.000,--"})
+        Dim f As frm_leggeFileLibretto = LeggeLibretto(cartella, nomeFile)
+        ' il dialogo dei file di Mono: il nome nella sua casella, poi Salva; poi OK al messaggio
+        Dim idx As String = Path.Combine(cartella, "rilievo.idx")
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each d As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                                   Dim dialogo As FileDialog = TryCast(d.GetType.GetField("owner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)?.GetValue(d), FileDialog)
+                                   If dialogo Is Nothing Then d.DialogResult = DialogResult.OK : Continue For
+                                   Dim campo = Function(n As String) GetType(FileDialog).GetField(n, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(dialogo)
+                                   CType(campo("fileNameComboBox"), ComboBox).Text = idx
+                                   CType(campo("openSaveButton"), Button).PerformClick()
+                               Next
+                           End Sub
+        t.Start()
+        CType(Controllo(Of MenuStrip)(f, "MenuStrip").Items("LibrettoMisureToolStripMenuItem"), ToolStripMenuItem).DropDownItems("ToolStripMenuItemExpIDX").PerformClick()
+        t.Dispose()
+        f.Dispose()
+        Assert.Contains(vbTab & vbTab & "CREATION_DATE" & vbTab & "06-01-2020/10:00:00", File.ReadAllLines(idx))
+    End Sub
+
+    <Fact>
     Public Sub PoligonaleVincolata_OrientamentiDiChiusuraInTolleranza()
         ' A nota, orientata su R1 (0g) e R2 (100g) con lo zero del cerchio a 30g; B a 50g e 100 m;
         ' da B a C 100g e 50 m; C nota, orientata su Q1 (150g) e Q2 (250g) con lo zero a 10g

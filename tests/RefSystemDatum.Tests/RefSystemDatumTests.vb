@@ -103,6 +103,20 @@ Public Class RefSystemDatumTests
     End Sub
 
     <Fact>
+    Public Sub AlbersEquivalenteDirettaEInversa()
+        ' Clarke 1866, paralleli standard 29.5N e 45.5N, origine 23N 96W (esempio di Snyder)
+        Dim rs = Sistema(6378206.4, 294.9786982, 9822, 1, 0, 0, Rad(-96), Rad(23), Rad(29.5), Rad(45.5))
+        Dim est As Double, nord As Double, q As Double
+        Geodesia.Da_Geografiche_a_Cartesiane(rs, "", Rad(35), Rad(-75), 0, est, nord, q, True)
+        Assert.Equal(1885472.7, est, 1)
+        Assert.Equal(1535925.0, nord, 1)
+        Dim lat As Double, lon As Double
+        Assert.True(Geodesia.Da_Cartografiche_a_Geografiche(rs, est, nord, 0, lat, lon, q, True))
+        Assert.Equal(Rad(35), lat, 9)
+        Assert.Equal(Rad(-75), lon, 9)
+    End Sub
+
+    <Fact>
     Public Sub DatumLettoDalDatabaseETrasformazioneEAndata()
         Dim rs As New Geodesia.ReferenceSystem
         rs.Reset()
