@@ -161,13 +161,13 @@ Public Class FrmImpRW5
             txt_file.Text = fd.FileName
         End If
         fd.Dispose()
-        ' Scanning from the end, the extension follows a '.', and folder and file name split at
-        ' the last '\', '/' or ':'. With no '.', Estensione stays rw5.
+        ' Scanning from the end, the extension follows the last '.', and folder and file name split
+        ' at the last '\', '/' or ':'. With no '.', Estensione stays rw5.
         If txt_file.Text.Trim <> "" Then
             Estensione = "rw5"
             Dim NomeTxt As String = txt_file.Text.Trim
             For nn As Int32 = Len(txt_file.Text.Trim) To 1 Step -1
-                If Mid(txt_file.Text.Trim, nn, 1) = "." Then
+                If Mid(txt_file.Text.Trim, nn, 1) = "." And InStr(Mid(txt_file.Text.Trim, nn + 1), ".") = 0 Then
                     Estensione = Mid(txt_file.Text.Trim, nn + 1).ToLower
                 End If
                 If Mid(txt_file.Text.Trim, nn, 1) = "\" Or Mid(txt_file.Text.Trim, nn, 1) = "/" Or Mid(txt_file.Text.Trim, nn, 1) = ":" Then
@@ -717,9 +717,10 @@ Public Class FrmImpRW5
                                 Nord = Val(sp1(1).Replace(",", "."))
                                 Dim sp2() As String = Split(StrEstr(3).Trim, " ")
                                 Est = Val(sp2(1).Replace(",", "."))
-                                ' CDbl throws on a bad elevation, and the Try then skips the whole
-                                ' point.
-                                Quota = CDbl(Mid(StrEstr(4).Trim.Replace(",", "."), 3))
+                                ' Double.Parse throws on a bad elevation, and the Try then skips
+                                ' the whole point. The dot is read as the decimal separator in any
+                                ' culture.
+                                Quota = Double.Parse(Mid(StrEstr(4).Trim.Replace(",", "."), 3), Globalization.CultureInfo.InvariantCulture)
                                 Info = StrEstr(5).Trim
                                 If Info = "--" Then
                                     Info = ""

@@ -265,8 +265,8 @@ Partial Public Class InOutData
                     End If
                     For ii = 1 To UltC
                         ThpDEM(idx).quotaM(ii, jj) = Val(StrEstr(ii - 1))
-                        ' NODATA cells are set to 0 here and filled later. Mx and Mn start at the
-                        ' ends of the Single range, so the first height read sets both.
+                        ' NODATA cells are marked with NaN here and filled later. Mx and Mn start at
+                        ' the ends of the Single range, so the first height read sets both.
                         If ThpDEM(idx).quotaM(ii, jj) <> dmin Then
                             If ThpDEM(idx).quotaM(ii, jj) > Mx Then
                                 Mx = ThpDEM(idx).quotaM(ii, jj)
@@ -275,7 +275,7 @@ Partial Public Class InOutData
                                 Mn = ThpDEM(idx).quotaM(ii, jj)
                             End If
                         Else
-                            ThpDEM(idx).quotaM(ii, jj) = 0
+                            ThpDEM(idx).quotaM(ii, jj) = Single.NaN
                         End If
                     Next
                 Next jj
@@ -284,9 +284,9 @@ Partial Public Class InOutData
             End While
             For jj = 1 To Righe
                 For ii = 1 To Colonne
-                    ' Every cell equal to 0, including genuine zero heights, takes the minimum
-                    ' height.
-                    If ThpDEM(idx).quotaM(ii, jj) = 0 Then
+                    ' Only the NODATA cells, marked with NaN, take the minimum height; genuine
+                    ' zero heights stay.
+                    If Single.IsNaN(ThpDEM(idx).quotaM(ii, jj)) Then
                         ThpDEM(idx).quotaM(ii, jj) = Mn
                     End If
                 Next

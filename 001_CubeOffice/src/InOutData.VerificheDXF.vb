@@ -86,9 +86,9 @@ fine:
 
             If memDXF(i).tipo = TipoEntDwg.ed_Poly Then
                 If memDXF(i).Nvrt >= 1 Then
-                    ' Only the first two vertices are compared, each axis within Teta. A match
-                    ' collapses the polyline to a single point.
-                    If Math.Abs(memDXF(i).Vert(0).x - memDXF(i).Vert(1).x) < Teta And Math.Abs(memDXF(i).Vert(0).y - memDXF(i).Vert(1).y) < Teta And Math.Abs(memDXF(i).Vert(0).z - memDXF(i).Vert(1).z) < Teta Then
+                    ' A polyline of just two vertices that coincide, each axis within Teta,
+                    ' collapses to a single point.
+                    If memDXF(i).Nvrt = 1 And Math.Abs(memDXF(i).Vert(0).x - memDXF(i).Vert(1).x) < Teta And Math.Abs(memDXF(i).Vert(0).y - memDXF(i).Vert(1).y) < Teta And Math.Abs(memDXF(i).Vert(0).z - memDXF(i).Vert(1).z) < Teta Then
                         Array.Resize(memDXF(i).Vert, 1)
                         memDXF(i).tipo = TipoEntDwg.ed_Point
                     End If
@@ -116,8 +116,8 @@ fine:
 
             If memBLK(i).tipo = TipoEntDwg.ed_Poly Then
                 If memBLK(i).Nvrt >= 1 Then
-                    'Se il poligono ha due vertici coincidenti lo converte in punto
-                    If Math.Abs(memBLK(i).Vert(0).x - memBLK(i).Vert(1).x) < Teta And Math.Abs(memBLK(i).Vert(0).y - memBLK(i).Vert(1).y) < Teta And Math.Abs(memBLK(i).Vert(0).z - memBLK(i).Vert(1).z) < Teta Then
+                    'Se il poligono ha solo due vertici, coincidenti, lo converte in punto
+                    If memBLK(i).Nvrt = 1 And Math.Abs(memBLK(i).Vert(0).x - memBLK(i).Vert(1).x) < Teta And Math.Abs(memBLK(i).Vert(0).y - memBLK(i).Vert(1).y) < Teta And Math.Abs(memBLK(i).Vert(0).z - memBLK(i).Vert(1).z) < Teta Then
                         Array.Resize(memBLK(i).Vert, 1)
                         memBLK(i).tipo = TipoEntDwg.ed_Point
                     End If

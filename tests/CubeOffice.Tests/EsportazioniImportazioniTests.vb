@@ -117,6 +117,49 @@ Public Class EsportazioniImportazioniTests
         End Try
     End Sub
 
+    ' DEM costiero: una quota vera 0 resta 0, solo la cella senza dato prende la quota minima (-5)
+    <Fact>
+    Public Sub ImportazioneDEM_QuotaZeroENegativa_SoloLaCellaSenzaDatoAlMinimo()
+        Dim nome As String = Path.Combine(Path.GetTempPath(), "dem_" & Guid.NewGuid.ToString("N") & ".asc")
+        File.WriteAllLines(nome, {"ncols 3", "nrows 2", "xllcorner 0", "yllcorner 0", "cellsize 10", "NODATA_value -9999",
+                                  "0 -5 10", "-9999 3 7"})
+        Dim campo As FieldInfo = Globali.GetField("ThpDEM", Privato)
+        Dim salvato As Object = campo.GetValue(Nothing)
+        Try
+            campo.SetValue(Nothing, New CubeDoc.Types.DEM(0) {})
+            Call New CubeOffice.InOutData().ImportaDEMascPuglia(nome, "costa", 0S)
+            Dim dem As CubeDoc.Types.DEM = CType(campo.GetValue(Nothing), CubeDoc.Types.DEM())(1)
+            ' la prima riga del file è quella in alto (jj = 2)
+            Assert.Equal({0.0F, -5.0F, -5.0F}, {dem.quotaM(1, 2), dem.quotaM(2, 2), dem.quotaM(1, 1)})
+            Assert.Equal(-5.0F, dem.quotaMIN)
+        Finally
+            campo.SetValue(Nothing, salvato)
+            File.Delete(nome)
+        End Try
+    End Sub
+
+    ' Importa DXF: una POLYLINE di 4 vertici coi primi due coincidenti resta una polilinea di 4 vertici
+    <Fact>
+    Public Sub ImportaDxfPolilineaPrimiDueVerticiCoincidenti_RestaPolilinea()
+        Dim cartella As String = Path.Combine(Path.GetTempPath(), "dxf_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(cartella)
+        Dim nomeFile As String = Path.Combine(cartella, "recinto.dxf")
+        File.WriteAllText(nomeFile, String.Join(vbCrLf, {
+            "0", "SECTION", "2", "ENTITIES", "0", "POLYLINE", "8", "0", "66", "1", "70", "0",
+            "0", "VERTEX", "8", "0", "10", "0", "20", "0", "30", "0", "0", "VERTEX", "8", "0", "10", "0", "20", "0", "30", "0",
+            "0", "VERTEX", "8", "0", "10", "10", "20", "0", "30", "0", "0", "VERTEX", "8", "0", "10", "10", "20", "10", "30", "0",
+            "0", "SEQEND", "0", "ENDSEC", "0", "EOF"}) & vbCrLf)
+        Dim ents As CubeDoc.CubeEntDisPianta = Nothing, prima As Integer
+        ConRito(Sub(f)
+                    ents = Documento().GetEntDisPianta()
+                    prima = ents.GetCount()
+                    f.InviaComando(Messaggio(1086), True)
+                End Sub, Function(d) d.GetType.Name = "DialogForm" AndAlso ScegliFile(d, nomeFile))
+
+        Dim nuove = Enumerable.Range(prima + 1, ents.GetCount() - prima).Select(Function(i) ents.EntDisPiantaByIndex(i)).ToArray()
+        Assert.Equal({"8 4"}, nuove.Select(Function(e) CInt(e.Tipo) & " " & e.Num).ToArray())
+    End Sub
+
     ' KML col disegno (InOutData.CreaFileKML): l'anello di un triangolo torna al suo primo vertice
     <Fact>
     Public Sub EsportazioneKML_Triangolo_AnelloChiusoSulPrimoVertice()

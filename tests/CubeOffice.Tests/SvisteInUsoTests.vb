@@ -84,6 +84,71 @@ Public Class SvisteInUsoTests
         Assert.Equal(9.25, CDbl(punto.GetType.GetField("Lon").GetValue(punto)), 9)
     End Sub
 
+    ' un RAW importato con le impostazioni italiane: la quota del GS ha il punto decimale come il file
+    <Fact>
+    Public Sub ImportaRawConCulturaItaliana_QuotaDelGS()
+        Dim nomeFile As String = Path.Combine(Cartella(), "rilievo26.raw")
+        File.WriteAllLines(nomeFile, {"JB,NMJOB26,DT12-15-2026,TM10:00:00",
+                                      "GS,PNP1,N 5039000.000,E 511000.000,EL150.123,--Picchetto"})
+        Dim libretto As Object = Nothing
+        Dim cultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
+            ConRito(Sub(f)
+                        Clic(f, "RibbonButtonImportaRW5")
+                        Dim libretti As Array = CType(Globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
+                        libretto = libretti.GetValue(libretti.GetUpperBound(0))
+                    End Sub, Function(d As Form) As Boolean?
+                                 Select Case d.GetType.Name
+                                     Case "FrmImpRW5"
+                                         Pulsante(d, "btnSelFile").PerformClick()
+                                         Pulsante(d, "btnAvanti").PerformClick()
+                                     Case "frm_caratteristichePuntiGPS"
+                                         d.AcceptButton.PerformClick()
+                                     Case Else
+                                         Return SoloFile(d, nomeFile)
+                                 End Select
+                                 Return True
+                             End Function)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
+
+        Assert.Equal("NMJOB26", CStr(libretto.GetType.GetField("Titolo").GetValue(libretto)))
+        Dim stazione As Object = CType(libretto.GetType.GetField("PuntiGPS").GetValue(libretto), Array).GetValue(1)
+        Dim punto As Object = CType(stazione.GetType.GetField("gpsCoord").GetValue(stazione), Array).GetValue(1)
+        Assert.Equal(150.123, CDbl(punto.GetType.GetField("z").GetValue(punto)), 9)
+    End Sub
+
+    ' un RW5 con un punto nel nome del file: l'estensione è quella dopo l'ultimo punto
+    <Fact>
+    Public Sub ImportaRW5ConPuntoNelNome_Caricato()
+        Dim nomeFile As String = Path.Combine(Cartella(), "rilievo.2024.rw5")
+        File.WriteAllLines(nomeFile, {"JB,NMJOB43,DT12-15-2026,TM10:00:00", "MO,AD0,UN2,SF1.00000000,EC0,EO0.0,AU0",
+                                      "BP,PNBASE1,LA45.300000,LN9.150000,EL150.000,--", "LS,HR2.000",
+                                      "GPS,PNP1,LA45.300000,LN9.150000,EL152.000,--Picchetto",
+                                      "--GS,PNP1,N 5039000.000,E 511000.000,EL150.000,--Picchetto"})
+        Dim libretto As Object = Nothing
+        ConRito(Sub(f)
+                    Clic(f, "RibbonButtonImportaRW5")
+                    Dim libretti As Array = CType(Globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
+                    libretto = libretti.GetValue(libretti.GetUpperBound(0))
+                End Sub, Function(d As Form) As Boolean?
+                             Select Case d.GetType.Name
+                                 Case "FrmImpRW5"
+                                     Pulsante(d, "btnSelFile").PerformClick()
+                                     Pulsante(d, "btnAvanti").PerformClick()
+                                 Case "frm_caratteristichePuntiGPS"
+                                     d.AcceptButton.PerformClick()
+                                 Case Else
+                                     Return SoloFile(d, nomeFile)
+                             End Select
+                             Return True
+                         End Function)
+
+        Assert.Equal("rilievo.2024.rw5", CStr(libretto.GetType.GetField("Titolo").GetValue(libretto)))
+    End Sub
+
     <Fact>
     Public Sub ImportaDxfConTabellaLtype_SoloISuoiLayer()
         Dim nomeFile As String = Path.Combine(Cartella(), "strade.dxf")
