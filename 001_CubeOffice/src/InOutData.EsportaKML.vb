@@ -639,7 +639,7 @@ Partial Public Class InOutData
                         Q0 = Altitudine + Qsep
 
                         If active Then
-                            Geodesia.Da_Geografiche_a_Geocentriche(LL0, LAT0, Q0 + Qsep, xg7P, yg7P, zg7P, aMagg, ecc)
+                            Geodesia.Da_Geografiche_a_Geocentriche(LL0, LAT0, Q0, xg7P, yg7P, zg7P, aMagg, ecc)
                             Geodesia.Calcola_con_7Parametri_Inverso(xg7P, yg7P, zg7P, xg, yg, zg, ds, txDM, tyDM, tzDM, rxDM, ryDM, rzDM)
                             Geodesia.Da_Geocentriche_a_Geografiche(xg, yg, zg, LL0, LAT0, Q0, eWGS, AsseMinoreWGS, AsseMaggioreWGS)
                         End If

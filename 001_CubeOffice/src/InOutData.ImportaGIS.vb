@@ -495,7 +495,7 @@ ProxScp:
     ''' written first because the placemarks refer to the "colorN" ids.
     ''' </summary>
     Public Function CreaFileKML(ByRef NomeFile As String, ByVal expGPSDATA As Boolean, ByVal expDB As Boolean, ByVal expFoto As Boolean, ByVal expCAD As Boolean, ByVal Alpha As String, ByVal Spess As String, ByVal TipoAlti As Short, ByVal idxLib As Short, ByVal Solo2D As Boolean, ByVal SiETRF2000 As Boolean) As Boolean
-        Using Writer As New StreamWriter(NomeFile, False, System.Text.Encoding.Default)
+        Using Writer As New StreamWriter(NomeFile, False, New System.Text.UTF8Encoding(False))
             Writer.WriteLine("<?xml version=" & """1.0""" & " encoding=" & """UTF-8""?>")
             Writer.WriteLine("<kml xmlns=" & """http://www.opengis.net/kml/2.2""" & ">")
             Writer.WriteLine("<Document>")

@@ -405,8 +405,8 @@ Public Class frmExpShape
                                     If PT.PointByIndex(LibrettiMisure(JJ).PuntiGPS(KK).GpsValido(NI)).Nome <> "" Then
                                         If LibrettiMisure(JJ).PuntiGPS(KK).gpsScheda(NI) = 0 And LibrettiMisure(JJ).PuntiGPS(KK).gpsPhoto(NI) = 0 Then
 
-                                            XGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lat
-                                            YGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lon
+                                            XGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lon
+                                            YGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lat
                                             ZGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Alt
 
                                             XP1 = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoord(NI).X
@@ -848,8 +848,8 @@ Public Class frmExpShape
                                         For JL = 1 To NumeroDBGPS
                                             If GPSDataBase(JL).Tipo = 0 And GPSDataBase(JL).NomeScheda = nomescheda And GPSDataBase(JL).IndLibretto = JJ And GPSDataBase(JL).IndBase = KK And GPSDataBase(JL).IndPunto = NI Then
 
-                                                XGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lat
-                                                YGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lon
+                                                XGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lon
+                                                YGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lat
                                                 ZGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Alt
 
                                                 XP1 = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoord(NI).X
@@ -1217,8 +1217,8 @@ Public Class frmExpShape
                                     If PT.PointByIndex(LibrettiMisure(JJ).PuntiGPS(KK).GpsValido(NI)).Nome <> "" Then
                                         If LibrettiMisure(JJ).PuntiGPS(KK).gpsPhoto(NI) > 0 Then
 
-                                            XGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lat
-                                            YGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lon
+                                            XGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lon
+                                            YGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Lat
                                             ZGPSg = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoordg(NI).Alt
 
                                             XP1 = LibrettiMisure(JJ).PuntiGPS(KK).gpsCoord(NI).X

@@ -185,4 +185,95 @@ Public Class GeoGisTests
         File.Delete(uscita)
     End Sub
 
+    ' Importa GeoGIS col sistema scelto (Italia, UTM 32N su ED50) e poi il comando di esportazione
+    ' (2028 Google Earth, 2029 SHAPE); le finestre del nome file e le altre si trattano in esporta.
+    Private Shared Sub ImportaInED50EdEsporta(ByVal comando As Integer, ByVal prima As Action, ByVal esporta As Func(Of Form, Boolean?))
+        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "geogis_" & Guid.NewGuid.ToString("N") & ".gps")
+        ScriveGps(nomeFile)
+        ConRito(Sub(f)
+                    Clic(f, "RibbonButtonImportaGeoGis")
+                    prima()
+                    f.InviaComando(Messaggio(comando), True)
+                End Sub, Function(d)
+                             If TypeOf d Is CubeOffice.FrmImpGeoGis Then
+                                 d.Controls.Find("txt_file", True).Cast(Of TextBox).First.Text = nomeFile
+                                 d.Controls.Find("RadioButtonDatumProiezione", True).Cast(Of RadioButton).First.Checked = True
+                                 Pulsante(d, "btnAvanti").PerformClick()
+                             ElseIf TypeOf d Is RefSystemDatum.Frm_refDatum Then
+                                 If Not d.Visible Then Return Nothing
+                                 Dim paese As ComboBox = d.Controls.Find("ComboBoxPaese", True).Cast(Of ComboBox).First
+                                 paese.SelectedIndex = paese.FindStringExact("Italy")
+                                 Dim sistema As ComboBox = d.Controls.Find("ComboBoxSistema", True).Cast(Of ComboBox).First
+                                 sistema.SelectedIndex = sistema.FindStringExact("UTM zone 32N / ED50")
+                                 Pulsante(d, "BtnOk").PerformClick()
+                             Else
+                                 Dim r As Boolean? = esporta(d)
+                                 If r.HasValue AndAlso r.Value Then Return True
+                                 If d.AcceptButton IsNot Nothing Then d.AcceptButton.PerformClick() Else Return False
+                             End If
+                             Return True
+                         End Function)
+        File.Delete(nomeFile)
+    End Sub
+
+    ' Google Earth con i punti GPS in ED50: un punto topografico fuori dai libretti e il vertice di un
+    ' triangolo nello stesso posto finiscono nel KML con la stessa posizione e la stessa altezza (la
+    ' separazione media dei punti GPS si aggiunge una volta sola)
+    <Fact>
+    Public Sub EsportazioneKML_PuntoFuoriLibrettoComeIlDisegno()
+        Dim kmz As String = Path.Combine(Path.GetTempPath(), "kml_" & Guid.NewGuid.ToString("N") & ".kmz")
+        Dim corrente As String = Environment.CurrentDirectory
+        ImportaInED50EdEsporta(2028, Sub()
+                                         Dim p As CubeDoc.CubePuntoTopo = Documento().GetPuntiTopo().AddNewPoint()
+                                         p.Nome = "P9" : p.Layer = 1
+                                         p.Pos = New CubeDoc.Types.co3d(657000, 4985000, 100)
+                                         Dim t As CubeDoc.Types.Disegno = Documento().GetEntDisPianta().AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Face3D)
+                                         t.Num = 3 : t.Layer = 1
+                                         ReDim t.Vertex(3)
+                                         t.Vertex(1) = p.Pos : t.Vertex(2).x = 657100 : t.Vertex(2).y = 4985000 : t.Vertex(3).x = 657000 : t.Vertex(3).y = 4985100
+                                     End Sub, Function(d)
+                                                  If TypeOf d Is CubeOffice.frmExpGoogle Then
+                                                      d.Controls.Find("txt_file", True).Cast(Of TextBox).First.Text = kmz
+                                                      d.Controls.Find("CheckBoxCAD", True).Cast(Of CheckBox).First.Checked = True
+                                                      Pulsante(d, "btnAvanti").PerformClick()
+                                                      Return True
+                                                  End If
+                                                  ' non apre il browser
+                                                  If d.Text = Messaggio(15113) Then d.Controls.OfType(Of Button).Last().PerformClick() : Return True
+                                                  Return Nothing
+                                              End Function)
+        Environment.CurrentDirectory = corrente
+        Dim righe As String()
+        Using z As New ICSharpCode.SharpZipLib.Zip.ZipFile(kmz), r As New StreamReader(z.GetInputStream(z.GetEntry(Path.GetFileName(Path.ChangeExtension(kmz, "kml")))))
+            righe = r.ReadToEnd.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        End Using
+        File.Delete(kmz)
+        Dim coordinate = Function(testo As String) testo.Replace("<coordinates>", "").Replace("</coordinates>", "").Trim.Split(","c).Select(Function(v) Double.Parse(v, Globalization.CultureInfo.InvariantCulture)).ToArray()
+        Dim punto As Double() = coordinate(righe.SkipWhile(Function(r) r.Trim <> "<name>P9</name>").First(Function(r) r.Contains("<coordinates>")))
+        Dim vertice As Double() = coordinate(righe.SkipWhile(Function(r) Not r.Contains("<name>Triangolo")).SkipWhile(Function(r) r.Trim <> "<coordinates>").ElementAt(1))
+        Assert.Equal(vertice(2), punto(2), 2)
+        Assert.Equal(vertice(0), punto(0), 9)
+        Assert.Equal(vertice(1), punto(1), 9)
+    End Sub
+
+    ' SHAPE dei punti GPS in latitudine e longitudine: la X del punto è la longitudine (11), la Y la
+    ' latitudine (45)
+    <Fact>
+    Public Sub EsportazioneShapeLatLon_XELaLongitudine()
+        Dim c As String = Path.Combine(Path.GetTempPath(), "shape_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(c)
+        ImportaInED50EdEsporta(2029, Sub()
+                                     End Sub, Function(d)
+                                                  If d.GetType.Name = "DialogForm" Then Return ScegliFile(d, Path.Combine(c, "rilievo.shp"))
+                                                  If Not TypeOf d Is CubeOffice.frmExpShape Then Return Nothing
+                                                  Pulsante(d, "ButtonFile").PerformClick()
+                                                  d.Controls.Find("CheckBoxLatLon", True).Cast(Of CheckBox).First.Checked = True
+                                                  Pulsante(d, "btnAvanti").PerformClick()
+                                                  Return True
+                                              End Function)
+        Dim punti = NetTopologySuite.IO.Esri.Shapefile.ReadAllGeometries(Path.Combine(c, "rilievo_" & Messaggio(15964) & ".shp"))
+        Assert.Equal({"11 45", "11 45"}, punti.Select(Function(p) p.Coordinate.X & " " & p.Coordinate.Y).ToArray())
+        Directory.Delete(c, True)
+    End Sub
+
 End Class
