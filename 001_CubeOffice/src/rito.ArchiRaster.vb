@@ -266,6 +266,7 @@ Partial Public Class rito
         Dim RaggioCerchio As Double
         Dim Az1 As Double
         Dim Az2 As Double
+        Dim AzM As Double
 
         Dim dx As Double
         Dim dy As Double
@@ -309,6 +310,16 @@ Partial Public Class rito
                     ' The sweep is kept in 0 to 2 pi. A start of 5.5 and an end of 0.5 give -5 + 2
                     ' pi, which is about 1.28.
                     If Az2 < 0 Then Az2 = (2 * Math.PI) + Az2
+                    ' When P2 lies outside the sweep from P1, the arc through it starts at the
+                    ' third point and takes the rest of the circle.
+                    fCAD.Azimut(P2Click.x - CentroCerchio.x, P2Click.y - CentroCerchio.y, AzM)
+                    fCAD.AzimutToDirez(AzM)
+                    If AzM < Az1 Then AzM = AzM + (2 * Math.PI)
+                    If AzM - Az1 > Az2 Then
+                        Az1 = Az1 + Az2
+                        If Az1 >= 2 * Math.PI Then Az1 = Az1 - (2 * Math.PI)
+                        Az2 = (2 * Math.PI) - Az2
+                    End If
 
                     ' numat is read before the arc is added, so the undo record holds the count to
                     ' return to. After the plus one it matches the count once the arc is in.
@@ -365,6 +376,8 @@ Partial Public Class rito
 
         Dim l As Double
         Dim Ang As Double
+        Dim AzM As Double
+        Dim ConPunto As Boolean
 
         If VarCmdS = 1 Then
             'richiede punto1------------------------------------------------------------------------------------------------------------------
@@ -390,8 +403,9 @@ Partial Public Class rito
             If EstraiCoordinate(StriCmd, Vert, TipoV, RaggioCerchio, "") Then
                 If RaggioCerchio = 0 Then
                     ' A zero radius means a point was given instead. That point becomes the middle
-                    ' of three, so the arc still runs from P1 to P2.
+                    ' of three, and P1 and P2 stay the ends of the arc.
                     fCAD.CerchioPer3Pti(P1Click.x, P1Click.y, Vert.x, Vert.y, P2Click.x, P2Click.y, CentroCerchio.x, CentroCerchio.y, RaggioCerchio)
+                    ConPunto = True
                 Else
                     dx = P2Click.x - P1Click.x
                     dy = P2Click.y - P1Click.y
@@ -433,6 +447,18 @@ Partial Public Class rito
                 fCAD.AzimutToDirez(Az2)
                 Az2 = Az2 - Az1
                 If Az2 < 0 Then Az2 = (2 * Math.PI) + Az2
+                ' When the given middle point lies outside the sweep from P1, the arc through it
+                ' starts at P2 and takes the rest of the circle.
+                If ConPunto Then
+                    fCAD.Azimut(Vert.x - CentroCerchio.x, Vert.y - CentroCerchio.y, AzM)
+                    fCAD.AzimutToDirez(AzM)
+                    If AzM < Az1 Then AzM = AzM + (2 * Math.PI)
+                    If AzM - Az1 > Az2 Then
+                        Az1 = Az1 + Az2
+                        If Az1 >= 2 * Math.PI Then Az1 = Az1 - (2 * Math.PI)
+                        Az2 = (2 * Math.PI) - Az2
+                    End If
+                End If
                 ' Sweeps below Teta are refused before any undo record is written.
                 If Math.Abs(Az2) < Teta Then
                     MessageBox.Show(MsgLoader.GetMsg(1699), MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -1618,6 +1618,15 @@ Partial Public Class rito
                                 AzimutToDirez(ApL)
                                 ApL = ApL - ApA
                                 If ApL < 0 Then ApL = 2 * PI + ApL
+                                ' When P2 lies outside the sweep from P1, the arc through it
+                                ' starts at the cursor and takes the rest of the circle.
+                                Azimut(P2Click.x - VertiXG, P2Click.y - VertiYG, Ang)
+                                AzimutToDirez(Ang)
+                                If Ang < ApA Then Ang = Ang + 2 * PI
+                                If Ang - ApA > ApL Then
+                                    ApA = ApA + ApL
+                                    ApL = 2 * PI - ApL
+                                End If
 
                                 PensG.DashStyle = Drawing2D.DashStyle.Dash
                                 BufferGraphicTemp.DrawArc( _
@@ -1760,6 +1769,15 @@ Partial Public Class rito
                                 AzimutToDirez(ApL)
                                 ApL = ApL - ApA
                                 If ApL < 0 Then ApL = 2 * PI + ApL
+                                ' When the cursor lies outside the sweep from P1, the arc
+                                ' through it starts at P2 and takes the rest of the circle.
+                                Azimut(PuntoLatente.x - VertiXG, PuntoLatente.y - VertiYG, Ang)
+                                AzimutToDirez(Ang)
+                                If Ang < ApA Then Ang = Ang + 2 * PI
+                                If Ang - ApA > ApL Then
+                                    ApA = ApA + ApL
+                                    ApL = 2 * PI - ApL
+                                End If
 
                                 PensG.DashStyle = Drawing2D.DashStyle.Dash
                                 BufferGraphicTemp.DrawArc( _

@@ -281,9 +281,10 @@ Partial Public Class rito
                 End If
                 '
             ElseIf StriCmd = MsgLoader.GetMsg(1064) Then 'ANNULLA
-                ' The arrays are not shrunk here; the next added point ReDims to the same bound
-                ' and overwrites this slot.
+                ' The arrays are shrunk as in the step-3 undo, so ending the input hands over
+                ' only the points kept.
                 NumVC = NumVC - 1
+                ReDim Preserve CoordAssX(NumVC), CoordAssY(NumVC), CoordAssZ(NumVC), CoordRelX(NumVC), CoordRelY(NumVC), CoordRelZ(NumVC), PesiPti(NumVC), VettPuntiCont(NumVC)
                 LblIstruz.Text = MsgLoader.GetMsg(1062) & " " & (NumVC + 1).ToString.Trim & " " & MsgLoader.GetMsg(1065)
                 VarCmdS = 3
                 VarCmdOpDef = MsgLoader.GetMsg(825) 'Esci

@@ -271,4 +271,28 @@ Public Class ModificheCADTests
         Assert.Equal(etichetta, punto.Etichetta)
     End Sub
 
+    ' il punto a metà dell'arco memorizzato: centro, raggio, direzione iniziale e ampiezza (in senso orario)
+    Private Shared Function MezzoArco(ByVal arco As CubeDoc.Types.Disegno) As String
+        Dim a As Double = arco.Vertex(2).y + arco.Vertex(2).z / 2 + Math.PI / 2
+        Return Math.Round(arco.Vertex(1).x + arco.Vertex(2).x * Math.Sin(a), 3) & "," & Math.Round(arco.Vertex(1).y + arco.Vertex(2).x * Math.Cos(a), 3)
+    End Function
+
+    ' arco per tre punti scelti in senso antiorario (destra, alto, sinistra): passa per il punto di mezzo
+    <Fact>
+    Public Sub Arco3Punti_AntiorarioPassaPerIlSecondo()
+        Using f As CubeOffice.rito = NuovoRito()
+            Comando(f, 26, "60,50", "50,60", "40,50")
+            Assert.Equal("50,60", MezzoArco(Entita().EntDisPiantaByIndex(Entita().GetCount())))
+        End Using
+    End Sub
+
+    ' arco da inizio e fine col punto di mezzo al posto del raggio, in senso antiorario: passa per quel punto
+    <Fact>
+    Public Sub ArcoInizioFine_PuntoDiMezzoAntiorario()
+        Using f As CubeOffice.rito = NuovoRito()
+            Comando(f, 1239, "60,50", "40,50", "50,60")
+            Assert.Equal("50,60", MezzoArco(Entita().EntDisPiantaByIndex(Entita().GetCount())))
+        End Using
+    End Sub
+
 End Class

@@ -53,4 +53,22 @@ Public Class RapportoGeoreferenziazioneTests
         Return righe
     End Function
 
+    ' l'annulla mentre si attende il punto reale del terzo punto, poi fine: la finestra ha i due punti tenuti
+    <Fact>
+    Public Sub AnnullaAlPuntoReale_LaFinestraHaSoloIPuntiTenuti()
+        Dim nomi As String() = Nothing
+        Dim testi As New List(Of String)
+        Globali.GetField("Annulla").SetValue(Nothing, False)
+        ConRito(Sub(f)
+                    RasterSottoMonoTests.NuovoRaster(Path.Combine(RasterSottoMonoTests.Cartella(), "a.png"), 0, 0)
+                    RasterSottoMonoTests.Comandi(f, 1262, "10,10", "100", "0,0", "5000,6000", "40,0", "5080,6000", "40,20", Messaggio(1064), Messaggio(1733))
+                End Sub, Function(d)
+                             If d.GetType.Name <> "frm_trasf_coord" Then Return RasterSottoMonoTests.Rispondi(testi, d)
+                             If Not d.Visible Then Return Nothing
+                             nomi = CType(d.Controls.Find("ListaPunti", True)(0), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
+                             Return False
+                         End Function)
+        Assert.Equal({"GENERICO1", "GENERICO2"}, nomi)
+    End Sub
+
 End Class
