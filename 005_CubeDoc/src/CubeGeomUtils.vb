@@ -54,16 +54,17 @@ Public Module CubeGeomUtils
          xPf = ((Punti(i + 1).x - xpt) * Math.Cos(angolo1)) + _
                ((Punti(i + 1).y - ypt) * Math.Sin(angolo1))
          ' These are the next vertex's coordinates in a frame rotated by angolo1. Atan2 then gives
-         ' the signed angle that edge i to i+1 subtends at the point, in (-π, π].
+         ' the signed angle that edge i to i+1 subtends at the point, in [-π, π].
          yPf = ((Punti(i + 1).y - ypt) * Math.Cos(angolo1)) - _
                ((Punti(i + 1).x - xpt) * Math.Sin(angolo1))
 
          angolo2 = Math.Atan2(yPf, xPf)
 
-         ' Atan2 returns exactly π only when yPf is zero and xPf is negative, that is, when the
-         ' point lies on the segment between the two vertices. The comparison is exact, with no
-         ' tolerance.
-         If angolo2 = Math.PI Then
+         ' Atan2 returns π or -π only when xPf is negative and yPf is zero or a rounding residue,
+         ' that is, when the point lies on the segment between the two vertices. The residue's
+         ' sign picks the one or the other: an edge running toward +x gives -π. The comparison is
+         ' exact, with no tolerance.
+         If Math.Abs(angolo2) = Math.PI Then
             PtoInside = 3
             Exit Function
          Else
@@ -145,7 +146,7 @@ Public Module CubeGeomUtils
 
          ' The same return codes as the array overload apply: 3 for a point on an edge, 4 for a
          ' point inside, 1 for a total angle below Teta, and 0 otherwise.
-         If angolo2 = Math.PI Then
+         If Math.Abs(angolo2) = Math.PI Then
             PtoInside = 3
             Exit Function
          Else

@@ -892,7 +892,7 @@ Public Class CubeRefSys
         Nord = Nord - Pnord
 
         Dim azimut As Double
-        Dim corr As Double = Math.Abs(Est * Nord / (6 * EE0 * R0))
+        Dim corr As Double = Est * Nord / (6 * EE0 * R0)
         DE1 = Est + corr * Nord
         Dn1 = Nord - 2 * corr * Est
         Dim r1 As Double = Math.Sqrt((Est + corr * Nord) ^ 2 + (Nord - 2 * corr * Est) ^ 2)
@@ -912,7 +912,7 @@ Public Class CubeRefSys
 
         ' Third-order series in r1 and azimuth around the origin point. Results are in radians
         ' until the next two lines. Accuracy drops with distance from the origin.
-        Latitudine = LatPt + r1 * cosAz / R0 + r1 * r1 * SinF0 / (2 * R0) * (sinAzQ / (EE0 * cosf) + 3 * E02 * cosf * cosAz * cosAz / (R0 * (1 - E02 * SinF0 * SinF0))) - r1 * r1 * r1 * sinAzQ * cosf / (6 * R0 * R0 * R0) * (1 + 3 * tanF * tanF)
+        Latitudine = LatPt + r1 * cosAz / R0 - r1 * r1 * SinF0 / (2 * R0) * (sinAzQ / (EE0 * cosf) + 3 * E02 * cosf * cosAz * cosAz / (R0 * (1 - E02 * SinF0 * SinF0))) - r1 * r1 * r1 * sinAzQ * cosf / (6 * R0 * R0 * R0) * (1 + 3 * tanF * tanF)
         Longitudine = LonPt + r1 * sinAz / (EE0 * cosf) + r1 * r1 * SinF0 * sin2Az / (2 * EE0 * EE0 * cos2F) + r1 * r1 * r1 / (6 * EE0 * EE0 * cosf) * (sin2Az * cosAz / R0 + 2 * tanF * tanF * sin3Az / EE0)
         Latitudine *= 180 / Math.PI
         Longitudine *= 180 / Math.PI

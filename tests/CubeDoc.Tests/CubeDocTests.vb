@@ -310,6 +310,41 @@ Public Class CubeDocTests
     End Sub
 
     <Fact>
+    Public Sub PointMidwayOnAnEastwardEdge_IsOnTheEdge()
+        ' (5, 0) lies halfway along the edge from (0, 0) to (10, 0), which runs toward +x;
+        ' the array is read from index 1 and repeats its first vertex at the end
+        Dim arr() As co2d = {P(0, 0), P(0, 0), P(10, 0), P(0, 10), P(0, 0)}
+        Assert.Equal(3S, CubeGeomUtils.PtoInside(arr, 4, 5, 0, 0.001))
+        Dim tri As New List(Of co3d) From {New co3d(0, 0, 0), New co3d(10, 0, 0), New co3d(0, 10, 0)}
+        Assert.Equal(3S, CubeGeomUtils.PtoInside(tri, 5, 0, 0.001))
+    End Sub
+
+    <Fact>
+    Public Sub LocalReferenceSystem_PointNorthWestOfTheOrigin_ComesBackAsItsNorthEastMirror()
+        ' origin 45N 9E at grid (1000, 2000); points about 5 km north and 5 km east or west of it.
+        ' The grid is symmetric about the origin's meridian, so the west point's round trip
+        ' must miss by what the east point's misses, mirrored, and neither by a centimetre.
+        Dim rs As New CubeRefSys(CubeRefSys.RefSysTypeEnum.rstLocal)
+        Dim prm = rs.GetRefSysParams(True)
+        prm.gps_local.EstPt = 1000
+        prm.gps_local.NordPt = 2000
+        rs.SetRefSysParams(prm)
+        Dim miss(1) As co2d
+        For k = 0 To 1
+            Dim lon = If(k = 0, 9.0636, 8.9364)
+            Dim grid As New co3d
+            Assert.True(rs.ConvertGPSLLHToGrid(45.045, lon, 0, grid))
+            Dim back As New co3g
+            Assert.True(rs.ConvertGridToGPSLLH(grid, back))
+            ' in metres, about 111 km a degree of latitude and 78.6 km a degree of longitude here
+            miss(k) = P((back.Lon - lon) * 78600, (back.Lat - 45.045) * 111000)
+        Next
+        Assert.InRange(Math.Abs(miss(0).y), 0, 0.01)
+        Assert.InRange(Math.Abs(miss(1).x + miss(0).x), 0, 0.0001)
+        Assert.InRange(Math.Abs(miss(1).y - miss(0).y), 0, 0.0001)
+    End Sub
+
+    <Fact>
     Public Sub HalfCircleArc_LimitsTakeInItsBulge()
         ' centre (100, 200), radius 10, from 0 through pi: drawn at x = r cos a, y = -r sin a
         Dim arc As Disegno = NewDoc().GetEntDisPianta().AddNewEntityOfType(EntityTypeEnum.Arc)
