@@ -847,7 +847,7 @@ Public Class CubeRefSys
         E02 = (AsseMaggioreB * AsseMaggioreB - AsseMinoreB * AsseMinoreB) / (AsseMaggioreB * AsseMaggioreB)
 
         If mParams.gps_local.GeodeticheRettInQuota Then
-            AsseMaggioreLoc = AsseMaggioreB + hEllPt
+            AsseMaggioreLoc = AsseMaggioreB + mParams.gps_local.QuotaMedia
             AsseMinoreLoc = If(invSchiacciamento <> 0, AsseMaggioreLoc * (1 - 1 / invSchiacciamento), AsseMaggioreLoc)
             E02 = (AsseMaggioreLoc * AsseMaggioreLoc - AsseMinoreLoc * AsseMinoreLoc) / (AsseMaggioreLoc * AsseMaggioreLoc)
         Else
@@ -858,9 +858,9 @@ Public Class CubeRefSys
         SinF0 = Math.Sin(LatPt)
         Cosf0 = Math.Sqrt(1 - E02 * SinF0 * SinF0)
 
-        R0 = AsseMaggioreLoc * (1 - E02) / (Cosf0 * Cosf0 * Cosf0)
+        R0 = AsseMaggioreB * (1 - E02) / (Cosf0 * Cosf0 * Cosf0)
 
-        EE0 = AsseMaggioreLoc / (Cosf0)
+        EE0 = AsseMaggioreB / (Cosf0)
 
         Dim Pest As Double
         Dim Pnord As Double
@@ -874,9 +874,9 @@ Public Class CubeRefSys
         Pest = mParams.gps_local.EstPt
         Pnord = mParams.gps_local.NordPt
         If mParams.gps_local.GeodeticheRettInQuota Then
-            ' The height offset depends on the same mode flag as the ellipsoid above. Both
-            ' must agree with the settings used when the grid values were produced.
-            quotapt = mParams.gps_local.QuotaMedia - mParams.gps_local.QuotaPt
+            ' The height offset undoes the forward one, which takes the origin's stored
+            ' ellipsoidal height in either mode; the mean height only raises the ellipsoid.
+            quotapt = hEllPt - mParams.gps_local.QuotaPt
         Else
             quotapt = hEllPt - mParams.gps_local.QuotaPt
 
@@ -905,8 +905,9 @@ Public Class CubeRefSys
         Dim sin3Az As Double = Math.Sin(azimut * 3)
 
         If mParams.gps_local.GeodeticheRettInQuota Then
-            ' In heights-in-plane mode, distances were measured on the raised ellipsoid, so
-            ' they are scaled back by a / (a + QuotaMedia) before the series.
+            ' In heights-in-plane mode, distances were measured on the ellipsoid raised by
+            ' QuotaMedia, so they are scaled back by a / (a + QuotaMedia) before the series,
+            ' whose radii are those of the base ellipsoid.
             r1 *= AsseMaggioreB / AsseMaggioreLoc
         End If
 

@@ -320,6 +320,29 @@ Public Class CubeDocTests
     End Sub
 
     <Fact>
+    Public Sub LocalReferenceSystem_HeightsInPlane_GridComesBackToTheSamePoint()
+        ' the plane on the ellipsoid raised by a 2000 m mean height; the origin at 50 m
+        ' ellipsoidal and 100 m local height, so a point at 300 m lies at 350 m on the grid
+        Dim rs As New CubeRefSys(CubeRefSys.RefSysTypeEnum.rstLocal)
+        Dim prm = rs.GetRefSysParams(True)
+        prm.gps_local.EstPt = 1000
+        prm.gps_local.NordPt = 2000
+        prm.gps_local.GeodeticheRettInQuota = True
+        prm.gps_local.hEllPt = 50
+        prm.gps_local.QuotaMedia = 2000
+        prm.gps_local.QuotaPt = 100
+        rs.SetRefSysParams(prm)
+        Dim grid As New co3d
+        Assert.True(rs.ConvertGPSLLHToGrid(45.045, 9.0636, 300, grid))
+        Assert.Equal(350.0, grid.z, 6)
+        Dim back As New co3g
+        Assert.True(rs.ConvertGridToGPSLLH(grid, back))
+        Assert.InRange(Math.Abs(back.Lon - 9.0636) * 78600, 0, 0.01)
+        Assert.InRange(Math.Abs(back.Lat - 45.045) * 111000, 0, 0.01)
+        Assert.Equal(300.0, back.Alt, 6)
+    End Sub
+
+    <Fact>
     Public Sub LocalReferenceSystem_PointNorthWestOfTheOrigin_ComesBackAsItsNorthEastMirror()
         ' origin 45N 9E at grid (1000, 2000); points about 5 km north and 5 km east or west of it.
         ' The grid is symmetric about the origin's meridian, so the west point's round trip
