@@ -1557,8 +1557,8 @@ Public Class frm_CalcoliTopografici
         btn_report.Visible = False
         btn_ripete.Visible = False
         btnAvanti.Enabled = True
-        ' lst_verticiIndirizzi is not cleared here.
         lst_vertici.Items.Clear()
+        lst_verticiIndirizzi.Items.Clear()
 
         lst_nonCalcolate.Items.Clear()
         lbl_avvisoOrientamenti.Text = ""
