@@ -1196,8 +1196,7 @@ Partial Public Class InOutData
 
 
             ' If GPSDataBase or GPSPhoto is Nothing, GetUpperBound throws. The empty Catch then
-            ' drops the rest of this part, and the save goes on with the reference system. Photos
-            ' are only considered when the database has at least one entry.
+            ' drops the rest of this part, and the save goes on with the reference system.
             If GPSDataBase.GetUpperBound(0) > 0 Then
                 sw.WriteLine("[database]")    '28-ok-
                 sw.WriteLine("dm" & ControlChars.SOH & GPSDataBase.GetUpperBound(0).ToString().Trim())    '28
@@ -1213,22 +1212,22 @@ Partial Public Class InOutData
                                  GPSDataBase(j).Delete.ToString())    '28
                 Next j
                 sw.WriteLine("eob" & ControlChars.SOH & 0)
+            End If
 
-                If GPSPhoto.GetUpperBound(0) > 0 Then
-                    sw.WriteLine("[fotografie]")    '28-ok-
-                    sw.WriteLine("dm" & ControlChars.SOH & GPSPhoto.GetUpperBound(0).ToString().Trim())    '28
-                    For j = 1 To GPSPhoto.GetUpperBound(0)
-                        ' Both Tipo and Delete are written as integers, whereas the database
-                        ' section writes Delete with ToString.
-                        sw.WriteLine("co" & ControlChars.SOH & CType(GPSPhoto(j).Tipo, Integer) & ControlChars.SOH &
-                                     GPSPhoto(j).IndLibretto.ToString().Trim() & ControlChars.SOH &
-                                     GPSPhoto(j).IndBase.ToString().Trim() & ControlChars.SOH &
-                                     GPSPhoto(j).IndPunto.ToString().Trim() & ControlChars.SOH &
-                                     GPSPhoto(j).Photo.Trim() & ControlChars.SOH &
-                                     CType(GPSPhoto(j).Delete, Integer))    '28
-                    Next j
-                    sw.WriteLine("eob" & ControlChars.SOH & 0)
-                End If
+            If GPSPhoto.GetUpperBound(0) > 0 Then
+                sw.WriteLine("[fotografie]")    '28-ok-
+                sw.WriteLine("dm" & ControlChars.SOH & GPSPhoto.GetUpperBound(0).ToString().Trim())    '28
+                For j = 1 To GPSPhoto.GetUpperBound(0)
+                    ' Both Tipo and Delete are written as integers, whereas the database
+                    ' section writes Delete with ToString.
+                    sw.WriteLine("co" & ControlChars.SOH & CType(GPSPhoto(j).Tipo, Integer) & ControlChars.SOH &
+                                 GPSPhoto(j).IndLibretto.ToString().Trim() & ControlChars.SOH &
+                                 GPSPhoto(j).IndBase.ToString().Trim() & ControlChars.SOH &
+                                 GPSPhoto(j).IndPunto.ToString().Trim() & ControlChars.SOH &
+                                 GPSPhoto(j).Photo.Trim() & ControlChars.SOH &
+                                 CType(GPSPhoto(j).Delete, Integer))    '28
+                Next j
+                sw.WriteLine("eob" & ControlChars.SOH & 0)
             End If
 
         Catch ex As Exception

@@ -350,6 +350,7 @@ Public Class frm_traslaPunti
 
                 Catch ex As Exception
                     Me.Cursor = Cursors.Default
+                    MessageBox.Show(ex.Message, MsgLoader.GetMsg(458), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             End If

@@ -117,6 +117,39 @@ Public Class SalvaApriLavoroTests
         End Sub)
     End Sub
 
+    ' una fotografia GPS senza schede del database (come le porta l'import Cube-a) si riapre col lavoro
+    <Fact>
+    Public Sub FotoSenzaSchede_SiRiapreColLavoro()
+        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "lavoro_" & Guid.NewGuid.ToString("N") & ".thp")
+        Dim valori As Dictionary(Of String, Object) = ValoriImpostazioni()
+        Dim gps As Type = Globali.Assembly.GetType("CubeOffice.var_globalGPS")
+        Dim foto As FieldInfo = gps.GetField("GPSPhoto", Privato)
+        ConRito(Sub(f)
+            Dim vuoto As Array = Array.CreateInstance(foto.FieldType.GetElementType(), 1)
+            Dim una As Array = Array.CreateInstance(foto.FieldType.GetElementType(), 2)
+            Dim ph As ValueType = CType(una.GetValue(1), ValueType)
+            ph.GetType().GetField("Photo").SetValue(ph, "/foto/P1.jpg")
+            una.SetValue(ph, 1)
+            gps.GetField("GPSDataBase", Privato).SetValue(Nothing, Array.CreateInstance(gps.GetField("GPSDataBase", Privato).FieldType.GetElementType(), 1))
+            foto.SetValue(Nothing, una)
+            SenzaModali(Sub()
+                            Try
+                                GetType(CubeOffice.rito).GetMethod("SalvaLavoro", Privato).Invoke(f, {nomeFile, False, 1S})
+                                foto.SetValue(Nothing, vuoto)
+                                GetType(CubeOffice.rito).GetMethod("ApriFileRecente", Privato).Invoke(f, {nomeFile})
+                            Finally
+                                File.Delete(nomeFile)
+                                File.Delete(Path.ChangeExtension(nomeFile, "tbk"))
+                                RipristinaImpostazioni(valori)
+                            End Try
+                        End Sub)
+            Dim riaperte As Array = CType(foto.GetValue(Nothing), Array)
+            foto.SetValue(Nothing, vuoto)
+            Assert.Equal(1, riaperte.GetUpperBound(0))
+            Assert.Equal("/foto/P1.jpg", riaperte.GetValue(1).GetType().GetField("Photo").GetValue(riaperte.GetValue(1)))
+        End Sub)
+    End Sub
+
     ' il layer 1 "non stampare", salvato e riaperto, resta "non stampare"
     <Fact>
     Public Sub LayerNonStampabile_SiRiapreNonStampabile()
