@@ -74,68 +74,51 @@ Public Class EsportazioniImportazioniTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub ImportazioneDEM_QuoteTutteSopraZero_MinimoEMassimo()
+    ' importa la griglia ASCII data in un elenco dei DEM vuoto; l'elenco di prima torna com'era
+    Private Shared Function ImportaDEM(ByVal righe As String(), ByRef idN As Short) As CubeDoc.Types.DEM
         Dim nome As String = Path.Combine(Path.GetTempPath(), "dem_" & Guid.NewGuid.ToString("N") & ".asc")
-        File.WriteAllLines(nome, {"ncols 3", "nrows 3", "xllcorner 1000", "yllcorner 2000", "cellsize 10", "NODATA_value -9999",
-                                  "200 210 220", "230 240 250", "260 -9999 255"})
+        File.WriteAllLines(nome, righe)
         Dim campo As FieldInfo = Globali.GetField("ThpDEM", Privato)
         Dim salvato As Object = campo.GetValue(Nothing)
         Try
             campo.SetValue(Nothing, New CubeDoc.Types.DEM(0) {})
-            Dim idN As Short = 0
-            Call New CubeOffice.InOutData().ImportaDEMascPuglia(nome, "collina", idN)
-            Assert.Equal(1S, idN)
-            Dim dem As CubeDoc.Types.DEM = CType(campo.GetValue(Nothing), CubeDoc.Types.DEM())(idN)
-            Assert.Equal(200.0F, dem.quotaMIN)
-            Assert.Equal(260.0F, dem.quotaMAX)
-            ' la cella senza dato prende la quota minima
-            Assert.Equal(200.0F, dem.quotaM(2, 1))
+            Call New CubeOffice.InOutData().ImportaDEMascPuglia(nome, "dem", idN)
+            Return CType(campo.GetValue(Nothing), CubeDoc.Types.DEM())(idN)
         Finally
             campo.SetValue(Nothing, salvato)
             File.Delete(nome)
         End Try
+    End Function
+
+    <Fact>
+    Public Sub ImportazioneDEM_QuoteTutteSopraZero_MinimoEMassimo()
+        Dim idN As Short = 0
+        Dim dem As CubeDoc.Types.DEM = ImportaDEM({"ncols 3", "nrows 3", "xllcorner 1000", "yllcorner 2000", "cellsize 10", "NODATA_value -9999",
+                                                  "200 210 220", "230 240 250", "260 -9999 255"}, idN)
+        Assert.Equal(1S, idN)
+        Assert.Equal(200.0F, dem.quotaMIN)
+        Assert.Equal(260.0F, dem.quotaMAX)
+        ' la cella senza dato prende la quota minima
+        Assert.Equal(200.0F, dem.quotaM(2, 1))
     End Sub
 
     ' una griglia col centro della cella in basso a sinistra (XLLCENTER) ha l'origine mezza cella più in basso
     ' e a sinistra, nell'angolo come con XLLCORNER
     <Fact>
     Public Sub ImportazioneDEM_CentroDellaCella_OrigineNellAngolo()
-        Dim nome As String = Path.Combine(Path.GetTempPath(), "dem_" & Guid.NewGuid.ToString("N") & ".asc")
-        File.WriteAllLines(nome, {"ncols 3", "nrows 2", "xllcenter 1005", "yllcenter 2005", "cellsize 10", "NODATA_value -9999",
-                                  "1 2 3", "4 5 6"})
-        Dim campo As FieldInfo = Globali.GetField("ThpDEM", Privato)
-        Dim salvato As Object = campo.GetValue(Nothing)
-        Try
-            campo.SetValue(Nothing, New CubeDoc.Types.DEM(0) {})
-            Call New CubeOffice.InOutData().ImportaDEMascPuglia(nome, "centro", 0S)
-            Dim dem As CubeDoc.Types.DEM = CType(campo.GetValue(Nothing), CubeDoc.Types.DEM())(1)
-            Assert.Equal({1000.0, 2000.0}, {dem.Origine.x, dem.Origine.y})
-        Finally
-            campo.SetValue(Nothing, salvato)
-            File.Delete(nome)
-        End Try
+        Dim dem As CubeDoc.Types.DEM = ImportaDEM({"ncols 3", "nrows 2", "xllcenter 1005", "yllcenter 2005", "cellsize 10", "NODATA_value -9999",
+                                                  "1 2 3", "4 5 6"}, 0S)
+        Assert.Equal({1000.0, 2000.0}, {dem.Origine.x, dem.Origine.y})
     End Sub
 
     ' DEM costiero: una quota vera 0 resta 0, solo la cella senza dato prende la quota minima (-5)
     <Fact>
     Public Sub ImportazioneDEM_QuotaZeroENegativa_SoloLaCellaSenzaDatoAlMinimo()
-        Dim nome As String = Path.Combine(Path.GetTempPath(), "dem_" & Guid.NewGuid.ToString("N") & ".asc")
-        File.WriteAllLines(nome, {"ncols 3", "nrows 2", "xllcorner 0", "yllcorner 0", "cellsize 10", "NODATA_value -9999",
-                                  "0 -5 10", "-9999 3 7"})
-        Dim campo As FieldInfo = Globali.GetField("ThpDEM", Privato)
-        Dim salvato As Object = campo.GetValue(Nothing)
-        Try
-            campo.SetValue(Nothing, New CubeDoc.Types.DEM(0) {})
-            Call New CubeOffice.InOutData().ImportaDEMascPuglia(nome, "costa", 0S)
-            Dim dem As CubeDoc.Types.DEM = CType(campo.GetValue(Nothing), CubeDoc.Types.DEM())(1)
-            ' la prima riga del file è quella in alto (jj = 2)
-            Assert.Equal({0.0F, -5.0F, -5.0F}, {dem.quotaM(1, 2), dem.quotaM(2, 2), dem.quotaM(1, 1)})
-            Assert.Equal(-5.0F, dem.quotaMIN)
-        Finally
-            campo.SetValue(Nothing, salvato)
-            File.Delete(nome)
-        End Try
+        Dim dem As CubeDoc.Types.DEM = ImportaDEM({"ncols 3", "nrows 2", "xllcorner 0", "yllcorner 0", "cellsize 10", "NODATA_value -9999",
+                                                  "0 -5 10", "-9999 3 7"}, 0S)
+        ' la prima riga del file è quella in alto (jj = 2)
+        Assert.Equal({0.0F, -5.0F, -5.0F}, {dem.quotaM(1, 2), dem.quotaM(2, 2), dem.quotaM(1, 1)})
+        Assert.Equal(-5.0F, dem.quotaMIN)
     End Sub
 
     ' Importa DXF: una POLYLINE di 4 vertici coi primi due coincidenti resta una polilinea di 4 vertici

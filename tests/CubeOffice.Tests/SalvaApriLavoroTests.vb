@@ -55,6 +55,23 @@ Public Class SalvaApriLavoroTests
         If cambiate.Count > 0 Then Impostazioni().Save()
     End Sub
 
+    ' salva il lavoro con SalvaLavoro, esegue nuovo (il lavoro cambiato come da un lavoro nuovo) e riapre il file
+    ' con ApriFileRecente; nessuna finestra modale doveva aprirsi, e le impostazioni tornano valori
+    Private Shared Sub SalvaERiapre(ByVal f As CubeOffice.rito, ByVal valori As Dictionary(Of String, Object), ByVal nuovo As Action)
+        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "lavoro_" & Guid.NewGuid.ToString("N") & ".thp")
+        SenzaModali(Sub()
+                        Try
+                            GetType(CubeOffice.rito).GetMethod("SalvaLavoro", Privato).Invoke(f, {nomeFile, False, 1S})
+                            nuovo()
+                            GetType(CubeOffice.rito).GetMethod("ApriFileRecente", Privato).Invoke(f, {nomeFile})
+                        Finally
+                            File.Delete(nomeFile)
+                            File.Delete(Path.ChangeExtension(nomeFile, "tbk"))
+                            RipristinaImpostazioni(valori)
+                        End Try
+                    End Sub)
+    End Sub
+
     Private Shared Function NuovaLinea(ByVal ents As CubeDoc.CubeEntDisPianta, ByVal colore As Short, ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As CubeDoc.Types.Disegno
         Dim l As CubeDoc.Types.Disegno = ents.AddNewEntityOfType(CubeDoc.Types.EntityTypeEnum.Line)
         l.Colore = colore
@@ -73,7 +90,6 @@ Public Class SalvaApriLavoroTests
 
     <Fact>
     Public Sub LavoroSalvato_SiRiapreUguale()
-        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "lavoro_" & Guid.NewGuid.ToString("N") & ".thp")
         Dim valori As Dictionary(Of String, Object) = ValoriImpostazioni()
         ConRito(Sub(f)
             Dim ents As CubeDoc.CubeEntDisPianta = Documento().GetEntDisPianta()
@@ -91,19 +107,11 @@ Public Class SalvaApriLavoroTests
             Next
             Dim attesi As String() = Enumerable.Range(1, ents.GetCount()).Select(Function(i) Descrivi(ents.EntDisPiantaByIndex(i))).ToArray()
 
-            SenzaModali(Sub()
-                            Try
-                                GetType(CubeOffice.rito).GetMethod("SalvaLavoro", Privato).Invoke(f, {nomeFile, False, 1S})
-                                ' lavoro nuovo, poi il file riaperto
-                                ents.DeleteAll()
-                                punti.DeleteAll()
-                                GetType(CubeOffice.rito).GetMethod("ApriFileRecente", Privato).Invoke(f, {nomeFile})
-                            Finally
-                                File.Delete(nomeFile)
-                                File.Delete(Path.ChangeExtension(nomeFile, "tbk"))
-                                RipristinaImpostazioni(valori)
-                            End Try
-                        End Sub)
+            ' lavoro nuovo, poi il file riaperto
+            SalvaERiapre(f, valori, Sub()
+                                        ents.DeleteAll()
+                                        punti.DeleteAll()
+                                    End Sub)
 
             ents = Documento().GetEntDisPianta()
             punti = Documento().GetPuntiTopo()
@@ -120,7 +128,6 @@ Public Class SalvaApriLavoroTests
     ' una fotografia GPS senza schede del database (come le porta l'import Cube-a) si riapre col lavoro
     <Fact>
     Public Sub FotoSenzaSchede_SiRiapreColLavoro()
-        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "lavoro_" & Guid.NewGuid.ToString("N") & ".thp")
         Dim valori As Dictionary(Of String, Object) = ValoriImpostazioni()
         Dim gps As Type = Globali.Assembly.GetType("CubeOffice.var_globalGPS")
         Dim foto As FieldInfo = gps.GetField("GPSPhoto", Privato)
@@ -132,17 +139,7 @@ Public Class SalvaApriLavoroTests
             una.SetValue(ph, 1)
             gps.GetField("GPSDataBase", Privato).SetValue(Nothing, Array.CreateInstance(gps.GetField("GPSDataBase", Privato).FieldType.GetElementType(), 1))
             foto.SetValue(Nothing, una)
-            SenzaModali(Sub()
-                            Try
-                                GetType(CubeOffice.rito).GetMethod("SalvaLavoro", Privato).Invoke(f, {nomeFile, False, 1S})
-                                foto.SetValue(Nothing, vuoto)
-                                GetType(CubeOffice.rito).GetMethod("ApriFileRecente", Privato).Invoke(f, {nomeFile})
-                            Finally
-                                File.Delete(nomeFile)
-                                File.Delete(Path.ChangeExtension(nomeFile, "tbk"))
-                                RipristinaImpostazioni(valori)
-                            End Try
-                        End Sub)
+            SalvaERiapre(f, valori, Sub() foto.SetValue(Nothing, vuoto))
             Dim riaperte As Array = CType(foto.GetValue(Nothing), Array)
             foto.SetValue(Nothing, vuoto)
             Assert.Equal(1, riaperte.GetUpperBound(0))
@@ -153,21 +150,10 @@ Public Class SalvaApriLavoroTests
     ' il layer 1 "non stampare", salvato e riaperto, resta "non stampare"
     <Fact>
     Public Sub LayerNonStampabile_SiRiapreNonStampabile()
-        Dim nomeFile As String = Path.Combine(Path.GetTempPath(), "lavoro_" & Guid.NewGuid.ToString("N") & ".thp")
         Dim valori As Dictionary(Of String, Object) = ValoriImpostazioni()
         ConRito(Sub(f)
             Documento().GetLayers().LayerByIndex(1).no_print = True
-            SenzaModali(Sub()
-                            Try
-                                GetType(CubeOffice.rito).GetMethod("SalvaLavoro", Privato).Invoke(f, {nomeFile, False, 1S})
-                                Documento().GetLayers().LayerByIndex(1).no_print = False
-                                GetType(CubeOffice.rito).GetMethod("ApriFileRecente", Privato).Invoke(f, {nomeFile})
-                            Finally
-                                File.Delete(nomeFile)
-                                File.Delete(Path.ChangeExtension(nomeFile, "tbk"))
-                                RipristinaImpostazioni(valori)
-                            End Try
-                        End Sub)
+            SalvaERiapre(f, valori, Sub() Documento().GetLayers().LayerByIndex(1).no_print = False)
 
             Dim nonStampare As Boolean = Documento().GetLayers().LayerByIndex(1).no_print
             Documento().GetLayers().LayerByIndex(1).no_print = False

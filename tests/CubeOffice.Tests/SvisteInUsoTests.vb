@@ -33,6 +33,28 @@ Public Class SvisteInUsoTests
         Return d.GetType.Name = "DialogForm" AndAlso ScegliFile(d, nomeFile)
     End Function
 
+    ' importa il file col pulsante RW5 del nastro, come l'utente, e rende l'ultimo libretto
+    Private Shared Function ImportaRW5(ByVal nomeFile As String) As Object
+        Dim libretto As Object = Nothing
+        ConRito(Sub(f)
+                    Clic(f, "RibbonButtonImportaRW5")
+                    Dim libretti As Array = CType(Globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
+                    libretto = libretti.GetValue(libretti.GetUpperBound(0))
+                End Sub, Function(d As Form) As Boolean?
+                             Select Case d.GetType.Name
+                                 Case "FrmImpRW5"
+                                     Pulsante(d, "btnSelFile").PerformClick()
+                                     Pulsante(d, "btnAvanti").PerformClick()
+                                 Case "frm_caratteristichePuntiGPS"
+                                     d.AcceptButton.PerformClick()
+                                 Case Else
+                                     Return SoloFile(d, nomeFile)
+                             End Select
+                             Return True
+                         End Function)
+        Return libretto
+    End Function
+
     <Fact>
     Public Sub LavoroConPuntiRiaperto_NessunLayerInPiu()
         Dim nomeFile As String = Path.Combine(Cartella(), "lavoro.thp")
@@ -58,23 +80,7 @@ Public Class SvisteInUsoTests
                                       "BP,PNBASE1,LA45.300000,LN9.150000,EL150.000,--", "LS,HR2.000",
                                       "GPS,PNP1,LA45.300000,LN9.150000,EL152.000,--Picchetto",
                                       "--GS,PNP1,N 5039000.000,E 511000.000,EL150.000,--Picchetto"})
-        Dim libretto As Object = Nothing
-        ConRito(Sub(f)
-                    Clic(f, "RibbonButtonImportaRW5")
-                    Dim libretti As Array = CType(Globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
-                    libretto = libretti.GetValue(libretti.GetUpperBound(0))
-                End Sub, Function(d As Form) As Boolean?
-                             Select Case d.GetType.Name
-                                 Case "FrmImpRW5"
-                                     Pulsante(d, "btnSelFile").PerformClick()
-                                     Pulsante(d, "btnAvanti").PerformClick()
-                                 Case "frm_caratteristichePuntiGPS"
-                                     d.AcceptButton.PerformClick()
-                                 Case Else
-                                     Return SoloFile(d, nomeFile)
-                             End Select
-                             Return True
-                         End Function)
+        Dim libretto As Object = ImportaRW5(nomeFile)
 
         ' LA45.300000 è 45°30'00" = 45.5°, LN9.150000 è 9°15'00" = 9.25°
         Assert.Equal("rilievo33.rw5", CStr(libretto.GetType.GetField("Titolo").GetValue(libretto)))
@@ -94,22 +100,7 @@ Public Class SvisteInUsoTests
         Dim cultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Try
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
-            ConRito(Sub(f)
-                        Clic(f, "RibbonButtonImportaRW5")
-                        Dim libretti As Array = CType(Globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
-                        libretto = libretti.GetValue(libretti.GetUpperBound(0))
-                    End Sub, Function(d As Form) As Boolean?
-                                 Select Case d.GetType.Name
-                                     Case "FrmImpRW5"
-                                         Pulsante(d, "btnSelFile").PerformClick()
-                                         Pulsante(d, "btnAvanti").PerformClick()
-                                     Case "frm_caratteristichePuntiGPS"
-                                         d.AcceptButton.PerformClick()
-                                     Case Else
-                                         Return SoloFile(d, nomeFile)
-                                 End Select
-                                 Return True
-                             End Function)
+            libretto = ImportaRW5(nomeFile)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = cultura
         End Try
@@ -128,23 +119,7 @@ Public Class SvisteInUsoTests
                                       "BP,PNBASE1,LA45.300000,LN9.150000,EL150.000,--", "LS,HR2.000",
                                       "GPS,PNP1,LA45.300000,LN9.150000,EL152.000,--Picchetto",
                                       "--GS,PNP1,N 5039000.000,E 511000.000,EL150.000,--Picchetto"})
-        Dim libretto As Object = Nothing
-        ConRito(Sub(f)
-                    Clic(f, "RibbonButtonImportaRW5")
-                    Dim libretti As Array = CType(Globali.GetField("LibrettiMisure", Privato).GetValue(Nothing), Array)
-                    libretto = libretti.GetValue(libretti.GetUpperBound(0))
-                End Sub, Function(d As Form) As Boolean?
-                             Select Case d.GetType.Name
-                                 Case "FrmImpRW5"
-                                     Pulsante(d, "btnSelFile").PerformClick()
-                                     Pulsante(d, "btnAvanti").PerformClick()
-                                 Case "frm_caratteristichePuntiGPS"
-                                     d.AcceptButton.PerformClick()
-                                 Case Else
-                                     Return SoloFile(d, nomeFile)
-                             End Select
-                             Return True
-                         End Function)
+        Dim libretto As Object = ImportaRW5(nomeFile)
 
         Assert.Equal("rilievo.2024.rw5", CStr(libretto.GetType.GetField("Titolo").GetValue(libretto)))
     End Sub
